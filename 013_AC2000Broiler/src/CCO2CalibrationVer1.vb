@@ -1,0 +1,11 @@
+Option Explicit On
+Imports SolnoLio
+Imports DalnoMex
+
+''' <summary>
+''' Adds no members to CAbstractCO2Calibration.
+''' </summary>
+Public Class CCO2CalibrationVer1
+    Inherits CAbstractCO2Calibration
+
+End Class

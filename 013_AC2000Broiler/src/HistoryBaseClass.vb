@@ -1,0 +1,73 @@
+Imports DalnoMex
+Imports SolnoLio
+Imports ZalviNo
+
+Partial Public MustInherit Class HistoryBaseClass
+    Inherits cHistoryTable
+
+    Protected m_intOffset As Integer = 0
+    Private m_boolCalculateOffset As Boolean = True
+    Private m_boolCalculteTotalReords As Boolean = True
+
+    Protected m_intControllersHistoryBufferSizeInBytes As Integer
+
+    Protected MustOverride Sub SetLanguageColumnsNames()
+
+    Public Overrides Property PCTableIndex() As Long
+        Get
+            Return Me.m_intCurrentPCIndex
+        End Get
+        Set(value As Long)
+            ' The setter stores one record less than given: setting 100 with a record size of 20
+            ' reads back as 80.
+            m_intCurrentPCIndex = value - Me.m_intRecordSize
+        End Set
+    End Property
+
+    Protected Overrides Sub CalculatedRecords()
+        Me.CalculateOffsetAndByteToRead()
+    End Sub
+
+    Protected Overrides Sub AddReceivedRecordToDB()
+
+    End Sub
+
+    Protected Overrides Sub SetLanguageColumns()
+
+    End Sub
+
+  
+    Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
+        MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
+        SetLanguageColumnsNames()
+
+
+        ' NewHistoryAlarm gets no buffer size here and keeps its current value.
+        If Not TypeOf Me Is NewHistoryAlarm Then
+
+        ' The buffer holds 500 records for version 1, 359 for version 2 and 299 otherwise. A
+        ' 10-byte record in version 2 gives 3590 bytes.
+        Select Case MyBase.Table_Version
+            Case 1
+                m_intControllersHistoryBufferSizeInBytes = 500 * m_intRecordSize
+            Case 2
+                m_intControllersHistoryBufferSizeInBytes = 359 * m_intRecordSize
+            Case Else
+                m_intControllersHistoryBufferSizeInBytes = 299 * m_intRecordSize
+            End Select
+
+        End If
+
+    End Sub
+
+    Public Overrides Function ReadData(ByRef buffer() As Byte, Primary As Byte, TableCommand As Byte, TableSize As UShort, Offset As UShort, TableVersion As TableVersion) As Boolean
+
+    End Function
+
+    Public Overrides Function ReadData(ByVal Primary As Byte, ByVal bytes_to_read As UShort, ByVal offset As UShort) As Boolean
+
+        Return MyBase.ReadData(Primary, bytes_to_read, offset)
+
+    End Function
+
+End Class

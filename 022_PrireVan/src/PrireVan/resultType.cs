@@ -1,0 +1,11 @@
+namespace PrireVan
+{
+    /// <summary>
+    /// The enum has no explicit values, so ok is 0 and is the default.
+    /// </summary>
+    public enum resultType
+    {
+        ok,
+        error
+    }
+}

@@ -1,0 +1,39 @@
+Public Enum SearchBarnStatus
+    'order imporatant for select case done_ok + 1 back to search barn
+    IDLE
+    ''' <summary>
+    ''' SEARCH_BARN_DONE_OK is 1. Code using done_ok + 1 depends on SEARCH_BARN_DONE_FAILED
+    ''' staying directly after it, as 2.
+    ''' </summary>
+    SEARCH_BARN_DONE_OK
+    SEARCH_BARN_DONE_FAILED
+    SEARCH_BARN_DONE_NOT_SUPORTED
+    SEARCH_BARN_VERSION
+
+    SEARCH_ALL_DONE
+    SEARCH_ALL_DONE_FAILED
+
+    CHECKING_PASSWORD
+    CHECK_PASSWORD
+
+    READ_CONTROLLER_VERSION
+    READING_CONTROLLER_VERSION
+
+    '---------------- NETWORK ADMIN ---------------
+    STOP_SCANNING
+    COMMUNICATION_FAILURE
+End Enum
+
+Public Enum RelayGruop
+    Feeders_And_Drinkers
+    Stir_Fans
+    Tunnel_And_Exh_Funs
+End Enum
+
+''' <summary>
+''' Group_Exist is 0, so an unset status reads as existing.
+''' </summary>
+Public Enum RelayGroupExistingStatus
+    Group_Exist
+    Group_Not_Exist
+End Enum

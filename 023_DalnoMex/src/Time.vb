@@ -1,0 +1,15 @@
+''' <summary>
+''' Now is 0, so an unset REFERENCE_TIME equals Now.
+''' </summary>
+Public Enum REFERENCE_TIME
+    Now
+    Midnight
+    Noon
+    Customize
+End Enum
+
+Public Enum Time_Part
+    Hour
+    Minute
+    Seconds
+End Enum

@@ -1,0 +1,7 @@
+''' <summary>
+''' This is stored as a Byte; Speed follows Cycle as 1.
+''' </summary>
+Public Enum VAR_FAN_BY As Byte
+    Cycle = 0
+    Speed
+End Enum

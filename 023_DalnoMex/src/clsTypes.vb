@@ -1,0 +1,462 @@
+Imports System.IO
+Imports System.Xml.XPath
+Imports System.Windows.Forms
+Imports ADODB
+
+#Region "Communication enums"
+
+''' <summary>
+''' Values are explicit and not in numeric order, so each member keeps its number when members are
+''' added or moved. As Byte limits them to 0 to 255.
+''' </summary>
+Public Enum ControllerType As Byte
+    NONE = &H0
+    AC2000_BROILER = 2
+    AC2000_BREEDER = 3
+    AC2000_HP_BROILER = 8
+    AC2000_PLUS_BROILER = 31
+    AC2000_PLUS_BREEDER = 30
+    PLATINUM_PLUS = 23
+    PLATINUM_2_82 = 28
+    RSW2 = 4
+    SMART = 61
+    RFS6 = 5
+    COMMUNICATOR_TYPE = 127
+End Enum
+
+Public Structure DeviceProtocolPreferences
+    Dim ProtocolVersion As Integer
+    Dim IsBigEndian As Boolean
+    Dim DeviceType As Integer
+End Structure
+
+#End Region
+
+#Region "History and collect"
+
+#Region "History Error Object"
+
+Public Structure HistoryErrorObject
+    Dim ErrorCode As Integer
+    Dim ErrorDescription As String
+    Dim Table As String
+    Dim HouseID As Integer
+    Dim HouseName As String
+    Dim CollectState As String
+End Structure
+
+#End Region
+
+#Region "HotKeys"
+
+Public Enum HotKeysStatus As Integer
+    IDLE
+    READING
+    READ_FAIL
+    READ_DONE
+    REFRESH_DONE
+    REFRESH_FAIL
+End Enum
+
+#End Region
+
+#Region "Collect"
+
+''' <summary>
+''' Members take implicit values 0 to 11 in listed order, so inserting one shifts every later value.
+''' </summary>
+Public Enum COLLECT_RESULOTION
+    One_Minute
+    Five_Minutes
+    Ten_Minutes
+    Fifteen_Minutes
+    Thirty_Minutes
+    One_Hour
+    Two_Hours
+    Four_Hours
+    Eight_Hours
+    Ten_Hours
+    Twelve_Hours
+    OnceADay
+End Enum
+
+Public Enum COLLECT_RESULOTION_TIME_FORMAT
+    InMiliSecoconds
+    InSecoconds
+    InHour
+    InTime
+End Enum
+
+Public Enum CollectStatus
+    Collect_Complete_OK = 0 'Collect finished as planned. (complete 100%). May be with er message.
+    Collect_Aborted_By_User = 1  'Collect was ran but user Aborted the collection
+    Collect_Complete_With_Error = 2 'Something went wrong in process (might cause collection to has error.)
+    Collect_Faild_General = 3 'no cod access,..
+    Collect_Failed_Network = 4
+End Enum
+
+#End Region
+
+#Region "Data grid view events enum"
+Public Enum DataGridViewEvents
+    CellClick
+    CellEnter
+    CellEndEdit
+End Enum
+#End Region
+
+#End Region
+
+#Region "Date and time"
+
+Public Enum ActionToPerformInUpperLevel
+    None
+    ShowCalender
+    UpdateGrid
+End Enum
+
+#End Region
+
+#Region "Webserver file transmission types"
+Public Enum DataDirection
+    DATA_TO_CONTROLLER
+    DATA_TO_PC
+End Enum
+#End Region
+
+#Region "DOWNLOAD_UPLOAD_SETTING_MESSAGES"
+
+''' <summary>
+''' None is -1, so a zero-initialised variable of this type is Controller_Ver_Mismatch, not None.
+''' ReadDataTagValue's default of None stands for no error.
+''' </summary>
+Public Enum DOWNLOAD_UPLOAD_SETTING_MESSAGES
+    None = -1
+    Controller_Ver_Mismatch
+    Table_Ver_Mismatch
+    TempDefinition_Table
+    Failed_To_Read_Table_Settings
+    Failed_To_Transmit_Table_Settings
+    Uplaod_Failed
+    Load_Controller_Setting
+    File_Not_Found
+    Create_Target_Tables_List
+    Controller_Type_Mismatch
+    General_Error
+    Table_Not_Found
+    Create_SettingFile
+    Add_Data_To_SettingFile
+    Failed_To_Copy_Table_Data
+    Failed_To_Read_Table_Data
+    Downloading
+    Uploading
+    Finish_Download
+    Finish_Upload
+    DownloadDataFromTable
+    DownloadAbortByUser
+    UploadAbortByUser
+    ReadHouseSettingFromFile
+    ReadTableDataFromSettingsFile
+    Uplaod_Table
+End Enum
+
+''' <summary>
+''' This enum has the same names as DOWNLOAD_UPLOAD_SETTING_MESSAGES but fewer members. From
+''' File_Not_Found on the values differ (6 here, 7 there), so convert between them by name, not by
+''' number.
+''' </summary>
+Public Enum DOWNLOAD_UPLOAD_ERRORS
+    None = -1
+    Controller_Ver_Mismatch
+    Table_Ver_Mismatch
+    TempDefinition_Table
+    Failed_To_Read_Table_Settings
+    Failed_To_Transmit_Table_Settings
+    Uplaod_Failed
+    File_Not_Found
+    Controller_Type_Mismatch
+    General_Error
+    Table_Not_Found
+    Failed_To_Copy_Table_Data
+    Failed_To_Read_Table_Data
+End Enum
+
+#End Region
+
+#Region "Enums for Grid creation"
+
+''' <summary>
+''' A structure with reference fields: copying it shares the same lists and DataTable. In a new
+''' value, those fields are Nothing until assigned.
+''' </summary>
+Public Structure GridProperties
+    Dim TotalRows As Integer
+    Dim TotalColumns As Integer
+    Dim ColumnsAlignment As List(Of DataGridViewContentAlignment)
+    Dim GridCellsDefinition As List(Of GridCellDefinition)
+    Dim Data As DataTable
+    Dim IsReadOnly As Boolean
+    Dim EditedCellRow As Integer
+    Dim EditedCellColumn As Integer
+    Dim ShowColumnsHeaders As Boolean
+    Dim ShowCaption As Boolean
+    Dim MoreGridData As List(Of GridProperties)
+End Structure
+
+Public Structure GridCellDefinition
+    Dim CellRow As Integer
+    Dim CellColumn As Integer
+    Dim CellType As GridCellType
+    Dim IsReadOnly As Boolean
+End Structure
+
+Public Enum GridCellType
+    TextBox
+    ComboBox
+    CheckBox
+End Enum
+#End Region
+
+#Region "Enums"
+''' <summary>
+''' NOT_EXIST is 0, the value of a new variable.
+''' </summary>
+Public Enum EXIST_STATUS As Byte
+    NOT_EXIST
+    EXIST
+End Enum
+
+''' <summary>
+''' ALL is 0, so F_BIN1 to F_BIN4 carry their bin number as their value.
+''' </summary>
+Public Enum ActiveFeedBin As Byte
+    ALL
+    F_BIN1
+    F_BIN2
+    F_BIN3
+    F_BIN4
+End Enum
+
+Public Enum Alarm_Status As Byte
+    OFF
+    RESET
+    _ON
+End Enum
+
+Public Enum CONFIG_SET
+    Save_And_Load
+    Main_Screen
+    Main_Screen_Field
+    Tables_Colors
+    Sms
+    Control
+    Collect
+    Collect_Tables
+    Font
+    Globals
+    Columns_width
+End Enum
+
+Public Enum CONTROLLERS_MAIN_SCREEN_TYPES
+    AC2000
+    COMM_N_SENS
+    PLATINUM_2_21
+    PLATINUM_2_23
+    PLATINUM_2_32
+    PLATINUM_2_82
+    SMART
+    RFS6
+End Enum
+
+
+Public Enum CapcityUnits
+    M3H
+    CFM
+End Enum
+
+Public Enum BelowMinOrOverMax
+    InRange
+    BelowMin
+    OverMax
+End Enum
+
+#End Region
+
+#Region "Controller loading"
+
+Public Enum ControllerLoadingState
+    IDLE
+    LOADING
+    DONE_OK
+    DONE_ERROR
+End Enum
+
+#End Region
+
+
+#Region "Communication"
+
+''' <summary>
+''' Members are grouped between ..._START and ..._END markers. Put a new member inside the right
+''' pair so each group's values stay contiguous.
+''' </summary>
+Public Enum CommunicationStatus
+    IDLE
+    ABORT
+    HISTORY_TABLES_READ_STATES_START
+    START_READ_CONTROLLER_DB_PROPERTY
+    READING_CONTROLLER_DB_PROPERTY
+    READING_CONTROLLER_DB_PROPERTY_DONE
+    START_READ_CONTROLLER_HISTORY_RELATED_TABLE
+    READING_CONTROLLER_HISTORY_RELATED_TABLE
+    READING_CONTROLLER_HISTORY_RELATED_TABLE_DONE
+    START_READ_CONTROLLER_HISTORY_TABLE
+    READING_CONTROLLER_HISTORY_TABLE
+    READING_CONTROLLER_HISTORY_TABLE_DONE
+    READING_CONTROLLER_HISTORY_TABLE_FAILED
+    ABORT_HISTORY_READ_PROCESS
+    HISTORY_TABLE_READ_STATES_END
+    NONE_HISTORY_TABLES_READ_STATES_START
+    READING_DATA
+    READING_DATA_DONE
+    READING_ALL_DATA_DONE
+    READING_DATA_FAILED
+    LOAD_CONTROLLER_DATA_TO_GRID_FAILED
+    NONE_HISTORY_TABLES_READ_STATES_END
+    NONE_SET_TABLES_TRANSMIT_STATES_START
+    TRANSMITING_DATA
+    TRANSMITING_DATA_DONE
+    TRANSMITING_DATA_DONE_REFRESH
+    TRANSMITING_DATA_DONE_MESSAGE
+    TRANSMITING_DATA_DONE_REFRESH_MESSAGE
+    TRANSMITING_DATA_FAILED
+    NONE_SET_TABLES_TRANSMIT_STATES_END
+    SET_TABLES_READ_STATES_START
+    READING_SET_DATA
+    READING_SET_DATA_DONE
+    READING_SET_ALL_DATA_DONE
+    READING_SET_DATA_FAILED
+    LOAD_CONTROLLER_SET_DATA_TO_GRID_FAILED
+    SET_TABLES_READ_STATES_END
+    SET_TABLES_TRANSMIT_STATES_START
+    TRANSMITING_SET_DATA
+    TRANSMITING_SET_DATA_DONE
+    TRANSMITING_SET_DATA_DONE_REFRESH
+    TRANSMITING_SET_DATA_DONE_MESSAGE
+    TRANSMITING_SET_DATA_DONE_REFRESH_MESSAGE
+    TRANSMITING_SET_DATA_FAILED
+    SET_TABLES_TRANSMIT_STATES_END
+    SENDTO_INITIALIZE
+    SENDTO_TRANSMIT_DATA
+    SENDTO_TRANSMIT_TO_ALL
+    SENDTO_TRANSMIT_OK
+    SENDTO_TRANSMIT_FAILED
+    SENDTO_REALYS_TABLE
+    SENDTO_TRANSMIT_DONE
+    SENDTO_FINISH_TRANSMIT
+    SENDTO_TRANSMITING
+    REQUEST_TO_DISCONNECT
+    DISCONNECTED
+    REDIAL
+    NETWORK_ERROR
+    COMMUNICATION_ERROR
+    NETWORK_RECOVERED
+    COMM_N_SENSE_CALIBRATION_PROCESS_START
+    COMM_N_SENSE_CALIBRATION_PROCESS_DONE
+    ABORT_BY_USER
+    HANGUP_BY_USER
+End Enum
+
+''' <summary>
+''' OFFLINE is 0 and NONE is 3, so a new variable starts as OFFLINE.
+''' </summary>
+Public Enum ConnectionStatus
+    OFFLINE
+    CONNECTED
+    DISCONNECTED
+    NONE
+End Enum
+
+#End Region
+
+#Region "Lang type"
+Public Enum Lang
+    NONE
+    ENGLISH
+    DANISH
+    SPANISH
+    POLISH
+    ITALIAN
+    FRENCH
+    CHINESE
+    HEBREW
+    GREEK
+    RUSSIAN
+    PORTUGUESE
+    JAPANESE
+End Enum
+#End Region
+
+#Region "Column display"
+
+Public Enum Column_Special_Presentation
+    DateColumn
+    TextColumn
+End Enum
+
+#End Region
+
+#Region "Data validation"
+
+''' <summary>
+''' IDLE is the last member, so the default value 0 is VALIDATE_DONE, not IDLE.
+''' </summary>
+Public Enum ControllersValidationStates
+    VALIDATE_DONE
+    VALIDATE_SUCCEEDED
+    VALIDATE_FAILED
+    VALIDATE_START
+    VALIDATING
+    IDLE
+End Enum
+
+''' <summary>
+''' DB_IDLE is the last member, so the default value 0 is DB_VALIDATE_DONE.
+''' </summary>
+Public Enum DatabaseValidationStates
+    DB_VALIDATE_DONE
+    DB_VALIDATE_SUCCEEDED
+    DB_VALIDATE_FAILED
+    DB_VALIDATE_START
+    DB_VALIDATING
+    DB_IDLE
+End Enum
+
+Public Enum ControllerTableFunctionalityType
+    Calibration_Table
+    Setting_Table
+    Calibration_And_Setting
+    NONE
+End Enum
+
+Public Enum ControllerInfoCheckLevel
+    CheckAll
+    CheckTypeOnly
+    CheckIDOnly
+    CheckMajorOnly
+    CheckMajorAndMinor
+    CheckMajorAndID
+    CheckMajorAndMinorAndID
+End Enum
+
+#End Region
+
+#Region "Coutdown events"
+
+Public Enum CountdownEventsID
+    AutoCollectStart
+    AutoCollectTurnOffFinishedMessage
+    ApplicationShutdown
+End Enum
+
+#End Region

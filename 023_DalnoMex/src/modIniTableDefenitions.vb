@@ -1,0 +1,59 @@
+''' <summary>
+''' A default combo_def has grid_row 0, a real grid row rather than the -1 command-line marker,
+''' and type Nothing.
+''' </summary>
+Public Structure combo_def
+    Public grid_row As Integer      'if grid_row is -1 that means its the cmd line combo!
+    Public nof_combo_rows As Integer
+    Public type As System.Type
+    Public name As String
+End Structure
+
+''' <summary>
+''' Main_Screen is 0 and None is last, at 41. An unset table_index is therefore Main_Screen, and
+''' inserting before None shifts None's value.
+''' </summary>
+Public Enum table_index
+    Main_Screen
+    General
+    TemperatureCurve
+    HumidityTreatment
+    MinMaxLevelDay
+    MinMaxLevelByTime
+    MinMaxLevelByWieght
+    HistoryTemperature
+    HistoryHumidity
+    HistoryMortality
+    HistoryHeaters
+    HistoryRadiantHeaters
+    HistoryWater
+    HistoryFeed
+    HistoryDigitalCounters
+    ScaleHistory
+    HistoryView
+    BirdCurve
+    FeedConversion
+    AnalogSensorTest
+    DigitalSensorTest
+    PressureTest
+    RelayTest
+    MinimumVentTimer
+    TemperatureAndHumidity
+    EggRoomTemperature
+    EggRoomHumidity
+    HistoryPowerConsumption
+    CalibrationTemperature
+    CalibrationHumidity
+    CalibrationScalesFactor
+    CalibrationScalesRef
+    CalibrationFeedPulseRatio
+    CalibrationWaterPulseRatio
+    ControlTemperature
+    TemperatureTest
+    HumidityTest
+    PulseTest
+    ScaleTest
+    Last100Weight
+    Last24
+    None
+End Enum
