@@ -93,7 +93,7 @@ Public MustInherit Class BaseTransport
 
 #Region " Abstract Methods "
 
-    Overridable ReadOnly Property PortStatus(ByVal PortName As String) As Integer
+    Overridable ReadOnly Property PortStatus(ByVal PortName As String) As Integer Implements ITransport.PortStatus
         Get
             Dim intPortStatus As Port_Status = Port_Status.PORT_OPEN
         End Get

@@ -67,6 +67,13 @@ Public Enum TransportersType
     Internet
     Demo
     OffLine
+    ChipType = Internet
+    ModemType = Modem
+    ''' <summary>
+    ''' Connection type of a farm reached at its own address and port (neither chip serial nor
+    ''' phone); CommunicationManager connects it as Internet with that address and port.
+    ''' </summary>
+    IPType = OffLine + 1
 End Enum
 
 Public Enum Protocols

@@ -1,5 +1,5 @@
 Imports DalnoMex
-Imports CyroTixProtocol
+Imports Communication.CyroTixProtocol
 Imports System.Net.Sockets
 Imports System.Net
 Partial Public Class CommunicationManager
@@ -251,6 +251,8 @@ Partial Public Class CommunicationManager
             ' It must run after the transporter exists and after the constructor has added all the
             ' actions.
             RegisterClientCommunicationEventsHandlers(, CommunicationEvents.ConnectionProcessComplete)
+            'The modem is dialed later through Connect with the farm's phone number
+            If m_enumTransporter <> TransportersType.Modem Then Connect()
         End If
 
         'Create the requested protocol

@@ -33,6 +33,7 @@ Public Interface ITransport
     ''' where 0 means open or connected.
     ''' </summary>
     ReadOnly Property ConnectionStatus As Integer
+    ReadOnly Property PortStatus(ByVal PortName As String) As Integer
     Sub GetPropertiesOfPortInUse(ByRef PortName As String, ByRef PortBaudRate As Integer)
     Function DoneReceiveMessage(ByVal MessageSize As Integer) As Boolean   '-> Was added to allow synch dequeuing of BigBufferFifo.
     ''' <summary>

@@ -248,17 +248,17 @@ Public Class Internet
     Overrides ReadOnly Property ConnectionStatus() As Integer
         Get
             If m_objTcpClient Is Nothing Then
-                Return ConnectionStatusEnum.CS_Close
+                Return Connection_Status.DISCONNECTED
             End If
 
             ' Open needs both a network and a client that reports Connected; Connected reflects
             ' the last socket operation.
             If My.Computer.Network.IsAvailable = True Then
                 If m_objTcpClient.Connected() = True Then
-                    Return ConnectionStatusEnum.CS_Open
+                    Return Connection_Status.CONNECTED
                 End If
             End If
-            Return (ConnectionStatusEnum.CS_Close)
+            Return (Connection_Status.DISCONNECTED)
         End Get
     End Property
 
@@ -285,17 +285,17 @@ Public Class Internet
                 m_objStreem = m_objTcpClient.GetStream()
                 m_timer.Start()
                 m_timer.Interval = 100
-                RaiseTransportEvent(BaseTransport.TransportEventsEnum.TEV_OpenCancel, True, 0, "")
+                RaiseTransportEvent(TransportEvents.ConnectionProcessComplete, True, 0, "")
             Else
                 m_enumErrorCode = TransporterErrorsCodes.TE_InternetTimeOut
                 Log("[Internet],[ConnectTCPClient],[Connect Failed: Timeout]", True)
-                RaiseTransportEvent(BaseTransport.TransportEventsEnum.TEV_OpenCancel, False, 0, "")
+                RaiseTransportEvent(TransportEvents.ConnectionProcessComplete, False, 0, "")
             End If
 
         Catch ex As Exception
             m_enumErrorCode = TransporterErrorsCodes.TE_InternetSocketClose
             Log("[Internet],[ConnectTCPClient],[Connect Failed: " & ex.ToString & "]", True)
-            RaiseTransportEvent(BaseTransport.TransportEventsEnum.TEV_OpenCancel, False, 0, "")
+            RaiseTransportEvent(TransportEvents.ConnectionProcessComplete, False, 0, "")
         End Try
     End Sub
 
@@ -329,7 +329,7 @@ Public Class Internet
         Try
             If m_objStreem Is Nothing Then
                 Log("[Internet],[SendData],[Connection is close]", True)
-                RaiseTransportEvent(TransportEventsEnum.TEV_CommunicationError, True, 0, "")
+                RaiseTransportEvent(TransportEvents.CennectionShutDown, True, 0, "")
                 Return False
             End If
 
@@ -347,7 +347,7 @@ Public Class Internet
         Catch ex As System.IO.IOException
             Disconnect()
             Log("[Internet],[ReceiveData],[" & ex.ToString & "]", True)
-            RaiseTransportEvent(TransportEventsEnum.TEV_CommunicationError, True, 0, "")
+            RaiseTransportEvent(TransportEvents.CennectionShutDown, True, 0, "")
             Return False
         End Try
     End Function
@@ -356,7 +356,7 @@ Public Class Internet
         Try
             If m_objStreem Is Nothing Then
                 Log("[Internet],[SendData],[Connection is close", True)
-                RaiseTransportEvent(TransportEventsEnum.TEV_CommunicationError, True, 0, "")
+                RaiseTransportEvent(TransportEvents.CennectionShutDown, True, 0, "")
                 Return False
             End If
 
@@ -372,7 +372,7 @@ Public Class Internet
         Catch ex As System.IO.IOException
             Disconnect()
             Log("[Internet],[SendData],[" & ex.ToString & "],[", True)
-            RaiseTransportEvent(TransportEventsEnum.TEV_CommunicationError, True, 0, "")
+            RaiseTransportEvent(TransportEvents.CennectionShutDown, True, 0, "")
             Return False
         End Try
 
@@ -452,7 +452,7 @@ Public Class Internet
             End If
         Catch ex As Exception
             Log("[Internet],[m_timer_Elapsed],[" & ex.ToString & "]", True)
-            RaiseTransportEvent(TransportEventsEnum.TEV_CommunicationError, True, 0, "")
+            RaiseTransportEvent(TransportEvents.CennectionShutDown, True, 0, "")
             Return
         End Try
 
@@ -487,7 +487,7 @@ Public Class Internet
 
         ConnectTCPClient()
 
-        ' Always True; whether the connection opened is reported only through the TEV_OpenCancel
+        ' Always True; whether the connection opened is reported only through the ConnectionProcessComplete
         ' event.
         Return True
     End Function
@@ -496,7 +496,7 @@ Public Class Internet
         ' The timer is stopped first so a tick cannot read from a stream that is being closed.
         m_timer.Stop()
         Dim x As Boolean = DisconnectTCPClient()
-        RaiseTransportEvent(TransportEventsEnum.TEV_CloseCancel, x, 0, "")
+        RaiseTransportEvent(TransportEvents.DisonnectionProcessComplete, x, 0, "")
         Return x
     End Function
 

@@ -1,5 +1,5 @@
 Imports DalnoMex
-Imports CyroTixProtocol
+Imports Communication.CyroTixProtocol
 
 ''' <summary>
 ''' Splits table transfers into protocol-sized blocks, reports progress, and stops between blocks on

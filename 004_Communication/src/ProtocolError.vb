@@ -5,6 +5,8 @@
 ''' </summary>
 Public Enum ProtocolError
     NackNoError = &H0 'no error occured
+    NoError = NackNoError
+    None = NackNoError
     NackShiftOut = &HE 'Variable status does not allow for requested activation
     NackUnknown = &H70 'Unknown error.  Advanced remedy may be required
     NackAdd = &H74 'Variable address is invalid

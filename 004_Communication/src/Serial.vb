@@ -185,11 +185,11 @@ Public Class Serial
 
         If Me.PortStatus("") = BaseTransport.Port_Status.PORT_OPEN Then
 
-            RaiseTransportEvent(TransportEvents.CONNCET_STATUS_USER, True, 0, "") 'Raising Status Event
+            RaiseTransportEvent(TransportEvents.ConnectionProcessComplete, True, 0, "") 'Raising Status Event
             Return True
         End If
 
-        RaiseTransportEvent(TransportEvents.CONNCET_STATUS_USER, False, 0, "") 'Raising Status Event
+        RaiseTransportEvent(TransportEvents.ConnectionProcessComplete, False, 0, "") 'Raising Status Event
 
         Return False
     End Function
@@ -200,7 +200,7 @@ Public Class Serial
         blRes = True
         ClosePort()
         blRes = (PortStatus("") = BaseTransport.Port_Status.PORT_CLOSE)
-        RaiseTransportEvent(TransportEvents.DISCONNCET_STATUS_USER, blRes, 0, "") 'Raising Status Event
+        RaiseTransportEvent(TransportEvents.DisonnectionProcessComplete, blRes, 0, "") 'Raising Status Event
         Return blRes
     End Function
 

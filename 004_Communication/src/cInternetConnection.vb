@@ -142,13 +142,24 @@ Public Class cInternetConnection
         End Get
     End Property
 
-    Public Declare Sub EncodeMD5String Lib "MD5Dll" (ByRef RandStr As String, ByRef UserInput As String, ByRef MD5Result As String)
+    ''' <summary>
+    ''' Managed form of the MD5Dll call: the MD5 of the server key followed by the password, as 32 hex digits.
+    ''' </summary>
+    Public Shared Sub EncodeMD5String(ByRef RandStr As String, ByRef UserInput As String, ByRef MD5Result As String)
+        Using objMD5 As System.Security.Cryptography.MD5 = System.Security.Cryptography.MD5.Create()
+            MD5Result = String.Concat(objMD5.ComputeHash(System.Text.Encoding.ASCII.GetBytes(RandStr & UserInput)).Select(Function(b) b.ToString("x2")))
+        End Using
+    End Sub
 
 
 
 #End Region
 
 #Region "private methods"
+    Public Sub New()
+        Class_Initialize_Renamed()
+    End Sub
+
     Private Sub Class_Initialize_Renamed()
         m_XMLData = New XmlDocument
     End Sub

@@ -3,7 +3,7 @@ Imports System.Xml
 Public Class clsCommunicationSimulator
 
 #Region "Members"
-    Dim m_strDEMOFile As String = "C:\Users\devuser\Projects\CyroTix\Development\CyroTix\Bin\Logs\DEMOFile.xml"
+    Dim m_strDEMOFile As String = System.IO.Path.Combine(My.Application.Info.DirectoryPath, My.Settings.DemoFile)
 #End Region
 
 

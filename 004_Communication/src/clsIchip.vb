@@ -4,7 +4,7 @@ Imports System.Net
 Public Class clsIchip
 
 #Region "Data Member"
-    Private m_objIChipConnector As cInternetConnection
+    Private m_objIChipConnector As New cInternetConnection
 
     Private m_strIChipSerialNumber As String
     Private m_strAccountName As String

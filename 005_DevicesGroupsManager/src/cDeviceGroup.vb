@@ -93,10 +93,11 @@ Public Class cDeviceGroup : Implements IDisposable
 			ConfigData.CardSlotNumber = 0
 		End If
 		m_objDevice.ConfigData = ConfigData
+		m_objDevice.DeviceGroupKeyName = m_listStrGroupNames.FirstOrDefault
 		m_listGroupDevices.Add(DeviceNumber, m_objDevice)
 	End Sub
 
-	Default Public Property Name(Optional lang As Lang = Lang.Hebrew) As String
+	Default Public Property Name(lang As Lang) As String
 		Get
 			' This falls back to index 0 (the key) when the list has no entry for lang or
 			' holds only the key. An empty localized name falls back to index 1. For example,

@@ -507,7 +507,7 @@ Public Class cDevicesGroupsManager
     Public Sub DisconnectDevice(DeviceID As UInt32, CardAttrib As CardAttribute)
         SetWorkingList(CardAttrib.InputOrOutput)
         m_objDeviceIDParser.DeviceID = DeviceID
-        DisconnectDevice(m_objDeviceIDParser.GroupID, m_objDeviceIDParser.DeviceNumber, CardAttrib.InputOrOutput)
+        DisconnectDevice(m_objDeviceIDParser.GroupID, CShort(m_objDeviceIDParser.DeviceNumber + 1), CardAttrib.InputOrOutput)
     End Sub
 
     Public Function IsDeviceConnected(DeviceGroupName As String, DeviceNumber As Int16, TypeOfIO As TypeOfIO) As Boolean

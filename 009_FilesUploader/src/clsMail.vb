@@ -12,10 +12,10 @@ Public Class clsMail
     ''' </summary>
     Sub New()
         m_objUploadDefinitionSet = New UploadDefinitionSet
-        m_objUploadDefinitionSet.Domain = "smtp.gmail.com"
-        m_objUploadDefinitionSet.CredentialUserName = "uploader@mail.example"
-        m_objUploadDefinitionSet.CredentialPassword = "YOUR_SMTP_PASSWORD"
-        m_objUploadDefinitionSet.DomainPortNumber = "587"
+        m_objUploadDefinitionSet.Domain = My.Settings.MailHost
+        m_objUploadDefinitionSet.CredentialUserName = My.Settings.MailUserName
+        m_objUploadDefinitionSet.CredentialPassword = My.Settings.MailPassword
+        m_objUploadDefinitionSet.DomainPortNumber = My.Settings.MailPort
         m_objCredential = New System.Net.NetworkCredential(m_objUploadDefinitionSet.CredentialUserName, m_objUploadDefinitionSet.CredentialPassword)
         m_objMailMessage = New System.Net.Mail.MailMessage()
         ' DomainPortNumber is a String and is converted to the Integer port here, so a non-numeric
@@ -24,7 +24,7 @@ Public Class clsMail
         m_objSMTPClient.Credentials = m_objCredential
         ' With EnableSsl, SmtpClient upgrades the connection using STARTTLS, which port 587
         ' expects.
-        m_objSMTPClient.EnableSsl = True
+        m_objSMTPClient.EnableSsl = My.Settings.MailEnableSsl
 
     End Sub
 
@@ -44,7 +44,7 @@ Public Class clsMail
             m_objAttachment = New System.Net.Mail.Attachment(UploadedFilePath) 'file path
             m_objMailMessage.Attachments.Add(m_objAttachment)
             ' In VB, Nothing = "" is True, so an unset sender also falls back to this address.
-            If MailSenderName = "" Then MailSenderName = "uploader@mail.example"
+            If MailSenderName = "" Then MailSenderName = My.Settings.MailUserName
             m_objMailMessage.From = New System.Net.Mail.MailAddress(MailSenderName)
             m_objSMTPClient.Send(m_objMailMessage)
             ' RemoveAt(0) relies on this attachment being the only one on the shared message;
@@ -87,7 +87,7 @@ Public Class clsMail
 
             m_objUploadDefinitionSet.UploadedFilePath = UploadedFilePath
             m_objUploadDefinitionSet.FarmName = FarmName
-            m_objUploadDefinitionSet.MailTargetAddress = MailTargetAddress
+            m_objUploadDefinitionSet.MailTargetAddress = New List(Of String) From {TargetMailAddress}
             m_objUploadDefinitionSet.MailSenderName = MailSenderName
             m_objUploadDefinitionSet.MailBody = MailBody
             m_objUploadDefinitionSet.MailSubject = MailSubject
@@ -107,7 +107,7 @@ Public Class clsMail
             ' up with the last one.
             Dim oAttachments = New List(Of Net.Mail.Attachment)
             m_objMailMessage.Body = MailBody
-            m_objMailMessage.Subject = MailSubject & " - Farm: " & m_objUploadDefinitionSet.FarmName
+            m_objMailMessage.Subject = MailSubject & " - Farm: " & FarmName
             MailTargetAddress = TargetMailAddresses
 
             For i As Integer = 0 To MailTargetAddress.Count - 1
@@ -120,7 +120,7 @@ Public Class clsMail
                 m_objMailMessage.Attachments.Add(m_objAttachment)
             Next
 
-            MailSenderName = "uploader@mail.example"
+            MailSenderName = My.Settings.MailUserName
             m_objMailMessage.From = New System.Net.Mail.MailAddress(MailSenderName)
             m_objSMTPClient.Send(m_objMailMessage)
             ' Each pass removes index 0, so three paths mean three RemoveAt(0) calls that empty

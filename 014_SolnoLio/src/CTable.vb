@@ -67,7 +67,7 @@ Public MustInherit Class cTable : Inherits cUnits
     ''' Contains first table data byte - table ID.
     ''' </summary>
     ''' <remarks></remarks>
-    Protected m_intTableCommandID As Byte
+    Protected m_intTableCommandID As Short
 
     ''' <summary>
     ''' Size of table data.
@@ -262,11 +262,11 @@ Public MustInherit Class cTable : Inherits cUnits
         End Set
     End Property
 
-    Public Property TableCmd() As Byte
+    Public Property TableCmd() As Short
         Get
             Return Me.m_intTableCommandID
         End Get
-        Set(ByVal Value As Byte)
+        Set(ByVal Value As Short)
             Me.m_intTableCommandID = Value
         End Set
     End Property
@@ -666,6 +666,21 @@ Public MustInherit Class cTable : Inherits cUnits
         Return bRes
     End Function
 
+    ''' <summary>
+    ''' The forms without a secondary address read and send through secondary 0.
+    ''' </summary>
+    Public Overridable Function ReadData(ByVal Primary As Byte, ByVal offset As UShort) As Boolean
+        Return Me.ReadData(Primary, CByte(0), offset)
+    End Function
+    Public Overridable Function ReadData(ByVal Primary As Byte, ByVal bytes_to_read As UShort, ByVal offset As UShort) As Boolean
+        Return Me.ReadData(Primary, CByte(0), bytes_to_read, offset)
+    End Function
+    Public Overridable Function TransmitData(ByVal Primery As Byte, ByVal offset As UShort) As Boolean
+        Return Me.TransmitData(Primery, CByte(0), offset)
+    End Function
+    Public Overridable Function TransmitData(ByRef conv_buf() As Byte, ByVal Primery As Byte, ByVal Table_Type As Byte, ByVal Table_Version As TableVersion, ByVal m_intTotalTableDataSize As UInt16, ByVal offset As UInt16, ByVal Request As Byte) As Boolean
+        Return Me.TransmitData(conv_buf, Primery, CByte(0), Table_Type, Table_Version, m_intTotalTableDataSize, offset, Request)
+    End Function
     Public Overridable Function TransmitData(ByVal Primery As Byte, ByVal Secondery As Byte, ByVal offset As UShort) As Boolean
         Dim bRes As Boolean = False
         Me.m_intControllerID = Primery
@@ -689,6 +704,32 @@ Public MustInherit Class cTable : Inherits cUnits
 
         bRes = Me.m_objCommunicationMessageAssembly.TransmitMessage(conv_buf, Primery, Table_Type, m_intTotalTableDataSize, offset, Table_Version, Me.m_intRecordSize)
         Return bRes
+    End Function
+    Protected m_objGetTableSizeAndVersion As FuncGetTableSizeAndVersion
+    ''' <summary>
+    ''' The controller's lookup of a command's size and version, handed on by the preferences.
+    ''' </summary>
+    Public Property GetTableSizeAndVersion() As FuncGetTableSizeAndVersion
+        Get
+            Return m_objGetTableSizeAndVersion
+        End Get
+        Set(ByVal value As FuncGetTableSizeAndVersion)
+            m_objGetTableSizeAndVersion = value
+        End Set
+    End Property
+    ''' <summary>
+    ''' Sets the table size and version of this command from the lookup. False when no lookup is
+    ''' set or it knows no size for the command.
+    ''' </summary>
+    Protected Function GetCommandSize() As Boolean
+        Dim intVersion As Integer = m_enumTableVersion
+        Dim intSize As Integer = 0
+        If m_objGetTableSizeAndVersion Is Nothing Then Return False
+        m_objGetTableSizeAndVersion(m_intTableCommandID, intVersion, intSize)
+        If intSize <= 0 Then Return False
+        m_enumTableVersion = intVersion
+        m_intTotalTableDataSize = intSize
+        Return True
     End Function
     Public Function TransmitAll() As Boolean
         ' Sends the whole buffer starting at offset 0, using the fields as they stand.
@@ -849,7 +890,7 @@ Public MustInherit Class cTable : Inherits cUnits
         If m_boolRefreshTable = False Then Exit Sub
         ' Order matters. The own buffer and the related tables are read first, then CopyData fills
         ' the structure, then the grid is rebuilt from it. The read results are not checked here.
-        Me.ReadData(Me.m_intControllerID, Me.curr_secondery, 0)
+        Me.ReadData(CByte(Me.m_intControllerID), Me.curr_secondery, 0)
         ' Needs _RelatedObjects to be set; its Count is read outside any Try.
         ReadRelatedTables()
         Me.CopyData(DataDirection.Incoming)
@@ -901,7 +942,7 @@ Public MustInherit Class cTable : Inherits cUnits
         buff_str = Utilities.BytesToHex(Me.conv_buf)
         Utilities.WriteValueToDataTag(m_intTableCommandID, buff_str, file_path)
     End Sub
-    Public Function UpdateXmlSettingsFile(ByVal file_path As String, ByVal controller_info) As Boolean
+    Public Function UpdateXmlSettingsFile(ByVal file_path As String, ByVal controller_info As Object) As Boolean
         Dim buff_str As String
         Try
             buff_str = Utilities.BytesToHex(Me.conv_buf)

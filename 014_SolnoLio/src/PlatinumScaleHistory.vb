@@ -421,15 +421,15 @@ Public Class PlatinumScaleHistory : Inherits cPlatinumHistoryBaseClass
 
                 scale_data = GetScaleDataFromBuffer(buffer_index)
                 m_objHistoryRecord.UpdateData(ScalesTypes.Sacel1Female1, _
-                                              DalnoMex.ScaleStructMember.CV, scale_data.CV)
+                                              ScaleStructMember.CV, scale_data.CV)
                 m_objHistoryRecord.UpdateData(ScalesTypes.Sacel1Female1, _
-                                              DalnoMex.ScaleStructMember.Uniformity, scale_data.Uniformity)
+                                              ScaleStructMember.Uniformity, scale_data.Uniformity)
                 m_objHistoryRecord.UpdateData(ScalesTypes.Sacel1Female1, _
-                                              DalnoMex.ScaleStructMember.NumOfWeights, scale_data.NumOfWeights)
+                                              ScaleStructMember.NumOfWeights, scale_data.NumOfWeights)
                 m_objHistoryRecord.UpdateData(ScalesTypes.Sacel1Female1, _
-                                              DalnoMex.ScaleStructMember.StandardDev, scale_data.StandardDev)
+                                              ScaleStructMember.StandardDev, scale_data.StandardDev)
                 m_objHistoryRecord.UpdateData(ScalesTypes.Sacel1Female1, _
-                                              DalnoMex.ScaleStructMember.Weight, scale_data.Weight)
+                                              ScaleStructMember.Weight, scale_data.Weight)
                 m_ListSngLastDailyGainValue(ScalesTypes.Sacel1Female1) = scale_data.Weight
                 AdvancedOffsetsAndGrowthDay()
                 GetRestScaleData()

@@ -6,6 +6,7 @@ Imports DalnoMex
 ''' Nothing until it is assigned.
 ''' </summary>
 Public Class TablesPreferencesInitiator
+    Implements IDisposable
     Public DeviceID As Integer
     Public AlarmLangCollection
     Public AnalogOutputs()
@@ -40,4 +41,21 @@ Public Class TablesPreferencesInitiator
     Public SaveHistoryTableDatabaseFunction As Action(Of System.Data.DataTable)
     Public OfflineMode As Boolean
     Public OfflineManager
+    Public GetTableSizeAndVersion As FuncGetTableSizeAndVersion
+
+    Public Sub New()
+    End Sub
+    Public Sub New(ByVal MessageAssembly As Object)
+        CommunicationMessageAssembly = MessageAssembly
+    End Sub
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Dispose(True)
+    End Sub
+    ''' <summary>
+    ''' Lets go of the message assembly and the related tables.
+    ''' </summary>
+    Protected Overridable Sub Dispose(ByVal disposing As Boolean)
+        CommunicationMessageAssembly = Nothing
+        RelatedTables.Clear()
+    End Sub
 End Class

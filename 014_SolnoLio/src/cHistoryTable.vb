@@ -6,7 +6,7 @@ Imports System.Runtime.InteropServices
 ''' reading stops and the queue is empty.
 ''' </summary>
 Public MustInherit Class cHistoryTable
-    Inherits DalnoMex.cTable
+    Inherits cTable
 
 #Region "Class Members"
 

@@ -910,27 +910,27 @@ Public Class cPlatinumTable
         ' A unit not listed here leaves the factor at 0 and the format at "{0:0}".
         Select Case _PressureUnit
 
-            Case PressureUnits.BAR
+            Case PressureUnits.MILIBAR
 
                 pressure_convert_factor = 2.49
                 mystr = "{0:0.000}"
 
-            Case PressureUnits.KPA
+            Case PressureUnits.INWC
 
                 pressure_convert_factor = 1
                 mystr = "{0:0.000}"
 
-            Case PressureUnits.MMHG
+            Case PressureUnits.PASCAL
 
                 pressure_convert_factor = 249.08
                 mystr = "{0:0}"
 
-            Case PressureUnits.MMWC
+            Case PressureUnits.CMWC
 
                 pressure_convert_factor = 2.54
                 mystr = "{0:0.000}"
 
-            Case PressureUnits.CMWC
+            Case PressureUnits.MMWC
 
                 pressure_convert_factor = 25.4
                 mystr = "{0:0.00}"

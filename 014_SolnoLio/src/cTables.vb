@@ -392,23 +392,23 @@ Public Class cPlatinumLayersTable
         ' A unit not listed here leaves the factor at 0 and the format at "{0:0}", so reading
         ' to display then yields "0".
         Select Case _PressureUnit
-            Case PressureUnits.MMHG
+            Case PressureUnits.MILIBAR
                 manometr_conv_factor = 2.49
                 manometr_display_format = "{0:0.000}"
 
-            Case PressureUnits.WATER
+            Case PressureUnits.INWC
                 manometr_conv_factor = 1
                 manometr_display_format = "{0:0.000}"
 
-            Case PressureUnits.KPA_
+            Case PressureUnits.PASCAL
                 manometr_conv_factor = 249.08
                 manometr_display_format = "{0:0}"
 
-            Case PressureUnits.INCHES_
+            Case PressureUnits.CMWC
                 manometr_conv_factor = 2.54
                 manometr_display_format = "{0:0.000}"
 
-            Case PressureUnits.MILLIMETERS
+            Case PressureUnits.MMWC
                 manometr_conv_factor = 25.4
                 manometr_display_format = "{0:0.00}"
 
@@ -830,23 +830,23 @@ Public Class cPlatinumPigsTable
             mult_factor = 679
         End If
         Select Case _PressureUnit
-            Case PressureUnits.MMHG
+            Case PressureUnits.MILIBAR
                 manometr_conv_factor = 2.49
                 manometr_display_format = "{0:0.000}"
 
-            Case PressureUnits.WATER
+            Case PressureUnits.INWC
                 manometr_conv_factor = 1
                 manometr_display_format = "{0:0.000}"
 
-            Case PressureUnits.KPA_
+            Case PressureUnits.PASCAL
                 manometr_conv_factor = 249.08
                 manometr_display_format = "{0:0}"
 
-            Case PressureUnits.INCHES_
+            Case PressureUnits.CMWC
                 manometr_conv_factor = 2.54
                 manometr_display_format = "{0:0.000}"
 
-            Case PressureUnits.MILLIMETERS
+            Case PressureUnits.MMWC
                 manometr_conv_factor = 25.4
                 manometr_display_format = "{0:0.00}"
 

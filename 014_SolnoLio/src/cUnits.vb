@@ -134,23 +134,23 @@ Public Class cUnits
         Dim Digit As Integer
         Dim f_max As String = "#0.00"
         Select Case _PressureUnit
-            Case PressureUnits.MMH2O
+            Case PressureUnits.MILIBAR
                 modifier = 1.245
                 f_max = "0.00"
                 Digit = 4
-            Case PressureUnits.InH2O
+            Case PressureUnits.INWC
                 modifier = 0.5
                 f_max = "0.00"
                 Digit = 4
-            Case PressureUnits.MBar
+            Case PressureUnits.PASCAL
                 modifier = 124.5
                 f_max = "0"
                 Digit = -1
-            Case PressureUnits.KPa
+            Case PressureUnits.CMWC
                 modifier = 1.27
                 f_max = "0.00"
                 Digit = 4
-            Case PressureUnits.InHg
+            Case PressureUnits.MMWC
                 modifier = 12.7
                 f_max = "0.0"
                 Digit = 3
@@ -188,23 +188,23 @@ Public Class cUnits
         Dim Digit As Integer
         Dim f_max As String = "0.00"
         Select Case _PressureUnit
-            Case PressureUnits.MMH2O
+            Case PressureUnits.MILIBAR
                 modifier = 1.245
                 f_max = "0.00"
                 Digit = 4
-            Case PressureUnits.InH2O
+            Case PressureUnits.INWC
                 modifier = 0.5
                 f_max = "0.00"
                 Digit = 4
-            Case PressureUnits.MBar
+            Case PressureUnits.PASCAL
                 modifier = 124.5
                 f_max = "0"
                 Digit = -1
-            Case PressureUnits.KPa
+            Case PressureUnits.CMWC
                 modifier = 1.27
                 f_max = "0.00"
                 Digit = 4
-            Case PressureUnits.InHg
+            Case PressureUnits.MMWC
                 modifier = 12.7
                 f_max = "0.0"
                 Digit = 3
@@ -237,19 +237,19 @@ Public Class cUnits
         'convert = 0 pressue to adctable
         Dim FormatStr As String = "{0:0}"
         Select Case _PressureUnit
-            Case PressureUnits.MMH2O
+            Case PressureUnits.MILIBAR
                 modifier = 2.49
                 FormatStr = "{0:0.000}"
-            Case PressureUnits.InH2O
+            Case PressureUnits.INWC
                 modifier = 1.0
                 FormatStr = "{0:0.000}"
-            Case PressureUnits.MBar
+            Case PressureUnits.PASCAL
                 modifier = 249.08
                 FormatStr = "{0:0}"
-            Case PressureUnits.KPa
+            Case PressureUnits.CMWC
                 modifier = 2.54
                 FormatStr = "{0:0.000}"
-            Case PressureUnits.InHg
+            Case PressureUnits.MMWC
                 modifier = 25.4
                 FormatStr = "{0:0.00}"
         End Select
@@ -284,23 +284,23 @@ Public Class cUnits
         Dim Digit As Integer
         Dim f_max As String = "0.00"
         Select Case _PressureUnit
-            Case PressureUnits.MMH2O
+            Case PressureUnits.MILIBAR
                 modifier = 2.49
                 Digit = 4
                 f_max = "0.00"
-            Case PressureUnits.InH2O
+            Case PressureUnits.INWC
                 modifier = 1
                 Digit = 4
                 f_max = "0.00"
-            Case PressureUnits.MBar
+            Case PressureUnits.PASCAL
                 modifier = 249.08
                 Digit = -1
                 f_max = "0"
-            Case PressureUnits.KPa
+            Case PressureUnits.CMWC
                 modifier = 2.54
                 Digit = 4
                 f_max = "0.00"
-            Case PressureUnits.InHg
+            Case PressureUnits.MMWC
                 modifier = 25.4
                 Digit = 3
                 f_max = "0.0"
@@ -357,15 +357,15 @@ Public Class cUnits
     Function Pressure_Convert_Transmit_AC2000(ByVal Pressure As Single) As String
         Dim modifier As Single
         Select Case _PressureUnit
-            Case PressureUnits.MMH2O
+            Case PressureUnits.MILIBAR
                 modifier = 1.245
-            Case PressureUnits.InH2O
+            Case PressureUnits.INWC
                 modifier = 0.5
-            Case PressureUnits.MBar
+            Case PressureUnits.PASCAL
                 modifier = 124.5
-            Case PressureUnits.KPa
+            Case PressureUnits.CMWC
                 modifier = 1.27
-            Case PressureUnits.InHg
+            Case PressureUnits.MMWC
                 modifier = 12.7
         End Select
 
@@ -469,11 +469,11 @@ Public Class cUnits
     Function WindSpeedView(ByVal Wind As Single) As String
         ' Knots and any unknown unit pass through unchanged, e.g. 3.6 stored shows as 1.0 in m/s.
         Select Case speed_unit
-            Case SpeedUnits.knot
+            Case SpeedUnits.KM_H
                 Return String.Format("{0:0.0}", Wind)
-            Case SpeedUnits.kph
+            Case SpeedUnits.MILE_H
                 Return String.Format("{0:0.0}", Wind / 1.6965)
-            Case SpeedUnits.mps
+            Case SpeedUnits.M_SEC
                 Return String.Format("{0:0.0}", Wind / 3.6)
             Case Else
                 WindSpeedView = String.Format("{0:0.0}", Wind)
@@ -481,11 +481,11 @@ Public Class cUnits
     End Function
     Function WindSpeedTransmit(ByVal Wind As Single) As Single
         Select Case speed_unit
-            Case SpeedUnits.knot
+            Case SpeedUnits.KM_H
                 WindSpeedTransmit = Wind
-            Case SpeedUnits.kph
+            Case SpeedUnits.MILE_H
                 WindSpeedTransmit = Wind * 1.6965
-            Case SpeedUnits.mps
+            Case SpeedUnits.M_SEC
                 WindSpeedTransmit = Wind * 3.6
             Case Else
                 WindSpeedTransmit = Wind

@@ -571,17 +571,18 @@ Public Class clsControllerMenu
     ''' Types or modes not listed leave the mode unchanged. Before any assignment it is P, the
     ''' enum's first member.
     ''' </summary>
-    Private Sub SetControllerActiveOperationMode(ByVal ControllerType As DalnoMex.ControllerType, ByVal ControllerMode As DalnoMex.VentMode)
+    Private Sub SetControllerActiveOperationMode(ByVal ControllerType As DalnoMex.ControllerType, ByVal ControllerMode As String)
         Select Case ControllerType
             Case DalnoMex.ControllerType.BRiZA, DalnoMex.ControllerType.eBRiZA, DalnoMex.ControllerType.BROEEprom
                 m_enumControllerOperationMode = ControllerOperationMode.BRO
             Case DalnoMex.ControllerType.BREE, DalnoMex.ControllerType.eBREE
                 m_enumControllerOperationMode = ControllerOperationMode.BREE
             Case DalnoMex.ControllerType.BROEEpromC, DalnoMex.ControllerType.BREEC
-                Select Case CType(ControllerMode, DalnoMex.VentMode)
-                    Case DalnoMex.VentMode.S
+                ' The callers pass the vent mode's name.
+                Select Case ControllerMode
+                    Case DalnoMex.VentMode.S.ToString
                         m_enumControllerOperationMode = ControllerOperationMode.S
-                    Case DalnoMex.VentMode.P
+                    Case DalnoMex.VentMode.P.ToString
                         m_enumControllerOperationMode = ControllerOperationMode.P
 
                 End Select
@@ -794,7 +795,7 @@ Public Class clsControllerMenu
     ''' a second call adds another "Main Menu" table, which the DataSet rejects, so it returns
     ''' False.
     ''' </summary>
-    Public Function BuildMenu(ByVal ControllerType As DalnoMex.ControllerType, ByVal controllerVersion() As Integer, ByVal ControllerMode As DalnoMex.VentMode) As Boolean
+    Public Function BuildMenu(ByVal ControllerType As DalnoMex.ControllerType, ByVal controllerVersion() As Integer, ByVal ControllerMode As String) As Boolean
 
 
         Try
@@ -822,5 +823,18 @@ Public Class clsControllerMenu
         End Try
     End Function
 
+    ''' <summary>
+    ''' Takes built items out of their menus. Each pair holds the parent menu's English caption
+    ''' and the item's; an empty pair is skipped.
+    ''' </summary>
+    Public Sub RemoveMenus(ByVal ParamArray MenuItems As String()())
+        For Each strPair As String() In MenuItems
+            If strPair.Length < 2 OrElse Not m_dsMenuTablesHolder.Tables.Contains(strPair(0)) Then Continue For
+            For Each row As DataRow In m_dsMenuTablesHolder.Tables(strPair(0)).Select("english='" & strPair(1).Replace("'", "''") & "'")
+                row.Delete()
+            Next
+            m_dsMenuTablesHolder.Tables(strPair(0)).AcceptChanges()
+        Next
+    End Sub
 
 End Class

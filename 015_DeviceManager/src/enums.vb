@@ -13,6 +13,7 @@ Public Enum IO_STATE
     IO_Off = 0
     IO_On = 1
     IO_NotConnect = 2
+    ENABLE = IO_On
 End Enum
 
 Public Enum DeviceStatus

@@ -9,6 +9,7 @@ Public Enum enumIOType As Byte
     ''' A filter value for DeviceMap and IOMap that selects both kinds. It is not a device type.
     ''' </summary>
     ALL = 2
+    NONE = Relay
 End Enum
 
 Public Structure structDeviceAttibute

@@ -1,6 +1,6 @@
 using GatewayCommObjects;
 using PrireVan;
-using CyroTixAPI;
+using static RN_MultiCommPortAdapter.CyroTixAPI;
 
 
 namespace RN_MultiCommPortAdapter

@@ -5,7 +5,7 @@ using System.IO;
 using System.Xml.Linq;
 using System.Collections.Generic;
 using PrireVan;
-using CyroTixAPI;
+using static RN_MultiCommPortAdapter.CyroTixAPI;
 
 namespace RN_MultiCommPortAdapter
 {

@@ -514,6 +514,7 @@ Public Class Chart
     ''' </summary>
     Public Sub calc_chart_Start_End_point()
         Dim points_max_val(), points_min_val() As Double
+        Dim first_found As Boolean = True
         For i As Integer = 0 To chart_form.Chart.Series.Count - 1
             If chart_form.Chart.Series.Item(i).YAxisType = AxisType.Primary And chart_form.Chart.Series.Item(i).Enabled Then
                 ReDim Preserve points_max_val(i), points_min_val(i)
@@ -527,7 +528,8 @@ Public Class Chart
                     points_min_val(i) = min_point.YValues(0)
                     ' A series whose min and max are both zero does not change the range.
                     If Not (points_max_val(i) = 0 And points_min_val(i) = 0) Then
-                        If i = 0 Then
+                        If first_found Then
+                            first_found = False
                             chart_form.Chart.ChartAreas(0).AxisY.Maximum = points_max_val(i)
                             chart_form.Chart.ChartAreas(0).AxisY.Minimum = points_min_val(i)
                         Else

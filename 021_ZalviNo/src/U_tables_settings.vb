@@ -77,6 +77,17 @@ Public Structure Table_Properties
 
 End Structure
 
+Public Structure Series_Properties
+    Public enable_series As Boolean ' series shown
+    Public series_color As Integer ' series color, as ARGB
+End Structure
+
+Public Structure form_settings
+    Public form_location As Point ' chart window position
+    Public form_size As Size ' chart window size
+    Public form_state As FormWindowState ' normal, minimized or maximized
+End Structure
+
 #End Region ' public structures
 
 Class cXml

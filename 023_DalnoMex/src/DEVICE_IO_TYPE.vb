@@ -18,3 +18,23 @@ Public Enum InputDeviceTypeIs As Byte
     IS_ANALOG_IN
     IS_SCALE
 End Enum
+
+''' <summary>
+''' The IO kind held in byte 3 of a DeviceID. None (0) marks an ID with no device.
+''' </summary>
+Public Enum DeviceIOType As Byte
+    None = 0
+    AnalogOutput = 1
+    Output = 2
+    AnalogInput = 3
+    DigitalInput = 4
+    Dimmer = 5
+    EventSensor = 6
+    GroupDevice = 7
+    IO = 8
+    AOPower = 9
+    DC = 10
+    OutdoorActionAnalogOutput = 11
+    OutsideSync = 12
+    IO_TYPE_AI = AnalogInput
+End Enum

@@ -142,6 +142,15 @@ Public Enum CARD_KIND As Byte
     RDT5_CARD
     RLED_CARD
     END_OF_CARDS
+    ZONES_EMERGENCY_CARD = RELAY_CARD
+    Analog_8_output_Card = ANALOG_OUT_CARD
+    SYNC_CARD = VIRTUAL_CARD
+    Add_8Dry_Contact_Card = DIGITAL_IN_CARD
+    ''' <summary>
+    ''' Kinds no controller here reports, kept apart so a card kind never lists a group type twice.
+    ''' </summary>
+    NORMAL_RELAY_CARD = 12
+    Outdoor_Analog = 13
 End Enum
 Public Enum CurveSelector As Byte
     BROILER
@@ -892,9 +901,9 @@ Public Structure CardID
     <FieldOffset(0)> Public CARD_ID As Integer
 End Structure
 ''' <summary>
-''' GroupID is byte 0, DeviceNumber is bytes 1–2 and IOType starts at byte 3, so DEV_ID = GroupID +
+''' GroupID is byte 0, DeviceNumber is bytes 1–2 and IOType starts at byte 3, so DeviceID = GroupID +
 ''' DeviceNumber × 256 + (byte 3) × 16777216. Example: GroupID 5, DeviceNumber 1 and a zero byte 3
-''' give DEV_ID 261.
+''' give DeviceID 261.
 ''' </summary>
 <StructLayout(LayoutKind.Explicit)>
 Public Structure DeviceID
@@ -902,10 +911,15 @@ Public Structure DeviceID
     <FieldOffset(1)> Public DeviceNumber As Short
     <FieldOffset(3)> Public IOType As DeviceIOType
     ''' <summary>
-    ''' DEV_ID reads all four bytes, so two IDs compare equal by DEV_ID only when group, number and
+    ''' DeviceID reads all four bytes, so two IDs compare equal by DeviceID only when group, number and
     ''' the IOType byte all match.
     ''' </summary>
-    <FieldOffset(0)> Public DEV_ID As Integer
+    <FieldOffset(0)> Public DeviceID As Integer
+
+    ''' <summary>The ID as an Integer laid out as above whatever this machine's byte order.</summary>
+    Public Function GetDeviceIDByMyEndianess() As Integer
+        Return GroupID Or (CInt(DeviceNumber And &HFFFF) << 8) Or (CInt(IOType) << 24)
+    End Function
 End Structure
 ''' <summary>
 ''' One configured device with its channel, card and box position. Its direction follows from

@@ -21,6 +21,19 @@ Public Enum Date_Part
     Year_Month = 8
     Month = 9
     Day = 10
+    Date_and_Time = All
+    DateAndTime = All
+    Only_date = Date_only
+    Only_day = Day_Only
+    Only_Day_Of_Month = Day
+    FromDayToSeconds = Day_Time
+    FromDayToMinutes = Day_Time_Without_Seconds
+    FromHourToSeconds = Time_Only
+    FromHourToMinutes = Time_Without_Seconds
+    Time = Time_Only
+    Only_Year = Year
+    Only_Month = Month
+    MonthYear = Year_Month
 End Enum
 
 

@@ -32,4 +32,5 @@ Public Enum Memory_Version As Integer
     VER28 = 28
     VER29 = 29
     VER30 = 30
+    VER0 = 0
 End Enum

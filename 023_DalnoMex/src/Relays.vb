@@ -7,6 +7,7 @@ Public Enum RelayCardType As Byte
     NC = 2
     WINCH = 3
     EMERGENCY = 4
+    Relay8 = EMERGENCY
 End Enum
 
 ''' <summary>

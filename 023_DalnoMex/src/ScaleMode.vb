@@ -5,4 +5,9 @@ Public Enum ScaleMode
     SEXED
     MIXED
     UN_KNOWN
+    ' Names of 014 PlatinumScaleHistory, whose column counts are indexed 0 (three scale groups)
+    ' and 1 (five scale groups).
+    SEXED_THREE_SCALES = SEXED
+    SEXED_ONE_SCALE = MIXED
+    MIXED_ALL_SCALES = MIXED
 End Enum

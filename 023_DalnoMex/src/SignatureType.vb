@@ -8,4 +8,8 @@ Public Enum SignatureType
     TableDB
     DeviceMap
     NONE
+    ''' <summary>
+    ''' No slot of its own: cSignature appends the signature after the ones read before.
+    ''' </summary>
+    Last = NONE
 End Enum

@@ -10,4 +10,7 @@ End Enum
 Public Enum VentMode As Byte
     PRECISION = 0
     STANDARD = 1
+    ' The menu file's mode letters (014 clsControllerMenu).
+    P = PRECISION
+    S = STANDARD
 End Enum

@@ -88,6 +88,15 @@ Public Enum TableVersion
     Ver_80 = 80
 
     Ver_192 = 192 'DEBUG VERSION
+
+    ' Names of the 014 tables. VersionOld, Version20 and VersionEntity are the layouts that
+    ' VersionOld.CopyDataVer0/Ver1 and Version.CopyDataVer2 read.
+    Ver0 = Ver_0
+    _1 = Ver_1
+    LAYERS_VER1 = Ver_1
+    VersionOld = Ver_0
+    Version20 = Ver_1
+    VersionEntity = Ver_2
 End Enum
 
 ''' <summary>

@@ -6,6 +6,7 @@ Public Enum Layer
     SECONDERY1
     SECONDERY2
     SECONDERY3
+    Roof = PRIMERY
 End Enum
 
 ''' <summary>

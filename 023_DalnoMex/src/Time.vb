@@ -6,6 +6,9 @@ Public Enum REFERENCE_TIME
     Midnight
     Noon
     Customize
+    LAST_COLLECTION_TIME = Customize
+    NEXT_DAY = Midnight
+    NEXT_NOON = Noon
 End Enum
 
 Public Enum Time_Part

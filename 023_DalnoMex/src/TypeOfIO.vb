@@ -5,4 +5,5 @@ Public Enum TypeOfIO As Byte
     ''' NONE is not given a value, so it takes 2, after Output.
     ''' </summary>
     NONE
+    Input_Device = Input
 End Enum

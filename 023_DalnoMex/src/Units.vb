@@ -1,6 +1,7 @@
 Public Enum LengthUnits
     METERIC
     NON_METRIC
+    Feet = NON_METRIC
 End Enum
 
 Public Enum PressureUnits
@@ -18,6 +19,7 @@ End Enum
 Public Enum RainUnits
     MM
     INCH
+    Metric = MM
 End Enum
 
 Public Enum SpeedUnits
@@ -29,9 +31,14 @@ End Enum
 Public Enum TempUnits
     C
     F
+    Fahrenheit = F
 End Enum
 
 Public Enum WeightUnits
     KG
     LB
+    Kilogram = KG
+    Pounds = LB
+    POUND = LB
+    LBS = LB
 End Enum

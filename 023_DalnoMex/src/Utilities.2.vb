@@ -122,7 +122,7 @@ Partial Public Class Utilities
         End Try
     End Sub
 
-    Public Shared Sub WriteErrorToFile(Optional ByVal module_nm As String = "", Optional ByVal func_nm As String = "", Optional ByVal control_num As Byte = 0, Optional ByVal table_number As Integer = Nothing, Optional ByVal log_str As String = "", Optional ByVal attempt As Integer = 0, Optional ByVal ShowMiliSec As Boolean = False, Optional ByVal debugModule As String = "")
+    Public Shared Sub WriteErrorToFile(Optional ByVal module_nm As String = "", Optional ByVal func_nm As String = "", Optional ByVal control_num As Byte = 0, Optional ByVal table_number As Integer = Nothing, Optional ByVal log_str As String = "", Optional ByVal attempt As Integer = 0, Optional ByVal ShowMiliSec As Boolean = False, Optional ByVal debugModule As String = "", Optional ByVal WriteToDebugModuleOnly As Boolean = False)
         Dim Msg, TimeStr As String
 
         Msg = ""
@@ -150,7 +150,7 @@ Partial Public Class Utilities
                 Msg = Msg & ",[Attempt: " & attempt & "],"
             End If
 
-            LogObj.WriteErrorToFile(Msg, debugModule)
+            LogObj.WriteErrorToFile(Msg, debugModule, WriteToDebugModuleOnly)
 
             System.Diagnostics.Debug.WriteLine(Msg)
 

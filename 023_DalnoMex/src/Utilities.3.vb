@@ -5,7 +5,7 @@ Imports System.Net.Sockets.Socket
 Imports System.IO
 Imports System.Data
 Imports System.Data.SqlClient
-Imports System.Data.OleDb
+Imports OleDb
 Imports ADOX
 
 Partial Public Class Utilities
@@ -535,7 +535,7 @@ Partial Public Class Utilities
                 WriteLoggerFile("Utilities", "GetControllerSupportingTablesList", 0, 0, "table=" & tbl.Name & vbCrLf, 0, False, False, "", False, False)
                 ' A Byte joined with "_" gives its decimal text, e.g. type 3 gives "3_". Replace
                 ' then strips every occurrence, so "3_010203" is added as "010203".
-                If tbl.Name.Contains(ControllerType & "_") Then
+                If tbl.Name.StartsWith(ControllerType & "_") Then
                     ' Names that are shorter than four characters after stripping are skipped
                     ' rather than added.
                     If tbl.Name.Replace(ControllerType & "_", "").Length >= 4 Then 'leave TEST and TEST2 without an error

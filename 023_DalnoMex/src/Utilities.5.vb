@@ -1,4 +1,4 @@
-Imports System.Data.OleDb
+Imports OleDb
 
 Imports System.Management
 Imports System.IO

@@ -2,7 +2,7 @@ Imports System
 Imports System.Management
 Imports System.Data.SqlClient
 Imports System.Windows.Forms
-Imports System.Data.OleDb
+Imports OleDb
 Imports System.Runtime.InteropServices
 Imports System.Reflection
 

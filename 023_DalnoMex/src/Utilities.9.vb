@@ -524,4 +524,10 @@ Partial Public Class Utilities
             controllers_list.Add(xmlnode.Attributes(2).Value)
         Next
     End Sub
+
+    ''' <summary>Disposes the object when it is disposable and clears the caller's reference.</summary>
+    Public Shared Sub DisposeObject(ByRef obj As Object)
+        If TypeOf obj Is IDisposable Then DirectCast(obj, IDisposable).Dispose()
+        obj = Nothing
+    End Sub
 End Class

@@ -31,7 +31,7 @@ Public Class VelvonoExcel
         Dim sDBName As String
         ' The workbook folder is expected to lie below the folder that holds the .RDB database;
         ' removing that segment gives the database folder.
-        Dim lcDirectory As String = Replace(Path.GetDirectoryName(fileName), "\EXCEL_Files", "")
+        Dim lcDirectory As String = Replace(Path.GetDirectoryName(fileName), Path.DirectorySeparatorChar & "EXCEL_Files", "")
         Dim DirLocal As New DirectoryInfo(lcDirectory)
         Dim FiLocal As FileInfo() = DirLocal.GetFiles("*.RDB")
         Dim sFi As FileInfo
@@ -355,7 +355,7 @@ Public Class VelvonoExcel
         Dim cellReference As String = ColumnNameFromIndex(columnIndex) & rowIndex
 
         ' TargetRow: In this section, we check if the row exists in the Sheet's Rows collection. If the row does not exist, we create it. The row is named by its index.
-        Dim rowmatches As IEnumerable(Of Row) = SheetData.Elements(Of Row)().Where(Function(item) item.RowIndex = rowIndex).Select(Function(item) item)
+        Dim rowmatches As IEnumerable(Of Row) = SheetData.Elements(Of Row)().Where(Function(item) item.RowIndex.Value = rowIndex).Select(Function(item) item)
 
         ' If the row exists (and if there is only 1), then we are done
         If rowmatches.Count() <> 0 Then
@@ -369,7 +369,7 @@ Public Class VelvonoExcel
             ' If the preceding row is found (i.e. if its not empty), insert the new row after it into the Sheet's Rows collection.
             ' Note that the next line is using Link to XML pattern to locate the row
 
-            Dim rowmatches2 As IEnumerable(Of Row) = SheetData.Elements(Of Row)().Where(Function(item) item.RowIndex = i).Select(Function(item) item)
+            Dim rowmatches2 As IEnumerable(Of Row) = SheetData.Elements(Of Row)().Where(Function(item) item.RowIndex.Value = i).Select(Function(item) item)
             For i = CInt(rowIndex - 1) To 1 Step -1
                 currentRow = rowmatches2.FirstOrDefault()
                 If currentRow IsNot Nothing Then
@@ -427,8 +427,8 @@ Public Class VelvonoExcel
 
         ' One Column element per index, with Min = Max, is kept in ascending order by the same
         ' walk back to the nearest lower index.
-        If columns.Elements(Of Column)().Where(Function(item) item.Min = columnIndex).Select(Function(item) item).Count = 0 Then ' Column child is not found, we add it right after current column
-            Dim columnmatches As IEnumerable(Of Column) = columns.Elements(Of Column)().Where(Function(item) item.Min = i).Select(Function(item) item)
+        If columns.Elements(Of Column)().Where(Function(item) item.Min.Value = columnIndex).Select(Function(item) item).Count = 0 Then ' Column child is not found, we add it right after current column
+            Dim columnmatches As IEnumerable(Of Column) = columns.Elements(Of Column)().Where(Function(item) item.Min.Value = i).Select(Function(item) item)
 
             For i = CInt(columnIndex - 1) To 1 Step -1
                 columnChild = columnmatches.FirstOrDefault()

@@ -1,6 +1,6 @@
 #Region "Imports"
 
-Imports System.Data.OleDb
+Imports OleDb
 Imports System.Windows.Forms
 Imports System.IO
 Imports ADOX
@@ -417,7 +417,7 @@ Public Class cVelvonoDB
         Try
 
             If ConnectionString = "" Then ConnectionString = "Provider=Microsoft.JET.OLEDB.4.0;" & _
-                    "data source=" & m_strDBPath & m_strDBFileName
+                    "data source=" & m_strDBPath & "\" & m_strDBFileName
             m_objOLEDbConnection.ConnectionString = ConnectionString
             m_objOLEDbConnection.Open()
         Catch ex As Exception

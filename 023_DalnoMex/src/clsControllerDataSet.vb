@@ -54,6 +54,11 @@ Partial Public Class Utilities
         Internet
         Demo
         OffLine
+        ' Names of 014 NamesTable; a USB or Bluetooth link reads names.mdb.
+        Usb
+        Blueteeth
+        Rs232 = Serial
+        Net = Internet
     End Enum
 
 #End Region
@@ -160,7 +165,7 @@ Partial Public Class Utilities
     ''' is still rewritten, unchanged.
     ''' </summary>
     Public Shared Sub WriteValueToDataTag(ByVal table_number As Byte, ByVal data_value As String, ByVal file_path As String)
-        Dim EncodingFormat As Text.Encoding = System.Text.Encoding.Default
+        Dim EncodingFormat As System.Text.Encoding = System.Text.Encoding.Default
         Dim data_value_counter As Integer = 0
         Dim nodeGlobalsNavigator As System.Xml.XPath.XPathNavigator
         Dim nodeGlobal As System.Xml.XPath.XPathNodeIterator
@@ -235,7 +240,7 @@ Partial Public Class Utilities
         Dim nodeGlobalsNavigator As System.Xml.XPath.XPathNavigator
         Dim nodeGlobal As System.Xml.XPath.XPathNodeIterator
         Dim xmlDoc As New XmlDocument
-        Dim EncodingFormat As Text.Encoding = System.Text.Encoding.Default
+        Dim EncodingFormat As System.Text.Encoding = System.Text.Encoding.Default
 
         xmlDoc.XmlResolver = Nothing
         xmlDoc.Load(file_path)

@@ -30,7 +30,9 @@ Public Class clsEventsManager
         NetworkRecovered
         DisconnectRequestByUser
         Disconnect
+        ControllerDisconnectRequest = Disconnect
         ProtocolError
+        ReceiveProtocolError = ProtocolError
         ConnectionFailor
         COMMUNICATION_EVENTS_END
 
@@ -42,14 +44,19 @@ Public Class clsEventsManager
         BlockReceived
         UpdateProgressBar
         SetProgressBarMaxValue
+        UpdateProgressBarMaxValue = SetProgressBarMaxValue
+        UpdateTotalBytesToRead = SetProgressBarMaxValue
         DisplayBlocksBar
+        DataTransferBlocks = DisplayBlocksBar
         DBBlockReceived
+        DBBlockDataUpdated = DBBlockReceived
         FreezeRNPBytesReceiveEventHandler
         ResumeRNPBytesReceiveEventHandler
         PROGRESSBAR_EVENTS_END
 
         SETTING_TABLES_EVENTS_START
         DoneRefreshingTable
+        RefreshComplete = DoneRefreshingTable
         SETTING_TABLES_EVENTS_END
 
         COLLECT_EVENTS_START

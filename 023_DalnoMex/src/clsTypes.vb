@@ -22,6 +22,23 @@ Public Enum ControllerType As Byte
     SMART = 61
     RFS6 = 5
     COMMUNICATOR_TYPE = 127
+    AC2000 = AC2000_BROILER
+    BREEDING = AC2000_BREEDER
+    ONLY_PUMPS = AC2000_HP_BROILER
+    AC2000Plus = AC2000_PLUS_BROILER
+    AC2000SE = AC2000_PLUS_BREEDER
+    CUBEIII = PLATINUM_PLUS
+    PLATINUM_BY_EGG = PLATINUM_2_82
+    SMART_CONTROLLER = SMART
+    ' Names of 014 clsControllerMenu: broiler and breeder models pick a menu mode; the two
+    ' climate models with a vent mode pick it from the vent mode.
+    BRiZA = AC2000_BROILER
+    eBRiZA = AC2000_PLUS_BROILER
+    BROEEprom = AC2000_HP_BROILER
+    BREE = AC2000_BREEDER
+    eBREE = AC2000_PLUS_BREEDER
+    BROEEpromC = PLATINUM_PLUS
+    BREEC = PLATINUM_2_82
 End Enum
 
 Public Structure DeviceProtocolPreferences
@@ -78,6 +95,18 @@ Public Enum COLLECT_RESULOTION
     Ten_Hours
     Twelve_Hours
     OnceADay
+    _1_MINUTE = One_Minute
+    _5_MINUTE = Five_Minutes
+    _10_MINUTE = Ten_Minutes
+    _15_MINUTE = Fifteen_Minutes
+    _30_MINUTE = Thirty_Minutes
+    _1_HOUR = One_Hour
+    _2_HOUR = Two_Hours
+    _4_HOUR = Four_Hours
+    _8_HOUR = Eight_Hours
+    _10_HOUR = Ten_Hours
+    _12_HOUR = Twelve_Hours
+    _24_HOUR = OnceADay
 End Enum
 
 Public Enum COLLECT_RESULOTION_TIME_FORMAT
@@ -85,6 +114,10 @@ Public Enum COLLECT_RESULOTION_TIME_FORMAT
     InSecoconds
     InHour
     InTime
+    SECONDS = InMiliSecoconds
+    MINUTES = InSecoconds
+    HOURS = InHour
+    DATE_AND_TIME = InTime
 End Enum
 
 Public Enum CollectStatus
@@ -121,6 +154,20 @@ End Enum
 Public Enum DataDirection
     DATA_TO_CONTROLLER
     DATA_TO_PC
+    ' Names the table classes use (014).
+    SendData = DATA_TO_CONTROLLER
+    StructureToBuffer = DATA_TO_CONTROLLER
+    write_to_plc = DATA_TO_CONTROLLER
+    DataToTransmit = DATA_TO_CONTROLLER
+    ViewToTransmit = DATA_TO_CONTROLLER
+    Incoming = DATA_TO_PC
+    Receive = DATA_TO_PC
+    ReceiveData = DATA_TO_PC
+    FromBufferToMember = DATA_TO_PC
+    FromBufferToStruct = DATA_TO_PC
+    read_from_plc = DATA_TO_PC
+    DataToView = DATA_TO_PC
+    TransmitToView = DATA_TO_PC
 End Enum
 #End Region
 
@@ -241,6 +288,18 @@ Public Enum Alarm_Status As Byte
     OFF
     RESET
     _ON
+    ''' <summary>
+    ''' The alarm slot holds no alarm (014 alarm tables).
+    ''' </summary>
+    NoExist
+    EMPTY = NoExist
+    Undefined = NoExist
+    Active = _ON
+    ACTIV = _ON
+    EXIST = _ON
+    NoActive = OFF
+    INACTIV = OFF
+    GONE = OFF
 End Enum
 
 Public Enum CONFIG_SET
@@ -272,6 +331,7 @@ End Enum
 Public Enum CapcityUnits
     M3H
     CFM
+    Amp = M3H
 End Enum
 
 Public Enum BelowMinOrOverMax
@@ -365,6 +425,9 @@ Public Enum CommunicationStatus
     COMM_N_SENSE_CALIBRATION_PROCESS_DONE
     ABORT_BY_USER
     HANGUP_BY_USER
+    ' Names cTable.ReadRelatedTables uses (014).
+    ReceivedAll = READING_ALL_DATA_DONE
+    ControllerNotInstalled = READING_DATA_FAILED
 End Enum
 
 ''' <summary>
@@ -394,6 +457,8 @@ Public Enum Lang
     RUSSIAN
     PORTUGUESE
     JAPANESE
+    KEY = NONE
+    ENG = ENGLISH
 End Enum
 #End Region
 
@@ -402,6 +467,8 @@ End Enum
 Public Enum Column_Special_Presentation
     DateColumn
     TextColumn
+    asdatetime_no_time = DateColumn
+    remove_edit_meaning_combobox = TextColumn
 End Enum
 
 #End Region
@@ -447,6 +514,11 @@ Public Enum ControllerInfoCheckLevel
     CheckMajorAndMinor
     CheckMajorAndID
     CheckMajorAndMinorAndID
+    CheckType = CheckTypeOnly
+    CheckVersionMajorOnly = CheckMajorOnly
+    CheckVersionMajorMinorOnly = CheckMajorAndMinor
+    CheckIDAndVersionMajor = CheckMajorAndID
+    CheckIDMajorAndMinor = CheckMajorAndMinorAndID
 End Enum
 
 #End Region

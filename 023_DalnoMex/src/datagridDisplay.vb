@@ -71,10 +71,10 @@ Public Class datagridDisplay
     End Property
 
     ''' <summary>
-    ''' Being the default property, obj(i) reads or sets column i's width. The setter ignores a bad
+    ''' Reads or sets column i's width. The setter ignores a bad
     ''' index; the getter throws.
     ''' </summary>
-    Default Public Property ColumnWidth(ByVal colnum As Int32) As Int32
+    Public Property ColumnWidth(ByVal colnum As Int32) As Int32
         Get
             ColumnWidth = m_objDataGridView.Columns(colnum).Width
         End Get
@@ -557,7 +557,7 @@ Public Class datagridDisplay
         End Set
     End Property
 
-    Public Property Item(ByVal rownum As Int32, ByVal colnum As Int32)
+    Default Public Property Item(ByVal rownum As Int32, ByVal colnum As Int32)
         Get
             Try
                 ' For drop-down cells this returns the index of the shown value in the list, or -1

@@ -56,4 +56,10 @@ Public Enum table_index
     Last100Weight
     Last24
     None
+    ' Names the chart settings (021) use: no table yet, and the four live test charts.
+    table_undef = None
+    table_input_chart = AnalogSensorTest
+    table_int_device_chart = DigitalSensorTest
+    table_int_safe_chart = PressureTest
+    table_output_chart = RelayTest
 End Enum

@@ -457,6 +457,17 @@ Public Structure Debug_Parameters
     ''' </summary>
     Public logHistoryReadProcess As Boolean 'When in True value the log information concerning loading history files from the controller are logging to a dedicated file
 
+    Public ReadOnly Property LogMainScreenThread() As Boolean
+        Get
+            Return log_main_screen_threads
+        End Get
+    End Property
+    Public ReadOnly Property LogScanProcess() As Boolean
+        Get
+            Return log_device_scan
+        End Get
+    End Property
+
     Public Sub Initialize()
         show_hex = False
         show_main_screen_data_transportion_in_logger = False

@@ -20,7 +20,9 @@ namespace PrireVan
 		public enum eYesNo : byte
 		{
 			yes = 0,
-			no = 1
+			no = 1,
+			Yes = yes,
+			No = no
 		}
 
 		/// <summary>
@@ -1220,6 +1222,7 @@ namespace PrireVan
 		{
 			DATA_TO_CONTROLLER
 			, DATA_TO_PC
+			, fromByteArray = DATA_TO_PC
 		}
 
 		/// <summary>

@@ -6,6 +6,9 @@ namespace PrireVan
     public enum resultType
     {
         ok,
-        error
+        error,
+        Success = ok,
+        RT_SUCCESS = ok,
+        Error = error
     }
 }

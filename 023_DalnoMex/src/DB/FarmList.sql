@@ -1,0 +1,1 @@
+CREATE TABLE FarmList (Master_Index COUNTER PRIMARY KEY, Farm_Name TEXT(255), iChip_SN TEXT(50), Farm_Phone TEXT(50), PRIMERY_controllers_names MEMO, SECONDERY1_controllers_names MEMO, SECONDERY2_controllers_names MEMO, SECONDERY3_controllers_names MEMO);

@@ -1,0 +1,11 @@
+-- One table per supported controller version, named <controller type>_<MMmmrr> (GetControllerSupportingTablesList).
+CREATE TABLE [2_010000] (table_name TEXT(255));
+CREATE TABLE [3_010000] (table_name TEXT(255));
+CREATE TABLE [4_010000] (table_name TEXT(255));
+CREATE TABLE [5_010000] (table_name TEXT(255));
+CREATE TABLE [8_010000] (table_name TEXT(255));
+CREATE TABLE [23_010000] (table_name TEXT(255));
+CREATE TABLE [28_010000] (table_name TEXT(255));
+CREATE TABLE [30_010000] (table_name TEXT(255));
+CREATE TABLE [31_010000] (table_name TEXT(255));
+CREATE TABLE [61_010000] (table_name TEXT(255));

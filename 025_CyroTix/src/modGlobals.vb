@@ -1,0 +1,49 @@
+''' <summary>
+''' The program's shared objects: settings, language, the connected site and its houses, the main
+''' window and the table on show. InitGlobals sets them up at start.
+''' </summary>
+Public Module modGlobals
+
+    Public config_set As ConfigurationSet
+    Public Language As LanguageCollection
+    Public Language_Alarm As LanguageCollection
+    Public mySite As New clsSite
+    Public g_frmMainForm As frmMain
+    ''' <summary>
+    ''' The controller table on show, and the table whose values btnSet sends.
+    ''' </summary>
+    Public TableObj As Object
+    Public SetTableObj As Object
+    Public EventManagerObj As clsEventsManager
+
+    Public Const LANGUAGE_FILE As String = "Common.csv"
+    Public Const ALARM_LANGUAGE_FILE As String = "Alarm.csv"
+
+    ''' <summary>
+    ''' Logger, databases, settings and language, in the order the later ones use the earlier.
+    ''' </summary>
+    Public Sub InitGlobals()
+        Utilities.InitLogger()
+        Utilities.StartStopLogger(True)
+        Utilities.CreateMissingDatabases(modConsts.DBFolder)
+        CopyMissingLanguageFiles()
+        config_set = ConfigurationSet.Load()
+        Language = Utilities.Load_International_Msg(config_set.global_set.languageIndex, modConsts.LanguageFolder & LANGUAGE_FILE, Nothing)
+        Language_Alarm = Utilities.Load_International_Msg(config_set.global_set.languageIndex, modConsts.LanguageFolder & ALARM_LANGUAGE_FILE, Nothing)
+        EventManagerObj = New clsEventsManager
+    End Sub
+
+    ''' <summary>
+    ''' The language files ship beside the program; the user's language folder gets those it lacks.
+    ''' </summary>
+    Private Sub CopyMissingLanguageFiles()
+        Dim strShipped As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LanguageFiles")
+        If Not IO.Directory.Exists(strShipped) Then Exit Sub
+        IO.Directory.CreateDirectory(modConsts.LanguageFolder)
+        For Each strFile As String In IO.Directory.GetFiles(strShipped)
+            Dim strTarget As String = modConsts.LanguageFolder & IO.Path.GetFileName(strFile)
+            If Not IO.File.Exists(strTarget) Then IO.File.Copy(strFile, strTarget)
+        Next
+    End Sub
+
+End Module

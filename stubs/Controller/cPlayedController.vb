@@ -1,0 +1,89 @@
+' Controller stand-in (stubs/Controller): one controller it plays - its type, versions and
+' endianness, a byte memory per table command and the stored history records per command.
+Public Class cPlayedController
+
+    Public ControllerID As Byte
+    Public ControllerType As Integer
+    Public ProtocolVersion As Byte
+    Public MemoryVersion As Byte
+    Public BigEndian As Boolean
+    Private m_dicTables As New Dictionary(Of Byte, Byte())
+    Private m_dicHistory As New Dictionary(Of Byte, Byte())
+    Private m_dicRecordSize As New Dictionary(Of Byte, Integer)
+
+    Public Sub LoadTable(ByVal Command As Byte, ByVal Data() As Byte)
+        m_dicTables(Command) = Data
+    End Sub
+
+    Public Sub LoadHistory(ByVal Command As Byte, ByVal RecordSize As Integer, ByVal Records() As Byte)
+        m_dicRecordSize(Command) = RecordSize
+        m_dicHistory(Command) = Records
+    End Sub
+
+    ''' <summary>
+    ''' Answers one request frame (header, payload and CRC) addressed to this controller.
+    ''' </summary>
+    Public Function Answer(ByVal Frame() As Byte, ByVal PayloadSize As Integer) As Byte()
+        Dim byteVersion As Byte = Frame(RNPFrame.RequestHeader.MessageVersion)
+        Dim byteCommand As Byte = Frame(RNPFrame.RequestHeader.MessageCommand)
+        Dim intOffset As Long = RNPFrame.RequestOffset(Frame)
+        Dim intSize As Integer = RNPFrame.RequestSize(Frame)
+        Dim data() As Byte = Nothing
+        Dim enumAnswer As ProtocolError = ProtocolError.NackNoError
+
+        SyncLock Me
+            If Not CRC16.CheckCRC16(Frame, 0, RNPFrame.REQUEST_HEADER_SIZE + PayloadSize) Then
+                enumAnswer = ProtocolError.NackChecksum
+            Else
+                Select Case CType(Frame(RNPFrame.RequestHeader.Operation), RNPFrame.Operations)
+                    Case RNPFrame.Operations.Read
+                        If byteCommand = RNPFrame.FixCommands.Ping Then
+                            data = New Byte() {ProtocolVersion}
+                        ElseIf byteCommand = RNPFrame.FixCommands.Version Then
+                            data = New Byte() {MemoryVersion}
+                        Else
+                            data = New Byte(intSize - 1) {}
+                            Array.Copy(Table(byteCommand, intOffset + intSize), intOffset, data, 0, intSize)
+                        End If
+                    Case RNPFrame.Operations.Write
+                        If byteCommand <= RNPFrame.FixCommands.Version Then
+                            enumAnswer = ProtocolError.NackReadOnly
+                        Else
+                            Array.Copy(Frame, RNPFrame.REQUEST_HEADER_SIZE, Table(byteCommand, intOffset + intSize), intOffset, intSize)
+                        End If
+                    Case RNPFrame.Operations.ReadDB
+                        If Not m_dicHistory.ContainsKey(byteCommand) Then
+                            enumAnswer = ProtocolError.NackBlock
+                        Else
+                            ' The request offset is the last record index the program holds; records count from 1.
+                            Dim intStart As Long = intOffset * m_dicRecordSize(byteCommand)
+                            If intStart + intSize > m_dicHistory(byteCommand).Length Then
+                                enumAnswer = ProtocolError.NackRange
+                            Else
+                                data = New Byte(intSize - 1) {}
+                                Array.Copy(m_dicHistory(byteCommand), intStart, data, 0, intSize)
+                            End If
+                        End If
+                    Case Else
+                        enumAnswer = ProtocolError.NackIllegalReq
+                End Select
+            End If
+        End SyncLock
+
+        Return RNPFrame.BuildReply(ControllerID, RNPFrame.UnitType(ControllerType, BigEndian), byteVersion, byteCommand, enumAnswer, data)
+    End Function
+
+    ''' <summary>
+    ''' The memory of a table command, grown with zeros to at least Length bytes.
+    ''' </summary>
+    Private Function Table(ByVal Command As Byte, ByVal Length As Long) As Byte()
+        Dim byteArrayMemory() As Byte = Nothing
+        If Not m_dicTables.TryGetValue(Command, byteArrayMemory) Then byteArrayMemory = New Byte() {}
+        If byteArrayMemory.Length < Length Then
+            ReDim Preserve byteArrayMemory(CInt(Length) - 1)
+        End If
+        m_dicTables(Command) = byteArrayMemory
+        Return byteArrayMemory
+    End Function
+
+End Class

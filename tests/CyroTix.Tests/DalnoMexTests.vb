@@ -1,0 +1,59 @@
+Imports DalnoMex
+
+Public Class DalnoMexTests
+    <Fact>
+    Public Sub ElementConverterPacksInTheControllersByteOrder()
+        Dim buf(10) As Byte
+        Dim index As Integer = 0
+        Utilities.ElementConverter(buf, CObj(&H1234S), DataDirection.DATA_TO_CONTROLLER, index, True)
+        Utilities.ElementConverter(buf, CObj(&HA0B0C0D0UI), DataDirection.DATA_TO_CONTROLLER, index, False)
+        Utilities.ElementConverter(buf, CObj(-2.5F), DataDirection.DATA_TO_CONTROLLER, index, True)
+        Utilities.ElementConverter(buf, CObj(CByte(7)), DataDirection.DATA_TO_CONTROLLER, index, True)
+        Assert.Equal(11, index)
+        Assert.Equal(New Byte() {&H12, &H34, &HD0, &HC0, &HB0, &HA0, &HC0, &H20, 0, 0, 7}, buf)
+
+        Dim s As Object = 0S, u As Object = 0UI, f As Object = 0.0F, b As Object = CByte(0)
+        index = 0
+        Utilities.ElementConverter(buf, s, DataDirection.DATA_TO_PC, index, True)
+        Utilities.ElementConverter(buf, u, DataDirection.DATA_TO_PC, index, False)
+        Utilities.ElementConverter(buf, f, DataDirection.DATA_TO_PC, index, True)
+        Utilities.ElementConverter(buf, b, DataDirection.DATA_TO_PC, index, True)
+        Assert.Equal(New Object() {&H1234S, &HA0B0C0D0UI, -2.5F, CByte(7)}, New Object() {s, u, f, b})
+
+        ' Reading past the end gives Integer 0 and leaves the index.
+        Dim past As Object = 5S
+        Utilities.ElementConverter(buf, past, DataDirection.DATA_TO_PC, index, True)
+        Assert.Equal(CObj(0), past)
+        Assert.Equal(11, index)
+    End Sub
+
+    <Fact>
+    Public Sub DataSetExportedToExcelReadsBack()
+        Dim dir = Path.Combine(Path.GetTempPath(), "velvono_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(dir, "EXCEL_Files"))
+        Dim db As New cVelvonoDB(dir, "House1.RDB")
+        db.CreateDBFile()
+        db.OpenConnection()
+        db.CreateTable("TabelsColumnsLanguages", "TableName", "Headers")
+        db.CreateTable("HouseGeneralInfo", Enumerable.Range(0, 13).Select(Function(i) "F" & i).ToArray())
+        db.InsertIntoDB("TabelsColumnsLanguages", "Temperature", "Day,Temp")
+        db.InsertIntoDB("HouseGeneralInfo", Enumerable.Range(0, 12).Select(Function(i) "").Concat({"Temperature"}).ToArray())
+        db.CloseConnection()
+
+        Dim src As New Data.DataSet
+        Dim t = src.Tables.Add("Temperature")
+        t.Columns.Add("RecordIndex")
+        t.Columns.Add("Day")
+        t.Columns.Add("Temp")
+        t.Rows.Add("1", "1", "31.5")
+        t.Rows.Add("2", "2", "30")
+        Dim file = Path.Combine(dir, "EXCEL_Files", "House1.xlsx")
+        Assert.True(VelvonoExcel.CreateWorkbookFromDataSet(file, src))
+
+        Dim ds As Data.DataSet = Nothing
+        VelvonoExcel.GetExcelAsDataSet(file, ds)
+        Dim back = ds.Tables("Temperature")
+        Assert.Equal({"Day", "Temp"}, back.Columns.Cast(Of Data.DataColumn).Select(Function(col) col.ColumnName).ToArray())
+        Assert.Equal({"1", "31.5", "2", "30"}, back.Rows.Cast(Of Data.DataRow).SelectMany(Function(r) r.ItemArray.Cast(Of String)).ToArray())
+    End Sub
+End Class

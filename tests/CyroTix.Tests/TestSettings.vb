@@ -1,0 +1,2 @@
+' Windows Forms under Mono are not safe to drive from several test threads at once.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
