@@ -152,7 +152,7 @@ Public Class HistoryFeedConsumption
 
         Next
 
-        myDataGrid.ReadOnly = True
+        dg_display.TheDataGrid.ReadOnly = True
 
         Return True
     End Function

@@ -145,7 +145,7 @@ Public Class SysVar
     ''' layout and adds rows 10 and 11.
     ''' </summary>
     Private Function DisplayDataGridVer2(ByRef dg_display As DalnoMex.datagridDisplay) As Boolean
-        If (m_enumRFS6Type = RFS6Type.SingleHead) Then
+        If (m_enumRFS6Type = DalnoMex.RFS6_TYPES.RFS6_SINGLE_LINE) Then
             DisplayForSingle(dg_display)
             Return True
         End If
@@ -188,7 +188,7 @@ Public Class SysVar
         If Table_Version = 1 Then
             m_intTableTotalRows = VAR_LINE
         ElseIf Table_Version = 2 Then
-            If (m_enumRFS6Type = RFS6Type.SingleHead) Then
+            If (m_enumRFS6Type = DalnoMex.RFS6_TYPES.RFS6_SINGLE_LINE) Then
                 m_intTableTotalRows = VAR_LINE
             Else
                 m_intTableTotalRows = VAR_LINE_MULTI
@@ -223,7 +223,7 @@ Public Class SysVar
         UpdateHelpArray(dg_table)
     End Sub
     Private Sub UpdateDataGridVer2(ByRef dg_table As DalnoMex.datagridTable)
-        If (m_enumRFS6Type = RFS6Type.SingleHead) Then
+        If (m_enumRFS6Type = DalnoMex.RFS6_TYPES.RFS6_SINGLE_LINE) Then
             UpdateDataSingle(dg_table)
         Else
             dg_table.AddData(m_structSysVar.MaxPortion, 0, 1)
@@ -269,7 +269,7 @@ Public Class SysVar
     End Sub
 
     Private Sub UpdateStructVer2(ByVal dg_table As DalnoMex.datagridTable, ByVal dg_display As DalnoMex.datagridDisplay)
-        If (m_enumRFS6Type = RFS6Type.SingleHead) Then
+        If (m_enumRFS6Type = DalnoMex.RFS6_TYPES.RFS6_SINGLE_LINE) Then
             UpdateStructSingle(dg_table, dg_display)
         Else
             m_structSysVar.MaxPortion = dg_table(0, 1, -1)
@@ -347,7 +347,7 @@ Public Class SysVar
     ''' TravelTime, both Short fields.
     ''' </summary>
     Private Sub ValueValidationVer2(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
-        If (m_enumRFS6Type = RFS6Type.SingleHead) Then
+        If (m_enumRFS6Type = DalnoMex.RFS6_TYPES.RFS6_SINGLE_LINE) Then
             ValueValidationSingle(row_num, col_num, dg_table)
         Else
             Dim Low As Object = 0

@@ -189,8 +189,9 @@ Public Class WeightingTime
     ''' From is packed before To, and the buffer order must stay this way.
     ''' </summary>
     Public Overrides Sub CopyData(data_direction As DataDirection)
-        Utilities.ElementConverter(conv_buf, m_objWeightingTime.WeightingTimeFrom, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_objWeightingTime.WeightingTimeTo, data_direction, 1, IsBigEndian)
+        Dim DataSize As Integer = 1
+        Utilities.ElementConverter(conv_buf, m_objWeightingTime.WeightingTimeFrom, data_direction, DataSize, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_objWeightingTime.WeightingTimeTo, data_direction, DataSize, IsBigEndian)
     End Sub
 
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean
@@ -278,16 +279,17 @@ Public Class RangeMode
     Public Overrides Sub CopyData(data_direction As DataDirection)
         ' The enum goes through a Byte local so it takes one byte in the buffer. After a read,
         ' the value is written back into the structure.
+        Dim DataSize As Integer = 1
         Dim rObjRange As Byte = m_objRangeMode.RangeMode
-        Utilities.ElementConverter(conv_buf, rObjRange, data_direction, 1, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, rObjRange, data_direction, DataSize, IsBigEndian)
         m_objRangeMode.RangeMode = rObjRange
 
-        Utilities.ElementConverter(conv_buf, m_objRangeMode.BroilerUpperRange, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_objRangeMode.BroilerLowerRange, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_objRangeMode.Scale1UpperRange, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_objRangeMode.Scale1LowerRange, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_objRangeMode.Scale2UpperRange, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_objRangeMode.Scale2LowerRange, data_direction, 1, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_objRangeMode.BroilerUpperRange, data_direction, DataSize, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_objRangeMode.BroilerLowerRange, data_direction, DataSize, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_objRangeMode.Scale1UpperRange, data_direction, DataSize, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_objRangeMode.Scale1LowerRange, data_direction, DataSize, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_objRangeMode.Scale2UpperRange, data_direction, DataSize, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_objRangeMode.Scale2LowerRange, data_direction, DataSize, IsBigEndian)
     End Sub
 
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean

@@ -28,6 +28,9 @@ Public Class ReciveOnce
 
     Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
+        ' The controller reads this table straight away, so it carries its own size.
+        m_intRecordSize = Utilities.sizeof(m_structReceiveOnce)
+        Me.TableSize = m_intRecordSize
     End Sub
 
     Public Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)

@@ -311,7 +311,7 @@ Public Class WindChillControl
             Next
 
             dg_table(j.increase, 1) = DiffToView(m_structWindCillControlVer2.WindChillLimit)
-            dg_table(j.increase, 1) = ACDiffToView(m_structWindCillControlVer2.RHEffect)
+            dg_table(j.increase, 1) = DiffToView(m_structWindCillControlVer2.RHEffect)
 
         Else
 
@@ -431,8 +431,8 @@ Public Class WindChillControl
 
                 Case 15
 
-                    min = ACDiffToView(0)
-                    max = ACDiffToView(2)
+                    min = DiffToView(0)
+                    max = DiffToView(2)
 
             End Select
 

@@ -131,3 +131,14 @@ Public Enum AnalogOutput
     VariableFan2
 
 End Enum
+
+''' <summary>
+''' Command numbers of the calibration tables (numbers not taken by the other tables).
+''' </summary>
+Public Enum AC_PCCommands
+    CalibrationTemperature = 33
+    WaterRatio = 34
+    FeedRatio = 35
+    ScalesCalibrationVoltage = 36
+    CalibrationScaleFactor = 37
+End Enum

@@ -28,6 +28,32 @@ Partial Public MustInherit Class HistoryBaseClass
         Me.CalculateOffsetAndByteToRead()
     End Sub
 
+    ''' <summary>
+    ''' PC and controller indexes are byte positions in the controller's circular buffer; only the
+    ''' last buffer's worth still stands there. Sets the records left (once), the block and its offset.
+    ''' </summary>
+    Protected Overridable Sub CalculateOffsetAndByteToRead()
+        If m_intRecordSize <= 0 Or m_intControllersHistoryBufferSizeInBytes <= 0 Then Exit Sub
+        If m_boolCalculteTotalReords Then
+            m_boolCalculteTotalReords = False
+            If m_intCurrentControllerIndex - m_intCurrentPCIndex > m_intControllersHistoryBufferSizeInBytes Then
+                m_intCurrentPCIndex = m_intCurrentControllerIndex - m_intControllersHistoryBufferSizeInBytes
+            End If
+            m_intTotalNofRecordsToComplete = CInt(Math.Max(0, (m_intCurrentControllerIndex - m_intCurrentPCIndex) \ m_intRecordSize))
+            m_intTotalNofRecords = m_intTotalNofRecordsToComplete
+        End If
+        If m_intTotalNofRecordsToComplete <= 0 Then Exit Sub
+        If m_boolCalculateOffset Then
+            m_boolCalculateOffset = False
+            m_intNofRecordsInBlockSizeInBytes = CommunicationMessageAssembly.GetNumberOfRecoredsInBlock(m_intRecordSize, m_intNofRecordsInBlock, m_intTotalNofRecordsToComplete)
+        End If
+        m_intOffset = CInt(m_intCurrentPCIndex Mod m_intControllersHistoryBufferSizeInBytes)
+        ' A block stops at the buffer's end; the next one starts again at offset 0.
+        m_intNofRecordsInBlock = Math.Min(Math.Max(m_intNofRecordsInBlockSizeInBytes \ m_intRecordSize, 1), m_intTotalNofRecordsToComplete)
+        m_intNofRecordsInBlock = Math.Min(m_intNofRecordsInBlock, (m_intControllersHistoryBufferSizeInBytes - m_intOffset) \ m_intRecordSize)
+        m_intNofRecordsInBlockSizeInBytes = m_intNofRecordsInBlock * m_intRecordSize
+    End Sub
+
     Protected Overrides Sub AddReceivedRecordToDB()
 
     End Sub

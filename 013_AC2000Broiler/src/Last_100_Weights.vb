@@ -94,12 +94,12 @@ Public Class Last_100_Weights
 
 
             For i As Integer = 0 To NOF_READ - 1
-                Utilities.ElementConverter(conv_buf, weights_reads(SCALE_1, i), data_direction, stm_index, m_isBigEndian)
+                Utilities.ElementConverter(conv_buf, weights_reads(SCALE_1, i), data_direction, stm_index, IsBigEndian)
 
             Next
 
             For i As Integer = 0 To NOF_READ - 1
-                Utilities.ElementConverter(conv_buf, weights_reads(SCALE_2, i), data_direction, stm_index, m_isBigEndian)
+                Utilities.ElementConverter(conv_buf, weights_reads(SCALE_2, i), data_direction, stm_index, IsBigEndian)
 
             Next
 

@@ -50,7 +50,7 @@ Public Class WeightPointer
 
             Dim i As Integer
             For i = 0 To weight_pointer_array.Length - 1
-                Utilities.ElementConverter(conv_buf, weight_pointer_array(i), data_direction, stm_index, m_isBigEndian)
+                Utilities.ElementConverter(conv_buf, weight_pointer_array(i), data_direction, stm_index, IsBigEndian)
             Next
 
 

@@ -146,6 +146,11 @@ Public MustInherit Class cTable : Inherits cUnits
     Protected db_TablesPath As String
     Private refresh_flag As Boolean
     Protected _IsBigEndian As Boolean
+    ' Set by the AC2000 management tables (013) for a data upload that nothing in the repo reads.
+    Protected m_listStrColumnsCaptionsKeys As List(Of String)
+    Protected m_boolConvertDataForUpload As Boolean
+    Protected m_intStartColumnIndexForConvertDataForUpload As Integer
+    Protected m_intStartRowIndexForConvertDataForUpload As Integer
     Protected _RelatedObjects As List(Of Object)
     Protected _TableName As String
     Protected _EventManager As DalnoMex.clsEventsManager

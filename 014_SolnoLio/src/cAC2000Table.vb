@@ -16,6 +16,27 @@ Public Class cAC2000Table
     Public Property IsBreeder As Boolean = False
     Public Property VentLevel As Int32 = 1
     Public Property TunnelLevel As Int32 = 1
+    ''' <summary>Hardware sub-type of the AC2000 (AC2000Type), set like the others from the preferences.</summary>
+    Public Property ACType As AC2000Type = AC2000Type.BROILER
+
+    ''' <summary>Models compared with ControllerType; the numbers are those of DalnoMex.ControllerType.</summary>
+    Public Enum ControllerTypes
+        AC2000XL = DalnoMex.ControllerType.AC2000_BROILER
+        TEMPO = DalnoMex.ControllerType.AC2000_HP_BROILER
+    End Enum
+    Protected Const objAC2 As AC2000Type = AC2000Type.AC2
+
+    ''' <summary>
+    ''' Relay function names come from the program's function, as for cPlatinumTable; with none set
+    ''' the function code itself is shown.
+    ''' </summary>
+    Public Property SetRelayLanguageGetStringFunction As cPlatinumTable.GetRelayLanguageStringDelegate
+    Public ReadOnly Property GetRelayLanguageString(ByVal RelayCode As Integer) As String
+        Get
+            If SetRelayLanguageGetStringFunction Is Nothing Then Return RelayCode.ToString
+            Return SetRelayLanguageGetStringFunction(RelayCode)
+        End Get
+    End Property
 
     Protected m_intOffset As Int32
 

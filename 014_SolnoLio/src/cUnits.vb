@@ -44,7 +44,7 @@ Public Class cUnits
             capacity_unit = value
         End Set
     End Property
-    Public Property LengthUnit() As LengthUnits
+    Public Overridable Property LengthUnit() As LengthUnits
         Get
             Return length_unit
         End Get
@@ -85,7 +85,7 @@ Public Class cUnits
             Return String.Format("{0:0.0}", converted_temp)
         End If
     End Function
-    Public Function ACTempToView(ByVal temp As Single) As String
+    Public Function ACTempToView(ByVal temp As Single, Optional ByVal ShowFZero As Boolean = False) As String
         Dim converted_temp As Single
         converted_temp = (1 + 0.8 * temp_unit) * temp + 32 * temp_unit
         Return String.Format("{0:0.0}", converted_temp)
@@ -373,7 +373,7 @@ Public Class cUnits
         ' nearest count, e.g. MMH2O 2.73 -> 500.4.
         Pressure_Convert_Transmit_AC2000 = (228 * Pressure / modifier + 0.5)
     End Function
-    Function LengthConvert(ByVal length As Single, ByVal data_direction As DataDirection) As Single
+    Function LengthConvert(ByVal length As Single, ByVal data_direction As DataDirection, Optional ByVal IsAC2000 As Boolean = False) As Single
         Select Case data_direction
             Case DataDirection.read_from_plc
                 ' Feet passes through. Every other unit is multiplied by 3.281 on read and divided

@@ -14,7 +14,7 @@ Public Class ControlMode
     ''' ArgumentOutOfRangeException.
     ''' </summary>
     Private LevelControlStrings As New List(Of String)({"LevelControlByDays", "LevelControlByTime", "LevelControlSoftMin"})
-    Private Level_Control As New List(Of LevelControl)({LevelControl.CM_ByDay, LevelControl.CM_ByTime, LevelControl.CM_SoftMin})
+    Private Level_Control As New List(Of LevelControl)({DalnoMex.LevelControl.CM_ByDay, DalnoMex.LevelControl.CM_ByTime, DalnoMex.LevelControl.CM_SoftMin})
 
     Const ByDaysCurveIndex As Short = 1
 

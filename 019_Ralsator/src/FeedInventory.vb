@@ -85,16 +85,16 @@ Public Class FeedInventory
         Try
             dg_display.TheDataGrid.Columns(0).HeaderText = Language.Item("PP_NumberShortcut")
             dg_display.TheDataGrid.Columns(1).HeaderText = Language.Item("PP_Date")
-            dg_display.set_ColumnSpecialPresentation(1, "", Column_Special_Presentation.Cal_D)
-            dg_display.set_ColumnAlignment(1, DataGridViewContentAlignment.MiddleCenter)
-            dg_display.set_ColumnAlignment(0, DataGridViewContentAlignment.MiddleCenter)
+            dg_display.ColumnSpecialPresentation(1, "") = Column_Special_Presentation.Cal_D
+            dg_display.ColumnAlignment(1) = DataGridViewContentAlignment.MiddleCenter
+            dg_display.ColumnAlignment(0) = DataGridViewContentAlignment.MiddleCenter
 
             ' Silo columns start at grid column 2 and take headers from list item x - 1; with four
             ' silos, columns 2 to 5 use items 1 to 4.
             For x As Integer = 2 To m_intNumberOfSilos + 1
                 dg_display.TheDataGrid.Columns(x).HeaderText = m_strListActiveFeeder.Item(x - 1)
-                dg_display.set_ColumnAlignment(x, DataGridViewContentAlignment.MiddleCenter)
-                dg_display.set_ColumnFormat(x, "{0:0}")
+                dg_display.ColumnAlignment(x) = DataGridViewContentAlignment.MiddleCenter
+                dg_display.ColumnFormat(x) = "{0:0}"
             Next
 
             dg_display.TheDataGrid.Columns(0).ReadOnly = True

@@ -54,13 +54,13 @@ Public Class MinMaxLevel : Inherits ControlMode
             ' m_enumLevelControl is read.
             MyBase.CopyData(DataDirection.FromStructToGrid)
             Select Case m_enumLevelControl
-                Case LevelControl.MinMaxLevelByTime
+                Case DalnoMex.LevelControl.MinMaxLevelByTime
                     ' Tables for the other modes are removed, so the loop below finds only the one
                     ' for the current mode.
                     RemoveUnUsedRelatedTables({"MinMaxLevelDay", "MinMaxLevelWeight"})
-                Case LevelControl.MinMaxLevelDay
+                Case DalnoMex.LevelControl.MinMaxLevelDay
                     RemoveUnUsedRelatedTables({"MinMaxLevelByTime", "MinMaxLevelWeight"})
-                Case LevelControl.MinMaxLevelWeight
+                Case DalnoMex.LevelControl.MinMaxLevelWeight
                     RemoveUnUsedRelatedTables({"MinMaxLevelByTime", "MinMaxLevelWeight"})
                     m_strTableCaption = Language("PP_Soft") & " " & m_strTableCaption
             End Select

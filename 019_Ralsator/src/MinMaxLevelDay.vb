@@ -12,7 +12,7 @@ Public Class MinMaxLevelDay
     Private min_max_level(ARRAY_SIZE - 1) As MinMaxLevelDay_Struct
     Dim set_button As Object
     Dim my_dt As DalnoMex.datagridTable
-    Private _LevelControl As modConsts.LevelControl
+    Private _LevelControl As DalnoMex.LevelControl
 
     Public Sub New()
         m_intTableCommandID = 31
@@ -20,11 +20,11 @@ Public Class MinMaxLevelDay
         enable_send_to = True
     End Sub
 
-    Public Property LevelControl() As modConsts.LevelControl
+    Public Property LevelControl() As DalnoMex.LevelControl
         Get
             Return _LevelControl
         End Get
-        Set(ByVal value As modConsts.LevelControl)
+        Set(ByVal value As DalnoMex.LevelControl)
             _LevelControl = value
         End Set
     End Property
@@ -32,7 +32,7 @@ Public Class MinMaxLevelDay
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
         ' Set after the base call, so it replaces any caption the base set. Other modes keep their
         ' caption.
-        If _LevelControl = modConsts.LevelControl.CM_SoftMin Then m_strTableCaption = CStr(Language("Sys_Param_Soft_Level_Header"))
+        If _LevelControl = DalnoMex.LevelControl.CM_SoftMin Then m_strTableCaption = CStr(Language("Sys_Param_Soft_Level_Header"))
     End Sub
 
     Public Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)
@@ -71,7 +71,7 @@ Public Class MinMaxLevelDay
     Private Function DisplayDataGridVer1(ByRef dg_display As DalnoMex.datagridDisplay) As Boolean
         SetTheSetPointButton(dg_display)
 
-        If _LevelControl = modConsts.LevelControl.CM_ByDay Then
+        If _LevelControl = DalnoMex.LevelControl.CM_ByDay Then
             dg_display.TheDataGrid.Columns(0).HeaderText = Language("PP_Day").ToString
             dg_display.TheDataGrid.Columns(1).HeaderText = Language("MinLevel").ToString
             dg_display.TheDataGrid.Columns(2).HeaderText = Language("MaxLevel").ToString
@@ -91,7 +91,7 @@ Public Class MinMaxLevelDay
         End If
 
 
-        If _LevelControl = modConsts.LevelControl.CM_SoftMin Then
+        If _LevelControl = DalnoMex.LevelControl.CM_SoftMin Then
 
             dg_display.TheDataGrid.Columns(0).HeaderText = Language("PP_Day").ToString
             dg_display.TheDataGrid.Columns(1).HeaderText = Language("MinSoft").ToString
@@ -118,11 +118,11 @@ Public Class MinMaxLevelDay
         If Table_Version = 1 Then
             ' Grid rows 0 to 9 map to array elements 1 to 10, so element 0 is not shown. Modes
             ' other than these two leave the counts unchanged.
-            If _LevelControl = modConsts.LevelControl.CM_ByDay Then
+            If _LevelControl = DalnoMex.LevelControl.CM_ByDay Then
                 m_intTableTotalColumns = 3
                 m_intTableTotalRows = 10
             End If
-            If _LevelControl = modConsts.LevelControl.CM_SoftMin Then
+            If _LevelControl = DalnoMex.LevelControl.CM_SoftMin Then
                 m_intTableTotalColumns = 4
                 m_intTableTotalRows = 10
             End If
@@ -140,7 +140,7 @@ Public Class MinMaxLevelDay
     Private Sub UpdateDataGridVer1(ByRef dg_table As DalnoMex.datagridTable)
         Dim j1 As Integer
 
-        If _LevelControl = modConsts.LevelControl.CM_ByDay Then
+        If _LevelControl = DalnoMex.LevelControl.CM_ByDay Then
             For j1 = 1 To m_intTableTotalRows
                 ' Grid row r shows element r+1.
                 dg_table.AddData(min_max_level(j1).Day, j1 - 1, 0)
@@ -148,7 +148,7 @@ Public Class MinMaxLevelDay
                 dg_table.AddData(min_max_level(j1).max, j1 - 1, 2)
 
             Next j1
-        ElseIf _LevelControl = modConsts.LevelControl.CM_SoftMin Then
+        ElseIf _LevelControl = DalnoMex.LevelControl.CM_SoftMin Then
             For j1 = 1 To m_intTableTotalRows
                 dg_table.AddData(min_max_level(j1).Day, j1 - 1, 0)
                 dg_table.AddData(min_max_level(j1).cold_min, j1 - 1, 1)
@@ -171,7 +171,7 @@ Public Class MinMaxLevelDay
     Private Sub UpdateStructVer1(ByVal dg_table As DalnoMex.datagridTable)
         Dim j1 As Integer
 
-        If _LevelControl = modConsts.LevelControl.CM_ByDay Then
+        If _LevelControl = DalnoMex.LevelControl.CM_ByDay Then
             For j1 = 1 To m_intTableTotalRows
                 min_max_level(j1).Day = dg_table.Item(j1 - 1, 0)
                 min_max_level(j1).min = dg_table.Item(j1 - 1, 1)
@@ -185,7 +185,7 @@ Public Class MinMaxLevelDay
                 ' dummy is always sent as 0.
                 min_max_level(j1).dummy = 0
             Next j1
-        ElseIf _LevelControl = modConsts.LevelControl.CM_SoftMin Then
+        ElseIf _LevelControl = DalnoMex.LevelControl.CM_SoftMin Then
 
             For j1 = 1 To m_intTableTotalRows
                 min_max_level(j1).Day = dg_table.Item(j1 - 1, 0)
@@ -223,7 +223,7 @@ Public Class MinMaxLevelDay
             Exit Sub
         End If
 
-        If _LevelControl = modConsts.LevelControl.CM_ByDay Then
+        If _LevelControl = DalnoMex.LevelControl.CM_ByDay Then
             Select Case col_num
                 Case 0
                     my_min = 0
@@ -314,7 +314,7 @@ Public Class MinMaxLevelDay
 
         End If
 
-        If _LevelControl = modConsts.LevelControl.CM_SoftMin Then
+        If _LevelControl = DalnoMex.LevelControl.CM_SoftMin Then
             Select Case col_num
                 Case 0
                     my_min = 0

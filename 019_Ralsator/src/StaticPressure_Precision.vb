@@ -108,8 +108,8 @@ Public Class StaticPressure_Precision
     Private Function DisplayDataGridVer1(ByRef dg_display As DalnoMex.datagridDisplay) As Boolean
 
         'DataGrid Detailes
-        dg_display.set_ColumnAlignment(0, DataGridViewContentAlignment.MiddleLeft)
-        dg_display.set_ColumnAlignment(1, DataGridViewContentAlignment.MiddleCenter)
+        dg_display.ColumnAlignment(0) = DataGridViewContentAlignment.MiddleLeft
+        dg_display.ColumnAlignment(1) = DataGridViewContentAlignment.MiddleCenter
         dg_display.TheDataGrid.Columns.Item(0).ReadOnly = True
 
         ' mbar is shown as a whole number, kg/cm2 with two decimals, and the other units with
@@ -117,18 +117,18 @@ Public Class StaticPressure_Precision
         Select Case Me._PressureUnit
 
             Case DalnoMex.PressureUnits.kPa, DalnoMex.PressureUnits.psi
-                dg_display.set_ColumnFormat(1, "{0:0.000}")
+                dg_display.ColumnFormat(1) = "{0:0.000}"
 
             Case DalnoMex.PressureUnits.mbar
-                dg_display.set_ColumnFormat(1, "{0:0}")
+                dg_display.ColumnFormat(1) = "{0:0}"
 
             Case DalnoMex.PressureUnits.bar
-                dg_display.set_ColumnFormat(1, "{0:0.000}")
+                dg_display.ColumnFormat(1) = "{0:0.000}"
 
             Case DalnoMex.PressureUnits.kg_cm2
-                dg_display.set_ColumnFormat(1, "{0:0.00}")
+                dg_display.ColumnFormat(1) = "{0:0.00}"
         End Select
-        dg_display.set_ColumnSpecialPresentation(1, "0.000", DalnoMex.Column_Special_Presentation.ShowDecimalZero)
+        dg_display.ColumnSpecialPresentation(1, "0.000") = DalnoMex.Column_Special_Presentation.ShowDecimalZero
 
         'Title
         dg_display.SetRowAsHeader(0, 0)
@@ -140,25 +140,25 @@ Public Class StaticPressure_Precision
     Private Function DisplayDataGridVer2(ByRef dg_display As DalnoMex.datagridDisplay) As Boolean
 
         'DataGrid Detailes
-        dg_display.set_ColumnAlignment(0, DataGridViewContentAlignment.MiddleLeft)
-        dg_display.set_ColumnAlignment(1, DataGridViewContentAlignment.MiddleCenter)
+        dg_display.ColumnAlignment(0) = DataGridViewContentAlignment.MiddleLeft
+        dg_display.ColumnAlignment(1) = DataGridViewContentAlignment.MiddleCenter
         dg_display.TheDataGrid.Columns.Item(0).ReadOnly = True
 
         Select Case Me._PressureUnit
 
             Case DalnoMex.PressureUnits.kPa, DalnoMex.PressureUnits.psi
-                dg_display.set_ColumnFormat(1, "{0:0.000}")
+                dg_display.ColumnFormat(1) = "{0:0.000}"
 
             Case DalnoMex.PressureUnits.mbar
-                dg_display.set_ColumnFormat(1, "{0:0}")
+                dg_display.ColumnFormat(1) = "{0:0}"
 
             Case DalnoMex.PressureUnits.bar
-                dg_display.set_ColumnFormat(1, "{0:0.000}")
+                dg_display.ColumnFormat(1) = "{0:0.000}"
 
             Case DalnoMex.PressureUnits.kg_cm2
-                dg_display.set_ColumnFormat(1, "{0:0.00}")
+                dg_display.ColumnFormat(1) = "{0:0.00}"
         End Select
-        dg_display.set_ColumnSpecialPresentation(1, "0.000", DalnoMex.Column_Special_Presentation.ShowDecimalZero)
+        dg_display.ColumnSpecialPresentation(1, "0.000") = DalnoMex.Column_Special_Presentation.ShowDecimalZero
 
         'Title
         dg_display.SetRowAsHeader(0, 0)

@@ -29,7 +29,7 @@ Public Class Sys_StaticPressure
         End Get
     End Property
 
-    Public ReadOnly Property SideVent() As modConsts.SIDE_VENT
+    Public ReadOnly Property SideVent() As SIDE_VENT
         Get
             Return m_objStaticPressureData.SideVent
         End Get

@@ -115,38 +115,38 @@ Public Class Sys_Temp_Curve
 
     Private Function DisplayDataGridVer2(ByRef dg_display As datagridDisplay) As Boolean
 
-        dg_display.set_ColumnAlignment(1, DataGridViewContentAlignment.MiddleCenter)
+        dg_display.ColumnAlignment(1) = DataGridViewContentAlignment.MiddleCenter
 
 
         dg_display.TheDataGrid.Columns(0).ReadOnly = True
-        dg_display.set_CellFormat(0, 1, "{0:0.0}")
+        dg_display.CellFormat(0, 1) = "{0:0.0}"
 
-        dg_display.set_CellFormat(1, 1, "{0:0.0}")
+        dg_display.CellFormat(1, 1) = "{0:0.0}"
 
         If m_enumVentMode = VentMode.PRIMARY Then
 
             ' Combo items are added in order 0, 1, 2, so item n stands for Min_Heater value n.
             ' This matches the PP_Min_Vent_Combo key built in UpdateDataGridVer2.
-            dg_display.set_CellPresentation(6, 1, New DataGridViewComboBoxCell())
-            dg_display.set_ComboCellList(6, 1, Language("PP_Min_Vent_Combo0"))
-            dg_display.set_ComboCellList(6, 1, Language("PP_Min_Vent_Combo1"))
-            dg_display.set_ComboCellList(6, 1, Language("PP_Min_Vent_Combo2"))
-            dg_display.set_CellFormat(2, 1, "{0:0.0}")
+            dg_display.CellPresentation(6, 1) = New DataGridViewComboBoxCell()
+            dg_display.ComboCellList(6, 1) = Language("PP_Min_Vent_Combo0")
+            dg_display.ComboCellList(6, 1) = Language("PP_Min_Vent_Combo1")
+            dg_display.ComboCellList(6, 1) = Language("PP_Min_Vent_Combo2")
+            dg_display.CellFormat(2, 1) = "{0:0.0}"
 
             'Heater Hysteresis
-            dg_display.set_CellFormat(3, 1, "{0:0.0}")
+            dg_display.CellFormat(3, 1) = "{0:0.0}"
 
             'Fast Cool Respond
-            dg_display.set_CellFormat(5, 1, "{0:0.0}")
+            dg_display.CellFormat(5, 1) = "{0:0.0}"
 
             'Non Brooding Diff_id
-            dg_display.set_CellFormat(7, 1, "{0:0.0}")
+            dg_display.CellFormat(7, 1) = "{0:0.0}"
 
             If m_boolRadiantExist Then
 
-                dg_display.set_CellFormat(9, 1, "{0:0.0}")
+                dg_display.CellFormat(9, 1) = "{0:0.0}"
                 'High Radiant Diffrence
-                dg_display.set_CellFormat(10, 1, "{0:0.0}")
+                dg_display.CellFormat(10, 1) = "{0:0.0}"
 
                 ' Row 8 is only a section header for the radiant rows. Its value cell is left
                 ' empty.

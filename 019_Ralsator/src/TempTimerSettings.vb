@@ -107,16 +107,16 @@ Public Class TempTimerSettings
             .TheDataGrid.Columns(2).HeaderText = Language("PP_OFF")
             .TheDataGrid.Columns(3).HeaderText = Language("PP_Timer")
 
-            .set_ColumnAlignment(0, DataGridViewContentAlignment.MiddleLeft)
-            .set_ColumnAlignment(1, DataGridViewContentAlignment.MiddleCenter)
-            .set_ColumnAlignment(2, DataGridViewContentAlignment.MiddleCenter)
-            .set_ColumnAlignment(3, DataGridViewContentAlignment.MiddleCenter)
+            .ColumnAlignment(0) = DataGridViewContentAlignment.MiddleLeft
+            .ColumnAlignment(1) = DataGridViewContentAlignment.MiddleCenter
+            .ColumnAlignment(2) = DataGridViewContentAlignment.MiddleCenter
+            .ColumnAlignment(3) = DataGridViewContentAlignment.MiddleCenter
 
             .TheDataGrid.Columns(0).ReadOnly = True
-            .set_ColumnFormat(1, "{0:0.0}")
-            .set_ColumnFormat(2, "{0:0.0}")
-            .set_ColumnSpecialPresentation(1, "XXXX", Column_Special_Presentation.MaxMinInRangeTT)
-            .set_ColumnSpecialPresentation(2, "XXXX", Column_Special_Presentation.MaxMinInRangeTT)
+            .ColumnFormat(1) = "{0:0.0}"
+            .ColumnFormat(2) = "{0:0.0}"
+            .ColumnSpecialPresentation(1, "XXXX") = Column_Special_Presentation.MaxMinInRangeTT
+            .ColumnSpecialPresentation(2, "XXXX") = Column_Special_Presentation.MaxMinInRangeTT
 
             For row_index As Integer = 0 To m_intTableTotalRows - 1
                 Select Case P_Set(row_index).Stage
@@ -139,13 +139,13 @@ Public Class TempTimerSettings
                     ' All other stages get a combo of six timer choices, PP_Timers0 to PP_Timers5.
                     Case Else
 
-                        .set_CellPresentation(row_index, 3, New DataGridViewComboBoxCell)
-                        .set_ComboCellList(row_index, 3, Language("PP_Timers0"))
-                        .set_ComboCellList(row_index, 3, Language("PP_Timers1"))
-                        .set_ComboCellList(row_index, 3, Language("PP_Timers2"))
-                        .set_ComboCellList(row_index, 3, Language("PP_Timers3"))
-                        .set_ComboCellList(row_index, 3, Language("PP_Timers4"))
-                        .set_ComboCellList(row_index, 3, Language("PP_Timers5"))
+                        .CellPresentation(row_index, 3) = New DataGridViewComboBoxCell
+                        .ComboCellList(row_index, 3) = Language("PP_Timers0")
+                        .ComboCellList(row_index, 3) = Language("PP_Timers1")
+                        .ComboCellList(row_index, 3) = Language("PP_Timers2")
+                        .ComboCellList(row_index, 3) = Language("PP_Timers3")
+                        .ComboCellList(row_index, 3) = Language("PP_Timers4")
+                        .ComboCellList(row_index, 3) = Language("PP_Timers5")
 
                 End Select
             Next

@@ -168,14 +168,14 @@ Public Class VentAndCurtainLevels
 
 
                 ''if curtain setup is tunnel and side vent is in vent
-                If _Setup.Tunnel = 0 And _Sys_StaticPressure.SideVent = modConsts.SIDE_VENT.Vent Then
+                If _Setup.Tunnel = 0 And _Sys_StaticPressure.SideVent = SIDE_VENT.Vent Then
                     _MinPosTunnelColumnNumber = -1
                     _MinPosVentColumnNumber = 1
                     m_intTableTotalColumns -= 1
                 End If
 
                 'if curtain setup is minimum vent and side vent is in vent then 
-                If _Setup.MinimumVent = 1 And _Sys_StaticPressure.SideVent = modConsts.SIDE_VENT.Vent Then
+                If _Setup.MinimumVent = 1 And _Sys_StaticPressure.SideVent = SIDE_VENT.Vent Then
                     m_intTableTotalColumns += 1
                     _MinPosVentColumnNumber = m_intTableTotalColumns - 1
                 End If
@@ -184,13 +184,13 @@ Public Class VentAndCurtainLevels
 
                 _MinPosTunnelColumnNumber = 5
                 'if curtain setup is tunnel and side vent is in vent
-                If _Setup.Tunnel = 0 And _Sys_StaticPressure.SideVent = modConsts.SIDE_VENT.Vent Then
+                If _Setup.Tunnel = 0 And _Sys_StaticPressure.SideVent = SIDE_VENT.Vent Then
                     _MinPosTunnelColumnNumber = -1
                     m_intTableTotalColumns -= 1
                 End If
 
                 'if curtain setup is minimum vent and side vent is in vent then 
-                If _Setup.MinimumVent = 1 And _Sys_StaticPressure.SideVent = modConsts.SIDE_VENT.Vent Then
+                If _Setup.MinimumVent = 1 And _Sys_StaticPressure.SideVent = SIDE_VENT.Vent Then
                     m_intTableTotalColumns += 1
                     _MinPosVentColumnNumber = m_intTableTotalColumns - 1
                 End If

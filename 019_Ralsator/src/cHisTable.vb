@@ -117,7 +117,7 @@ Public MustInherit Class cHisTable
     Overridable Function GetTableStructure() As String()
         'virtual function
     End Function
-    Public Overrides Sub CreateHistoryDBTable()
+    Public Overridable Sub CreateHistoryDBTable()
     End Sub
 
     Public Overrides Sub ReadFromDB()
@@ -134,7 +134,7 @@ Public MustInherit Class cHisTable
     End Sub
     Public Overrides Sub UpdateDB()
     End Sub
-    Public Overrides Sub Efficiency_UpdateDB()
+    Public Overridable Sub Efficiency_UpdateDB()
     End Sub
 
     Overridable Sub Collect_CopyData(ByVal length As Integer, ByVal data_direction As DataDirection)

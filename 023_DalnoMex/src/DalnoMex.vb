@@ -194,6 +194,12 @@ Public Enum AC2000Type As Byte
     BROILER
     BREEDER
     PIGS
+    ' Hardware sub-types the AC2000 tables (013) test; TestHumidity compares the Alfa as 2.
+    AC_Alfa = 2
+    AC200DTH_TnH
+    AC2000_Eggs
+    FC
+    AC2
 End Enum
 
 ''' <summary>

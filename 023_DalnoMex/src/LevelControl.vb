@@ -8,4 +8,7 @@ Public Enum LevelControl As Int16
     CM_SoftMin
     CM_ByWeight
     CM_NONE
+    MinMaxLevelDay = CM_ByDay
+    MinMaxLevelByTime = CM_ByTime
+    MinMaxLevelWeight = CM_SoftMin
 End Enum

@@ -419,3 +419,16 @@ Partial Public Class Utilities
     End Function
 
 End Class
+
+''' <summary>
+''' The table classes call increase on a counter as a method of it (row_index.increase):
+''' the same post-increment as Utilities.increase.
+''' </summary>
+Public Module IncreaseExtensions
+    <System.Runtime.CompilerServices.Extension()>
+    Public Function increase(ByRef value As Integer) As Integer
+        Dim temp As Integer = value
+        value += 1
+        Return temp
+    End Function
+End Module

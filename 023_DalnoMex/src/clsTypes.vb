@@ -154,20 +154,53 @@ End Enum
 Public Enum DataDirection
     DATA_TO_CONTROLLER
     DATA_TO_PC
-    ' Names the table classes use (014).
-    SendData = DATA_TO_CONTROLLER
+    ' Names the table classes use (014). SendData and ReceiveData name what the controller does.
+    ReceiveData = DATA_TO_CONTROLLER
     StructureToBuffer = DATA_TO_CONTROLLER
     write_to_plc = DATA_TO_CONTROLLER
     DataToTransmit = DATA_TO_CONTROLLER
     ViewToTransmit = DATA_TO_CONTROLLER
     Incoming = DATA_TO_PC
     Receive = DATA_TO_PC
-    ReceiveData = DATA_TO_PC
+    SendData = DATA_TO_PC
     FromBufferToMember = DATA_TO_PC
     FromBufferToStruct = DATA_TO_PC
     read_from_plc = DATA_TO_PC
     DataToView = DATA_TO_PC
     TransmitToView = DATA_TO_PC
+    ' Names the Ralsator (019) tables use.
+    Pack = DATA_TO_CONTROLLER
+    FromLanguage_ToProperty = DATA_TO_CONTROLLER
+    from_screen = DATA_TO_CONTROLLER
+    FromDataTableToStruct = DATA_TO_CONTROLLER
+    WriteToBuffer = DATA_TO_CONTROLLER
+    WINDOW_TO_STRUCT = DATA_TO_CONTROLLER
+    ToByteArray = DATA_TO_CONTROLLER
+    TableToControllerAppl = DATA_TO_CONTROLLER
+    TO_TABLE = DATA_TO_CONTROLLER
+    StructToBuffer = DATA_TO_CONTROLLER
+    FromObjectPropertiesToByteArray = DATA_TO_CONTROLLER
+    FromGridToStruct = DATA_TO_CONTROLLER
+    FROM_OBJECT_TO_PLC = DATA_TO_CONTROLLER
+    WriteToStructure = DATA_TO_CONTROLLER
+    Copy_From_Table_To_Struct = DATA_TO_CONTROLLER
+    ClassToTable = DATA_TO_CONTROLLER
+    ToDataTable = DATA_TO_CONTROLLER
+    Conv_Buf_To_Mem = DATA_TO_PC
+    Copy_From_Struct_To_Table = DATA_TO_PC
+    FromProperty_ForView = DATA_TO_PC
+    ToStructure = DATA_TO_PC
+    to_screen = DATA_TO_PC
+    ToDataStructure = DATA_TO_PC
+    read_variable_from_buffer = DATA_TO_PC
+    Load = DATA_TO_PC
+    Read = DATA_TO_PC
+    [Get] = DATA_TO_PC
+    FromStructToGrid = DATA_TO_PC
+    FromControler = DATA_TO_PC
+    FromBufferToStructure = DATA_TO_PC
+    FROM_PLC_TO_OBJECT = DATA_TO_PC
+    BufferToStruct = DATA_TO_PC
 End Enum
 #End Region
 
@@ -261,6 +294,7 @@ Public Enum GridCellType
     TextBox
     ComboBox
     CheckBox
+    NoCellType = TextBox
 End Enum
 #End Region
 
@@ -519,6 +553,12 @@ Public Enum ControllerInfoCheckLevel
     CheckVersionMajorMinorOnly = CheckMajorAndMinor
     CheckIDAndVersionMajor = CheckMajorAndID
     CheckIDMajorAndMinor = CheckMajorAndMinorAndID
+    ' Names the collect and save/load settings of 025 use.
+    AllFields = CheckAll
+    ID = CheckIDOnly
+    TypeID = CheckIDOnly
+    NameID = CheckIDOnly
+    NoCheck = CheckType
 End Enum
 
 #End Region

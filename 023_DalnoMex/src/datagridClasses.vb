@@ -164,6 +164,32 @@ Public Class datagridTable
     ''' <param name="colnum">the column number</param>
     ''' <returns>the value of the cell</returns>
     ''' <remarks></remarks>
+    ''' <summary>Other names the table classes use for Item.</summary>
+    Public Property Value(ByVal rownum As Integer, ByVal colnum As Integer) As Object
+        Get
+            Return Item(rownum, colnum)
+        End Get
+        Set(ByVal v As Object)
+            Item(rownum, colnum) = v
+        End Set
+    End Property
+    Public Property Cell(ByVal rownum As Integer, ByVal colnum As Integer) As Object
+        Get
+            Return Item(rownum, colnum)
+        End Get
+        Set(ByVal v As Object)
+            Item(rownum, colnum) = v
+        End Set
+    End Property
+    Public Property Data(ByVal rownum As Integer, ByVal colnum As Integer) As Object
+        Get
+            Return Item(rownum, colnum)
+        End Get
+        Set(ByVal v As Object)
+            Item(rownum, colnum) = v
+        End Set
+    End Property
+
     Default Public Property Item(ByVal rownum As Integer, ByVal colnum As Integer, Optional ByVal InsertPos As Integer = -1) As Object
         Get
             Item = dt.Rows(rownum)(colnum)

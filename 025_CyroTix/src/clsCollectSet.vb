@@ -534,3 +534,51 @@ Public Structure Debug_Parameters
         End Try
     End Sub
 End Structure
+
+''' <summary>
+''' One house's collect choice: the house, its tables and whether it is collected (and was before).
+''' </summary>
+<Serializable()> _
+Public Structure HouseCollectSet
+    Public HouseData As ControllerInfo
+    Public SelectedTables As List(Of CollectTablesDefinition)
+    Public HouseSelectedForCollect As Boolean
+    Public PreviousHouseSelectedForCollectStatus As Boolean
+    Public Sub initialize()
+        HouseData.initialize()
+        SelectedTables = New List(Of CollectTablesDefinition)
+        HouseSelectedForCollect = False
+        PreviousHouseSelectedForCollectStatus = False
+    End Sub
+    Public Sub copy_exist_set(exist_set As HouseCollectSet)
+        HouseData.copy_exist_set(exist_set.HouseData)
+        If exist_set.SelectedTables IsNot Nothing Then
+            For Each table As CollectTablesDefinition In exist_set.SelectedTables
+                Dim tableSet As New CollectTablesDefinition
+                tableSet.copy_exist_set(table)
+                SelectedTables.Add(tableSet)
+            Next
+        End If
+        HouseSelectedForCollect = exist_set.HouseSelectedForCollect
+        PreviousHouseSelectedForCollectStatus = exist_set.PreviousHouseSelectedForCollectStatus
+    End Sub
+End Structure
+
+''' <summary>
+''' How a site's history is collected: where the files go and how often.
+''' </summary>
+<Serializable()> _
+Public Structure CollectPreferences
+    Public TargetFolder As String
+    Public CollectInterval As COLLECT_RESULOTION
+    Public Sub initialize()
+        TargetFolder = ""
+        CollectInterval = Nothing
+    End Sub
+    Public Sub copy_exist_set(exist_set As CollectPreferences)
+        If has_valid_value(exist_set.TargetFolder, , "") Then
+            TargetFolder = exist_set.TargetFolder
+        End If
+        CollectInterval = exist_set.CollectInterval
+    End Sub
+End Structure

@@ -93,6 +93,10 @@ Public Class CommunicationSettings
     Public SerialPort As String = "COM1"
     Public BaudRate As Integer = 9600
     Public ProtocolBlockSize As Integer = 255
+    ''' <summary>
+    ''' The scan pings controller numbers 1 to this one.
+    ''' </summary>
+    Public LastControllerToScan As Integer = modConsts.MAX_CONTROLLERS
 
 End Class
 

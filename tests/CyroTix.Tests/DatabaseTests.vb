@@ -1,6 +1,6 @@
 Imports DalnoMex
 
-''' <summary>The program's databases (FarmList.mdb, Tables.mdb, history .RDB) through 023's own database code.</summary>
+''' <summary>The program's databases (FarmList.mdb, names.mdb, Tables.mdb, history .RDB) through its own database code.</summary>
 Public Class DatabaseTests
 
     Private Shared Function NewDBFolder() As String
@@ -20,6 +20,23 @@ Public Class DatabaseTests
         Dim chipFarms = Utilities.Select_from_database("SELECT Farm_Name FROM FarmList WHERE iChip_SN<>''", db)
         Assert.Equal("Chip farm", chipFarms.Rows(0)(0))
         Assert.Equal({1, 2}, Utilities.Select_from_database("SELECT Master_Index FROM FarmList", db).Rows.Cast(Of Data.DataRow).Select(Function(r) CInt(r(0))).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub ControllerNameWrittenThroughNamesTableIsReadBack()
+        Dim dir = NewDBFolder()
+        Dim usb As New SolnoLio.NamesTable(dir, Layer.SECONDERY1, 5, Utilities.TransportDevices.Usb, 0)
+        usb.Name = "Coop's 5"
+        Assert.Equal("Coop's 5", New SolnoLio.NamesTable(dir, Layer.SECONDERY1, 5, Utilities.TransportDevices.Usb, 0).Name)
+        Assert.Equal("", New SolnoLio.NamesTable(dir, Layer.PRIMERY, 5, Utilities.TransportDevices.Usb, 0).Name)
+
+        ' Over the network the names of a farm's controllers sit in its FarmList row, "n-name" joined by "@".
+        Utilities.Command_on_database("INSERT INTO FarmList (Farm_Name, PRIMERY_controllers_names) VALUES ('F', '1-A@2-B@3-C')", dir & "FarmList.mdb")
+        Dim net As New SolnoLio.NamesTable(dir, Layer.PRIMERY, 2, Utilities.TransportDevices.Net, 1)
+        Assert.Equal("B", net.Name)
+        net.Name = "Barn"
+        Assert.Equal({"A", "Barn", "C"}, {1, 2, 3}.Select(Function(n) New SolnoLio.NamesTable(dir, Layer.PRIMERY, CByte(n), Utilities.TransportDevices.Net, 1).Name).ToArray())
+        Assert.True(net.NameExist("Barn"))
     End Sub
 
     <Fact>

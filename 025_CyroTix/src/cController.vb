@@ -1,0 +1,300 @@
+''' <summary>
+''' One house's controller, found by the scan. The controller classes of each family inherit it:
+''' the scan creates one per controller number that answers its ping, then CheckPassword,
+''' StartConfigurationLoadProcess and, while the house is on show, ReadAndDisplayMainScreenData.
+''' </summary>
+Public Class cController
+    Implements IDisposable
+
+#Region " Variables & Objects "
+
+    Protected m_objCommincationMessageAssembly As Object
+    Protected m_intControllerNumber As Integer
+    Protected m_enumControllerType As ControllerType
+    Protected m_intControllerVerMajor As Integer
+    Protected m_intControllerVerMinor As Integer
+    Protected m_intControllerVerRevision As Integer
+    Protected _IsBigEndian As Boolean
+    Protected m_intGrowthDay As Integer
+    Protected m_strControllerName As String = ""
+    ''' <summary>
+    ''' Late bound: each family puts its own TablesPreferencesInitiator here.
+    ''' </summary>
+    Protected m_objTablesConfigurator As Object
+    Protected m_objMainScreenParametersManager As clsMainScreenParametersManager
+    Protected m_objLanguageControl As Object
+    Protected m_objControllerMenus As SolnoLio.clsControllerMenu
+    Protected m_objHistoryDBManager As Object
+    Protected _TableRelatedObjectList As List(Of Object)
+    Protected m_objRelatedTableList As List(Of Object)
+    Protected m_boolLoadConfigProcessSucceded As Boolean
+    Protected m_boolLogReadHistory As Boolean
+    Protected m_strHistoryTableRequestedKey As String
+    Protected m_strRequestedTableMultiLanguageName As String
+    Protected m_intRequestedControlleHistoryTableCurrentIndex As Integer
+    Protected _RelaysLayout As Object()
+    ''' <summary>
+    ''' The controller's passwords: 0 owner, 1 to 5 users, 6 visitor (DalnoMex.PasswordLevel).
+    ''' </summary>
+    Protected control_pass(PasswordLevel.VISITOR) As Integer
+    Protected m_listAvailableTablesForCollect As New List(Of String)
+
+    Public PasswordRequired As Boolean
+    ''' <summary>
+    ''' Set by CheckPassword when the controller has a password the user must give.
+    ''' </summary>
+    Public AskUserForPWD As Boolean
+    Public PasswordLevel As PasswordLevel
+    Public MainPassword As Integer
+
+#End Region
+
+#Region " Constructor & Finalizer "
+
+    Public Sub New(ByVal _objCommincationMessageAssembly As Object)
+        m_objCommincationMessageAssembly = _objCommincationMessageAssembly
+        m_objTablesConfigurator = New SolnoLio.TablesPreferencesInitiator(_objCommincationMessageAssembly)
+        m_objMainScreenParametersManager = New clsMainScreenParametersManager
+        m_objLanguageControl = modGlobals.Language
+    End Sub
+
+    Protected Overridable Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            ClearTableRelatedObjectsList()
+            m_objTablesConfigurator = Nothing
+        End If
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Dispose(True)
+        GC.SuppressFinalize(Me)
+    End Sub
+
+#End Region
+
+#Region " Properties "
+
+    Public Property ControlNumber() As Integer
+        Get
+            Return m_intControllerNumber
+        End Get
+        Set(ByVal value As Integer)
+            m_intControllerNumber = value
+        End Set
+    End Property
+
+    Public ReadOnly Property ControllerType() As ControllerType
+        Get
+            Return m_enumControllerType
+        End Get
+    End Property
+
+    Public ReadOnly Property LanguageControl() As Object
+        Get
+            Return m_objLanguageControl
+        End Get
+    End Property
+
+    Public ReadOnly Property MainScreenParametersManager() As clsMainScreenParametersManager
+        Get
+            Return m_objMainScreenParametersManager
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The password of one access level (DalnoMex.PasswordLevel).
+    ''' </summary>
+    Default Public ReadOnly Property Password(ByVal Level As Integer) As Integer
+        Get
+            Return control_pass(Level)
+        End Get
+    End Property
+
+    Public ReadOnly Property ControllerInfo() As ControllerInfo
+        Get
+            Dim info As ControllerInfo
+            info.ControllerID = m_intControllerNumber
+            info.ControllerType = m_enumControllerType.ToString
+            info.ControllerName = m_strControllerName
+            info.ControllerVersionMajor = m_intControllerVerMajor
+            info.ControllerVersionMinor = m_intControllerVerMinor
+            info.ControllerVersionRevision = m_intControllerVerRevision
+            Return info
+        End Get
+    End Property
+
+#End Region
+
+#Region " Scan "
+
+    ''' <summary>
+    ''' What the ping told of the controller.
+    ''' </summary>
+    Public Overridable Sub SetPingData(ByVal ControllerNumber As Integer, ByVal Type As Integer, ByVal ProtocolVersion As Integer, ByVal IsBigEndian As Boolean)
+        m_intControllerNumber = ControllerNumber
+        m_enumControllerType = CType(Type, ControllerType)
+        m_intControllerVerMajor = ProtocolVersion
+        _IsBigEndian = IsBigEndian
+    End Sub
+
+    ''' <summary>
+    ''' Reads the controller's passwords and sets AskUserForPWD when one must be given. A family
+    ''' without passwords asks none.
+    ''' </summary>
+    Public Overridable Sub CheckPassword()
+        PasswordRequired = False
+        AskUserForPWD = False
+    End Sub
+
+    ''' <summary>
+    ''' Reads what the controller is (ReceiveOnce), then builds its menu and table preferences.
+    ''' </summary>
+    Public Overridable Function StartConfigurationLoadProcess() As Boolean
+        m_boolLoadConfigProcessSucceded = False
+        CreateMainScreenObject()
+        ReceiveOnce()
+        If Not m_boolLoadConfigProcessSucceded Then Return False
+        InitiateTablePreferences()
+        BuildMenu()
+        Return True
+    End Function
+
+    Public Overridable Function GetControllerSignature(Optional ByVal UpdateSignature As Boolean = False, Optional ByVal FirstLoad As Boolean = False) As Boolean
+        Return True
+    End Function
+
+    Public Overridable Sub ReceiveOnce()
+        m_boolLoadConfigProcessSucceded = True
+    End Sub
+
+    Public Overridable Sub CreateMainScreenObject()
+    End Sub
+
+    Public Overridable Function ReadAndDisplayMainScreenData() As MainScreenTableReadProcessStates
+        Return MainScreenTableReadProcessStates.READ_OK
+    End Function
+
+    Public Overridable Sub InitiateTablePreferences()
+        m_objTablesConfigurator.IsBigEndian = _IsBigEndian
+        m_objTablesConfigurator.LangCollection = m_objLanguageControl
+    End Sub
+
+    Public Overridable Function BuildMenu() As Boolean
+        Return False
+    End Function
+
+    Public Overridable Function TablesAssemblyName() As String
+        Return ""
+    End Function
+
+#End Region
+
+#Region " Tables "
+
+    Public Overridable Sub SetReferenceToRequestedControllerTable(ByVal MenuName As String, ByVal RequestedTableKey As String, ByVal RequestedTableLangaugeName As String, ByRef GridEventsRequest As List(Of TableGridEventsHandlerDefinition))
+    End Sub
+
+    Public Overridable Sub SetReferenceToHistoryDBPropertyCommand(ByRef _TableObj As SolnoLio.cTable, ByRef RequestedTableKey As String)
+    End Sub
+
+    Public Overridable Sub SetReferenceToHistoryCommand(ByRef _TableObj As SolnoLio.cTable, ByRef RequestedTableKey As String)
+    End Sub
+
+    Public Overridable Sub Set_Refernce(ByVal table_caption As String)
+    End Sub
+
+    ''' <summary>
+    ''' Reads back from the table on show the values this controller keeps (btnSet sends them).
+    ''' </summary>
+    Public Overridable Sub UpdateVariables()
+    End Sub
+
+    Protected Sub ClearTableRelatedObjectsList()
+        If _TableRelatedObjectList IsNot Nothing Then _TableRelatedObjectList.Clear()
+    End Sub
+
+    Protected Overridable Sub InitiateRelatedTable()
+        _TableRelatedObjectList = New List(Of Object)
+        m_objRelatedTableList = _TableRelatedObjectList
+    End Sub
+
+    Protected Sub InitMainScreenTableData()
+        m_objTablesConfigurator.IsBigEndian = _IsBigEndian
+    End Sub
+
+    Protected Sub InitializeRequestedTableObject(ByVal _TableObj As Object, ByVal TableMultiLanguageName As String)
+        _TableObj.TableLangaugeName = TableMultiLanguageName
+        _TableObj.IsBigEndian = _IsBigEndian
+        _TableObj.GrowthDay = m_intGrowthDay
+    End Sub
+
+    ''' <summary>
+    ''' The table becomes the one btnSet sends.
+    ''' </summary>
+    Protected Overridable Sub PrepareToShowTable()
+        modGlobals.SetTableObj = modGlobals.TableObj
+    End Sub
+
+    Protected Overridable Sub StartReadTableProcess()
+        If modGlobals.TableObj Is Nothing Then Exit Sub
+        If modGlobals.TableObj.ReadData(CByte(m_intControllerNumber), 0) Then
+            modGlobals.TableObj.CopyData(DataDirection.DataToView)
+        End If
+    End Sub
+
+    Protected Sub LoadMainScreenParametersToGrid()
+        If modGlobals.g_frmMainForm IsNot Nothing Then modGlobals.g_frmMainForm.ShowMainScreen(Me)
+    End Sub
+
+#End Region
+
+#Region " Collect and settings "
+
+    Public Overridable Function GetCollectHistoryTablesList() As List(Of Object)
+        Return New List(Of Object)
+    End Function
+
+    Public Overridable Function GetCollectNoneHistoryTablesList() As List(Of Object)
+        Return New List(Of Object)
+    End Function
+
+    Public Overridable Function SaveAndLoadWhereClauseQuery() As List(Of String)
+        Return New List(Of String)
+    End Function
+
+    Public Overridable Function IsSupportNetAlarmCommand() As Boolean
+        Return False
+    End Function
+
+    Protected Sub SetAvailableTablesForCollect()
+        m_listAvailableTablesForCollect.Clear()
+        For Each objTable As Object In GetCollectHistoryTablesList()
+            m_listAvailableTablesForCollect.Add(objTable.TableName)
+        Next
+    End Sub
+
+    Protected Function IsTableSelectForCollect(ByVal TableName As String) As Boolean
+        Return m_listAvailableTablesForCollect.Count = 0 OrElse m_listAvailableTablesForCollect.Contains(TableName)
+    End Function
+
+    Protected Sub AddCollectTableToCollectList(ByRef ListCollectTables As List(Of Object), ByVal TableName As String, ByVal TableObject As Object)
+        TableObject.TableName = TableName
+        ListCollectTables.Add(TableObject)
+    End Sub
+
+    ''' <summary>
+    ''' The tables a settings file holds, one per box of frmLoadSettingTables.
+    ''' </summary>
+    Public Overridable Sub DownloadControllerSettings_CreateTablesList(ByRef Tables() As SolnoLio.cTable)
+        Tables = New SolnoLio.cTable() {}
+    End Sub
+
+    Public Overridable Sub Arrange_Tables_To_Load_Form(ByVal TablesCheckBoxes() As CheckBox)
+    End Sub
+
+    Public Overridable Sub Mark_Tables(ByVal TablesCheckBoxes() As CheckBox, ByVal Index As Integer)
+    End Sub
+
+#End Region
+
+End Class

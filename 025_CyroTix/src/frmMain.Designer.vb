@@ -1,0 +1,202 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmMain
+    Inherits System.Windows.Forms.Form
+
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    Private components As System.ComponentModel.IContainer
+
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Me.lblConnectionType = New System.Windows.Forms.Label()
+        Me.cmbConnectionType = New System.Windows.Forms.ComboBox()
+        Me.btnSelectFarm = New System.Windows.Forms.Button()
+        Me.lblFarm = New System.Windows.Forms.Label()
+        Me.btnConnect = New System.Windows.Forms.Button()
+        Me.btnLoadSettings = New System.Windows.Forms.Button()
+        Me.btnSensorsDB = New System.Windows.Forms.Button()
+        Me.btnLogger = New System.Windows.Forms.Button()
+        Me.lstHouses = New System.Windows.Forms.ListBox()
+        Me.dgvMainScreen = New System.Windows.Forms.DataGridView()
+        Me.btnGraph = New System.Windows.Forms.Button()
+        Me.btnSet = New System.Windows.Forms.Button()
+        Me.lblMessage = New System.Windows.Forms.Label()
+        Me.ImgListRelay = New System.Windows.Forms.ImageList(Me.components)
+        Me.ImgListLight = New System.Windows.Forms.ImageList(Me.components)
+        Me.tmrMainScreen = New System.Windows.Forms.Timer(Me.components)
+        CType(Me.dgvMainScreen, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'lblConnectionType
+        '
+        Me.lblConnectionType.AutoSize = True
+        Me.lblConnectionType.Location = New System.Drawing.Point(12, 15)
+        Me.lblConnectionType.Name = "lblConnectionType"
+        Me.lblConnectionType.Size = New System.Drawing.Size(90, 15)
+        Me.lblConnectionType.Text = "Connection"
+        '
+        'cmbConnectionType
+        '
+        Me.cmbConnectionType.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cmbConnectionType.Location = New System.Drawing.Point(110, 12)
+        Me.cmbConnectionType.Name = "cmbConnectionType"
+        Me.cmbConnectionType.Size = New System.Drawing.Size(120, 23)
+        Me.cmbConnectionType.TabIndex = 0
+        '
+        'btnSelectFarm
+        '
+        Me.btnSelectFarm.Location = New System.Drawing.Point(240, 11)
+        Me.btnSelectFarm.Name = "btnSelectFarm"
+        Me.btnSelectFarm.Size = New System.Drawing.Size(100, 25)
+        Me.btnSelectFarm.TabIndex = 1
+        Me.btnSelectFarm.Text = "Farm..."
+        '
+        'lblFarm
+        '
+        Me.lblFarm.AutoSize = True
+        Me.lblFarm.Location = New System.Drawing.Point(350, 15)
+        Me.lblFarm.Name = "lblFarm"
+        Me.lblFarm.Size = New System.Drawing.Size(40, 15)
+        '
+        'btnConnect
+        '
+        Me.btnConnect.Location = New System.Drawing.Point(12, 45)
+        Me.btnConnect.Name = "btnConnect"
+        Me.btnConnect.Size = New System.Drawing.Size(100, 25)
+        Me.btnConnect.TabIndex = 2
+        Me.btnConnect.Text = "Connect"
+        '
+        'btnLoadSettings
+        '
+        Me.btnLoadSettings.Enabled = False
+        Me.btnLoadSettings.Location = New System.Drawing.Point(120, 45)
+        Me.btnLoadSettings.Name = "btnLoadSettings"
+        Me.btnLoadSettings.Size = New System.Drawing.Size(120, 25)
+        Me.btnLoadSettings.TabIndex = 3
+        Me.btnLoadSettings.Text = "Settings tables..."
+        '
+        'btnSensorsDB
+        '
+        Me.btnSensorsDB.Location = New System.Drawing.Point(248, 45)
+        Me.btnSensorsDB.Name = "btnSensorsDB"
+        Me.btnSensorsDB.Size = New System.Drawing.Size(120, 25)
+        Me.btnSensorsDB.TabIndex = 4
+        Me.btnSensorsDB.Text = "Sensors DB..."
+        '
+        'btnLogger
+        '
+        Me.btnLogger.Location = New System.Drawing.Point(376, 45)
+        Me.btnLogger.Name = "btnLogger"
+        Me.btnLogger.Size = New System.Drawing.Size(100, 25)
+        Me.btnLogger.TabIndex = 5
+        Me.btnLogger.Text = "Log..."
+        '
+        'lstHouses
+        '
+        Me.lstHouses.Location = New System.Drawing.Point(12, 80)
+        Me.lstHouses.Name = "lstHouses"
+        Me.lstHouses.Size = New System.Drawing.Size(150, 300)
+        Me.lstHouses.TabIndex = 6
+        '
+        'dgvMainScreen
+        '
+        Me.dgvMainScreen.AllowUserToAddRows = False
+        Me.dgvMainScreen.AllowUserToDeleteRows = False
+        Me.dgvMainScreen.Location = New System.Drawing.Point(170, 80)
+        Me.dgvMainScreen.Name = "dgvMainScreen"
+        Me.dgvMainScreen.ReadOnly = True
+        Me.dgvMainScreen.RowHeadersVisible = False
+        Me.dgvMainScreen.Size = New System.Drawing.Size(410, 300)
+        Me.dgvMainScreen.TabIndex = 7
+        '
+        'btnGraph
+        '
+        Me.btnGraph.Enabled = False
+        Me.btnGraph.Location = New System.Drawing.Point(400, 390)
+        Me.btnGraph.Name = "btnGraph"
+        Me.btnGraph.Size = New System.Drawing.Size(85, 25)
+        Me.btnGraph.TabIndex = 8
+        Me.btnGraph.Text = "Graph"
+        '
+        'btnSet
+        '
+        Me.btnSet.Enabled = False
+        Me.btnSet.Location = New System.Drawing.Point(495, 390)
+        Me.btnSet.Name = "btnSet"
+        Me.btnSet.Size = New System.Drawing.Size(85, 25)
+        Me.btnSet.TabIndex = 9
+        Me.btnSet.Text = "Set"
+        '
+        'lblMessage
+        '
+        Me.lblMessage.Location = New System.Drawing.Point(12, 425)
+        Me.lblMessage.Name = "lblMessage"
+        Me.lblMessage.Size = New System.Drawing.Size(568, 20)
+        '
+        'ImgListRelay
+        '
+        Me.ImgListRelay.ImageSize = New System.Drawing.Size(16, 16)
+        '
+        'ImgListLight
+        '
+        Me.ImgListLight.ImageSize = New System.Drawing.Size(16, 16)
+        '
+        'tmrMainScreen
+        '
+        Me.tmrMainScreen.Interval = 5000
+        '
+        'frmMain
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 15.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(592, 454)
+        Me.Controls.Add(Me.lblConnectionType)
+        Me.Controls.Add(Me.cmbConnectionType)
+        Me.Controls.Add(Me.btnSelectFarm)
+        Me.Controls.Add(Me.lblFarm)
+        Me.Controls.Add(Me.btnConnect)
+        Me.Controls.Add(Me.btnLoadSettings)
+        Me.Controls.Add(Me.btnSensorsDB)
+        Me.Controls.Add(Me.btnLogger)
+        Me.Controls.Add(Me.lstHouses)
+        Me.Controls.Add(Me.dgvMainScreen)
+        Me.Controls.Add(Me.btnGraph)
+        Me.Controls.Add(Me.btnSet)
+        Me.Controls.Add(Me.lblMessage)
+        Me.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Name = "frmMain"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "CyroTix"
+        CType(Me.dgvMainScreen, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+    Friend WithEvents lblConnectionType As System.Windows.Forms.Label
+    Friend WithEvents cmbConnectionType As System.Windows.Forms.ComboBox
+    Friend WithEvents btnSelectFarm As System.Windows.Forms.Button
+    Friend WithEvents lblFarm As System.Windows.Forms.Label
+    Friend WithEvents btnConnect As System.Windows.Forms.Button
+    Friend WithEvents btnLoadSettings As System.Windows.Forms.Button
+    Friend WithEvents btnSensorsDB As System.Windows.Forms.Button
+    Friend WithEvents btnLogger As System.Windows.Forms.Button
+    Friend WithEvents lstHouses As System.Windows.Forms.ListBox
+    Friend WithEvents dgvMainScreen As System.Windows.Forms.DataGridView
+    Friend WithEvents btnGraph As System.Windows.Forms.Button
+    Friend WithEvents btnSet As System.Windows.Forms.Button
+    Friend WithEvents lblMessage As System.Windows.Forms.Label
+    Friend WithEvents ImgListRelay As System.Windows.Forms.ImageList
+    Friend WithEvents ImgListLight As System.Windows.Forms.ImageList
+    Friend WithEvents tmrMainScreen As System.Windows.Forms.Timer
+
+End Class

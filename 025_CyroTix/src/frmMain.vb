@@ -1,0 +1,172 @@
+''' <summary>
+''' The main window: connection type and farm, connect and scan, the houses found and the main
+''' screen values of the chosen one, and the way to the settings, sensors database and log windows.
+''' </summary>
+Public Class frmMain
+
+    ''' <summary>
+    ''' The connection types that have farms (frmConnectToFarm lists farms of these).
+    ''' </summary>
+    Private ReadOnly m_arrConnectionTypes() As TransportersType = {TransportersType.IPType, TransportersType.ChipType, TransportersType.ModemType}
+
+    Public Sub New()
+        InitializeComponent()
+        g_frmMainForm = Me
+    End Sub
+
+    Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        If config_set Is Nothing Then InitGlobals()
+        Me.Text = My.Application.Info.ProductName
+        lblConnectionType.Text = Language("ConnectTo")
+        For Each enumType As TransportersType In m_arrConnectionTypes
+            cmbConnectionType.Items.Add(enumType.ToString)
+        Next
+        cmbConnectionType.SelectedIndex = Math.Max(0, Array.IndexOf(m_arrConnectionTypes, config_set.comm_set.conn_type))
+        AddHandler modScan.HouseFound, AddressOf HouseFound
+    End Sub
+
+    Private Sub frmMain_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        tmrMainScreen.Stop()
+        RemoveHandler modScan.HouseFound, AddressOf HouseFound
+        modScan.Disconnect()
+        config_set.Save()
+        Utilities.LogApplicationExit("Main window")
+    End Sub
+
+    Private Sub cmbConnectionType_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbConnectionType.SelectedIndexChanged
+        config_set.comm_set.conn_type = m_arrConnectionTypes(cmbConnectionType.SelectedIndex)
+        mySite.CurrentConnectionType = config_set.comm_set.conn_type
+        ShowFarm()
+    End Sub
+
+    Private Sub ShowFarm()
+        lblFarm.Text = Language("Farm") & ": " & config_set.global_set(config_set.comm_set.conn_type)
+    End Sub
+
+    ''' <summary>
+    ''' Chooses the farm of the current connection type; OK stores it in the settings.
+    ''' </summary>
+    Public Function SelectFarm() As Boolean
+        Using frmFarm As New frmConnectToFarm
+            If frmFarm.ShowDialog(Me) <> Windows.Forms.DialogResult.OK Then Return False
+        End Using
+        config_set.Save()
+        ShowFarm()
+        Return True
+    End Function
+
+    Private Sub btnSelectFarm_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSelectFarm.Click
+        SelectFarm()
+    End Sub
+
+    Private Sub btnConnect_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnConnect.Click
+        If config_set.global_set(config_set.comm_set.conn_type) = "" AndAlso Not SelectFarm() Then Exit Sub
+        tmrMainScreen.Stop()
+        lstHouses.Items.Clear()
+        dgvMainScreen.Rows.Clear()
+        frmConnecting.DefInstance.show_abort()
+        Application.DoEvents()
+        Try
+            If Not modScan.ConnectToFarm() Then
+                DisplayUserMessage(Language("COMMON_Connection_Failed"), 0, True, True, True)
+                Exit Sub
+            End If
+            Dim intFound As Integer = modScan.ScanHouses(1, config_set.comm_set.LastControllerToScan)
+            DisplayUserMessage(Language("COMMON_Houses_Found") & " " & intFound, 0, True, True, True)
+        Finally
+            frmConnecting.DefInstance.Close()
+        End Try
+        btnLoadSettings.Enabled = mySite.current_node IsNot Nothing
+        If mySite.current_node IsNot Nothing Then
+            lstHouses.SelectedIndex = 0
+            tmrMainScreen.Start()
+        End If
+    End Sub
+
+    Private Sub HouseFound(ByVal Controller As cController)
+        lstHouses.Items.Add(Language("COMMON_house") & " " & Controller.ControlNumber)
+        Application.DoEvents()
+    End Sub
+
+    Private Sub lstHouses_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstHouses.SelectedIndexChanged
+        If lstHouses.SelectedIndex < 0 Then Exit Sub
+        Dim objNode As LinkedListNode(Of cController) = mySite.Controllers.First
+        For i As Integer = 1 To lstHouses.SelectedIndex
+            objNode = objNode.Next
+        Next
+        mySite.current_node = objNode
+        PollMainScreen()
+    End Sub
+
+    Private Sub tmrMainScreen_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrMainScreen.Tick
+        PollMainScreen()
+    End Sub
+
+    ''' <summary>
+    ''' Reads the current house's main screen; the controller shows it through ShowMainScreen.
+    ''' </summary>
+    Public Sub PollMainScreen()
+        If mySite.current_node Is Nothing Then Exit Sub
+        If mySite.current_node.Value.ReadAndDisplayMainScreenData() = MainScreenTableReadProcessStates.NETWORK_FAILURE Then
+            DisplayUserMessage(Language("COMMON_Communication_Error"), 0, True, True, True)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Shows a house's main screen values (those its parameters manager displays).
+    ''' </summary>
+    Public Sub ShowMainScreen(ByVal Controller As cController)
+        If mySite.current_node Is Nothing OrElse mySite.current_node.Value IsNot Controller Then Exit Sub
+        Dim objParameters As clsMainScreenParametersManager = Controller.MainScreenParametersManager
+        If dgvMainScreen.Columns.Count = 0 Then
+            dgvMainScreen.Columns.Add("Name", "")
+            dgvMainScreen.Columns.Add("Value", "")
+        End If
+        dgvMainScreen.Rows.Clear()
+        For i As Integer = 0 To objParameters.NumberOfItems - 1
+            If objParameters.GetItemDisplayStatusByIndex(i) Then
+                dgvMainScreen.Rows.Add(objParameters.GetItemNameByIndex(i), objParameters.GetItemValueByIndex(i))
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Sends the values of the table on show to the current house.
+    ''' </summary>
+    Private Sub btnSet_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSet.Click
+        If SetTableObj Is Nothing OrElse mySite.current_node Is Nothing Then Exit Sub
+        mySite.current_node.Value.UpdateVariables()
+        SetTableObj.CopyData(DataDirection.ViewToTransmit)
+        If Not SetTableObj.TransmitData(CByte(mySite.current_node.Value.ControlNumber), 0) Then
+            DisplayUserMessage(Language("COMMON_Communication_Error"), 0, True, True, True)
+        End If
+    End Sub
+
+    Private Sub btnLoadSettings_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnLoadSettings.Click
+        Using frmTables As New frmLoadSettingTables
+            frmTables.ShowDialog(Me)
+        End Using
+    End Sub
+
+    Private Sub btnLogger_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnLogger.Click
+        Utilities.ShowLoggerWindow()
+    End Sub
+
+    Public Sub ShowCommunicationInfoForm(ByVal Direction As DataDirection)
+        If Direction = DataDirection.DATA_TO_CONTROLLER Then
+            DisplayUserMessage(Language("COMMON_MSG_SendControllerData"), 0, True, True, True)
+        Else
+            DisplayUserMessage(Language("COMMON_MSG_ReceiveControllerData"), 0, True, True, True)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Shows a message in the window's message line and writes it to the log.
+    ''' </summary>
+    Public Sub DisplayUserMessage(ByVal Message As String, ByVal ControllerNumber As Integer, ByVal ShowMessage As Boolean, ByVal WriteToLog As Boolean, ByVal Refresh As Boolean)
+        If ShowMessage Then lblMessage.Text = Message
+        If WriteToLog Then WriteLoggerFile("frmMain", "DisplayUserMessage", CByte(ControllerNumber), , Message)
+        If Refresh Then lblMessage.Refresh()
+    End Sub
+
+End Class

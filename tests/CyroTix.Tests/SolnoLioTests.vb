@@ -1,0 +1,77 @@
+Public Class SolnoLioTests
+
+    ''' <summary>
+    ''' The program's message assembly, over the Internet transport, to the controller stand-in
+    ''' playing the given settings.
+    ''' </summary>
+    Private Function Connect(ParamArray SettingsLines() As String) As Communication.MessageAssembly
+        Dim strFile As String = Path.GetTempFileName()
+        File.WriteAllLines(strFile, SettingsLines)
+        Controller.Program.LoadSettings(strFile)
+        Dim intPort As Integer = CType(Controller.Program.StartListening(0).LocalEndpoint, Net.IPEndPoint).Port
+        Dim enumError As Communication.CommunicationErrorCodes
+        Dim objManager As New Communication.CommunicationManager(Communication.Protocols.CyroTixProtocol, Communication.TransportersType.Internet, 500,
+                                                                 Sub(b)
+                                                                 End Sub, Sub(b)
+                                                                          End Sub, Sub(b)
+                                                                                   End Sub, New DalnoMex.clsEventsManager, Path.GetTempPath(), enumError,
+                                                                 _IChipSerialNumber:="TEST", _ServerURL:="127.0.0.1", _ServerAccessPortNumber:=intPort)
+        Return objManager.MessageAssembly
+    End Function
+
+    <Fact>
+    Public Sub HistoryTableReadThroughTheMessageAssemblyFillsTheGridRows()
+        ' Two 36-byte mortality records as the controller keeps them: total, male and female
+        ' mortality first, the percentages in hundredths.
+        Dim records(71) As Byte
+        records(0) = 7 : records(2) = 3 : records(18) = 125
+        records(36) = 9
+        Dim objPreferences As New SolnoLio.TablesPreferencesInitiator(Connect("controller 9 23 2 22 little", "table 9 60 " & BitConverter.ToString(records).Replace("-", "")))
+        objPreferences.DeviceID = 9
+        objPreferences.EventManager = New DalnoMex.clsEventsManager
+        objPreferences.LangCollection = New DalnoMex.LanguageCollection
+        Dim objTable As New SolnoLio.PlatinumHistoryMortality
+        objTable.TableCmd = 60
+        objTable.InitializeTable(objPreferences)
+
+        ' As the program reads a history table: the controller's index, then blocks until done
+        ' while the records are saved on another thread.
+        objTable.CurrentControllerTableIndex = 2
+        objTable.StartReadProcess()
+        Dim objSaver As New Threading.Thread(AddressOf objTable.DequeueData)
+        objSaver.Start()
+        Do
+            Assert.True(objTable.ReadData(9, 0, 0))
+            objTable.ProcessReceivedBlockOfData()
+        Loop Until objTable.DoneReadProcess
+        objSaver.Join()
+
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Dim objRows As System.Data.DataTable = objGrid.GetDataTable
+        Assert.Equal(2, objRows.Rows.Count)
+        Assert.Equal({"1", "7", "3", "1.25"}, {objRows.Rows(0)("GrowthDay"), objRows.Rows(0)("TotalMortality"), objRows.Rows(0)("MaleMortality"), objRows.Rows(0)("TotalPercent")}.Select(Function(o) CStr(o)))
+        Assert.Equal({"2", "9"}, {objRows.Rows(1)("GrowthDay"), objRows.Rows(1)("TotalMortality")}.Select(Function(o) CStr(o)))
+    End Sub
+
+    <Fact>
+    Public Sub MenuBuiltFromTheShippedFileLeavesOutAnEntryOfOtherVersions()
+        Dim strFile As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LanguageFiles", "PP_PIGS_PRO_MENU.CSV")
+
+        Dim objMenu5 As New SolnoLio.clsControllerMenu(strFile)
+        Assert.True(objMenu5.BuildMenu(DalnoMex.ControllerType.PLATINUM_PLUS, {5, 3, 0}, DalnoMex.VentMode.PRECISION.ToString))
+        Assert.Equal({"CONTROL", "DEVICE", "MANAGEMENT", "SCALE", "HISTORY", "TEST", "SERVICE", "INSTALLATION"}, objMenu5(1))
+        Assert.Contains("Emergency Setting", objMenu5.MenuItemsList("DEVICE", 1))
+
+        ' The emergency screens end with major version 5.
+        Dim objMenu6 As New SolnoLio.clsControllerMenu(strFile)
+        Assert.True(objMenu6.BuildMenu(DalnoMex.ControllerType.PLATINUM_PLUS, {6, 0, 0}, DalnoMex.VentMode.STANDARD.ToString))
+        Dim listDevice As List(Of String) = objMenu6.MenuItemsList("DEVICE", 1)
+        Assert.DoesNotContain("Emergency Setting", listDevice)
+        Assert.Equal("Foggers", listDevice(9))
+        ' A language without captions falls back to English.
+        Assert.Equal(listDevice, objMenu6.MenuItemsList("DEVICE", 3))
+    End Sub
+
+End Class
