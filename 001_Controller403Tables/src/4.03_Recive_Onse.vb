@@ -76,13 +76,13 @@ Public Class ReciveOnse
     ''' Default property, so obj(n) reads relay n. Valid relays are 1 to 80; any other index shows a
     ''' message box and returns NONE.
     ''' </summary>
-    Default Public ReadOnly Property Relay(ByVal index As Integer) As modConsts.Relays
+    Default Public ReadOnly Property Relay(ByVal index As Integer) As Ralsator.modConsts.Relays
         Get
             If index > 0 And index < 81 Then
                 Return (m_structReceiveOnce.Relay_Func(index))
             Else
                 MessageBox.Show("No relay number " & index)
-                Return modConsts.Relays.NONE
+                Return Ralsator.modConsts.Relays.NONE
             End If
         End Get
 

@@ -35,7 +35,7 @@ End Class
 ''' Shows the flushing order with one column per drinker line relay found in the layout.
 ''' </summary>
 Public Class Sys_NippleFlushing
-    Inherits Controller_403_Tables.Sys_NippleFlushing
+    Inherits Ralsator.Sys_NippleFlushing
 
 
     Public Overrides Property TableCaption() As String
@@ -331,7 +331,7 @@ Public Class RelaysTest
     Default Public ReadOnly Property IsCurrentRelays(ByVal index As Integer) As Boolean
         Get
             ' Index is 1-based, so relay 1 reads item 0.
-            Return m_enumListRelaySwitchCardType(index - 1) = SWITCHED_CARD_TYPE.COVER_LOCK_CELLS_TYPE2
+            Return m_enumListRelaySwitchCardType(index - 1) = SWITCHED_CARD_TYPE.CURRENT_SENSE
         End Get
     End Property
 

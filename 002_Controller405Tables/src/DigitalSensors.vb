@@ -6,7 +6,7 @@ Imports DalnoMex
 ''' Digital input grid: each row shows the input number and a combo of input functions.
 ''' </summary>
 Public Class DigitalSensors
-    Inherits Controller_403_Tables.DigitalSensors
+    Inherits Ralsator.DigitalSensors
 #Region "Methods"
 
     ''' <summary>

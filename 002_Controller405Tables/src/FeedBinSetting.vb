@@ -39,11 +39,11 @@ Public Class FeedBinSetting
     End Function
     Private Function DisplayDataGridVer6(ByRef dg_display As datagridDisplay) As Boolean
 
-        dg_display.set_ColumnAlignment(0, DataGridViewContentAlignment.MiddleLeft)
-        dg_display.set_ColumnAlignment(1, DataGridViewContentAlignment.MiddleCenter)
+        dg_display.ColumnAlignment(0) = DataGridViewContentAlignment.MiddleLeft
+        dg_display.ColumnAlignment(1) = DataGridViewContentAlignment.MiddleCenter
 
         dg_display.TheDataGrid.Columns(0).ReadOnly = True
-        dg_display.set_ColumnFormat(1, "{0:0}")
+        dg_display.ColumnFormat(1) = "{0:0}"
         Return True
     End Function
     Public Overrides Sub SetRowsAndColsNum()

@@ -21,15 +21,15 @@ Public Class FeedCalibration
 
         dg_display.TheDataGrid.ReadOnly = True
 
-        dg_display.set_ColumnAlignment(0, DataGridViewContentAlignment.MiddleLeft)
+        dg_display.ColumnAlignment(0) = DataGridViewContentAlignment.MiddleLeft
 
         dg_display.TheDataGrid.Columns(0).HeaderText = Language("PP_Feed")
 
         For silo_num = 1 To m_intNumberOfSilos
-            dg_display.set_ColumnAlignment(silo_num, DataGridViewContentAlignment.MiddleCenter)
+            dg_display.ColumnAlignment(silo_num) = DataGridViewContentAlignment.MiddleCenter
             dg_display.TheDataGrid.Columns(silo_num).HeaderText = silo_num
             ' Only the factor row gets three decimals.
-            dg_display.set_CellFormat(1, silo_num, "{0:0.000}")
+            dg_display.CellFormat(1, silo_num) = "{0:0.000}"
         Next
 
         dg_display.TheDataGrid.Columns(0).ReadOnly = True

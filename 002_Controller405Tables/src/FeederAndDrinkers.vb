@@ -4,7 +4,7 @@ Imports DalnoMex
 ''' Columns appear only for equipment whose relay pair is in the relay layout.
 ''' </summary>
 Public Class FeederAndDrinkers
-    Inherits Controller_403_Tables.FeederAndDrinkers
+    Inherits Ralsator.FeederAndDrinkers
 
     Public Sub New()
     End Sub
@@ -42,14 +42,14 @@ Public Class FeederAndDrinkers
         End If
 
         For column_indx = 0 To m_intTableTotalColumns - 1
-            dg_display.set_ColumnAlignment(column_indx, DataGridViewContentAlignment.MiddleCenter)
+            dg_display.ColumnAlignment(column_indx) = DataGridViewContentAlignment.MiddleCenter
 
             ' The format is chosen by header text, so this depends on the headers set above; day
             ' and position columns get whole numbers.
             If dg_display.TheDataGrid.Columns(column_indx).HeaderText = Language("PP_Day") Or dg_display.TheDataGrid.Columns(column_indx).HeaderText = Language("PP_Feeder_And_Drinkers0") Then
-                dg_display.set_ColumnFormat(column_indx, "{0:0}") 'Day and overlap display with no decimals for best view
+                dg_display.ColumnFormat(column_indx) = "{0:0}" 'Day and overlap display with no decimals for best view
             Else
-                dg_display.set_ColumnFormat(column_indx, "{0:0.0}")
+                dg_display.ColumnFormat(column_indx) = "{0:0.0}"
             End If
         Next
 

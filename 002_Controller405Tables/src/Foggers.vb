@@ -166,6 +166,25 @@ Public Class Foggers
 
     End Sub
 
+    ''' <summary>
+    ''' Columns 1 and 2 take a time of day, the others a whole number; anything else goes back to
+    ''' the shown value.
+    ''' </summary>
+    Public Overrides Sub ValueValidation(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
+        Dim objValue As Object = dg_table(row_num, col_num)
+        Dim bOk As Boolean
+        If col_num = 1 Or col_num = 2 Then
+            bOk = IsDate(objValue)
+        Else
+            bOk = IsNumeric(objValue) AndAlso DalnoMex.Utilities.CheckMinMaxValue(objValue, 0, Short.MaxValue)
+        End If
+        If bOk Then
+            help_array(row_num, col_num) = objValue
+        Else
+            dg_table(row_num, col_num) = help_array(row_num, col_num)
+        End If
+    End Sub
+
 
 #End Region
 

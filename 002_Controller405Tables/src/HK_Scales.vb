@@ -144,7 +144,7 @@ Public Class HK_Scales
         dg_table(1, 0, -1) = "2"
 
         ' Rows are numbered 1 and 2, or labelled female and male in SEX mode.
-        If m_enumScaleMode = ScaleMode.SEX Then
+        If m_enumScaleMode = ScaleMode.SEXED Then
             dg_table(0, 0, -1) = Language.Item("PP_BIRD_INVENTORY_female")
             dg_table(1, 0, -1) = Language.Item("PP_BIRD_INVENTORY_male")
         End If

@@ -1,7 +1,7 @@
 Imports DalnoMex
 
 Public Class HistoryFeed
-    Inherits Controller_403_Tables.HistoryFeed
+    Inherits SolnoLio.PlatinumHistoryFeed
 
     Private Structure FeedHistoryRecordData
         Public GrowthDay As Short

@@ -58,7 +58,7 @@ Public Class RelayCurrent
                 Else
                     ' relay_index walks the sorted list in key order. Keys are slot numbers plus
                     ' one, so this matches the slot order in which the list was filled.
-                    If m_enumListRelaySwitchCardType(i) = SWITCHED_CARD_TYPE.CARD16_RELAY_STRUCT Then
+                    If m_enumListRelaySwitchCardType(i) = SWITCHED_CARD_TYPE.CURRENT_SENSE Then
                         ' We get the current relay number (which may not be the
                         ' Next item in our sort list (the switched relays.
 
@@ -89,7 +89,7 @@ Public Class RelayCurrent
                 ElementConverterA(conv_buf, m_objRelayCurrentData.ControllerData.Max, data_direction, SETTINGS_LENGTH)
 
                 ' NOTE: This is important, in order to read the correct relay number
-                If m_enumListRelaySwitchCardType(i) = SWITCHED_CARD_TYPE.CARD16_RELAY_STRUCT And _
+                If m_enumListRelaySwitchCardType(i) = SWITCHED_CARD_TYPE.CURRENT_SENSE And _
                     data_direction = DataDirection.ControllerToWindows Then
 
                     ' Relay numbers and _RelaysLayout are 1-based, while slot i is 0-based.

@@ -5,7 +5,7 @@ Imports Ralsator
 ''' three mode flag columns.
 ''' </summary>
 Public Class RelayLayout
-    Inherits Controller_403_Tables.RelayLayout_PCI
+    Inherits Ralsator.RelayLayout_PCI
     ''' ----------------------------------------------------------------------------------------------------------------------------
     ''' <summary>
     ''' Get the relay value from relay number

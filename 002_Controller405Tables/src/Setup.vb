@@ -6,7 +6,7 @@ Imports Ralsator
 ''' UpdateStruct must match.
 ''' </summary>
 Public Class Setup
-    Inherits Controller_403_Tables.Setup
+    Inherits Ralsator.Setup
 
     ''' ----------------------------------------------------------------------------------------------------------------------------
     ''' <summary>

@@ -10,7 +10,7 @@ Public Class StirFanLevels
         ' remain in the lists.
         Me.m_ListboolExistVarSpeedFan.Clear()
         Me.m_listEnumVarSpeed.Clear()
-        GetExistVarSpeedFans(Ralsator.modConsts.Analog_Outputs.VARIABLE_SPEED_FAN_VENT_CLIMATE, Ralsator.modConsts.Analog_Outputs.VARIABLE_SPEED_FAN_M)
+        GetExistVarSpeedFans(Ralsator.modConsts.Analog_Outputs.VARIABLE_STIR_FAN_1, Ralsator.modConsts.Analog_Outputs.VARIABLE_STIR_FAN_4)
         ' Image columns start right after the variable speed fan columns. For example, two
         ' fans puts images at column 3.
         Me.m_intImagesStartColumn = m_listEnumVarSpeed.Count + 1
@@ -18,8 +18,8 @@ Public Class StirFanLevels
     End Sub
 
     Protected Overrides Sub GetActualDevices()
-        ' Takes every existing relay from STIRFAN1 to VENTILATION9, in enum order.
-        For heater As modConsts.Relays = modConsts.Relays.STIRFAN1 To modConsts.Relays.VENTILATION9
+        ' Takes every existing relay from STIRFAN1 to STIRFAN15, in enum order.
+        For heater As modConsts.Relays = modConsts.Relays.STIRFAN1 To modConsts.Relays.STIRFAN15
             If RelayExist(heater) Then
                 Me.m_listEnumStirFans.Add(heater)
             End If

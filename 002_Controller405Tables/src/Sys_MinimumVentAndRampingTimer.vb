@@ -34,7 +34,7 @@ Public Class Sys_MinimumVentAndRampingTimer
         ' when the grid is filled.
         m_listStrFans.Add(GetRelayLanguageString(0)) ' NULL dlt
 
-        For i As Relays = Relays.TUN_FAN1 To Relays.COMPILED_FAN_COOLER_RELAY_UNIT94
+        For i As Relays = Relays.TUN_FAN1 To Relays.EXH_FAN10
             m_listStrFans.Add(GetRelayLanguageString(i))
         Next i
     End Sub
@@ -68,23 +68,23 @@ Public Class Sys_MinimumVentAndRampingTimer
 
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
         ' Throws if Fan is negative or at or beyond the fan list count.
-        dg_table.Values(0, 1) = m_listStrFans(m_objStruct.Fan)
-        dg_table.Values(0, 0) = Language("Sys_MinimumVentAndRampingTimer_Struct.Fan")
-        dg_table.Values(1, 0) = Language("Sys_MinimumVentAndRampingTimer_Struct.RampingTime")
-        dg_table.Values(2, 0) = Language("Sys_MinimumVentAndRampingTimer_Struct.VentilationChange")
-        dg_table.Values(3, 0) = Language("Sys_MinimumVentAndRampingTimer_Struct.MinimumOff")
-        dg_table.Values(1, 1) = m_objStruct.RampingTime
-        dg_table.Values(2, 1) = m_objStruct.VentilationChange
-        dg_table.Values(3, 1) = m_objStruct.MinimumOff
+        dg_table.Value(0, 1) = m_listStrFans(m_objStruct.Fan)
+        dg_table.Value(0, 0) = Language("Sys_MinimumVentAndRampingTimer_Struct.Fan")
+        dg_table.Value(1, 0) = Language("Sys_MinimumVentAndRampingTimer_Struct.RampingTime")
+        dg_table.Value(2, 0) = Language("Sys_MinimumVentAndRampingTimer_Struct.VentilationChange")
+        dg_table.Value(3, 0) = Language("Sys_MinimumVentAndRampingTimer_Struct.MinimumOff")
+        dg_table.Value(1, 1) = m_objStruct.RampingTime
+        dg_table.Value(2, 1) = m_objStruct.VentilationChange
+        dg_table.Value(3, 1) = m_objStruct.MinimumOff
         UpdateHelpArray(dg_table)
     End Sub
 
     Public Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
         ' CByte throws for values above 255, although Fan is Int16.
         m_objStruct.Fan = CByte(dg_display(0, 1))
-        m_objStruct.RampingTime = CShort(dg_table.Values(1, 1))
-        m_objStruct.VentilationChange = CShort(dg_table.Values(2, 1))
-        m_objStruct.MinimumOff = CShort(dg_table.Values(3, 1))
+        m_objStruct.RampingTime = CShort(dg_table.Value(1, 1))
+        m_objStruct.VentilationChange = CShort(dg_table.Value(2, 1))
+        m_objStruct.MinimumOff = CShort(dg_table.Value(3, 1))
     End Sub
 
     ''' <summary>
@@ -93,7 +93,7 @@ Public Class Sys_MinimumVentAndRampingTimer
     Public Overrides Sub ValueValidation(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
         Dim min_val = 0
         Dim max_val = 0
-        Dim ua = dg_table.Values(row_num, col_num)
+        Dim ua = dg_table.Value(row_num, col_num)
 
         Select Case row_num
             ' The fan row is a combo box, so there is no numeric range to check.
@@ -102,7 +102,7 @@ Public Class Sys_MinimumVentAndRampingTimer
             Case Else
                 ' Non-numeric input, or input that CheckMinus rejects, reverts without a message.
                 If Not CheckMinus(ua) Or Not IsNumeric(ua) Then
-                    dg_table.Values(row_num, col_num) = help_array(row_num, col_num)
+                    dg_table.Value(row_num, col_num) = help_array(row_num, col_num)
                     Return
                 End If
                 Select Case row_num
@@ -123,7 +123,7 @@ Public Class Sys_MinimumVentAndRampingTimer
         End Select
         If Not CheckMinMaxValue(ua, min_val, max_val) Then
             ShowMinMaxMsg(Language("PP_Message5"), min_val, max_val)
-            dg_table.Values(row_num, col_num) = help_array(row_num, col_num)
+            dg_table.Value(row_num, col_num) = help_array(row_num, col_num)
             Return
         End If
         ' Only values that pass validation become the new revert value.

@@ -39,8 +39,8 @@ Public Class Sys_STDFoggers
     End Sub
 
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
-        dg_table.Values(0, 0) = Language("Sys_STDFoggers_struct.m_floatBand")
-        dg_table.Values(0, 1) = m_floatBand
+        dg_table.Value(0, 0) = Language("Sys_STDFoggers_struct.m_floatBand")
+        dg_table.Value(0, 1) = m_floatBand
         ' This snapshot is the revert value used by ValueValidation.
         UpdateHelpArray(dg_table)
     End Sub
@@ -54,10 +54,10 @@ Public Class Sys_STDFoggers
         Dim min_val = 0
         Dim max_val = 0
 
-        Dim ua = dg_table.Values(row_num, col_num)
+        Dim ua = dg_table.Value(row_num, col_num)
         ' Non-numeric input, or input that CheckMinus rejects, reverts without a message.
         If Not CheckMinus(ua) Or Not IsNumeric(ua) Then
-            dg_table.Values(row_num, col_num) = help_array(row_num, col_num)
+            dg_table.Value(row_num, col_num) = help_array(row_num, col_num)
             Return
         End If
 
@@ -70,7 +70,7 @@ Public Class Sys_STDFoggers
 
         If Not CheckMinMaxValue(ua, min_val, max_val) Then
             ShowMinMaxMsg(Language("PP_Message5"), min_val, max_val)
-            dg_table.Values(row_num, col_num) = help_array(row_num, col_num)
+            dg_table.Value(row_num, col_num) = help_array(row_num, col_num)
             Return
         End If
         ' Only values that pass validation become the new revert value.

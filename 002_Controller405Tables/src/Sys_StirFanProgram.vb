@@ -508,8 +508,8 @@ Public Class Sys_StirFanProgram
             ' Combo rows hold language text in dg_table (see the PP_Yes_No and PP_On_Off rows), so
             ' they are read from dg_display by row number rather than through
             ' GetValueFromGridByName.
-            m_structHeaterPropgram.StopDuringFanOperation = dg_display(.GetRowNumFromGridByName("HeaterPropgram.StopDuringFanOperation"), 1)
-            m_structMinVentPropgram.OperateAfterEndOfCycle = dg_display(.GetRowNumFromGridByName("MinVentPropgram.OperateAfterEndOfCycle"), 1)
+            m_structHeaterPropgram.StopDuringFanOperation = dg_display(GetRowNumFromGridByName(dg_table, "HeaterPropgram.StopDuringFanOperation"), 1)
+            m_structMinVentPropgram.OperateAfterEndOfCycle = dg_display(GetRowNumFromGridByName(dg_table, "MinVentPropgram.OperateAfterEndOfCycle"), 1)
             m_structMinVentPropgram.DelayForOperation = .GetValueFromGridByName("MinVentPropgram.DelayForOperation")
             m_structMinVentPropgram.TimeForOperation = .GetValueFromGridByName("MinVentPropgram.TimeForOperation")
 
@@ -530,10 +530,10 @@ Public Class Sys_StirFanProgram
                 m_structSensorPropgram(i).FromTime = FromTimeToNum(.GetValueFromGridByName("SensorPropgram.FromTime" & m_strArraySensorProgramHeaderLetters(i)))
                 m_structSensorPropgram(i).ToTime = FromTimeToNum(.GetValueFromGridByName("SensorPropgram.ToTime" & m_strArraySensorProgramHeaderLetters(i)))
 
-                m_structSensorPropgram(i).StopDuringFanOperation = dg_display(.GetRowNumFromGridByName("SensorPropgram.StopDuringFanOperation" & m_strArraySensorProgramHeaderLetters(i)), 1)
-                m_structSensorPropgram(i).VarStirFan = dg_display(.GetRowNumFromGridByName("SensorPropgram.VarStirFan" & m_strArraySensorProgramHeaderLetters(i)), 1)
-                m_structSensorPropgram(i).MinStirFanSpeed = dg_display(.GetRowNumFromGridByName("SensorPropgram.MinStirFanSpeed" & m_strArraySensorProgramHeaderLetters(i)), 1)
-                m_structSensorPropgram(i).MaxStirFanSpeed = dg_display(.GetRowNumFromGridByName("SensorPropgram.MaxStirFanSpeed" & m_strArraySensorProgramHeaderLetters(i)), 1)
+                m_structSensorPropgram(i).StopDuringFanOperation = dg_display(GetRowNumFromGridByName(dg_table, "SensorPropgram.StopDuringFanOperation" & m_strArraySensorProgramHeaderLetters(i)), 1)
+                m_structSensorPropgram(i).VarStirFan = dg_display(GetRowNumFromGridByName(dg_table, "SensorPropgram.VarStirFan" & m_strArraySensorProgramHeaderLetters(i)), 1)
+                m_structSensorPropgram(i).MinStirFanSpeed = dg_display(GetRowNumFromGridByName(dg_table, "SensorPropgram.MinStirFanSpeed" & m_strArraySensorProgramHeaderLetters(i)), 1)
+                m_structSensorPropgram(i).MaxStirFanSpeed = dg_display(GetRowNumFromGridByName(dg_table, "SensorPropgram.MaxStirFanSpeed" & m_strArraySensorProgramHeaderLetters(i)), 1)
 
             Next
         End With

@@ -37,7 +37,7 @@ Partial Public Class SystemParameters
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_TempCurve_Struct.Offset")
-        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_Temp_Curve.m_structSysTempCurve.Offset)
+        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_Temp_Curve.SysTempCurve.Offset)
         dg_table(Table_Row_Counter, 2) = "Sys_TempCurve_Struct.Offset"
         ' The row must be added to Decimal_rows before column 3 is written. That write advances
         ' Table_Row_Counter, so reversing the two lines would register the following row instead.
@@ -48,21 +48,21 @@ Partial Public Class SystemParameters
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_TempCurve_Struct.Reminder")
-        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_Temp_Curve.m_structSysTempCurve.Reminder)
+        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_Temp_Curve.SysTempCurve.Reminder)
         dg_table(Table_Row_Counter, 2) = "Sys_TempCurve_Struct.Reminder"
         Decimal_rows.Insert(increase(decimal_Row_Counter), Table_Row_Counter)
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_TempCurve_Struct.Target_Hyst")
-        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_Temp_Curve.m_structSysTempCurve.Target_Hyst)
+        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_Temp_Curve.SysTempCurve.Target_Hyst)
         dg_table(Table_Row_Counter, 2) = "Sys_TempCurve_Struct.Target_Hyst"
         Decimal_rows.Insert(increase(decimal_Row_Counter), Table_Row_Counter)
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_TempCurve_Struct.Heater_Hyst")
-        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_Temp_Curve.m_structSysTempCurve.Heater_Hyst)
+        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_Temp_Curve.SysTempCurve.Heater_Hyst)
         dg_table(Table_Row_Counter, 2) = "Sys_TempCurve_Struct.Heater_Hyst"
         Decimal_rows.Insert(increase(decimal_Row_Counter), Table_Row_Counter)
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
@@ -71,13 +71,13 @@ Partial Public Class SystemParameters
         ' This value is shown as stored, without DiffToView, and is not added to Decimal_rows like
         ' its neighbours.
         dg_table(Table_Row_Counter, 0) = Language("Sys_TempCurve_Struct.Temp_Comp_Percent")
-        dg_table(Table_Row_Counter, 1) = m_objSys_Temp_Curve.m_structSysTempCurve.Temp_Comp_Percent
+        dg_table(Table_Row_Counter, 1) = m_objSys_Temp_Curve.SysTempCurve.Temp_Comp_Percent
         dg_table(Table_Row_Counter, 2) = "Sys_TempCurve_Struct.Temp_Comp_Percent"
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_TempCurve_Struct.Fast_Cool_respond")
-        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_Temp_Curve.m_structSysTempCurve.Fast_Cool_respond)
+        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_Temp_Curve.SysTempCurve.Fast_Cool_respond)
         dg_table(Table_Row_Counter, 2) = "Sys_TempCurve_Struct.Fast_Cool_respond"
         Decimal_rows.Insert(increase(decimal_Row_Counter), Table_Row_Counter)
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
@@ -88,7 +88,7 @@ Partial Public Class SystemParameters
         ' The displayed text is the translation of the combo prefix joined to the stored number.
         ' For example, a stored 1 looks up "PP_Min_Vent_Combo1". The same prefix is passed to
         ' define_grid_cell_combo below.
-        dg_table(Table_Row_Counter, 1) = Language("PP_Min_Vent_Combo" & m_objSys_Temp_Curve.m_structSysTempCurve.Min_Heater)
+        dg_table(Table_Row_Counter, 1) = Language("PP_Min_Vent_Combo" & m_objSys_Temp_Curve.SysTempCurve.Min_Heater)
         dg_table(Table_Row_Counter, 2) = "Sys_TempCurve_Struct.Min_Heater"
         ' Combo rows write column 3 without advancing. The counter advances inside the
         ' define_grid_cell_combo argument, so that call must stay the last statement of the row.
@@ -98,7 +98,7 @@ Partial Public Class SystemParameters
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_TempCurve_Struct.Non_Brood_diff")
-        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_Temp_Curve.m_structSysTempCurve.Non_Brood_diff)
+        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_Temp_Curve.SysTempCurve.Non_Brood_diff)
         dg_table(Table_Row_Counter, 2) = "Sys_TempCurve_Struct.Non_Brood_diff"
         Decimal_rows.Insert(increase(decimal_Row_Counter), Table_Row_Counter)
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
@@ -112,21 +112,21 @@ Partial Public Class SystemParameters
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_RadiantHeaters_Struct.Rad_Diff")
-        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_RadiantHeaters.m_structRadiantHeaters.Rad_Diff)
+        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_RadiantHeaters.rad.Rad_Diff)
         dg_table(Table_Row_Counter, 2) = "Sys_RadiantHeaters_Struct.Rad_Diff"
         Decimal_rows.Insert(increase(decimal_Row_Counter), Table_Row_Counter)
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_RadiantHeaters_Struct.High_Rad_Diff")
-        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_RadiantHeaters.m_structRadiantHeaters.High_Rad_Diff)
+        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_RadiantHeaters.rad.High_Rad_Diff)
         dg_table(Table_Row_Counter, 2) = "Sys_RadiantHeaters_Struct.High_Rad_Diff"
         Decimal_rows.Insert(increase(decimal_Row_Counter), Table_Row_Counter)
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_RadiantHeaters_Struct.Ignition_Rad_Time")
-        dg_table(Table_Row_Counter, 1) = m_objSys_RadiantHeaters.m_structRadiantHeaters.Ignition_Rad_Time
+        dg_table(Table_Row_Counter, 1) = m_objSys_RadiantHeaters.rad.Ignition_Rad_Time
         dg_table(Table_Row_Counter, 2) = "Sys_RadiantHeaters_Struct.Ignition_Rad_Time"
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
@@ -137,7 +137,7 @@ Partial Public Class SystemParameters
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_Humidity_struct.Humidity_Hyst")
-        dg_table(Table_Row_Counter, 1) = m_objSys_Humidity.m_structHumidty.Humidity_Hyst
+        dg_table(Table_Row_Counter, 1) = m_objSys_Humidity.hum.Humidity_Hyst
         dg_table(Table_Row_Counter, 2) = "Sys_Humidity_struct.Humidity_Hyst"
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
@@ -145,7 +145,7 @@ Partial Public Class SystemParameters
         dg_table(Table_Row_Counter, 0) = Language("Sys_Humidity_struct.Humidity_Below_heat")
         ' The stored value picks the Yes/No text by key, e.g. 0 looks up "PP_Yes_No0". A value
         ' with no matching key gets whatever Language returns for an unknown key.
-        dg_table(Table_Row_Counter, 1) = Language("PP_Yes_No" & m_objSys_Humidity.m_structHumidty.Humidity_Below_heat)
+        dg_table(Table_Row_Counter, 1) = Language("PP_Yes_No" & m_objSys_Humidity.hum.Humidity_Below_heat)
         dg_table(Table_Row_Counter, 2) = "Sys_Humidity_struct.Humidity_Below_heat"
         dg_table(Table_Row_Counter, 3) = Table_Row_Counter
         define_grid_cell_combo(increase(Table_Row_Counter), 1, "PP_Yes_No", combo_rows)
@@ -170,7 +170,7 @@ Partial Public Class SystemParameters
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_MinMaxLevel_Struct.Soft_Diff")
-        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_SoftMinMaxLevel.m_StructMinMaxLevel.Soft_Diff)
+        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_SoftMinMaxLevel.soft.Soft_Diff)
         dg_table(Table_Row_Counter, 2) = "Sys_MinMaxLevel_Struct.Soft_Diff"
         Decimal_rows.Insert(increase(decimal_Row_Counter), Table_Row_Counter)
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
@@ -180,7 +180,7 @@ Partial Public Class SystemParameters
         ' The stored Temp_Choice is used directly as an index into m_listStrInOutAtticText, so it
         ' must lie within that list's range. The drop-down choices come from the "PP_Out_In" keys,
         ' not from that list.
-        dg_table(Table_Row_Counter, 1) = m_listStrInOutAtticText(m_objSys_SoftMinMaxLevel.m_StructMinMaxLevel.Temp_Choice)
+        dg_table(Table_Row_Counter, 1) = m_listStrInOutAtticText(m_objSys_SoftMinMaxLevel.soft.Temp_Choice)
         dg_table(Table_Row_Counter, 2) = "Sys_MinMaxLevel_Struct.Temp_Choice"
 
         dg_table(Table_Row_Counter, 3) = Table_Row_Counter
@@ -280,58 +280,58 @@ Partial Public Class SystemParameters
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_VentLevels_Struct.Max_levels")
-        dg_table(Table_Row_Counter, 1) = m_objSys_VentilationLevels.m_structSysVentLevels.Max_levels
+        dg_table(Table_Row_Counter, 1) = m_objSys_VentilationLevels.SysVentLevels.Max_levels
         dg_table(Table_Row_Counter, 2) = "Sys_VentLevels_Struct.Max_levels"
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_VentLevels_Struct.First_Tunnel_Level")
-        dg_table(Table_Row_Counter, 1) = m_objSys_VentilationLevels.m_structSysVentLevels.First_Tunnel_Level
+        dg_table(Table_Row_Counter, 1) = m_objSys_VentilationLevels.SysVentLevels.First_Tunnel_Level
         dg_table(Table_Row_Counter, 2) = "Sys_VentLevels_Struct.First_Tunnel_Level"
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_VentLevels_Struct.Max_Fan_To_Tunnel")
-        dg_table(Table_Row_Counter, 1) = m_objSys_VentilationLevels.m_structSysVentLevels.Max_Fan_To_Tunnel
+        dg_table(Table_Row_Counter, 1) = m_objSys_VentilationLevels.SysVentLevels.Max_Fan_To_Tunnel
         dg_table(Table_Row_Counter, 2) = "Sys_VentLevels_Struct.Max_Fan_To_Tunnel"
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_VentLevels_Struct.Diff_To_Exit_Tunnel")
-        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_VentilationLevels.m_structSysVentLevels.Diff_To_Exit_Tunnel)
+        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_VentilationLevels.SysVentLevels.Diff_To_Exit_Tunnel)
         dg_table(Table_Row_Counter, 2) = "Sys_VentLevels_Struct.Diff_To_Exit_Tunnel"
         Decimal_rows.Insert(increase(decimal_Row_Counter), Table_Row_Counter)
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_VentLevels_Struct.T_Out_To_Exit_Tunnel")
-        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_VentilationLevels.m_structSysVentLevels.T_Out_To_Exit_Tunnel)
+        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_VentilationLevels.SysVentLevels.T_Out_To_Exit_Tunnel)
         dg_table(Table_Row_Counter, 2) = "Sys_VentLevels_Struct.T_Out_To_Exit_Tunnel"
         Decimal_rows.Insert(increase(decimal_Row_Counter), Table_Row_Counter)
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_VentLevels_Struct.High_Level_Delay")
-        dg_table(Table_Row_Counter, 1) = m_objSys_VentilationLevels.m_structSysVentLevels.High_Level_Delay
+        dg_table(Table_Row_Counter, 1) = m_objSys_VentilationLevels.SysVentLevels.High_Level_Delay
         dg_table(Table_Row_Counter, 2) = "Sys_VentLevels_Struct.High_Level_Delay"
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_VentLevels_Struct.Low_Level_Delay")
-        dg_table(Table_Row_Counter, 1) = m_objSys_VentilationLevels.m_structSysVentLevels.Low_Level_Delay
+        dg_table(Table_Row_Counter, 1) = m_objSys_VentilationLevels.SysVentLevels.Low_Level_Delay
         dg_table(Table_Row_Counter, 2) = "Sys_VentLevels_Struct.Low_Level_Delay"
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_VentLevels_Struct.Cycle_Time_Sec")
-        dg_table(Table_Row_Counter, 1) = m_objSys_VentilationLevels.m_structSysVentLevels.Cycle_Time_Sec
+        dg_table(Table_Row_Counter, 1) = m_objSys_VentilationLevels.SysVentLevels.Cycle_Time_Sec
         dg_table(Table_Row_Counter, 2) = "Sys_VentLevels_Struct.Cycle_Time_Sec"
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_VentLevels_Struct.Tunnel_Exit_Delay")
-        dg_table(Table_Row_Counter, 1) = m_objSys_VentilationLevels.m_structSysVentLevels.Tunnel_Exit_Delay
+        dg_table(Table_Row_Counter, 1) = m_objSys_VentilationLevels.SysVentLevels.Tunnel_Exit_Delay
         dg_table(Table_Row_Counter, 2) = "Sys_VentLevels_Struct.Tunnel_Exit_Delay"
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
@@ -427,7 +427,7 @@ Partial Public Class SystemParameters
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_CoolPad_Struct.Cool_Temp_Hyst")
-        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_CoolPad.m_structCoolPad.Cool_Temp_Hyst)
+        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_CoolPad.cool_pad.Cool_Temp_Hyst)
         dg_table(Table_Row_Counter, 2) = "Sys_CoolPad_Struct.Cool_Temp_Hyst"
         Decimal_rows.Insert(increase(decimal_Row_Counter), Table_Row_Counter)
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
@@ -437,7 +437,7 @@ Partial Public Class SystemParameters
         ' Formatted to one decimal place using the current culture's separator, e.g. 5 shows as
         ' "5.0", or "5,0" where a comma is the separator. The other decimal rows get their text
         ' from DiffToView instead.
-        dg_table(Table_Row_Counter, 1) = String.Format("{0:0.0}", m_objSys_CoolPad.m_structCoolPad.Cool_Hum_Hyst)
+        dg_table(Table_Row_Counter, 1) = String.Format("{0:0.0}", m_objSys_CoolPad.cool_pad.Cool_Hum_Hyst)
         dg_table(Table_Row_Counter, 2) = "Sys_CoolPad_Struct.Cool_Hum_Hyst"
         Decimal_rows.Insert(increase(decimal_Row_Counter), Table_Row_Counter)
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
@@ -446,27 +446,27 @@ Partial Public Class SystemParameters
         dg_table(Table_Row_Counter, 0) = Language("Sys_CoolPad_Struct.Cool_Flush_Time")
         ' Stored as a number and shown through FromNumToTime, like the attic times. The same Int16
         ' limit applies.
-        temp_param = m_objSys_CoolPad.m_structCoolPad.Cool_Flush_Time
+        temp_param = m_objSys_CoolPad.cool_pad.Cool_Flush_Time
         dg_table(Table_Row_Counter, 1) = FromNumToTime(temp_param)
         dg_table(Table_Row_Counter, 2) = "Sys_CoolPad_Struct.Cool_Flush_Time"
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_CoolPad_Struct.Cool_Flush_Duration")
-        dg_table(Table_Row_Counter, 1) = m_objSys_CoolPad.m_structCoolPad.Cool_Flush_Duration
+        dg_table(Table_Row_Counter, 1) = m_objSys_CoolPad.cool_pad.Cool_Flush_Duration
         dg_table(Table_Row_Counter, 2) = "Sys_CoolPad_Struct.Cool_Flush_Duration"
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_CoolPad_Struct.Cool_PadDiff")
-        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_CoolPad.m_structCoolPad.Cool_PadDiff)
+        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_CoolPad.cool_pad.Cool_PadDiff)
         dg_table(Table_Row_Counter, 2) = "Sys_CoolPad_Struct.Cool_PadDiff"
         Decimal_rows.Insert(increase(decimal_Row_Counter), Table_Row_Counter)
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_CoolPad_Struct.Cool_Min_Level")
-        dg_table(Table_Row_Counter, 1) = m_objSys_CoolPad.m_structCoolPad.Cool_Min_Level
+        dg_table(Table_Row_Counter, 1) = m_objSys_CoolPad.cool_pad.Cool_Min_Level
         dg_table(Table_Row_Counter, 2) = "Sys_CoolPad_Struct.Cool_Min_Level"
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
@@ -477,7 +477,7 @@ Partial Public Class SystemParameters
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_Foggers_Struct.Foog_Temp_Hyst")
-        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_Foggers.m_structFoggers.Foog_Temp_Hyst)
+        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_Foggers.foggers.Foog_Temp_Hyst)
         dg_table(Table_Row_Counter, 2) = "Sys_Foggers_Struct.Foog_Temp_Hyst"
         Decimal_rows.Insert(increase(decimal_Row_Counter), Table_Row_Counter)
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
@@ -485,21 +485,21 @@ Partial Public Class SystemParameters
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_Foggers_Struct.Foog_Hum_Hyst")
         ' Registered as a decimal row, but written as stored, with no DiffToView or format string.
-        dg_table(Table_Row_Counter, 1) = m_objSys_Foggers.m_structFoggers.Foog_Hum_Hyst
+        dg_table(Table_Row_Counter, 1) = m_objSys_Foggers.foggers.Foog_Hum_Hyst
         dg_table(Table_Row_Counter, 2) = "Sys_Foggers_Struct.Foog_Hum_Hyst"
         Decimal_rows.Insert(increase(decimal_Row_Counter), Table_Row_Counter)
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_Foggers_Struct.FoggMinLevel")
-        dg_table(Table_Row_Counter, 1) = m_objSys_Foggers.m_structFoggers.FoggMinLevel
+        dg_table(Table_Row_Counter, 1) = m_objSys_Foggers.foggers.FoggMinLevel
         dg_table(Table_Row_Counter, 2) = "Sys_Foggers_Struct.FoggMinLevel"
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_Foggers_Struct.FoggMaxLevel")
-        dg_table(Table_Row_Counter, 1) = m_objSys_Foggers.m_structFoggers.FoggMaxLevel
+        dg_table(Table_Row_Counter, 1) = m_objSys_Foggers.foggers.FoggMaxLevel
         dg_table(Table_Row_Counter, 2) = "Sys_Foggers_Struct.FoggMaxLevel"
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
@@ -635,45 +635,45 @@ Partial Public Class SystemParameters
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_EmergencySet_Struct.Back_High_Diff")
-        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_EmergencySet.m_structEmergency.Back_High_Diff)
+        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_EmergencySet.emerg.Back_High_Diff)
         dg_table(Table_Row_Counter, 2) = "Sys_EmergencySet_Struct.Back_High_Diff"
         Decimal_rows.Insert(increase(decimal_Row_Counter), Table_Row_Counter)
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_EmergencySet_Struct.Backup_Low_Diff")
-        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_EmergencySet.m_structEmergency.Backup_Low_Diff)
+        dg_table(Table_Row_Counter, 1) = DiffToView(m_objSys_EmergencySet.emerg.Backup_Low_Diff)
         dg_table(Table_Row_Counter, 2) = "Sys_EmergencySet_Struct.Backup_Low_Diff"
         Decimal_rows.Insert(increase(decimal_Row_Counter), Table_Row_Counter)
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_EmergencySet_Struct.MV_Day_1_On")
-        dg_table(Table_Row_Counter, 1) = m_objSys_EmergencySet.m_structEmergency.MV_Day_1_On
+        dg_table(Table_Row_Counter, 1) = m_objSys_EmergencySet.emerg.MV_Day_1_On
         dg_table(Table_Row_Counter, 2) = "Sys_EmergencySet_Struct.MV_Day_1_On"
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_EmergencySet_Struct.MV_Day_1_Off")
-        dg_table(Table_Row_Counter, 1) = m_objSys_EmergencySet.m_structEmergency.MV_Day_1_Off
+        dg_table(Table_Row_Counter, 1) = m_objSys_EmergencySet.emerg.MV_Day_1_Off
         dg_table(Table_Row_Counter, 2) = "Sys_EmergencySet_Struct.MV_Day_1_Off"
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_EmergencySet_Struct.MV_Day_50_On")
-        dg_table(Table_Row_Counter, 1) = m_objSys_EmergencySet.m_structEmergency.MV_Day_50_On
+        dg_table(Table_Row_Counter, 1) = m_objSys_EmergencySet.emerg.MV_Day_50_On
         dg_table(Table_Row_Counter, 2) = "Sys_EmergencySet_Struct.MV_Day_50_On"
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_EmergencySet_Struct.MV_Day_50_Off")
-        dg_table(Table_Row_Counter, 1) = m_objSys_EmergencySet.m_structEmergency.MV_Day_50_Off
+        dg_table(Table_Row_Counter, 1) = m_objSys_EmergencySet.emerg.MV_Day_50_Off
         dg_table(Table_Row_Counter, 2) = "Sys_EmergencySet_Struct.MV_Day_50_Off"
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 
         dg_table.AddRow()
         dg_table(Table_Row_Counter, 0) = Language("Sys_EmergencySet_Struct.Fans_Delay")
-        dg_table(Table_Row_Counter, 1) = m_objSys_EmergencySet.m_structEmergency.Fans_Delay
+        dg_table(Table_Row_Counter, 1) = m_objSys_EmergencySet.emerg.Fans_Delay
         dg_table(Table_Row_Counter, 2) = "Sys_EmergencySet_Struct.Fans_Delay"
         dg_table(Table_Row_Counter, 3) = increase(Table_Row_Counter)
 

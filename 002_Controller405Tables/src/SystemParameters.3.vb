@@ -36,7 +36,7 @@ Partial Public Class SystemParameters
         'Sys_TempCurve_Struct.Offset  1
         dg_table.AddRow()
         dg_table(current_row, 0) = Language("Sys_TempCurve_Struct.Offset")
-        dg_table(current_row, 1) = DiffToView(m_objSys_Temp_Curve.m_structSysTempCurve.Offset)
+        dg_table(current_row, 1) = DiffToView(m_objSys_Temp_Curve.SysTempCurve.Offset)
         dg_table(current_row, 2) = "Sys_TempCurve_Struct.Offset"
         ' This is recorded before the increase on the next line, so Decimal_rows holds this row's
         ' index. decimal_index only numbers the entries within that list.
@@ -49,7 +49,7 @@ Partial Public Class SystemParameters
         'Sys_TempCurve_Struct.reminder  31
         dg_table.AddRow()
         dg_table(current_row, 0) = Language("Sys_TempCurve_Struct.Reminder")
-        dg_table(current_row, 1) = DiffToView(m_objSys_Temp_Curve.m_structSysTempCurve.Reminder)
+        dg_table(current_row, 1) = DiffToView(m_objSys_Temp_Curve.SysTempCurve.Reminder)
         dg_table(current_row, 2) = "Sys_TempCurve_Struct.Reminder"
         Decimal_rows.Insert(increase(decimal_index), current_row)
         dg_table(current_row, 3) = increase(current_row)
@@ -173,7 +173,7 @@ Partial Public Class SystemParameters
         dg_table(current_row, 0) = Language("Sys_MinVent_Struct.Curtain").ToString.Replace("#", "1")
         ' Curtain 1 is bit value 1, so masking alone already yields 0 or 1 and no division is
         ' needed.
-        dg_table(current_row, 1) = Language("PP_Yes_No" & CStr(m_objSys_MinimumVentTimer.m_structMinVent.Curtain And 1))
+        dg_table(current_row, 1) = Language("PP_Yes_No" & CStr(m_objSys_MinimumVentTimer.min_vent.Curtain And 1))
         dg_table(current_row, 2) = "Sys_MinVent_Struct.Curtain1"
         dg_table(current_row, 3) = current_row
         define_grid_cell_combo(increase(current_row), 1, "PP_Yes_No", combo_rows)
@@ -186,21 +186,21 @@ Partial Public Class SystemParameters
         ' curtains 1, 3 and 4 as set, and curtain 2 and the tunnel as not set. The / operator
         ' gives a Double here, but a whole 0 or 1 still converts to "0" or "1", so the key
         ' matches.
-        dg_table(current_row, 1) = Language("PP_Yes_No" & CStr((m_objSys_MinimumVentTimer.m_structMinVent.Curtain And 2) / 2))
+        dg_table(current_row, 1) = Language("PP_Yes_No" & CStr((m_objSys_MinimumVentTimer.min_vent.Curtain And 2) / 2))
         dg_table(current_row, 2) = "Sys_MinVent_Struct.Curtain2"
         dg_table(current_row, 3) = current_row
         define_grid_cell_combo(increase(current_row), 1, "PP_Yes_No", combo_rows)
 
         dg_table.AddRow()
         dg_table(current_row, 0) = Language("Sys_MinVent_Struct.Curtain").ToString.Replace("#", "3")
-        dg_table(current_row, 1) = Language("PP_Yes_No" & CStr((m_objSys_MinimumVentTimer.m_structMinVent.Curtain And 4) / 4))
+        dg_table(current_row, 1) = Language("PP_Yes_No" & CStr((m_objSys_MinimumVentTimer.min_vent.Curtain And 4) / 4))
         dg_table(current_row, 2) = "Sys_MinVent_Struct.Curtain3"
         dg_table(current_row, 3) = current_row
         define_grid_cell_combo(increase(current_row), 1, "PP_Yes_No", combo_rows)
 
         dg_table.AddRow()
         dg_table(current_row, 0) = Language("Sys_MinVent_Struct.Curtain").ToString.Replace("#", "4")
-        dg_table(current_row, 1) = Language("PP_Yes_No" & CStr((m_objSys_MinimumVentTimer.m_structMinVent.Curtain And 8) / 8))
+        dg_table(current_row, 1) = Language("PP_Yes_No" & CStr((m_objSys_MinimumVentTimer.min_vent.Curtain And 8) / 8))
         dg_table(current_row, 2) = "Sys_MinVent_Struct.Curtain4"
         dg_table(current_row, 3) = current_row
         define_grid_cell_combo(increase(current_row), 1, "PP_Yes_No", combo_rows)
@@ -208,7 +208,7 @@ Partial Public Class SystemParameters
         dg_table.AddRow()
         dg_table(current_row, 0) = Language("Sys_MinVent_Struct.Tunnel")
         ' The tunnel flag is bit value 16 of the same Curtain field, not a separate field.
-        dg_table(current_row, 1) = Language("PP_Yes_No" & CStr((m_objSys_MinimumVentTimer.m_structMinVent.Curtain And 16) / 16))
+        dg_table(current_row, 1) = Language("PP_Yes_No" & CStr((m_objSys_MinimumVentTimer.min_vent.Curtain And 16) / 16))
         dg_table(current_row, 2) = "Sys_MinVent_Struct.Tunnel"
         dg_table(current_row, 3) = current_row
         define_grid_cell_combo(increase(current_row), 1, "PP_Yes_No", combo_rows)
@@ -222,20 +222,20 @@ Partial Public Class SystemParameters
 
         dg_table.AddRow()
         dg_table(current_row, 0) = Language("Sys_TempCurve_Struct.Min_Tun_Fan_On")
-        dg_table(current_row, 1) = m_objSys_Temp_Curve.m_structSysTempCurve.Min_Tun_Fan_On
+        dg_table(current_row, 1) = m_objSys_Temp_Curve.SysTempCurve.Min_Tun_Fan_On
         dg_table(current_row, 2) = "Sys_TempCurve_Struct.Min_Tun_Fan_On"
         dg_table(current_row, 3) = increase(current_row)
 
         dg_table.AddRow()
         dg_table(current_row, 0) = Language("Sys_VentLevels_Struct.Tunnel_Exit_Delay")
-        dg_table(current_row, 1) = m_objSys_VentilationLevels.m_structSysVentLevels.Tunnel_Exit_Delay
+        dg_table(current_row, 1) = m_objSys_VentilationLevels.SysVentLevels.Tunnel_Exit_Delay
         dg_table(current_row, 2) = "Sys_VentLevels_Struct.Tunnel_Exit_Delay"
         dg_table(current_row, 3) = increase(current_row)
         ''''''''''''''
         'Sys_TempCurve_Struct.Non_Brood_diff  33
         dg_table.AddRow()
         dg_table(current_row, 0) = Language("Sys_TempCurve_Struct.Non_Brood_diff")
-        dg_table(current_row, 1) = DiffToView(m_objSys_Temp_Curve.m_structSysTempCurve.Non_Brood_diff)
+        dg_table(current_row, 1) = DiffToView(m_objSys_Temp_Curve.SysTempCurve.Non_Brood_diff)
         dg_table(current_row, 2) = "Sys_TempCurve_Struct.Non_Brood_diff"
         Decimal_rows.Insert(increase(decimal_index), current_row)
         dg_table(current_row, 3) = increase(current_row)
@@ -250,21 +250,21 @@ Partial Public Class SystemParameters
         dg_table.AddRow()
         'Sys_StirFan_Struct.Stir_Dev  35
         dg_table(current_row, 0) = Language("Sys_StirFan_Struct.Stir_Dev")
-        dg_table(current_row, 1) = m_objSys_StirFan.m_structSetStirFan.Stir_Dev
+        dg_table(current_row, 1) = m_objSys_StirFan.stir_fan.Stir_Dev
         dg_table(current_row, 2) = "Sys_StirFan_Struct.Stir_Dev"
         dg_table(current_row, 3) = increase(current_row)
         ''''''''''''''
         dg_table.AddRow()
         'Sys_StirFan_Struct.stir_Duration  4
         dg_table(current_row, 0) = Language("Sys_StirFan_Struct.stir_Duration")
-        dg_table(current_row, 1) = m_objSys_StirFan.m_structSetStirFan.stir_Duration
+        dg_table(current_row, 1) = m_objSys_StirFan.stir_fan.stir_Duration
         dg_table(current_row, 2) = "Sys_StirFan_Struct.stir_Duration"
         dg_table(current_row, 3) = increase(current_row)
         ''''''''''''''
         'Sys_StirFan_Struct.StirFlag  21
         dg_table.AddRow()
         dg_table(current_row, 0) = Language("Sys_StirFan_Struct.StirFlag")
-        dg_table(current_row, 1) = Language("PP_Stop_Cont" & CStr(m_objSys_StirFan.m_structSetStirFan.StirFlag))
+        dg_table(current_row, 1) = Language("PP_Stop_Cont" & CStr(m_objSys_StirFan.stir_fan.StirFlag))
         dg_table(current_row, 2) = "Sys_StirFan_Struct.StirFlag"
         dg_table(current_row, 3) = current_row
         define_grid_cell_combo(increase(current_row), 1, "PP_Stop_Cont", combo_rows)
@@ -280,7 +280,7 @@ Partial Public Class SystemParameters
         dg_table.AddRow()
         'Sys_RadiantHeaters_Struct.High_Rad_Diff  36
         dg_table(current_row, 0) = Language("Sys_RadiantHeaters_Struct.High_Rad_Diff_ForStandard")
-        dg_table(current_row, 1) = DiffToView(m_objSys_RadiantHeaters.m_structRadiantHeaters.High_Rad_Diff)
+        dg_table(current_row, 1) = DiffToView(m_objSys_RadiantHeaters.rad.High_Rad_Diff)
         dg_table(current_row, 2) = "Sys_RadiantHeaters_Struct.High_Rad_Diff_ForStandard"
         Decimal_rows.Insert(increase(decimal_index), current_row)
         dg_table(current_row, 3) = increase(current_row)
@@ -288,7 +288,7 @@ Partial Public Class SystemParameters
         dg_table.AddRow()
         'Sys_RadiantHeaters_Struct.Ignition_Rad_Time  60
         dg_table(current_row, 0) = Language("Sys_RadiantHeaters_Struct.Ignition_Rad_Time")
-        dg_table(current_row, 1) = m_objSys_RadiantHeaters.m_structRadiantHeaters.Ignition_Rad_Time
+        dg_table(current_row, 1) = m_objSys_RadiantHeaters.rad.Ignition_Rad_Time
         dg_table(current_row, 2) = "Sys_RadiantHeaters_Struct.Ignition_Rad_Time"
         dg_table(current_row, 3) = increase(current_row)
         ''''''''''
@@ -302,7 +302,7 @@ Partial Public Class SystemParameters
         dg_table.AddRow()
         ' Sys_CoolPad_Struct.Cool_Temp_Hyst 47
         dg_table(current_row, 0) = Language("Sys_CoolPad_Struct.Cool_Temp_Hyst")
-        dg_table(current_row, 1) = DiffToView(m_objSys_CoolPad.m_structCoolPad.Cool_Temp_Hyst)
+        dg_table(current_row, 1) = DiffToView(m_objSys_CoolPad.cool_pad.Cool_Temp_Hyst)
         dg_table(current_row, 2) = "Sys_CoolPad_Struct.Cool_Temp_Hyst"
         Decimal_rows.Insert(increase(decimal_index), current_row)
         dg_table(current_row, 3) = increase(current_row)
@@ -310,7 +310,7 @@ Partial Public Class SystemParameters
         'Sys_CoolPad_Struct.Cool_Hum_Hyst  15
         dg_table.AddRow()
         dg_table(current_row, 0) = Language("Sys_CoolPad_Struct.Cool_Hum_Hyst")
-        dg_table(current_row, 1) = m_objSys_CoolPad.m_structCoolPad.Cool_Hum_Hyst
+        dg_table(current_row, 1) = m_objSys_CoolPad.cool_pad.Cool_Hum_Hyst
         dg_table(current_row, 2) = "Sys_CoolPad_Struct.Cool_Hum_Hyst"
         Decimal_rows.Insert(increase(decimal_index), current_row)
         dg_table(current_row, 3) = increase(current_row)
@@ -318,21 +318,21 @@ Partial Public Class SystemParameters
         'Sys_CoolPad_Struct.Cool_Flush_Time  18
         dg_table.AddRow()
         dg_table(current_row, 0) = Language("Sys_CoolPad_Struct.Cool_Flush_Time")
-        dg_table(current_row, 1) = FromNumToTime(m_objSys_CoolPad.m_structCoolPad.Cool_Flush_Time)
+        dg_table(current_row, 1) = FromNumToTime(m_objSys_CoolPad.cool_pad.Cool_Flush_Time)
         dg_table(current_row, 2) = "Sys_CoolPad_Struct.Cool_Flush_Time"
         dg_table(current_row, 3) = increase(current_row)
         ''''''''''''''
         'Sys_CoolPad_Struct.Cool_Flush_Duration  19
         dg_table.AddRow()
         dg_table(current_row, 0) = Language("Sys_CoolPad_Struct.Cool_Flush_Duration")
-        dg_table(current_row, 1) = m_objSys_CoolPad.m_structCoolPad.Cool_Flush_Duration
+        dg_table(current_row, 1) = m_objSys_CoolPad.cool_pad.Cool_Flush_Duration
         dg_table(current_row, 2) = "Sys_CoolPad_Struct.Cool_Flush_Duration"
         dg_table(current_row, 3) = increase(current_row)
         ''''''''''''''
         'Sys_CoolPad_Struct.Cool_PadDiff  57
         dg_table.AddRow()
         dg_table(current_row, 0) = Language("Sys_CoolPad_Struct.Cool_PadDiff")
-        dg_table(current_row, 1) = DiffToView(m_objSys_CoolPad.m_structCoolPad.Cool_PadDiff)
+        dg_table(current_row, 1) = DiffToView(m_objSys_CoolPad.cool_pad.Cool_PadDiff)
         dg_table(current_row, 2) = "Sys_CoolPad_Struct.Cool_PadDiff"
         Decimal_rows.Insert(increase(decimal_index), current_row)
         dg_table(current_row, 3) = increase(current_row)
@@ -590,7 +590,7 @@ Partial Public Class SystemParameters
         dg_table.AddRow()
         'Sys_EmergencySet_Struct.Back_High_Diff  23
         dg_table(current_row, 0) = Language("Sys_EmergencySet_Struct.Back_High_Diff")
-        dg_table(current_row, 1) = DiffToView(m_objSys_EmergencySet.m_structEmergency.Back_High_Diff)
+        dg_table(current_row, 1) = DiffToView(m_objSys_EmergencySet.emerg.Back_High_Diff)
         dg_table(current_row, 2) = "Sys_EmergencySet_Struct.Back_High_Diff"
         Decimal_rows.Insert(increase(decimal_index), current_row)
         dg_table(current_row, 3) = increase(current_row)
@@ -598,7 +598,7 @@ Partial Public Class SystemParameters
         'Sys_EmergencySet_Struct.Backup_Low_Diff  24
         dg_table.AddRow()
         dg_table(current_row, 0) = Language("Sys_EmergencySet_Struct.Backup_Low_Diff")
-        dg_table(current_row, 1) = DiffToView(m_objSys_EmergencySet.m_structEmergency.Backup_Low_Diff)
+        dg_table(current_row, 1) = DiffToView(m_objSys_EmergencySet.emerg.Backup_Low_Diff)
         dg_table(current_row, 2) = "Sys_EmergencySet_Struct.Backup_Low_Diff"
         Decimal_rows.Insert(increase(decimal_index), current_row)
         dg_table(current_row, 3) = increase(current_row)
@@ -606,35 +606,35 @@ Partial Public Class SystemParameters
         'Sys_EmergencySet_Struct.MV_Day_1_On  30
         dg_table.AddRow()
         dg_table(current_row, 0) = Language("Sys_EmergencySet_Struct.MV_Day_1_On")
-        dg_table(current_row, 1) = m_objSys_EmergencySet.m_structEmergency.MV_Day_1_On
+        dg_table(current_row, 1) = m_objSys_EmergencySet.emerg.MV_Day_1_On
         dg_table(current_row, 2) = "Sys_EmergencySet_Struct.MV_Day_1_On"
         dg_table(current_row, 3) = increase(current_row)
         ''''''''''''''
         'Sys_EmergencySet_Struct.MV_Day_1_Off  31
         dg_table.AddRow()
         dg_table(current_row, 0) = Language("Sys_EmergencySet_Struct.MV_Day_1_Off")
-        dg_table(current_row, 1) = m_objSys_EmergencySet.m_structEmergency.MV_Day_1_Off
+        dg_table(current_row, 1) = m_objSys_EmergencySet.emerg.MV_Day_1_Off
         dg_table(current_row, 2) = "Sys_EmergencySet_Struct.MV_Day_1_Off"
         dg_table(current_row, 3) = increase(current_row)
         ''''''''''''''
         'Sys_EmergencySet_Struct.MV_Day_50_On  40
         dg_table.AddRow()
         dg_table(current_row, 0) = Language("Sys_EmergencySet_Struct.MV_Day_50_On")
-        dg_table(current_row, 1) = m_objSys_EmergencySet.m_structEmergency.MV_Day_50_On
+        dg_table(current_row, 1) = m_objSys_EmergencySet.emerg.MV_Day_50_On
         dg_table(current_row, 2) = "Sys_EmergencySet_Struct.MV_Day_50_On"
         dg_table(current_row, 3) = increase(current_row)
         ''''''''''''''
         'Sys_EmergencySet_Struct.MV_Day_50_Off  41
         dg_table.AddRow()
         dg_table(current_row, 0) = Language("Sys_EmergencySet_Struct.MV_Day_50_Off")
-        dg_table(current_row, 1) = m_objSys_EmergencySet.m_structEmergency.MV_Day_50_Off
+        dg_table(current_row, 1) = m_objSys_EmergencySet.emerg.MV_Day_50_Off
         dg_table(current_row, 2) = "Sys_EmergencySet_Struct.MV_Day_50_Off"
         dg_table(current_row, 3) = increase(current_row)
         ''''''''''''''
         'Sys_EmergencySet_Struct.Fans_Delay  2
         dg_table.AddRow()
         dg_table(current_row, 0) = Language("Sys_EmergencySet_Struct.Fans_Delay")
-        dg_table(current_row, 1) = m_objSys_EmergencySet.m_structEmergency.Fans_Delay
+        dg_table(current_row, 1) = m_objSys_EmergencySet.emerg.Fans_Delay
         dg_table(current_row, 2) = "Sys_EmergencySet_Struct.Fans_Delay"
         dg_table(current_row, 3) = increase(current_row)
         ''''''''''

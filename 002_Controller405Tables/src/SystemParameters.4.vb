@@ -16,36 +16,36 @@ Partial Public Class SystemParameters
                 ' temperatures such as AtticMinTemp and MaxTempForAttic go through
                 ' TempToTransmit. A new field has to use the function that matches its kind.
                 ' Row names are literal strings and must match dg_table exactly.
-                m_objSys_Temp_Curve.m_structSysTempCurve.Offset = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_TempCurve_Struct.Offset")))
-                m_objSys_Temp_Curve.m_structSysTempCurve.Reminder = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_TempCurve_Struct.Reminder")))
-                m_objSys_Temp_Curve.m_structSysTempCurve.Target_Hyst = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_TempCurve_Struct.Target_Hyst")))
-                m_objSys_Temp_Curve.m_structSysTempCurve.Heater_Hyst = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_TempCurve_Struct.Heater_Hyst")))
+                m_objSys_Temp_Curve.SysTempCurve.Offset = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_TempCurve_Struct.Offset")))
+                m_objSys_Temp_Curve.SysTempCurve.Reminder = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_TempCurve_Struct.Reminder")))
+                m_objSys_Temp_Curve.SysTempCurve.Target_Hyst = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_TempCurve_Struct.Target_Hyst")))
+                m_objSys_Temp_Curve.SysTempCurve.Heater_Hyst = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_TempCurve_Struct.Heater_Hyst")))
                 ' CByte accepts 0 to 255 and rounds halves to even, so 12.5 is stored as 12
                 ' and 13.5 as 14. A negative value or one above 255 throws OverflowException
                 ' and ends the update at this line.
-                m_objSys_Temp_Curve.m_structSysTempCurve.Temp_Comp_Percent = CByte(GetValueFromGridByName(dg_table, "Sys_TempCurve_Struct.Temp_Comp_Percent"))
-                m_objSys_Temp_Curve.m_structSysTempCurve.Fast_Cool_respond = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_TempCurve_Struct.Fast_Cool_respond")))
+                m_objSys_Temp_Curve.SysTempCurve.Temp_Comp_Percent = CByte(GetValueFromGridByName(dg_table, "Sys_TempCurve_Struct.Temp_Comp_Percent"))
+                m_objSys_Temp_Curve.SysTempCurve.Fast_Cool_respond = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_TempCurve_Struct.Fast_Cool_respond")))
                 ' Choice-type settings are read from column 1 of dg_display, at the row index
                 ' found by name in dg_table. Both grids must therefore keep the same row
                 ' order, or this reads another setting's value without any error.
-                m_objSys_Temp_Curve.m_structSysTempCurve.Min_Heater = CByte(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_TempCurve_Struct.Min_Heater"), 1))
-                m_objSys_Temp_Curve.m_structSysTempCurve.Non_Brood_diff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_TempCurve_Struct.Non_Brood_diff")))
+                m_objSys_Temp_Curve.SysTempCurve.Min_Heater = CByte(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_TempCurve_Struct.Min_Heater"), 1))
+                m_objSys_Temp_Curve.SysTempCurve.Non_Brood_diff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_TempCurve_Struct.Non_Brood_diff")))
 
                 'SYS_RADIANT_HEATERS
-                m_objSys_RadiantHeaters.m_structRadiantHeaters.Rad_Diff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_RadiantHeaters_Struct.Rad_Diff")))
-                m_objSys_RadiantHeaters.m_structRadiantHeaters.High_Rad_Diff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_RadiantHeaters_Struct.High_Rad_Diff")))
-                m_objSys_RadiantHeaters.m_structRadiantHeaters.Ignition_Rad_Time = CByte(GetValueFromGridByName(dg_table, "Sys_RadiantHeaters_Struct.Ignition_Rad_Time"))
+                m_objSys_RadiantHeaters.rad.Rad_Diff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_RadiantHeaters_Struct.Rad_Diff")))
+                m_objSys_RadiantHeaters.rad.High_Rad_Diff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_RadiantHeaters_Struct.High_Rad_Diff")))
+                m_objSys_RadiantHeaters.rad.Ignition_Rad_Time = CByte(GetValueFromGridByName(dg_table, "Sys_RadiantHeaters_Struct.Ignition_Rad_Time"))
 
                 'SYS_HUMIDITY
-                m_objSys_Humidity.m_structHumidty.Humidity_Hyst = CByte(GetValueFromGridByName(dg_table, "Sys_Humidity_struct.Humidity_Hyst"))
-                m_objSys_Humidity.m_structHumidty.Humidity_Below_heat = CByte(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_Humidity_struct.Humidity_Below_heat"), 1))
+                m_objSys_Humidity.hum.Humidity_Hyst = CByte(GetValueFromGridByName(dg_table, "Sys_Humidity_struct.Humidity_Hyst"))
+                m_objSys_Humidity.hum.Humidity_Below_heat = CByte(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_Humidity_struct.Humidity_Below_heat"), 1))
                 ' This choice is read within the humidity block but goes to m_objSys_CO2, not
                 ' to the humidity struct.
                 m_objSys_CO2.m_intCO2Treatment = CByte(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_CO2Level_Struct.CO2TreatmentBelowHeat"), 1))
 
                 'SYS_MinMaxLevel
-                m_objSys_SoftMinMaxLevel.m_StructMinMaxLevel.Soft_Diff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_MinMaxLevel_Struct.Soft_Diff")))
-                m_objSys_SoftMinMaxLevel.m_StructMinMaxLevel.Temp_Choice = CByte(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_MinMaxLevel_Struct.Temp_Choice"), 1))
+                m_objSys_SoftMinMaxLevel.soft.Soft_Diff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_MinMaxLevel_Struct.Soft_Diff")))
+                m_objSys_SoftMinMaxLevel.soft.Temp_Choice = CByte(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_MinMaxLevel_Struct.Temp_Choice"), 1))
 
                 'SYS_STATIC_PRESSURE
                 m_objSys_StaticPressure.m_structSysPressure.Wind_Gust = CByte(GetValueFromGridByName(dg_table, "Sys_StaticPressure_Struct.Wind_Gust"))
@@ -64,15 +64,15 @@ Partial Public Class SystemParameters
                 m_objSys_StaticPressure.m_structSysPressure.AtticAdvanceOpen = CByte(GetValueFromGridByName(dg_table, "Sys_StaticPressure_Struct.AtticAdvanceOpen"))
 
                 'SYS_VENTILATION_LEVELS
-                m_objSys_VentilationLevels.m_structSysVentLevels.Max_levels = CByte(GetValueFromGridByName(dg_table, "Sys_VentLevels_Struct.Max_levels"))
-                m_objSys_VentilationLevels.m_structSysVentLevels.First_Tunnel_Level = CByte(GetValueFromGridByName(dg_table, "Sys_VentLevels_Struct.First_Tunnel_Level"))
-                m_objSys_VentilationLevels.m_structSysVentLevels.Max_Fan_To_Tunnel = CByte(GetValueFromGridByName(dg_table, "Sys_VentLevels_Struct.Max_Fan_To_Tunnel"))
-                m_objSys_VentilationLevels.m_structSysVentLevels.Diff_To_Exit_Tunnel = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_VentLevels_Struct.Diff_To_Exit_Tunnel")))
-                m_objSys_VentilationLevels.m_structSysVentLevels.T_Out_To_Exit_Tunnel = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_VentLevels_Struct.T_Out_To_Exit_Tunnel")))
-                m_objSys_VentilationLevels.m_structSysVentLevels.High_Level_Delay = CShort(GetValueFromGridByName(dg_table, "Sys_VentLevels_Struct.High_Level_Delay"))
-                m_objSys_VentilationLevels.m_structSysVentLevels.Low_Level_Delay = CShort(GetValueFromGridByName(dg_table, "Sys_VentLevels_Struct.Low_Level_Delay"))
-                m_objSys_VentilationLevels.m_structSysVentLevels.Cycle_Time_Sec = CShort(GetValueFromGridByName(dg_table, "Sys_VentLevels_Struct.Cycle_Time_Sec"))
-                m_objSys_VentilationLevels.m_structSysVentLevels.Tunnel_Exit_Delay = CShort(GetValueFromGridByName(dg_table, "Sys_VentLevels_Struct.Tunnel_Exit_Delay"))
+                m_objSys_VentilationLevels.SysVentLevels.Max_levels = CByte(GetValueFromGridByName(dg_table, "Sys_VentLevels_Struct.Max_levels"))
+                m_objSys_VentilationLevels.SysVentLevels.First_Tunnel_Level = CByte(GetValueFromGridByName(dg_table, "Sys_VentLevels_Struct.First_Tunnel_Level"))
+                m_objSys_VentilationLevels.SysVentLevels.Max_Fan_To_Tunnel = CByte(GetValueFromGridByName(dg_table, "Sys_VentLevels_Struct.Max_Fan_To_Tunnel"))
+                m_objSys_VentilationLevels.SysVentLevels.Diff_To_Exit_Tunnel = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_VentLevels_Struct.Diff_To_Exit_Tunnel")))
+                m_objSys_VentilationLevels.SysVentLevels.T_Out_To_Exit_Tunnel = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_VentLevels_Struct.T_Out_To_Exit_Tunnel")))
+                m_objSys_VentilationLevels.SysVentLevels.High_Level_Delay = CShort(GetValueFromGridByName(dg_table, "Sys_VentLevels_Struct.High_Level_Delay"))
+                m_objSys_VentilationLevels.SysVentLevels.Low_Level_Delay = CShort(GetValueFromGridByName(dg_table, "Sys_VentLevels_Struct.Low_Level_Delay"))
+                m_objSys_VentilationLevels.SysVentLevels.Cycle_Time_Sec = CShort(GetValueFromGridByName(dg_table, "Sys_VentLevels_Struct.Cycle_Time_Sec"))
+                m_objSys_VentilationLevels.SysVentLevels.Tunnel_Exit_Delay = CShort(GetValueFromGridByName(dg_table, "Sys_VentLevels_Struct.Tunnel_Exit_Delay"))
 
                 'SYS_CURTAINS_SETUP
                 m_objSys_VentAndCurtainLevels.m_structSysCurtain.Curtain_Step = CByte(GetValueFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.Curtain_Step"))
@@ -91,20 +91,20 @@ Partial Public Class SystemParameters
                 m_objSys_VentAndCurtainLevels.m_structSysCurtain.AtticToTime = FromTimeToNum(CStr(GetValueFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.Attic_To_Time")))
 
                 'Sys_CoolPad_Struct
-                m_objSys_CoolPad.m_structCoolPad.Cool_Temp_Hyst = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_CoolPad_Struct.Cool_Temp_Hyst")))
+                m_objSys_CoolPad.cool_pad.Cool_Temp_Hyst = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_CoolPad_Struct.Cool_Temp_Hyst")))
                 ' Humidity hysteresis is stored as entered, with no DiffToTransmit conversion,
                 ' unlike the temperature hysteresis above it.
-                m_objSys_CoolPad.m_structCoolPad.Cool_Hum_Hyst = CSng(GetValueFromGridByName(dg_table, "Sys_CoolPad_Struct.Cool_Hum_Hyst"))
-                m_objSys_CoolPad.m_structCoolPad.Cool_Flush_Time = FromTimeToNum(CStr(GetValueFromGridByName(dg_table, "Sys_CoolPad_Struct.Cool_Flush_Time")))
-                m_objSys_CoolPad.m_structCoolPad.Cool_Flush_Duration = CByte(GetValueFromGridByName(dg_table, "Sys_CoolPad_Struct.Cool_Flush_Duration"))
-                m_objSys_CoolPad.m_structCoolPad.Cool_Min_Level = CByte(GetValueFromGridByName(dg_table, "Sys_CoolPad_Struct.Cool_Min_Level"))
-                m_objSys_CoolPad.m_structCoolPad.Cool_PadDiff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_CoolPad_Struct.Cool_PadDiff")))
+                m_objSys_CoolPad.cool_pad.Cool_Hum_Hyst = CSng(GetValueFromGridByName(dg_table, "Sys_CoolPad_Struct.Cool_Hum_Hyst"))
+                m_objSys_CoolPad.cool_pad.Cool_Flush_Time = FromTimeToNum(CStr(GetValueFromGridByName(dg_table, "Sys_CoolPad_Struct.Cool_Flush_Time")))
+                m_objSys_CoolPad.cool_pad.Cool_Flush_Duration = CByte(GetValueFromGridByName(dg_table, "Sys_CoolPad_Struct.Cool_Flush_Duration"))
+                m_objSys_CoolPad.cool_pad.Cool_Min_Level = CByte(GetValueFromGridByName(dg_table, "Sys_CoolPad_Struct.Cool_Min_Level"))
+                m_objSys_CoolPad.cool_pad.Cool_PadDiff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_CoolPad_Struct.Cool_PadDiff")))
 
                 'Sys_Foggers_Struct
-                m_objSys_Foggers.m_structFoggers.Foog_Temp_Hyst = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_Foggers_Struct.Foog_Temp_Hyst")))
-                m_objSys_Foggers.m_structFoggers.Foog_Hum_Hyst = CSng(GetValueFromGridByName(dg_table, "Sys_Foggers_Struct.Foog_Hum_Hyst"))
-                m_objSys_Foggers.m_structFoggers.FoggMinLevel = CByte(GetValueFromGridByName(dg_table, "Sys_Foggers_Struct.FoggMinLevel"))
-                m_objSys_Foggers.m_structFoggers.FoggMaxLevel = CByte(GetValueFromGridByName(dg_table, "Sys_Foggers_Struct.FoggMaxLevel"))
+                m_objSys_Foggers.foggers.Foog_Temp_Hyst = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_Foggers_Struct.Foog_Temp_Hyst")))
+                m_objSys_Foggers.foggers.Foog_Hum_Hyst = CSng(GetValueFromGridByName(dg_table, "Sys_Foggers_Struct.Foog_Hum_Hyst"))
+                m_objSys_Foggers.foggers.FoggMinLevel = CByte(GetValueFromGridByName(dg_table, "Sys_Foggers_Struct.FoggMinLevel"))
+                m_objSys_Foggers.foggers.FoggMaxLevel = CByte(GetValueFromGridByName(dg_table, "Sys_Foggers_Struct.FoggMaxLevel"))
 
                 'Sys_Lights_Struct
                 m_objSys_Light.m_structSysLight.Sunrise = CByte(GetValueFromGridByName(dg_table, "Sys_Light_Struct.Sunrise"))
@@ -133,13 +133,13 @@ Partial Public Class SystemParameters
                 m_objActiveSilo.ActiveFeedBin = CType(CByte(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_FeedInv_Struct.Active_Silo"), 1)), ActiveFeedBin)
 
                 'Sys_EMERGENCY_SET
-                m_objSys_EmergencySet.m_structEmergency.Back_High_Diff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.Back_High_Diff")))
-                m_objSys_EmergencySet.m_structEmergency.Backup_Low_Diff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.Backup_Low_Diff")))
-                m_objSys_EmergencySet.m_structEmergency.MV_Day_1_On = CShort(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.MV_Day_1_On"))
-                m_objSys_EmergencySet.m_structEmergency.MV_Day_1_Off = CShort(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.MV_Day_1_Off"))
-                m_objSys_EmergencySet.m_structEmergency.MV_Day_50_On = CShort(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.MV_Day_50_On"))
-                m_objSys_EmergencySet.m_structEmergency.MV_Day_50_Off = CShort(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.MV_Day_50_Off"))
-                m_objSys_EmergencySet.m_structEmergency.Fans_Delay = CByte(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.Fans_Delay"))
+                m_objSys_EmergencySet.emerg.Back_High_Diff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.Back_High_Diff")))
+                m_objSys_EmergencySet.emerg.Backup_Low_Diff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.Backup_Low_Diff")))
+                m_objSys_EmergencySet.emerg.MV_Day_1_On = CShort(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.MV_Day_1_On"))
+                m_objSys_EmergencySet.emerg.MV_Day_1_Off = CShort(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.MV_Day_1_Off"))
+                m_objSys_EmergencySet.emerg.MV_Day_50_On = CShort(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.MV_Day_50_On"))
+                m_objSys_EmergencySet.emerg.MV_Day_50_Off = CShort(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.MV_Day_50_Off"))
+                m_objSys_EmergencySet.emerg.Fans_Delay = CByte(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.Fans_Delay"))
 
                 'Sys_Alarm_Setting_Struct
                 m_objSys_Alarm_Setting.AlarmMode = CByte(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_Alarm_Setting_Struct.Advanced"), 1))

@@ -25,8 +25,8 @@ Partial Public Class SystemParameters
             ' Differentials and hystereses go through DiffToTransmit, while absolute temperatures
             ' such as AtticMinTemp use TempToTransmit. Pick the matching converter when adding a
             ' field.
-            m_objSys_Temp_Curve.m_structSysTempCurve.Offset = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_TempCurve_Struct.Offset", 0, 0, Nothing)))
-            m_objSys_Temp_Curve.m_structSysTempCurve.Reminder = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_TempCurve_Struct.Reminder", 0, 0, Nothing)))
+            m_objSys_Temp_Curve.SysTempCurve.Offset = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_TempCurve_Struct.Offset", 0, 0, Nothing)))
+            m_objSys_Temp_Curve.SysTempCurve.Reminder = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_TempCurve_Struct.Reminder", 0, 0, Nothing)))
             ' CByte and CShort round fractional input to the nearest even integer, so 2.5 becomes
             ' 2. Values outside 0-255 for Byte, or outside the Short range, throw
             ' OverflowException.
@@ -44,32 +44,32 @@ Partial Public Class SystemParameters
             ' Builds the minimum-vent curtain mask: Curtain1 is bit 0, Curtain2 bit 1, Curtain3
             ' bit 2, Curtain4 bit 3 and Tunnel bit 4. This line assigns rather than adds, which
             ' clears the previous mask, so it must stay ahead of the four += lines below.
-            m_objSys_MinimumVentTimer.m_structMinVent.Curtain = CByte(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_MinVent_Struct.Curtain1"), 1))
+            m_objSys_MinimumVentTimer.min_vent.Curtain = CByte(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_MinVent_Struct.Curtain1"), 1))
             ' Each cell must hold 0 or 1; a larger value would spill into the next bit. Example:
             ' Curtain1=1, Curtain3=1, others 0 gives 1 + 4 = 5.
-            m_objSys_MinimumVentTimer.m_structMinVent.Curtain += CType(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_MinVent_Struct.Curtain2"), 1), Byte) * 2
-            m_objSys_MinimumVentTimer.m_structMinVent.Curtain += CType(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_MinVent_Struct.Curtain3"), 1), Byte) * 4
-            m_objSys_MinimumVentTimer.m_structMinVent.Curtain += CType(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_MinVent_Struct.Curtain4"), 1), Byte) * 8
-            m_objSys_MinimumVentTimer.m_structMinVent.Curtain += CType(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_MinVent_Struct.Tunnel"), 1), Byte) * 16
-            m_objSys_Temp_Curve.m_structSysTempCurve.Min_Tun_Fan_On = CByte(GetValueFromGridByName(dg_table, "Sys_TempCurve_Struct.Min_Tun_Fan_On", 0, 0, Nothing))
-            m_objSys_VentilationLevels.m_structSysVentLevels.Tunnel_Exit_Delay = CShort(GetValueFromGridByName(dg_table, "Sys_VentLevels_Struct.Tunnel_Exit_Delay", 0, 0, Nothing))
-            m_objSys_Temp_Curve.m_structSysTempCurve.Non_Brood_diff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_TempCurve_Struct.Non_Brood_diff", 0, 0, Nothing)))
-            m_objSys_StirFan.m_structSetStirFan.Stir_Dev = CShort(GetValueFromGridByName(dg_table, "Sys_StirFan_Struct.Stir_Dev", 0, 0, Nothing))
-            m_objSys_StirFan.m_structSetStirFan.stir_Duration = CShort(GetValueFromGridByName(dg_table, "Sys_StirFan_Struct.stir_Duration", 0, 0, Nothing))
-            m_objSys_StirFan.m_structSetStirFan.StirFlag = CByte(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_StirFan_Struct.StirFlag"), 1))
+            m_objSys_MinimumVentTimer.min_vent.Curtain += CType(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_MinVent_Struct.Curtain2"), 1), Byte) * 2
+            m_objSys_MinimumVentTimer.min_vent.Curtain += CType(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_MinVent_Struct.Curtain3"), 1), Byte) * 4
+            m_objSys_MinimumVentTimer.min_vent.Curtain += CType(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_MinVent_Struct.Curtain4"), 1), Byte) * 8
+            m_objSys_MinimumVentTimer.min_vent.Curtain += CType(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_MinVent_Struct.Tunnel"), 1), Byte) * 16
+            m_objSys_Temp_Curve.SysTempCurve.Min_Tun_Fan_On = CByte(GetValueFromGridByName(dg_table, "Sys_TempCurve_Struct.Min_Tun_Fan_On", 0, 0, Nothing))
+            m_objSys_VentilationLevels.SysVentLevels.Tunnel_Exit_Delay = CShort(GetValueFromGridByName(dg_table, "Sys_VentLevels_Struct.Tunnel_Exit_Delay", 0, 0, Nothing))
+            m_objSys_Temp_Curve.SysTempCurve.Non_Brood_diff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_TempCurve_Struct.Non_Brood_diff", 0, 0, Nothing)))
+            m_objSys_StirFan.stir_fan.Stir_Dev = CShort(GetValueFromGridByName(dg_table, "Sys_StirFan_Struct.Stir_Dev", 0, 0, Nothing))
+            m_objSys_StirFan.stir_fan.stir_Duration = CShort(GetValueFromGridByName(dg_table, "Sys_StirFan_Struct.stir_Duration", 0, 0, Nothing))
+            m_objSys_StirFan.stir_fan.StirFlag = CByte(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_StirFan_Struct.StirFlag"), 1))
             ' The grid row name carries a _ForStandard suffix, so it differs from the field name;
             ' the lookup depends on that exact row name.
-            m_objSys_RadiantHeaters.m_structRadiantHeaters.High_Rad_Diff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_RadiantHeaters_Struct.High_Rad_Diff_ForStandard", 0, 0, Nothing)))
-            m_objSys_RadiantHeaters.m_structRadiantHeaters.Ignition_Rad_Time = CByte(GetValueFromGridByName(dg_table, "Sys_RadiantHeaters_Struct.Ignition_Rad_Time", 0, 0, Nothing))
-            m_objSys_CoolPad.m_structCoolPad.Cool_Temp_Hyst = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_CoolPad_Struct.Cool_Temp_Hyst", 0, 0, Nothing)))
+            m_objSys_RadiantHeaters.rad.High_Rad_Diff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_RadiantHeaters_Struct.High_Rad_Diff_ForStandard", 0, 0, Nothing)))
+            m_objSys_RadiantHeaters.rad.Ignition_Rad_Time = CByte(GetValueFromGridByName(dg_table, "Sys_RadiantHeaters_Struct.Ignition_Rad_Time", 0, 0, Nothing))
+            m_objSys_CoolPad.cool_pad.Cool_Temp_Hyst = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_CoolPad_Struct.Cool_Temp_Hyst", 0, 0, Nothing)))
             ' Humidity hysteresis is stored as the raw Single, unlike the temperature hysteresis
             ' above it, which is converted.
-            m_objSys_CoolPad.m_structCoolPad.Cool_Hum_Hyst = CSng(GetValueFromGridByName(dg_table, "Sys_CoolPad_Struct.Cool_Hum_Hyst", 0, 0, Nothing))
+            m_objSys_CoolPad.cool_pad.Cool_Hum_Hyst = CSng(GetValueFromGridByName(dg_table, "Sys_CoolPad_Struct.Cool_Hum_Hyst", 0, 0, Nothing))
             ' The cell is read as time text; FromTimeToNum turns it into the numeric form stored
             ' in the field.
-            m_objSys_CoolPad.m_structCoolPad.Cool_Flush_Time = FromTimeToNum(CStr(GetValueFromGridByName(dg_table, "Sys_CoolPad_Struct.Cool_Flush_Time", 0, 0, Nothing)))
-            m_objSys_CoolPad.m_structCoolPad.Cool_Flush_Duration = CByte(GetValueFromGridByName(dg_table, "Sys_CoolPad_Struct.Cool_Flush_Duration", 0, 0, Nothing))
-            m_objSys_CoolPad.m_structCoolPad.Cool_PadDiff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_CoolPad_Struct.Cool_PadDiff", 0, 0, Nothing)))
+            m_objSys_CoolPad.cool_pad.Cool_Flush_Time = FromTimeToNum(CStr(GetValueFromGridByName(dg_table, "Sys_CoolPad_Struct.Cool_Flush_Time", 0, 0, Nothing)))
+            m_objSys_CoolPad.cool_pad.Cool_Flush_Duration = CByte(GetValueFromGridByName(dg_table, "Sys_CoolPad_Struct.Cool_Flush_Duration", 0, 0, Nothing))
+            m_objSys_CoolPad.cool_pad.Cool_PadDiff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_CoolPad_Struct.Cool_PadDiff", 0, 0, Nothing)))
             m_objSys_VentAndCurtainLevels.m_structSysCurtain.Step_Size = CByte(GetValueFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.Step_Size", 0, 0, Nothing))
             m_objSys_VentAndCurtainLevels.m_structSysCurtain.Curtain_Step = CByte(GetValueFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.Curtain_Step", 0, 0, Nothing))
             m_objSys_VentAndCurtainLevels.m_structSysCurtain.Stage_Delay = CByte(GetValueFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.Stage_Delay", 0, 0, Nothing))
@@ -103,13 +103,13 @@ Partial Public Class SystemParameters
             ' must match an enum member's numeric value, because the cast itself does not check
             ' this.
             m_objActiveSilo.ActiveFeedBin = CType(CByte(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_FeedInv_Struct.Active_Silo"), 1)), DalnoMex.ActiveFeedBin)
-            m_objSys_EmergencySet.m_structEmergency.Back_High_Diff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.Back_High_Diff", 0, 0, Nothing)))
-            m_objSys_EmergencySet.m_structEmergency.Backup_Low_Diff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.Backup_Low_Diff", 0, 0, Nothing)))
-            m_objSys_EmergencySet.m_structEmergency.MV_Day_1_On = CShort(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.MV_Day_1_On", 0, 0, Nothing))
-            m_objSys_EmergencySet.m_structEmergency.MV_Day_1_Off = CShort(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.MV_Day_1_Off", 0, 0, Nothing))
-            m_objSys_EmergencySet.m_structEmergency.MV_Day_50_On = CShort(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.MV_Day_50_On", 0, 0, Nothing))
-            m_objSys_EmergencySet.m_structEmergency.MV_Day_50_Off = CShort(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.MV_Day_50_Off", 0, 0, Nothing))
-            m_objSys_EmergencySet.m_structEmergency.Fans_Delay = CByte(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.Fans_Delay", 0, 0, Nothing))
+            m_objSys_EmergencySet.emerg.Back_High_Diff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.Back_High_Diff", 0, 0, Nothing)))
+            m_objSys_EmergencySet.emerg.Backup_Low_Diff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.Backup_Low_Diff", 0, 0, Nothing)))
+            m_objSys_EmergencySet.emerg.MV_Day_1_On = CShort(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.MV_Day_1_On", 0, 0, Nothing))
+            m_objSys_EmergencySet.emerg.MV_Day_1_Off = CShort(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.MV_Day_1_Off", 0, 0, Nothing))
+            m_objSys_EmergencySet.emerg.MV_Day_50_On = CShort(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.MV_Day_50_On", 0, 0, Nothing))
+            m_objSys_EmergencySet.emerg.MV_Day_50_Off = CShort(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.MV_Day_50_Off", 0, 0, Nothing))
+            m_objSys_EmergencySet.emerg.Fans_Delay = CByte(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.Fans_Delay", 0, 0, Nothing))
             ' AlarmMode is taken from the row named "Advanced".
             m_objSys_Alarm_Setting.AlarmMode = CByte(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_Alarm_Setting_Struct.Advanced"), 1))
             ' The fogger band is stored without conversion.

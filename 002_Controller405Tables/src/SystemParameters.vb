@@ -125,7 +125,7 @@ Partial Public Class SystemParameters
                 ElseIf rw.name = "Sys_Light_Struct.Signal" Then
                     Dim s As String = GetRelayLanguageString(CType(increase(prev_rly), Relays))
                     dg_display.ComboCellList(rw.grid_row, 1) = s
-                    If prev_rly = Relays.LIGHT_CONTROL Then prev_rly = Relays.LIGHT1
+                    If prev_rly = Relays.HEAT1 Then prev_rly = Relays.LIGHT1
 
                 ElseIf rw.name = "PP_ActiveFeedBin" Then
                     ' nof_combo_rows must stay below the list count, which is three with two bins

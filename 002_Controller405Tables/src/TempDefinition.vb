@@ -4,7 +4,7 @@ Imports DalnoMex
 ''' NOF_SENSORS its sensor flags.
 ''' </summary>
 Public Class TempDefinition
-    Inherits Controller_403_Tables.TempDefinition
+    Inherits Ralsator.TempDefinition
 #Region "Methods"
     ''' ----------------------------------------------------------------------------------------------------------------------------
     ''' <summary>
@@ -19,23 +19,23 @@ Public Class TempDefinition
         For i = 0 To m_intTableTotalRows - 1
             ' Rows are filled until the first device code of 0 or below. Later rows are left
             ' unset.
-            If m_structTemperatureDefinition(i + 1).device > 0 Then
+            If temp_definition_ver7(i + 1).device > 0 Then
 
                 sensors_of_rel0 = 1
                 ' Each column gets a value derived from the sensors mask and sensors_of_rel0,
                 ' which restarts at 1 for every row.
                 For j = 1 To NOF_SENSORS
-                    Dim sensorBit As Short = CShort((m_structTemperatureDefinition(i + 1).sensors And sensors_of_rel0) / mul2(sensors_of_rel0))
+                    Dim sensorBit As Short = CShort((temp_definition_ver7(i + 1).sensors And sensors_of_rel0) / mul2(sensors_of_rel0))
                     dg_table.AddData(sensorBit, i, j)
                 Next
                 ' Codes 134 and 135 fall in the tunnel curtain group and are labeled without a
                 ' sensor number.
-                If m_structTemperatureDefinition(i + 1).device = 134 Or m_structTemperatureDefinition(i + 1).device = 135 Then
-                    dg_table(i, 0) = Language("Temp_def_" & GetSensorGroup(CType(m_structTemperatureDefinition(i + 1).device, modConsts.Relays), sensor_num))
+                If temp_definition_ver7(i + 1).device = 134 Or temp_definition_ver7(i + 1).device = 135 Then
+                    dg_table(i, 0) = Language("Temp_def_" & GetSensorGroup(CType(temp_definition_ver7(i + 1).device, modConsts.Relays), sensor_num))
                 Else
                     ' sensor_num is shared by all rows and only reset for codes 1 to 174, so other
                     ' codes carry the previous row's text.
-                    dg_table(i, 0) = Language("Temp_def_" & GetSensorGroup(CType(m_structTemperatureDefinition(i + 1).device, modConsts.Relays), sensor_num)) & " " & sensor_num
+                    dg_table(i, 0) = Language("Temp_def_" & GetSensorGroup(CType(temp_definition_ver7(i + 1).device, modConsts.Relays), sensor_num)) & " " & sensor_num
 
                 End If
             Else

@@ -362,7 +362,7 @@ Public Class TempTimerSettings
         End If
     End Sub
     Protected _STD As STD
-    Protected _Setup As Controller_403_Tables.Setup
+    Protected _Setup As Ralsator.Setup
 
     Public ReadOnly Property RowsNumber() As Integer
         Get

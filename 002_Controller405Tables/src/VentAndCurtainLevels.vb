@@ -14,13 +14,13 @@ Public Class VentAndCurtainLevels
         GetGridColumnHeaderString = ""
 
         Select Case m_structVentAndCurtain(index).VentType
-            Case modConsts.Relays.CURTAIN1
+            Case modConsts.Relays.CURT1_Op
                 GetGridColumnHeaderString = Language("PP_Curtain") & " 1 " & " (%)"
-            Case modConsts.Relays.CURTAIN2
+            Case modConsts.Relays.CURT2_Op
                 GetGridColumnHeaderString = Language("PP_Curtain") & " 2 " & " (%)"
-            Case modConsts.Relays.CURTAIN3
+            Case modConsts.Relays.CURT3_Op
                 GetGridColumnHeaderString = Language("PP_Curtain") & " 3 " & " (%)"
-            Case modConsts.Relays.CURTAIN4
+            Case modConsts.Relays.CURT4_OP
                 GetGridColumnHeaderString = Language("PP_Curtain") & " 4 " & " (%)"
             Case modConsts.Relays.TUNNEL_OP
                 GetGridColumnHeaderString = Language("RelayCode_TUNNEL") & " (%)"
@@ -42,7 +42,7 @@ Public Class VentAndCurtainLevels
 
         Select Case DeviceTitle
             Case Language("PP_Curtain") & " " & m_curtainIndex.ToString & " (%)"
-                GetDeviceFromString = modConsts.Relays.CURTAIN1 + CShort(increase(m_curtainIndex))
+                GetDeviceFromString = modConsts.Relays.CURT1_Op + CShort(increase(m_curtainIndex))
             Case Language("RelayCode_TUNNEL") & " (%)"
                 GetDeviceFromString = modConsts.Relays.TUNNEL_OP
             Case Language("Temp_Def_ATTIC") & " (%)"

@@ -268,6 +268,21 @@ Public Module modConsts
 
     End Enum
 
+    ''' <summary>
+    ''' Analog output functions the 4.05 controllers add after the Ralsator ones (VARIABLE_HEAT_8);
+    ''' the names build the PP_AnalogOutput language keys.
+    ''' </summary>
+    Public Enum Analog_Outputs
+        AnalogCycleHeatingFan1Output = Ralsator.modConsts.Analog_Outputs.VARIABLE_HEAT_8 + 1
+        AnalogCycleHeatingFan2Output
+        AnalogCycleHeatingFan3Output
+        AnalogCycleHeatingFan4Output
+        AnalogCycleCoolingFan1Output
+        AnalogCycleCoolingFan2Output
+        AnalogCycleCoolingFan3Output
+        AnalogCycleCoolingFan4Output
+    End Enum
+
     Public Enum HISTORY_VIEW_ITEMS
         GROWTH_DAY
         HISTORY_TIME

@@ -165,7 +165,8 @@ Public Class SetupPig
             dg_display.ComboCellList(8, 1) = Language("PP_Yes_No" & i)
         Next
 
-        For pressure_unit As PressureUnits = PressureUnits.Pasckal To PressureUnits.mm_wg
+        ' The list runs over the stored codes 0 (Pascal) to 5 (mm wg) that PressUnitSetup reads.
+        For pressure_unit As Byte = 0 To 5
             dg_display.ComboCellList(2, 1) = Language("PP_Pressure_Unit" & CByte(pressure_unit))
         Next
 

@@ -50,7 +50,7 @@ Public Class GrowthDay
     '***********************************************
     Public ReadOnly Property NewFlock() As Boolean
         Get
-            Return CBool(Me.m_objNewFlock.NewFlock)
+            Return CBool(Me.m_objNewFlock.t)
         End Get
     End Property
 
@@ -218,15 +218,15 @@ Public Class GrowthDay
                 ' For a new flock the flock number comes from the grid, but the day cell reverts
                 ' to the stored day; the day sent is the start day chosen below.
                 m_objFlockNum.FlockNumber = dg_table(1, 1, -1)
-                Me.m_objNewFlock.NewFlock = dg_display(2, 1)
+                Me.m_objNewFlock.t = dg_display(2, 1)
                 dg_table(0, 1, -1) = Me.m_intGrowthDay
                 ' Version 1 marks history deletion by setting the whole value to 2. Later versions
                 ' keep the combo index and set bit 7, e.g. index 3 becomes 3 Or 128 = 131.
                 If Me.m_boolDeleteAlarmHistory Then
                     If Me.m_objNewFlock.TableVersion = 1 Then
-                        Me.m_objNewFlock.NewFlock = 2
+                        Me.m_objNewFlock.t = 2
                     Else
-                        Me.m_objNewFlock.NewFlock = Me.m_objNewFlock.NewFlock Or 128
+                        Me.m_objNewFlock.t = Me.m_objNewFlock.t Or 128
                     End If
                 End If
                 ' Combo index to start day: 1 gives 1, 2 gives 0, 3 gives -1, 4 gives -2; any

@@ -1,6 +1,4 @@
-''' <summary>
-''' Data layouts of the RFS6 tables that the table files use and do not declare.
-''' </summary>
+' Data layouts of the RFS6 tables that the table files use and do not declare.
 ''' <summary>
 ''' Controller date, one byte per field (ManagmentDate, command 14); yy is the year minus 2000.
 ''' </summary>

@@ -122,8 +122,8 @@ Public Class FlockBreeder
     End Sub
 End Class
 ''' <summary>
-''' System table of both models, command ID 22: the controller clock (a number such as 1430 for
-''' 14:30, as in WeightingTime) and the weight unit (0 KG, 1 LB).
+''' System table of both models, command ID 22: the controller clock (kept and shown as in
+''' WeightingTime) and the weight unit (0 KG, 1 LB).
 ''' </summary>
 Public Class SystemBro
     Inherits cRSC2Table

@@ -31,7 +31,7 @@ Partial Public Class ACGrowthDay
             Utilities.ElementConverter(conv_buf, m_intGrowthDay, data_direction, intNumOfElements, IsBigEndian)
         Catch ex As Exception
             ' Errors are logged and swallowed, and m_intGrowthDay keeps whatever value it had.
-            Utilities.WriteErrorToFile(Text, "CopyData", data_direction, 0, ex.Message, 0, True)
+            Utilities.WriteErrorToFile(Me.GetType.Name, "CopyData", data_direction, 0, ex.Message, 0, True)
         End Try
     End Sub
 

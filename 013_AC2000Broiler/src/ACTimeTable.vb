@@ -79,7 +79,7 @@ Public Class ACTimeTable
             ' The display text is refreshed after each conversion, in either direction.
             m_strTime = CStr(FromNumToTime(m_sngTimer))
         Catch ex As Exception
-            Utilities.WriteErrorToFile(Text, "CopyData", data_direction, 0, ex.Message, 0, True)
+            Utilities.WriteErrorToFile(Me.GetType.Name, "CopyData", data_direction, 0, ex.Message, 0, True)
         End Try
     End Sub
 
@@ -94,7 +94,7 @@ Public Class ACTimeTable
 
             m_strTime = FromNumToTime(m_IntTimer)
         Catch ex As Exception
-            Utilities.WriteErrorToFile(Text, "CopyData", data_direction, 0, ex.Message, 0, True)
+            Utilities.WriteErrorToFile(Me.GetType.Name, "CopyData", data_direction, 0, ex.Message, 0, True)
         End Try
     End Sub
 

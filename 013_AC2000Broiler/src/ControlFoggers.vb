@@ -162,4 +162,42 @@ Partial Public Class ControlFoggers
         If ((Table_Version = 1) Or (Table_Version = 2)) Then ValueValidationVer1(row_num, col_num, dg_table)
     End Sub
 
+
+    ''' <summary>
+    ''' Times go through Check_Time; numbers must lie in their range. A rejected entry returns to the
+    ''' last accepted value in help_array.
+    ''' </summary>
+    Private Sub ValueValidationVer1(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
+        Dim new_val As Object = dg_table.Value(row_num, col_num)
+        Dim min As Object = 0
+        Dim max As Object = 0
+        If col_num = 1 Or col_num = 2 Then
+            dg_table.Value(row_num, col_num) = Utilities.Check_Time(new_val, help_array(row_num, col_num))
+            help_array(row_num, col_num) = dg_table.Value(row_num, col_num)
+            Exit Sub
+        End If
+        If Not Utilities.CheckMinus(new_val) Or Not IsNumeric(new_val) Then
+            dg_table.Value(row_num, col_num) = help_array(row_num, col_num)
+            Exit Sub
+        End If
+        Select Case col_num
+            Case 3
+                min = ACTempToView(0)
+                max = ACTempToView(50)
+                If Table_Version = 2 Then
+                    min = DiffToView(0)
+                    max = DiffToView(20)
+                End If
+            Case 4
+                max = 100
+            Case 5, 6
+                max = 999.9
+        End Select
+        If Not Utilities.CheckMinMaxValue(new_val, min, max) Then
+            Utilities.ShowMinMaxMsg(CStr(Language("Ac2_Msg0")), min, max)
+            dg_table.Value(row_num, col_num) = help_array(row_num, col_num)
+        Else
+            help_array(row_num, col_num) = new_val
+        End If
+    End Sub
 End Class

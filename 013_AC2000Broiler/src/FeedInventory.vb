@@ -61,7 +61,7 @@ Public Class ManagementFeedInventory
 
             ' The exception is logged and not rethrown, so callers cannot tell that the conversion
             ' failed.
-            Utilities.WriteErrorToFile(Text, "CopyData", data_direction, 0, ex.Message, 0, True)
+            Utilities.WriteErrorToFile(Me.GetType.Name, "CopyData", data_direction, 0, ex.Message, 0, True)
         End Try
     End Sub
 

@@ -45,14 +45,15 @@ Partial Public MustInherit Class HistoryBaseClass
         If m_intTotalNofRecordsToComplete <= 0 Then Exit Sub
         If m_boolCalculateOffset Then
             m_boolCalculateOffset = False
-            m_intNofRecordsInBlockSizeInBytes = CommunicationMessageAssembly.GetNumberOfRecoredsInBlock(m_intRecordSize, m_intNofRecordsInBlock, m_intTotalNofRecordsToComplete)
+            m_intBlockRecords = CInt(CommunicationMessageAssembly.GetNumberOfRecoredsInBlock(m_intRecordSize, 0, m_intTotalNofRecordsToComplete)) \ m_intRecordSize
         End If
         m_intOffset = CInt(m_intCurrentPCIndex Mod m_intControllersHistoryBufferSizeInBytes)
         ' A block stops at the buffer's end; the next one starts again at offset 0.
-        m_intNofRecordsInBlock = Math.Min(Math.Max(m_intNofRecordsInBlockSizeInBytes \ m_intRecordSize, 1), m_intTotalNofRecordsToComplete)
+        m_intNofRecordsInBlock = Math.Min(Math.Max(m_intBlockRecords, 1), m_intTotalNofRecordsToComplete)
         m_intNofRecordsInBlock = Math.Min(m_intNofRecordsInBlock, (m_intControllersHistoryBufferSizeInBytes - m_intOffset) \ m_intRecordSize)
         m_intNofRecordsInBlockSizeInBytes = m_intNofRecordsInBlock * m_intRecordSize
     End Sub
+    Private m_intBlockRecords As Integer
 
     Protected Overrides Sub AddReceivedRecordToDB()
 
@@ -88,6 +89,25 @@ Partial Public MustInherit Class HistoryBaseClass
 
     Public Overrides Function ReadData(ByRef buffer() As Byte, Primary As Byte, TableCommand As Byte, TableSize As UShort, Offset As UShort, TableVersion As TableVersion) As Boolean
 
+    End Function
+
+    ''' <summary>
+    ''' Reads the next block of records at m_intOffset, the place in the controller's buffer that
+    ''' CalculateOffsetAndByteToRead (and the tables overriding it) set.
+    ''' </summary>
+    Public Overrides Function ReadData(ByVal Primary As Byte, ByVal Secondery As Byte, ByVal offset As UShort) As Boolean
+        If AllRecordsReceived() Then
+            m_boolReadingInProcess = False
+            Return True
+        End If
+        m_intControllerID = Primary
+        ReDim conv_buf(m_intNofRecordsInBlockSizeInBytes)
+        If Not CommunicationMessageAssembly.ReadHistoryMessage(conv_buf, Primary, m_intTableCommandID, m_intNofRecordsInBlockSizeInBytes, m_intOffset, Table_Version, m_intRecordSize, m_intRecordSize * m_intTotalNofRecords) Then
+            Utilities.WriteErrorToFile(Me.GetType.Name, "ReadData", Primary, m_intTableCommandID, "FAILED TO READ NEXT BLOCK FROM CONTROLLER")
+            m_boolReadingInProcess = False
+            Return False
+        End If
+        Return True
     End Function
 
     Public Overrides Function ReadData(ByVal Primary As Byte, ByVal bytes_to_read As UShort, ByVal offset As UShort) As Boolean

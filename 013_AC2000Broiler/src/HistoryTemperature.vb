@@ -385,7 +385,7 @@ Public Class HistoryTemperature
         ' The chart gets a copy, so it does not change the grid's table.
         data_table = dg_table.GetDataTable.Copy
 
-        m_objChart = New ZalviNo.Chart(data_table, form_title, file_path, Me.TableCaption, ZalviNo.Chart.GraphsTypes.LinesWithMarks)
+        m_objChart = New ZalviNo.Chart(data_table, form_title, file_path, Me.TableCaption, table_index.HistoryTemperature)
 
         m_objChart.Language = Me.LangCollection
         m_objChart.AllowUpdateChart = False

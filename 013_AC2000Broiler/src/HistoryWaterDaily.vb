@@ -370,7 +370,7 @@ Public Class HistoryWaterDaily
         dt = dg_table.GetDataTable.Copy
 
 
-        m_objChart = New Chart(dt, form_title, file_path, Me.TableCaption, ChartType.Line, 0)
+        m_objChart = New Chart(dt, form_title, file_path, Me.TableCaption, table_index.HistoryWater, 0)
         m_objChart.Language = Me.LangCollection
         m_objChart.AllowUpdateChart = False
         m_objChart.ShowUpToMax = True

@@ -292,7 +292,7 @@ Public Class Last_100_Weights
         tbl = dg_table.GetDataTable.Copy
 
 
-        m_objChart = New Chart(tbl, form_title, file_path, TableCaption, AC2000_Enums.ChartType.VMT_WEIGHT, 0)
+        m_objChart = New Chart(tbl, form_title, file_path, TableCaption, table_index.Last100Weight, 0)
         m_objChart.Language = CType(LangCollection, MyCol)
         m_objChart.AllowUpdateChart = False
         m_objChart.ShowUpToMax = True

@@ -189,6 +189,7 @@ Public Class MainScreen
     ''' the derived types in the copy methods throw InvalidCastException for versions 3 and up.
     ''' </summary>
     Private main_screen As New MainScreen_Struct
+    Private m_strControllerTime As String
 
     Public Sub New()
         MyBase.m_intTableCommandID = 50

@@ -142,4 +142,31 @@ Partial Public Class ManagementTimeAndGrowth
     End Sub
 
 
+
+    ''' <summary>
+    ''' Times go through Check_Time; numbers must lie in their range. A rejected entry returns to the
+    ''' last accepted value in help_array.
+    ''' </summary>
+    Private Sub ValueValidationVer1(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
+        Dim new_val As Object = dg_table.Value(row_num, col_num)
+        Dim min As Object = 0
+        Dim max As Object = 0
+        If row_num = 0 Then
+            dg_table.Value(row_num, col_num) = Utilities.Check_Time(new_val, help_array(row_num, col_num))
+            help_array(row_num, col_num) = dg_table.Value(row_num, col_num)
+            Exit Sub
+        End If
+        If Not Utilities.CheckMinus(new_val) Or Not IsNumeric(new_val) Then
+            dg_table.Value(row_num, col_num) = help_array(row_num, col_num)
+            Exit Sub
+        End If
+        ' Row 1: the growth day.
+        max = MAX_DAY
+        If Not Utilities.CheckMinMaxValue(new_val, min, max) Then
+            Utilities.ShowMinMaxMsg(CStr(Language("Ac2_Msg0")), min, max)
+            dg_table.Value(row_num, col_num) = help_array(row_num, col_num)
+        Else
+            help_array(row_num, col_num) = new_val
+        End If
+    End Sub
 End Class

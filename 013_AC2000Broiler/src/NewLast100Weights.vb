@@ -176,7 +176,7 @@ Public Class NewLast100Weights
         Dim temp_table As New DataTable
         temp_table = CType(dg_table.GetDataTable.Copy(), DataTable)
         m_objChart = New ZalviNo.Chart(temp_table, form_title, file_path, TableCaption, _
-                                           ZalviNo.ChartType.BAR_WEIGHT, 0)
+                                           table_index.Last100Weight, 0)
         m_objChart.Language = LangCollection
         m_objChart.AllowUpdateChart = False
         m_objChart.ShowUpToMax = True

@@ -172,7 +172,7 @@ Public Class NewLast_24
 
 
         m_objChart = New ZalviNo.Chart(temp_table, form_title, file_path, TableCaption, _
-                                           ZalviNo.ChartType.LINE, 0)
+                                           table_index.Last24, 0)
         m_objChart.Language = LangCollection
         m_objChart.AllowUpdateChart = False
         m_objChart.ShowUpToMax = True

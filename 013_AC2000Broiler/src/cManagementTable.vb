@@ -58,7 +58,7 @@ Public Class MaleFemaleCurve
     For i As Integer = 0 To m_intTableTotalRows - 1
       ' m_strListDays needs at least m_intTableTotalRows entries.
       dg_table(i, 0) = m_strListDays(i)
-      dg_table(i, 1) = String.Format("{0:0.000}", MyBase.Curve(i))
+      dg_table(i, 1) = String.Format("{0:0.000}", MyBase.m(i))
       dg_table(i, 2) = String.Format("{0:0.000}", m_objCurveMale(i))
     Next
 
@@ -69,7 +69,7 @@ Public Class MaleFemaleCurve
 
       ' Val reads the leading number with a period as the decimal separator, whatever the culture,
       ' and text that doesn't parse gives 0. For example, "1.250" stores 1250.
-      MyBase.Curve(i) = Val(dg_table(i, 1)) * 1000
+      MyBase.m(i) = Val(dg_table(i, 1)) * 1000
 
       m_objCurveMale(i) = Val(dg_table(i, 2)) * 1000
 

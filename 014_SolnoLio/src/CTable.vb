@@ -257,7 +257,7 @@ Public MustInherit Class cTable : Inherits cUnits
             Me.m_enumTableVersion = Value
         End Set
     End Property
-    Public Property TableSize() As Integer
+    Public Overridable Property TableSize() As Integer
         Get
             Return Me.m_intTotalTableDataSize
         End Get
@@ -925,9 +925,10 @@ Public MustInherit Class cTable : Inherits cUnits
         Return True
     End Function
     Public Overridable Sub SetDateFormat()
-        ' Language must be a MyCol, or the cast throws. Spanish gets a year-first numeric date;
-        ' every other language gets day, abbreviated month name, year.
-        If CType(Language, MyCol).langIndex = Lang.Spanish Then
+        ' The history tables call this from their constructors, before the preferences set
+        ' Language. Spanish gets a year-first numeric date; every other language (or none yet)
+        ' gets day, abbreviated month name, year.
+        If Language IsNot Nothing AndAlso Language.langIndex = Lang.Spanish Then
             date_format = "{0:yyyy-M-dd}"
         Else
             date_format = "{0:dd-MMM-yyyy}"

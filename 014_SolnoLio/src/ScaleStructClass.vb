@@ -8,6 +8,11 @@ Public Enum ScalesTypes
     Male2
     Common
     TotalScales
+    ' Names of the 019 scale data classes (Scale2Male1Data, Female2ScaleData, Male2ScaleData, CommonScaleData).
+    Combined = Sacel2Male1
+    Female = Female2
+    Male = Male2
+    Uniformity = Common
 End Enum
 ''' <summary>
 ''' The fields run in the same order as the ScaleStructMember names.

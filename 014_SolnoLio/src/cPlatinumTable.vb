@@ -29,6 +29,10 @@ Public Class PlatinumHistoryMessages
         DayOff
         Time
         TimeOff
+        ' Names of 019 NewHistoryAlarm/NewHistoryEvent.
+        control_err_source = Source
+        control_err_code = Number
+        control_err_time = Time
     End Enum
 
     ''' <summary>

@@ -46,6 +46,19 @@ Public Class cSmartTable
     ''' </summary>
     Public Delegate Function GetRelayLanguageStringDelegate(ByVal RelayCode As Integer) As String
 
+    ''' <summary>
+    ''' Function of temperature sensor 3 (m_enumSmartTemp3Function): 0 labels the heater sensor row
+    ''' SM_Setting80, 1 labels it SM_Setting17 (names the Smart 4/6 setting tables and calibration use).
+    ''' </summary>
+    Public Enum TemperatureSensor3Function As Byte
+        Room_Temp = 0
+        Hum_Set = 1
+        room_temp_lower_lower = Room_Temp
+        room_temp_upper_lower = Hum_Set
+        U676_Function = Room_Temp
+        U909_Function = Hum_Set
+    End Enum
+
     Public Property SmartType() As DalnoMex.ControllerSubType
         Get
             Return m_enumSmartType
@@ -244,6 +257,17 @@ Public Class cSmartTable
 
     End Sub
     '---------------------------------------------------------------------------------------------------------------------------------
+
+    ''' <summary>
+    ''' Version 5 check shared by the Smart setting tables: an empty or non-numeric entry gets the
+    ''' last accepted value back.
+    ''' </summary>
+    Protected Sub ValueValidationVer5(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
+        Dim cell_value As Object = dg_table(row_num, col_num)
+        If cell_value Is Nothing OrElse cell_value.ToString = "" OrElse Not Utilities.CheckMinus(cell_value) OrElse Not IsNumeric(cell_value) Then
+            dg_table(row_num, col_num) = help_array(row_num, col_num)
+        End If
+    End Sub
 
     Public Overridable Sub Collect_CopyData(ByVal length As Integer, ByVal data_direction As DataDirection)
 

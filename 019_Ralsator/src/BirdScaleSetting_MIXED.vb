@@ -168,6 +168,13 @@ Public Class BirdScaleSetting_MIXED
     Public Overrides Sub ValueValidation(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
         If Me.Table_Version = 5 Then ValueValidationVer5(row_num, col_num, dg_table)
     End Sub
+    ''' <summary>Rows 0 and 1 are times, rows 2 to 5 the female and male ranges in percent.</summary>
+    Private Sub ValueValidationVer5(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
+        Select Case row_num
+            Case 0, 1 : CheckTimeCell(dg_table, help_array, row_num, col_num)
+            Case 2 To 5 : CheckNumberCell(dg_table, help_array, row_num, col_num, 0, 100, CStr(Language.Item("PB_Message5")))
+        End Select
+    End Sub
 
 
 End Class

@@ -168,5 +168,13 @@ Public Class BirdScaleSetting_SEXED
     Public Overrides Sub ValueValidation(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
         If Me.Table_Version = 5 Then ValueValidationVer5(row_num, col_num, dg_table)
     End Sub
+    ''' <summary>Rows 0 and 1 are times, 2 and 3 the range in percent, 4 and 5 the reference weights.</summary>
+    Private Sub ValueValidationVer5(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
+        Select Case row_num
+            Case 0, 1 : CheckTimeCell(dg_table, help_array, row_num, col_num)
+            Case 2, 3 : CheckNumberCell(dg_table, help_array, row_num, col_num, 0, 100, CStr(Language.Item("PB_Message5")))
+            Case 4, 5 : CheckNumberCell(dg_table, help_array, row_num, col_num, 0, 99.999, CStr(Language.Item("PB_Message5")))
+        End Select
+    End Sub
 
 End Class

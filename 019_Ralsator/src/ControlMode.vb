@@ -103,7 +103,7 @@ Public Class ControlMode
         dg_display.ColumnPresentation(1) = New DataGridViewComboBoxCell
 
         Select Case m_enumVentMode
-            Case VentMode.RVT_1C
+            Case DalnoMex.VentMode.RVT_1C
 
                 dg_display.ComboCellList(0, 1) = Language.Item("PP_CONTROL_MODE6")
                 ' Combo items are added in stored-value order: 0 is PP_CONTROL_MODE6, and n is
@@ -166,7 +166,7 @@ Public Class ControlMode
         m_intTableTotalColumns = 2
 
         Select Case m_enumVentMode
-            Case VentMode.RVT_1C
+            Case DalnoMex.VentMode.RVT_1C
                 ' RVT_1C has four rows: house mode, empty house, temperature curve and level
                 ' control. The other modes have six rows and no level-control row.
                 m_intTableTotalRows = 4
@@ -187,7 +187,7 @@ Public Class ControlMode
         Dim II As Integer
 
         Select Case m_enumVentMode
-            Case VentMode.RVT_1C
+            Case DalnoMex.VentMode.RVT_1C
                 For II = 1 To 4
                     dg_table.AddData(Language("PP_P_CONTROL_MODE_CAP" & II), II - 1, 0)
                 Next
@@ -258,7 +258,7 @@ Public Class ControlMode
     Public Sub UpdateStructVer5(ByVal dg_table As datagridTable, ByVal dg_display As datagridDisplay)
 
         Select Case m_enumVentMode
-            Case VentMode.RVT_1C
+            Case DalnoMex.VentMode.RVT_1C
                 control_mode.House_Mode = dg_display(0, 1)
                 control_mode.Empty_House = dg_display(1, 1)
                 control_mode.Temp_Curve = dg_display(2, 1)

@@ -22,7 +22,7 @@ Public Class DigitalSensors
     End Property
 
 
-    Private digital_sensors(ARRAY_SIZE - 1) As Byte
+    Protected digital_sensors(ARRAY_SIZE - 1) As Byte
 
 
     Public Sub New()

@@ -66,11 +66,11 @@ Public Class EmergencySetting
         Next
         ' Switch card item 7 sets the slot-6 flag and item 8 the slot-7 flag. Each call appends to
         ' the slot list, which only New clears.
-        If _SwitchCards.Item(7) = DalnoMex.RelayCardType.BoosterCard_Emer_2DIFF Then
+        If _SwitchCards(7) = DalnoMex.RelayCardType.BoosterCard_Emer_2DIFF Then
             m_intArrayEmergencyCardSlotLocation.Add(7)
             m_boolEmergencyCardExistOnSlot6 = True
         End If
-        If _SwitchCards.Item(8) = DalnoMex.RelayCardType.BoosterCard_Emer_2DIFF Then
+        If _SwitchCards(8) = DalnoMex.RelayCardType.BoosterCard_Emer_2DIFF Then
             m_intArrayEmergencyCardSlotLocation.Add(8)
             m_boolEmergencyCardExistOnSlot7 = True
         End If

@@ -147,5 +147,18 @@ Partial Public Class ExtraSystems
             ValueValidationVer1(row_num, col_num, dg_table)
         End If
     End Sub
+    ''' <summary>
+    ''' One column per system: start and end times, from and to temperature (display unit), from
+    ''' and to humidity in percent, on and off seconds.
+    ''' </summary>
+    Private Sub ValueValidationVer1(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
+        If col_num = 0 Then Exit Sub
+        Select Case row_num
+            Case 0, 1 : CheckTimeCell(dg_table, help_array, row_num, col_num)
+            Case 2, 3 : CheckKeepsNumber(dg_table, help_array, row_num, col_num)
+            Case 4, 5 : CheckNumberCell(dg_table, help_array, row_num, col_num, 0, 100, CStr(Language.Item("PB_Message5")))
+            Case 6, 7 : CheckNumberCell(dg_table, help_array, row_num, col_num, 0, 999, CStr(Language.Item("PB_Message5")))
+        End Select
+    End Sub
 
 End Class

@@ -133,7 +133,7 @@ Public Class FanAirCapacity
         Dim fan_counter As Integer
         first_relay5 = If(_RelaysLayout Is Nothing, Relays.RADIANT8IGNITION, Relays.RADIANT16IGNITION)
         For fan_counter = 0 To m_intTableTotalRows - 1
-            dg_table(fan_counter, 0) = Utilities.get_GetRelayLanguageString(CInt(fan_relays(fan_counter)))
+            dg_table(fan_counter, 0) = Me.GetRelayLanguageString(CInt(fan_relays(fan_counter)))
             ' Element index is relay minus first_relay5 minus 1. UpdateStructVer5 uses the
             ' same formula, so reading and writing reach the same element for a given layout.
             dg_table(fan_counter, 1) = CapacityToView(fan_capacity(CShort(CShort(fan_relays(fan_counter)) - CShort(first_relay5)) - 1S))

@@ -68,6 +68,12 @@ Public Enum HISTORY_VIEW_ITEMS_GROUP
     WATER
     FEED
     LEVEL
+    ' Groups whose values NewHistoryAlarm/NewHistoryEvent scale (SetDivider).
+    CO2
+    PH
+    PERCENT_RH
+    PERCENT_CO2
+    PERCENT
 End Enum
 #End Region
 #End Region
@@ -86,6 +92,10 @@ Public Enum Sexed_Devices
     Scale_1
     Scale_2
     Avarage
+    ' Names of the sexed scale history lists (ScaleSexed_struct).
+    Scale_1_Data = Scale_1
+    Scale_2_Data = Scale_2
+    Common_Data = Avarage
 End Enum
 ''' <summary>
 ''' Male is 0 and Female 1, the reverse of Mixed_Devices, which starts with Female.

@@ -197,7 +197,7 @@ Public Class GrowthDay
             For i = 1 To m_intTableTotalRows
                 ' Str(1) gives " 1" with a leading space, which Trim removes, giving the key
                 ' "PP_Day_Flock1". Rows 0 to 2 get labels 1 to 3.
-                dg_table.AddData(Language("PP_Day_Flock" & Trim(Str(i))), i - 1)
+                dg_table.AddData(Language("PP_Day_Flock" & Trim(Str(i))), i - 1, 0)
             Next
             dg_table.AddData(m_intGrowthDay, 0, 1)
             dg_table.AddData(m_objFlockNum.FlockNumber, 1, 1)

@@ -154,7 +154,7 @@ Public Class HK_LightStatus
         If i = -1 Then
             Return 0
         Else
-            If (_MainScreen.Output(i) = RelayStatus.RESERVE_3 Or _MainScreen.Output(i) = RelayStatus.PULSE_OFF) Then
+            If (_MainScreen.Output(i) = DalnoMex.RelayStatus.RESERVE_3 Or _MainScreen.Output(i) = DalnoMex.RelayStatus.PULSE_OFF) Then
                 Return 1
             Else
                 Return 0

@@ -257,6 +257,18 @@ Public Class HistoryViewItemsDefinition
         End Try
 
     End Sub
+    ''' <summary>
+    ''' Writes one YES/NO byte per column in column order from the item map, the reverse of
+    ''' CopyData_ForReceive.
+    ''' </summary>
+    Private Sub CopyData_ForTransmit()
+        Dim j As Byte
+        Dim offset As Integer = 1
+        For i As HISTORY_VIEW_ITEMS = 0 To m_strListDBTableColumnsNames.Count - 1
+            j = CByte(m_objHistoryViewItemsDefinition(i).ItemSelected)
+            DalnoMex.Utilities.ElementConverterA(conv_buf, j, DalnoMex.DataDirection.ToByteArray, offset)
+        Next
+    End Sub
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As DalnoMex.datagridDisplay) As Boolean
 
         dg_display.TheDataGrid.Columns(0).HeaderText = Language("PP_DataToCollect")
@@ -381,20 +393,20 @@ Public Class HistoryViewItemsDefinition
     End Sub
 
     ''' <summary>
-    ''' Ranges go by enum value, so TEMP_1..TEMP_42 and HUM_1..HUM_7 must stay contiguous; anything
+    ''' Ranges go by enum value, so TARGET_TEMP..OUTSIDE_MAX and the humidity items must stay contiguous; anything
     ''' unlisted falls to NUMBER.
     ''' </summary>
     Private Function GetItemGroup(ByVal Item As HISTORY_VIEW_ITEMS) As HISTORY_VIEW_ITEMS_GROUP
         Select Case Item
-            Case HISTORY_VIEW_ITEMS.TEMP_1 To HISTORY_VIEW_ITEMS.TEMP_42
+            Case HISTORY_VIEW_ITEMS.TARGET_TEMP To HISTORY_VIEW_ITEMS.OUTSIDE_MAX
                 Return HISTORY_VIEW_ITEMS_GROUP.TEMPERATURE
-            Case HISTORY_VIEW_ITEMS.HUM_1 To HISTORY_VIEW_ITEMS.HUM_7
+            Case HISTORY_VIEW_ITEMS.HUMIDITY_IN_MIN To HISTORY_VIEW_ITEMS.HUMIDITY_OUT_MAX
                 Return HISTORY_VIEW_ITEMS_GROUP.HUMIDITY
-            Case HISTORY_VIEW_ITEMS.FEED
+            Case HISTORY_VIEW_ITEMS.FEED_CON
                 Return HISTORY_VIEW_ITEMS_GROUP.FEED
             Case HISTORY_VIEW_ITEMS.GROWTH_DAY
                 Return HISTORY_VIEW_ITEMS_GROUP.TIME
-            Case HISTORY_VIEW_ITEMS.WATER
+            Case HISTORY_VIEW_ITEMS.WATER_CON
                 Return HISTORY_VIEW_ITEMS_GROUP.WATER
             Case HISTORY_VIEW_ITEMS.LEVEL
                 Return HISTORY_VIEW_ITEMS_GROUP.LEVEL

@@ -50,7 +50,7 @@ Public Class HumidityTreatment : Inherits cPlatinumTable
     End Function
     Private Function DisplayDataGridVer1(ByRef dg_display As datagridDisplay) As Boolean
         ' In precision vent mode the table is not shown, and returning False stops the display.
-        If m_enumVentMode = VentMode.Precision Then
+        If m_enumVentMode = DalnoMex.VentMode.Precision Then
             MessageBox.Show(Language("Precision_Msg").ToString)
             Return False
         End If

@@ -106,6 +106,8 @@ Public Class LevelsOfVentilation
         Me.m_boolShowVentPanel = True
         Me.m_boolShowUpLabel = True
 
+        ' The panel properties start without their lists (cTable declares them without New).
+        Me.m_structVentPanelProperties = New DalnoMex.VentPanelProperties(0)
         Me.m_structVentPanelProperties.ShowCycleHelpers.AddRange(New Boolean() {True, True, True, True})
 
         Me.m_structVentPanelProperties.ShowCapacityHelper = True

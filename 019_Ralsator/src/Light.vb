@@ -275,5 +275,17 @@ Partial Public Class Light
             ValueValidationVer4(row_num, col_num, dg_table)
         End If
     End Sub
+    ''' <summary>
+    ''' Column 0 is the day and column 1 the start time; the relay check boxes are left alone and
+    ''' the dimmer columns take 0 to 100 percent.
+    ''' </summary>
+    Private Sub ValueValidationVer4(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
+        Select Case col_num
+            Case 0 : CheckNumberCell(dg_table, help_array, row_num, col_num, 0, 999, CStr(Language.Item("PB_Message5")))
+            Case 1 : CheckTimeCell(dg_table, help_array, row_num, col_num)
+            Case Else
+                If Not IsCheckBoxValue(dg_table.Item(row_num, col_num)) Then CheckNumberCell(dg_table, help_array, row_num, col_num, 0, 100, CStr(Language.Item("PB_Message5")))
+        End Select
+    End Sub
 
 End Class

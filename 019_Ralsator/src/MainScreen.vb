@@ -46,7 +46,7 @@ Public Class MainScreen : Inherits cPlatinumTable
                 Case 8
                     relay_status = main_screen_Ver_8.outputs(relay_index)
             End Select
-            If (relay_status = RelayStatus.RELAY_ON) Or (relay_status = RelayStatus.MANUAL_ON) Then Return True Else Return False
+            If (relay_status = DalnoMex.RelayStatus.RELAY_ON) Or (relay_status = DalnoMex.RelayStatus.MANUAL_ON) Then Return True Else Return False
         End Get
     End Property
     ''' <summary>

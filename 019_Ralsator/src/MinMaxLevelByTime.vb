@@ -127,6 +127,14 @@ Partial Public Class MinMaxLevelByTime
             ValueValidationVer1(row_num, col_num, dg_table)
         End If
     End Sub
+    ''' <summary>Column 0 is the start time; the min and max levels run from 1 to 30 with max not below min, as in MinMaxLevelDay.</summary>
+    Private Sub ValueValidationVer1(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
+        Select Case col_num
+            Case 0 : CheckTimeCell(dg_table, help_array, row_num, col_num)
+            Case 1 : CheckNumberCell(dg_table, help_array, row_num, col_num, 1, 30, CStr(Language.Item("PB_Message5")))
+            Case 2 : CheckNumberCell(dg_table, help_array, row_num, col_num, CSng(Val(dg_table.Item(row_num, 1))), 30, CStr(Language.Item("PB_Message5")))
+        End Select
+    End Sub
 
     ''' <summary>
     ''' Charts only the leading run of rows whose times strictly increase. For example, 06:00,

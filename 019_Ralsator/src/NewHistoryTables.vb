@@ -122,7 +122,7 @@ Public Class NewHistoryHeaters
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
         ' Version 2 tables have twice the heaters, for example 4 becomes 8 Low_ columns.
         If Table_Version = 2 Then TOTAL_HEATERS = TOTAL_HEATERS * 2
-        m_objHistoryRecord = New HeatersHistoryRecordData(TOTAL_HEATERS - 1)
+        m_objHistoryRecord = New HeatersHistoryRecordData With {.ControllerData = New HeatersControllerData(TOTAL_HEATERS - 1)}
         ' Only half of the record structure is used, because each heater has just a Low column.
         ' The radiant table keeps the full size because it adds Low and High columns.
         struct_size = CInt(Utilities.sizeof(m_objHistoryRecord.ControllerData) / 2)
@@ -147,7 +147,7 @@ Public Class NewHistoryRadiant
     Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
         If Table_Version = 2 Then TOTAL_HEATERS = TOTAL_HEATERS * 2
-        m_objHistoryRecord = New HeatersHistoryRecordData(TOTAL_HEATERS - 1)
+        m_objHistoryRecord = New HeatersHistoryRecordData With {.ControllerData = New HeatersControllerData(TOTAL_HEATERS - 1)}
         struct_size = Utilities.sizeof(m_objHistoryRecord.ControllerData)
         m_strTableName = "Radiant Heaters"
         For t As Int32 = 1 To TOTAL_HEATERS

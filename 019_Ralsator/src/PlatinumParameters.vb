@@ -121,7 +121,7 @@ Public Class HumidityFactor
             ' numeric, UpdateStruct leaves its stored factor unchanged.
             If _HumiditySensorsStatus(i) = EXIST_STATUS.EXIST Then
 
-                dg_table.AddData(m_objHumidityRead.Humidity(i), i, 1)
+                dg_table.AddData(m_objHumidityRead.HumidityRead(i), i, 1)
 
                 dg_table.AddData(m_arrayIntHumidityFactor(i) / 10, i, FACTOR_COLUMN)
 

@@ -218,7 +218,7 @@ Public Class RelayLayout
         dg_display.TheDataGrid.Columns(0).ReadOnly = True
         ' Columns 2 to 4 exist only in PRP mode. They are check boxes whose captions come from
         ' keys PP_R_Layout2 to PP_R_Layout4.
-        If m_enumVentMode = VentMode.PRP Then
+        If m_enumVentMode = DalnoMex.VentMode.PRP Then
             For counter = 2 To m_intTableTotalColumns - 1
                 dg_display.TheDataGrid.Columns(counter).HeaderText = Language("PP_R_Layout" & counter)
                 dg_display.ColumnPresentation(counter) = New DataGridViewCheckBoxCell
@@ -234,7 +234,7 @@ Public Class RelayLayout
         ' There are always 80 rows. PRP adds three mode flag columns to relay number and function.
         m_intTableTotalRows = 80
         If Me.Table_Version = 7 Or Me.Table_Version = 71 Or Me.Table_Version = 8 Then
-            If m_enumVentMode = VentMode.PRP Then
+            If m_enumVentMode = DalnoMex.VentMode.PRP Then
                 m_intTableTotalColumns = 5
             Else
                 m_intTableTotalColumns = 2
@@ -262,7 +262,7 @@ Public Class RelayLayout
             ' relay number
             dg_table.AddData(counter + 1, counter, 0)
             dg_table.AddData(GetRelayLanguageString(Me.Relay(counter + 1)), counter, 1)
-            If m_enumVentMode = VentMode.PRP Then
+            If m_enumVentMode = DalnoMex.VentMode.PRP Then
                 ' Mode bits 0, 1 and 2 go to columns 2, 3 and 4. Mode 5 shows as 1, 0, 1. The
                 ' masked value divides exactly, so CByte never rounds.
                 dg_table.AddData(CByte(P_Relay_Layout(counter + 1).Mode And &H1), counter, 2)
@@ -283,7 +283,7 @@ Public Class RelayLayout
             ' relay number
             dg_table.AddData(counter + 1, counter, 0)
             dg_table.AddData(GetRelayLanguageString(Me.Relay(counter + 1)), counter, 1)
-            If m_enumVentMode = VentMode.PRP Then
+            If m_enumVentMode = DalnoMex.VentMode.PRP Then
                 dg_table.AddData(CByte(P_Relay_Layout_Ver8(counter + 1).Mode And &H1), counter, 2)
                 dg_table.AddData(CByte((P_Relay_Layout_Ver8(counter + 1).Mode And &H2) / 2), counter, 3)
                 dg_table.AddData(CByte((P_Relay_Layout_Ver8(counter + 1).Mode And &H4) / 4), counter, 4)
@@ -308,7 +308,7 @@ Public Class RelayLayout
         For counter = 0 To m_intTableTotalRows - 1
             ' relay number
             P_Relay_Layout(counter + 1).Func = dg_display(counter, 1)
-            If m_enumVentMode = VentMode.PRP Then
+            If m_enumVentMode = DalnoMex.VentMode.PRP Then
                 ' The check box cells compare as the text "True". Anything else counts as
                 ' unchecked.
                 If dg_table(counter, 2, -1) = "True" Then

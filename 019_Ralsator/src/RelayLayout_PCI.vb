@@ -12,7 +12,7 @@ Public Class RelayLayout_PCI
     ''' Pack 1 leaves no padding, so each record is exactly 2 bytes, one for Func and one for Mode.
     ''' </summary>
     <StructLayout(LayoutKind.Sequential, Pack:=1)>   'packing '1' byte each time.
-    Private Structure RelayLayout_Struct
+    Protected Structure RelayLayout_Struct
         Dim Func As Byte    'Un2Signed8Bit    'relay num
         ''' <summary>
         ''' Mode flag values are unit 1, balloon 2 and ventilation 4, and they add up, so 7 means
@@ -34,7 +34,7 @@ Public Class RelayLayout_PCI
     ''' <summary>
     ''' Indexes run from 0 to 81, but relays are addressed 1 to 80. Slot 0 is outside the grid rows.
     ''' </summary>
-    Private P_Relay_Layout(81) As RelayLayout_Struct 'version 0-7
+    Protected P_Relay_Layout(81) As RelayLayout_Struct 'version 0-7
     Private P_Relay_Layout_Ver8(81) As RelayLayout_Struct_Ver8 'version 8 and higher
 
 
@@ -238,7 +238,7 @@ Public Class RelayLayout_PCI
     ''' location 3 gives relays 11 to 15. Every later card that exists adds 5 to max, whatever its
     ''' own location, so with locations 3 and 4 the second card is tested against 11 to 20.
     ''' </summary>
-    Private Function GetCardTypeByRelayNumber(ByVal switch_number As Integer) As String
+    Protected Function GetCardTypeByRelayNumber(ByVal switch_number As Integer) As String
 
         Dim min As Integer
         Dim max As Integer
@@ -409,7 +409,7 @@ Public Class RelayLayout_PCI
     ''' Fills slots 1 to 80, so the caller's array needs at least 81 elements. Slot 0 is not
     ''' changed.
     ''' </summary>
-    Public Sub UpdateRelayArray(ByRef relay_array() As Object)
+    Public Overridable Sub UpdateRelayArray(ByRef relay_array() As Object)
         For i = 1 To 80
             relay_array(i) = Relay(i)
         Next

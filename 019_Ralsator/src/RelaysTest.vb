@@ -117,22 +117,22 @@ Public Class RelaysTest
                     relay_image = 0
                 Case RelayCardType.OFF_ON_auto, RelayCardType.OFF_ON
                     Select Case _MainScreen.Output(index)
-                        Case RelayStatus.ON_
+                        Case DalnoMex.RelayStatus.ON_
                             relay_image = 1
-                        Case RelayStatus.ON_Manual, RelayStatus.Manual
+                        Case DalnoMex.RelayStatus.ON_Manual, DalnoMex.RelayStatus.Manual
                             relay_image = 3
-                        Case RelayStatus.OFF
+                        Case DalnoMex.RelayStatus.OFF
                             relay_image = 2
                         Case Else
                             relay_image = 0
                     End Select
                 Case RelayCardType.ON_OFF_auto, RelayCardType.ON_OFF
                     Select Case _MainScreen.Output(index)
-                        Case RelayStatus.ON_
+                        Case DalnoMex.RelayStatus.ON_
                             relay_image = 2
-                        Case RelayStatus.ON_Manual, RelayStatus.Manual
+                        Case DalnoMex.RelayStatus.ON_Manual, DalnoMex.RelayStatus.Manual
                             relay_image = 3
-                        Case RelayStatus.OFF
+                        Case DalnoMex.RelayStatus.OFF
                             relay_image = 1
                         Case Else
                             relay_image = 0
@@ -144,9 +144,9 @@ Public Class RelaysTest
                     Select Case index Mod 5
                         Case 0, 2 'open close 1
                             Select Case _MainScreen.Output(index)
-                                Case RelayStatus.OFF, RelayStatus.ON_Manual
+                                Case DalnoMex.RelayStatus.OFF, DalnoMex.RelayStatus.ON_Manual
                                     relay_image = 3
-                                Case RelayStatus.ON_, RelayStatus.Manual
+                                Case DalnoMex.RelayStatus.ON_, DalnoMex.RelayStatus.Manual
                                     relay_image = 1
                                 Case Else
                                     relay_image = 0
@@ -155,18 +155,18 @@ Public Class RelaysTest
                             Select Case _MainScreen.Output(index)
                                 ' Positions 1 and 3 draw image 2 in every state except the two
                                 ' over-current states.
-                                Case RelayStatus.OVER_CURRENT, RelayStatus.Manual_OVER_CURRENT
+                                Case DalnoMex.RelayStatus.OVER_CURRENT, DalnoMex.RelayStatus.Manual_OVER_CURRENT
                                     relay_image = 0
                                 Case Else
                                     relay_image = 2
                             End Select
                         Case 4
                             Select Case _MainScreen.Output(index)
-                                Case RelayStatus.OFF, RelayStatus.ON_Manual
+                                Case DalnoMex.RelayStatus.OFF, DalnoMex.RelayStatus.ON_Manual
                                     relay_image = 3
-                                Case RelayStatus.On_OVER_CURRENT
+                                Case DalnoMex.RelayStatus.On_OVER_CURRENT
                                     relay_image = 2
-                                Case RelayStatus.ON_
+                                Case DalnoMex.RelayStatus.ON_
                                     relay_image = 1
                                 Case Else
                                     relay_image = 0
@@ -190,9 +190,9 @@ Public Class RelaysTest
             ' The light is 1 only for Manual, Manual_OVER_CURRENT and ON_Manual; all automatic
             ' states give 0.
             Select Case _MainScreen.Output(index)
-                Case RelayStatus.Manual
+                Case DalnoMex.RelayStatus.Manual
                     RelayLight = 1
-                Case RelayStatus.Manual_OVER_CURRENT, RelayStatus.ON_Manual
+                Case DalnoMex.RelayStatus.Manual_OVER_CURRENT, DalnoMex.RelayStatus.ON_Manual
                     RelayLight = 1
                 Case Else
                     RelayLight = 0

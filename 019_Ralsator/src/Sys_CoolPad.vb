@@ -4,7 +4,7 @@ Partial Public Class Sys_CoolPad
     Inherits cPlatinumTable
 
     'system-CoolPad
-    Private cool_pad As Sys_CoolPad_Struct
+    Public cool_pad As Sys_CoolPad_Struct
 
     Public Sub New()
         MyBase.New()
@@ -93,14 +93,14 @@ Partial Public Class Sys_CoolPad
     ''' </summary>
     Public Overrides Sub SetRowsAndColsNum()
         If Table_Version = 4 Then
-            If m_enumVentMode = VentMode.Negative Then
+            If m_enumVentMode = DalnoMex.VentMode.Negative Then
                 m_intTableTotalRows = 5
             Else
                 m_intTableTotalRows = 4
             End If
             m_intTableTotalColumns = 2
         ElseIf Table_Version = 5 Then
-            If m_enumVentMode = VentMode.Negative Then
+            If m_enumVentMode = DalnoMex.VentMode.Negative Then
                 m_intTableTotalRows = 6
             Else
                 m_intTableTotalRows = 5
@@ -135,7 +135,7 @@ Partial Public Class Sys_CoolPad
         dg_table.AddData(cool_pad.Cool_Hum_Hyst, 1, 1)
         dg_table.AddData(Utilities.FromNumToTime(cool_pad.Cool_Flush_Time), 2, 1)
         dg_table.AddData(cool_pad.Cool_Flush_Duration, 3, 1)
-        If m_enumVentMode = VentMode.Negative Then dg_table.AddData(cool_pad.Cool_Min_Level, 4, 1)
+        If m_enumVentMode = DalnoMex.VentMode.Negative Then dg_table.AddData(cool_pad.Cool_Min_Level, 4, 1)
         UpdateHelpArray(dg_table)
     End Sub
     Private Sub UpdateDataGridVer5(ByRef dg_table As datagridTable)
@@ -147,7 +147,7 @@ Partial Public Class Sys_CoolPad
         dg_table.AddData(Utilities.FromNumToTime(cool_pad.Cool_Flush_Time), 2, 1)
         dg_table.AddData(cool_pad.Cool_Flush_Duration, 3, 1)
         dg_table.AddData(DiffToView(cool_pad.Cool_PadDiff), 4, 1)
-        If m_enumVentMode = VentMode.Negative Then dg_table.AddData(cool_pad.Cool_Min_Level, 5, 1)
+        If m_enumVentMode = DalnoMex.VentMode.Negative Then dg_table.AddData(cool_pad.Cool_Min_Level, 5, 1)
         UpdateHelpArray(dg_table)
     End Sub
 
@@ -168,7 +168,7 @@ Partial Public Class Sys_CoolPad
         cool_pad.Cool_Hum_Hyst = dg_table.Item(1, 1)
         cool_pad.Cool_Flush_Time = Utilities.FromTimeToNum(dg_table.Item(2, 1))
         cool_pad.Cool_Flush_Duration = dg_table.Item(3, 1)
-        If m_enumVentMode = VentMode.Negative Then cool_pad.Cool_Min_Level = dg_table.Item(4, 1)
+        If m_enumVentMode = DalnoMex.VentMode.Negative Then cool_pad.Cool_Min_Level = dg_table.Item(4, 1)
     End Sub
     Private Sub UpdateStructVer5(ByVal dg_table As datagridTable, ByVal dg_display As datagridDisplay)
         cool_pad.Cool_Temp_Hyst = DiffToTransmit(dg_table.Item(0, 1))
@@ -176,7 +176,7 @@ Partial Public Class Sys_CoolPad
         cool_pad.Cool_Flush_Time = Utilities.FromTimeToNum(dg_table.Item(2, 1))
         cool_pad.Cool_Flush_Duration = dg_table.Item(3, 1)
         cool_pad.Cool_PadDiff = DiffToTransmit(dg_table.Item(4, 1))
-        If m_enumVentMode = VentMode.Negative Then cool_pad.Cool_Min_Level = dg_table.Item(5, 1)
+        If m_enumVentMode = DalnoMex.VentMode.Negative Then cool_pad.Cool_Min_Level = dg_table.Item(5, 1)
     End Sub
 
     Public Overrides Sub ValueValidation(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
@@ -186,6 +186,19 @@ Partial Public Class Sys_CoolPad
         Else
             Return
         End If
+    End Sub
+    ''' <summary>
+    ''' Temperature hysteresis (display unit), humidity hysteresis in percent, flush time, flush
+    ''' duration, then the pad difference and the minimum level where shown.
+    ''' </summary>
+    Private Sub ValueValidationVer4(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
+        If col_num <> 1 Then Exit Sub
+        Select Case row_num
+            Case 1 : CheckNumberCell(dg_table, help_array, row_num, col_num, 0, 100, CStr(Language.Item("PB_Message5")))
+            Case 2 : CheckTimeCell(dg_table, help_array, row_num, col_num)
+            Case 3 : CheckNumberCell(dg_table, help_array, row_num, col_num, 0, 999, CStr(Language.Item("PB_Message5")))
+            Case Else : CheckKeepsNumber(dg_table, help_array, row_num, col_num)
+        End Select
     End Sub
 
 End Class

@@ -60,9 +60,9 @@ Partial Public Class Sys_FeedersAndDrinkers
         dg_display.CellFormat(3, 1) = "{0:0}"
         dg_display.CellFormat(5, 1) = "{0:0}"
         dg_display.CellFormat(7, 1) = "{0:0}"
-        dg_display.SetRowAsHeader(1)
-        dg_display.SetRowAsHeader(4)
-        dg_display.SetRowAsHeader(6)
+        dg_display.SetRowAsHeader(1, 0)
+        dg_display.SetRowAsHeader(4, 0)
+        dg_display.SetRowAsHeader(6, 0)
         Return True
     End Function
 
@@ -158,6 +158,14 @@ Partial Public Class Sys_FeedersAndDrinkers
 
         End Select
 
+    End Sub
+    ''' <summary>Row 0 is the adjust time; rows 2, 3, 5 and 7 are counts and times from 0 to 999.</summary>
+    Private Sub ValueValidationVer7(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
+        If col_num <> 1 Then Exit Sub
+        Select Case row_num
+            Case 0 : CheckTimeCell(dg_table, help_array, row_num, col_num)
+            Case 2, 3, 5, 7 : CheckNumberCell(dg_table, help_array, row_num, col_num, 0, 999, CStr(Language.Item("PB_Message5")))
+        End Select
     End Sub
 
 End Class

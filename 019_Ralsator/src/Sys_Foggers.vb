@@ -7,7 +7,7 @@ Public Class Sys_Foggers
     Inherits cTable
 
     'system-foggers
-    Private foggers As Sys_Foggers_Struct
+    Public foggers As Sys_Foggers_Struct
 
     Public Sub New()
         MyBase.New()

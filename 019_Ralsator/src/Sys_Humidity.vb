@@ -7,7 +7,7 @@ Public Class Sys_Humidity
     Inherits cTable
 
     'system-humidity
-    Friend hum As Sys_Humidity_struct
+    Public hum As Sys_Humidity_struct
 
     Public Sub New()
         MyBase.New()

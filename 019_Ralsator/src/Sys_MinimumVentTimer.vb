@@ -13,7 +13,7 @@ Public Class Sys_MinimumVentTimer
     ''' structure holds table data
     ''' </summary>
     ''' <remarks></remarks>
-    Private min_vent As Sys_MinVent_Struct
+    Public min_vent As Sys_MinVent_Struct
     ''' <summary>
     ''' array size
     ''' </summary>

@@ -9,7 +9,7 @@ Imports SolnoLio
 Public Class Sys_NippleFlushing
     Inherits cPlatinumTable
 
-    Private m_structNippleFlush As Sys_NippleFlushing_Struct
+    Protected m_structNippleFlush As Sys_NippleFlushing_Struct
     Private m_objDownGridProperties As GridProperties = New GridProperties
     Private m_objMoreGridData As List(Of GridProperties) = New List(Of GridProperties)()
     Private m_listStrDownGridColumnsHeaders As List(Of String) = New List(Of String)()
@@ -210,7 +210,7 @@ Public Class Sys_NippleFlushing
 
     End Sub
 
-    Private Sub UpdateDataGridVer7(ByRef dg_table As datagridTable)
+    Public Overridable Sub UpdateDataGridVer7(ByRef dg_table As datagridTable)
         Dim i As Integer
         For i = 0 To m_intTableTotalColumns - 1
             dg_table(0, i, -1) = "---"

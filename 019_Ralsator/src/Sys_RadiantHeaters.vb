@@ -5,7 +5,7 @@ Imports DalnoMex
 Public Class Sys_RadiantHeaters
     Inherits SolnoLio.cTable
 
-    Friend rad As Sys_RadiantHeaters_Struct
+    Public rad As Sys_RadiantHeaters_Struct
 
     Sub New()
         ' Command 102 shares its table name with Sys_Temp_Curve. Its values are edited in that

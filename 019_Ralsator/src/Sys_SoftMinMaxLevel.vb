@@ -8,7 +8,7 @@ Imports SolnoLio
 Public Class Sys_SoftMinMaxLevel
     Inherits SystemParameters
 
-    Private soft As Sys_MinMaxLevel_Struct
+    Public soft As Sys_MinMaxLevel_Struct
 
 #Region "Copy Data"
     Public Sub New()

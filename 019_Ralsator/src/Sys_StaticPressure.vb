@@ -7,7 +7,7 @@ Public Class Sys_StaticPressure
     ''' This field is untyped and late bound, so member names resolve at run time. The struct for
     ''' the current version must expose every member used on the paths reached for that version.
     ''' </summary>
-    Dim m_objStaticPressureData
+    Protected m_objStaticPressureData
 
 
     Public Sub New()
@@ -388,7 +388,7 @@ Public Class Sys_StaticPressure
 
     Public Overrides Sub UpdateStruct(ByRef dg_table As DalnoMex.datagridTable, ByRef dg_display As DalnoMex.datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
 
-        If m_enumVentMode = VentMode.Classic_Mechanic Then
+        If m_enumVentMode = DalnoMex.VentMode.Classic_Mechanic Then
             'Insert unique code for every version change 
             If Table_Version = 2 Then
                 UpdateStructPVer2(dg_table, dg_display)
@@ -474,7 +474,7 @@ Public Class Sys_StaticPressure
 
         ' The choice here depends only on vent mode, not on version. Any version from 2 up in
         ' non-classic mode uses the S rules.
-        If m_enumVentMode = VentMode.Classic_Mechanic Then
+        If m_enumVentMode = DalnoMex.VentMode.Classic_Mechanic Then
             ValueValidationPVer2(row_num, col_num, dg_table)
         Else
             ValueValidationSVer2(row_num, col_num, dg_table)
@@ -635,7 +635,7 @@ Public Class Sys_StaticPressure
 
     '---------------------- Diifrent functions -------------------------
 
-    Private Function Get2ndPressureString() As String
+    Protected Overridable Function Get2ndPressureString() As String
         Dim RetString As String
         ' Stored value 0 means no relay, 1 to 20 is a tunnel fan with the same number, and 21 to
         ' 30 is an exhaust fan numbered value minus 20 (23 gives exhaust fan 3). Above 30 no case

@@ -6,7 +6,7 @@ Public Class Sys_StirFan
 
     Inherits SolnoLio.cTable
 
-    Friend stir_fan As Sys_StirFan_Struct
+    Public stir_fan As Sys_StirFan_Struct
 
 
     Sub New()

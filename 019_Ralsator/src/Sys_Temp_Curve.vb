@@ -7,9 +7,9 @@ Public Class Sys_Temp_Curve
 
     Inherits SolnoLio.cPlatinumTable
 
-    Friend SysTempCurve As Sys_TempCurve_Struct
+    Public SysTempCurve As Sys_TempCurve_Struct
 
-    Private _Sys_RadiantHeaters As Sys_RadiantHeaters
+    Protected _Sys_RadiantHeaters As Sys_RadiantHeaters
     Sub New()
         m_intTableCommandID = 101
         _ShowColumnsHeader = False
@@ -123,7 +123,7 @@ Public Class Sys_Temp_Curve
 
         dg_display.CellFormat(1, 1) = "{0:0.0}"
 
-        If m_enumVentMode = VentMode.PRIMARY Then
+        If m_enumVentMode = DalnoMex.VentMode.PRIMARY Then
 
             ' Combo items are added in order 0, 1, 2, so item n stands for Min_Heater value n.
             ' This matches the PP_Min_Vent_Combo key built in UpdateDataGridVer2.
@@ -164,7 +164,7 @@ Public Class Sys_Temp_Curve
         If Me.Table_Version = 2 Then
             Me.m_intTableTotalColumns = 2
 
-            If m_enumVentMode = VentMode.PRIMARY Then
+            If m_enumVentMode = DalnoMex.VentMode.PRIMARY Then
                 If m_boolRadiantExist = True Then
                     ' 12 rows are the 8 temperature rows, header row 8 and radiant rows 9 to 11.
                     ' Secondary mode shows only Offset and Reminder.
@@ -203,7 +203,7 @@ Public Class Sys_Temp_Curve
         Next
         dg_table(0, 1) = Me.DiffToView(SysTempCurve.Offset)
         dg_table(1, 1) = Me.DiffToView(SysTempCurve.Reminder)
-        If m_enumVentMode = VentMode.PRIMARY Then
+        If m_enumVentMode = DalnoMex.VentMode.PRIMARY Then
 
             dg_table(2, 1) = Me.DiffToView(SysTempCurve.Target_Hyst)
             dg_table(3, 1) = Me.DiffToView(SysTempCurve.Heater_Hyst)
@@ -247,7 +247,7 @@ Public Class Sys_Temp_Curve
 
         SysTempCurve.Reminder = Me.DiffToTransmit(CSng(dg_table(1, 1)))
 
-        If m_enumVentMode = VentMode.PRIMARY Then
+        If m_enumVentMode = DalnoMex.VentMode.PRIMARY Then
 
             SysTempCurve.Target_Hyst = Me.DiffToTransmit(CSng(dg_table(2, 1)))
             SysTempCurve.Heater_Hyst = Me.DiffToTransmit(CSng(dg_table(3, 1)))

@@ -8,7 +8,7 @@ Imports DalnoMex
 ''' </summary>
 Public Class Sys_VentilationLevels
     Inherits cTable
-    Friend SysVentLevels As Sys_VentLevels_Struct
+    Public SysVentLevels As Sys_VentLevels_Struct
 
     Public Sub New()
         m_intTableCommandID = 103

@@ -17,20 +17,20 @@ Partial Public Class SystemParameters
         ' The version selects the record layout. Versions below 5 match no branch, so the record
         ' keeps its previous contents. Version 7 and above all use the version 7 layout.
         If Table_Version = 5 Then
-            If m_enumVentMode = VentMode.PlatinumMode Then
+            If m_enumVentMode = DalnoMex.VentMode.PlatinumMode Then
                 UpdateStructVer5P(dg_table, dg_display)
             Else
                 UpdateStructVer5S(dg_table, dg_display)
             End If
         ElseIf Table_Version = 6 Then
-            If m_enumVentMode = VentMode.PlatinumMode Then
+            If m_enumVentMode = DalnoMex.VentMode.PlatinumMode Then
                 UpdateStructVer6P(dg_table, dg_display)
             Else
                 ' Version 6 outside PlatinumMode goes through the version 5 layout.
                 UpdateStructVer5S(dg_table, dg_display)
             End If
         ElseIf Table_Version >= 7 Then
-            If m_enumVentMode = VentMode.PlatinumMode Then
+            If m_enumVentMode = DalnoMex.VentMode.PlatinumMode Then
                 UpdateStructVer7P(dg_table, dg_display)
             Else
                 UpdateStructVer7S(dg_table, dg_display)
@@ -110,8 +110,8 @@ Partial Public Class SystemParameters
             m_objSystemParameters.Light.Increase_Addition = CType(.Item(64, 1), Byte)
             ' The two silo quantities go to the separate feed quantity record, not to
             ' m_objSystemParameters. Slots 0 and 1 follow rows 66 and 67.
-            m_objFeedQuantityUpdate.Item(0) = WeightToTransmit(CSng(.Item(66, 1)))
-            m_objFeedQuantityUpdate.Item(1) = WeightToTransmit(CSng(.Item(67, 1)))
+            m_objFeedQuantityUpdate(0) = WeightToTransmit(CSng(.Item(66, 1)))
+            m_objFeedQuantityUpdate(1) = WeightToTransmit(CSng(.Item(67, 1)))
             m_objSystemParameters.ActiveSilo = CByte(dg_display(68, 1))
             m_objSystemParameters.Emergency.Back_High_Diff = DiffToTransmit(CSng(.Item(70, 1)))
             m_objSystemParameters.Emergency.Backup_Low_Diff = DiffToTransmit(CSng(.Item(71, 1)))

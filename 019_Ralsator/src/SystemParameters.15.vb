@@ -39,6 +39,25 @@ Partial Public Class SystemParameters
 
         End If
     End Sub
+    ''' <summary>
+    ''' The set point rows name no ranges: a value cell that held a number must keep one, and
+    ''' combo and time cells are left to their controls. Every layout uses this rule.
+    ''' </summary>
+    Private Sub ValueValidationVer5P(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
+        If col_num = 1 Then CheckKeepsNumber(dg_table, help_array, row_num, col_num)
+    End Sub
+    Private Sub ValueValidationVer5S(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
+        ValueValidationVer5P(row_num, col_num, dg_table)
+    End Sub
+    Private Sub ValueValidationVer6P(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
+        ValueValidationVer5P(row_num, col_num, dg_table)
+    End Sub
+    Private Sub ValueValidationVer7P(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
+        ValueValidationVer5P(row_num, col_num, dg_table)
+    End Sub
+    Private Sub ValueValidationVer7S(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
+        ValueValidationVer5P(row_num, col_num, dg_table)
+    End Sub
 #End Region
 
 #Region "Helper Functions"

@@ -296,12 +296,12 @@ Partial Public Class SystemParameters
             .Item(69, 0) = (Language("Sys_FeedInv_Struct.Total_Feed_In_Bin").ToString).Replace("#", "1")
             ' The weight is converted for display first and then rounded, so the rounding applies
             ' to the displayed unit.
-            .Item(69, 1) = RoundNumber(WeightToView(m_snlArrayFeedInventory(0)))
+            .Item(69, 1) = RoundNumber(WeightToView(m_snlArrayFeedInventory(0)), 0)
 
             ' Only two silos are listed, so m_snlArrayFeedInventory must hold at least two
             ' elements.
             .Item(70, 0) = (Language("Sys_FeedInv_Struct.Total_Feed_In_Bin").ToString).Replace("#", "2")
-            .Item(70, 1) = RoundNumber(WeightToView(m_snlArrayFeedInventory(1)))
+            .Item(70, 1) = RoundNumber(WeightToView(m_snlArrayFeedInventory(1)), 0)
 
             .Item(71, 0) = Language("Sys_FeedInv_Struct.Active_Silo")
             ' ActiveSilo is used as an index into m_strListActiveFeeder and must be within its

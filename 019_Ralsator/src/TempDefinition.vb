@@ -12,11 +12,11 @@ Public Class TempDefinition
     Inherits cPlatinumTable
     Private Const ARRAY_SIZE As Short = 144
     Dim temp_definition(ARRAY_SIZE - 1) As TempDefinition_Struct
-    Dim temp_definition_ver7(ARRAY_SIZE - 1) As TempDefinition_Struct_ver7
+    Protected temp_definition_ver7(ARRAY_SIZE - 1) As TempDefinition_Struct_ver7
     ''' <summary>
     ''' Nine sensors per analog input card. With two cards this becomes 18 check columns.
     ''' </summary>
-    Dim NOF_SENSORS As Integer = 9
+    Protected NOF_SENSORS As Integer = 9
 
 #Region "InitializingTable"
 

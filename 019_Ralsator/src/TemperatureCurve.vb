@@ -68,7 +68,7 @@ Public Class TemperatureCurve
         For column_number = 0 To m_intTableTotalColumns - 1
             dg_display.ColumnAlignment(column_number) = DataGridViewContentAlignment.MiddleCenter
         Next
-        If m_enumVentMode = VentMode.Inhouse Then
+        If m_enumVentMode = DalnoMex.VentMode.Inhouse Then
             dg_display.TheDataGrid.Columns(0).HeaderText = Language("PP_Day").ToString
             dg_display.TheDataGrid.Columns(1).HeaderText = Language("PP_Temp_Curve1").ToString
             dg_display.TheDataGrid.Columns(2).HeaderText = Language("PP_Temp_Curve2").ToString
@@ -99,7 +99,7 @@ Public Class TemperatureCurve
             Case 5
                 ' 15 rows match indices 1 to 15 of temp_curve.
                 m_intTableTotalRows = 15
-                If m_enumVentMode = VentMode.Inhouse Then
+                If m_enumVentMode = DalnoMex.VentMode.Inhouse Then
                     m_intTableTotalColumns = 6
                 Else
                     ' Outdoor mode has no heat and cool columns.
@@ -116,7 +116,7 @@ Public Class TemperatureCurve
     Private Sub UpdateDataGridVer5(ByRef dg_table As datagridTable)
         Dim loop_counter As Integer
 
-        If m_enumVentMode = VentMode.Inhouse Then
+        If m_enumVentMode = DalnoMex.VentMode.Inhouse Then
             ' Grid row n maps to temp_curve(n + 1), so the 15 rows use indices 1 to 15.
             For loop_counter = 1 To m_intTableTotalRows
                 dg_table.AddData(temp_curve(loop_counter).Day, loop_counter - 1, 0)
@@ -151,7 +151,7 @@ Public Class TemperatureCurve
         Dim loop_counter As Integer
 
         'do according to mode
-        If m_enumVentMode = VentMode.OutHouse Then
+        If m_enumVentMode = DalnoMex.VentMode.OutHouse Then
             ' Heat and cool are not read from the grid in outdoor mode, so their stored values
             ' stay as they were.
             For loop_counter = 1 To m_intTableTotalRows
@@ -197,7 +197,7 @@ Public Class TemperatureCurve
             dg_table(row_num, col_num, -1) = CType(help_array(row_num, col_num), Object)
             Return
         End If
-        If m_enumVentMode = VentMode.OutHouse Then
+        If m_enumVentMode = DalnoMex.VentMode.OutHouse Then
             Select Case col_num
                 Case 0
                     min_value = -2

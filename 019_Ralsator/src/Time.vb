@@ -224,6 +224,10 @@ Public Class Time
             ValueValidationVer1(row_num, col_num, dg_table)
         End If
     End Sub
+    ''' <summary>Row 0 is the time of day; the date and the day of week come from their own controls.</summary>
+    Private Sub ValueValidationVer1(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
+        If row_num = 0 AndAlso col_num = 1 Then CheckTimeCell(dg_table, help_array, row_num, col_num)
+    End Sub
 
     Private Function FromNumToDay(ByRef Day As Byte) As String
         Dim str_out As String = ""

@@ -28,7 +28,7 @@ Structure TemperatureCurve_Struct
     Dim Lo_Alarm As Single
     Dim Hi_Alarm As Single
 End Structure
-Structure TempDefinition_Struct_ver7
+Public Structure TempDefinition_Struct_ver7
     Dim device As Short
     Dim sensors As Integer
 End Structure

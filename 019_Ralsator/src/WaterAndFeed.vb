@@ -369,4 +369,11 @@ Partial Public Class WaterAndFeed
             ValueValidationVer5(row_num, col_num, dg_table)
         End If
     End Sub
+    ''' <summary>Column 0 is the day and column 1 the time; the water, feed and auger check boxes are left alone.</summary>
+    Private Sub ValueValidationVer5(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
+        Select Case col_num
+            Case 0 : CheckNumberCell(dg_table, help_array, row_num, col_num, 0, 999, CStr(Language.Item("PB_Message5")))
+            Case 1 : CheckTimeCell(dg_table, help_array, row_num, col_num)
+        End Select
+    End Sub
 End Class

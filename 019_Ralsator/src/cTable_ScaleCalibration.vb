@@ -244,7 +244,7 @@ Public Class ScaleCalibration
             dg_table(row_index, 1) = Language("PP_ScaleLayoutCombo_" & m_objScaleLayout(row_index).ToString)
             ' Layouts up to EWES show the factor as a whole number; the others show three
             ' decimals.
-            If m_objScaleLayout(row_index) <= Scale_layout.EWES Then frmt = "{0:0}" Else frmt = "{0:0.000}"
+            If m_objScaleLayout(row_index) <= Installed_Scales.EWES Then frmt = "{0:0}" Else frmt = "{0:0.000}"
             Dim tmp As Object = scale_calibration.Scale_Factor(row_index)
             ' The pound view divides the stored factor by 2.2026, so 4.4052 shows as 2.000. The
             ' stored value is not changed.

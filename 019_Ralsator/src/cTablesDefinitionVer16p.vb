@@ -455,10 +455,10 @@ Public Class FeederAndDrinkers
     ''' SetRowsAndColsNum. Every method uses the column order day, feeder position, feed line,
     ''' drinker line.
     ''' </summary>
-    Private feeder_position As Boolean      'ver7+
-    Private feeder_line As Boolean          'ver7+
-    Private drinker_line As Boolean         'ver7+
-    Private do_not_open As Boolean          'ver7+
+    Protected feeder_position As Boolean      'ver7+
+    Protected feeder_line As Boolean          'ver7+
+    Protected drinker_line As Boolean         'ver7+
+    Protected do_not_open As Boolean          'ver7+
 
 
 
@@ -509,7 +509,7 @@ Public Class FeederAndDrinkers
     End Function
 
 #Region "Version 7"
-    Private Function DisplayDataGridVer7(ByRef dg_display As DalnoMex.datagridDisplay) As Boolean
+    Public Overridable Function DisplayDataGridVer7(ByRef dg_display As DalnoMex.datagridDisplay) As Boolean
         Dim i As Integer
         Dim j As Integer
 

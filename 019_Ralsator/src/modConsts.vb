@@ -7,6 +7,16 @@ Public Module modConsts
 
     Public Const MAX_NOF_WEIGHTS512 As Integer = 512
 
+    ''' <summary>Pressure unit codes of the controller's setup (Setup.PressUnitSetup).</summary>
+    Public Enum enumPressureUnits As Byte
+        PSI
+        Inwc
+        cmH2O
+        bar
+        kPA
+        mbar
+    End Enum
+
     Public Enum AnalogSensorsCodes
         None
         Temperature1
@@ -32,6 +42,31 @@ Public Module modConsts
         CircuitBreaker
         VentPosition1
         VentPosition2
+    End Enum
+
+    ''' <summary>Digital input functions (as 002's modConsts); the names build the language keys.</summary>
+    Public Enum DigitalSensorsCodes
+        None = 0
+        WaterMeter1
+        WaterMeter2
+        WaterMeter3
+        WaterMeter4
+        CoolPadWaterMeter
+        FoggerWaterMeter
+        FeedCount1
+        FeedCount2
+        FeedCount3
+        FeedCount4
+        Auger1
+        Auger2
+        Auger3
+        Auger4
+        AuxAlarm1
+        AuxAlarm2
+        AuxAlarm3
+        AuxAlarm4
+        LowWaterPressure
+        NOF_DIGITAL_SENSORS
     End Enum
 
     ''' <summary>NONE is 0; the outputs follow from 1 (VARIABLE_SPEED_1).</summary>
@@ -289,11 +324,14 @@ Public Module modConsts
         Eighth_Slot
     End Enum
 
-    ''' <summary>Scale channel functions (ScaleLayout); the names build the combo language keys.</summary>
+    ''' <summary>
+    ''' Scale channel functions (ScaleLayout); the names build the combo language keys. Types above
+    ''' EWES are silo scales (ScaleLayout, cTable_ScaleCalibration).
+    ''' </summary>
     Public Enum Installed_Scales
         NONE
-        BIRD_SCALE_1
-        BIRD_SCALE_2
+        BIRDS
+        EWES
         FEED_BIN_1
         FEED_BIN_2
         FEED_BIN_3

@@ -9,7 +9,7 @@ Imports SolnoLio.cTable
 Public Class Sys_EmergencySet
     Inherits cTable
 
-    Private emerg As Sys_EmergencySet_Struct
+    Public emerg As Sys_EmergencySet_Struct
 
     Public Sub New()
         MyBase.New()

@@ -202,6 +202,15 @@ Public Class MyCol
     Protected Col As New Collection
     Dim Key_Col As New Collection
     Public langIndex As Lang
+    ''' <summary>Other name of langIndex (013 and 025 use it).</summary>
+    Public Property CurrentSelectedLanguage As Lang
+        Get
+            Return langIndex
+        End Get
+        Set(ByVal value As Lang)
+            langIndex = value
+        End Set
+    End Property
 
     Public ReadOnly Property TheCollection() As Collection
         Get

@@ -15,6 +15,8 @@ Public Enum PasswordLevel
     USER4
     USER5
     VISITOR
+    ' Names the Ralsator (019) tables use.
+    Master = OWNER
 End Enum
 
 ''' <summary>

@@ -8,6 +8,19 @@ Public Enum RelayCardType As Byte
     WINCH = 3
     EMERGENCY = 4
     Relay8 = EMERGENCY
+    ' Names the Ralsator (019) tables use.
+    NoCard = NONE
+    ResetCard = NO
+    DateTimeCard = NC
+    NA = WINCH
+    GeneralCard = EMERGENCY
+    OFF_ON = NO
+    ON_OFF = NC
+    OPEN_CLOSE = WINCH
+    BoosterCard_Emer_2DIFF = EMERGENCY
+    RelayCard = NO
+    OFF_ON_auto = 5
+    ON_OFF_auto = 6
 End Enum
 
 ''' <summary>
@@ -20,6 +33,17 @@ Public Enum RelayStatus As Byte
     AUTO_ON = 3
     FAULT = 4
     NOT_EXIST = 5
+    ' Names the Ralsator (019) tables use.
+    ON_ = _ON
+    RELAY_ON = _ON
+    Manual = 6
+    ON_Manual = 7
+    MANUAL_ON = ON_Manual
+    OVER_CURRENT = 8
+    On_OVER_CURRENT = 9
+    Manual_OVER_CURRENT = 10
+    PULSE_OFF = 11
+    RESERVE_3 = 12
 End Enum
 
 Public Enum RelayTestStaus
@@ -37,4 +61,10 @@ Public Enum SWITCHED_CARD_TYPE As Byte
     WINTCH = 3
     EMERGENCY = 4
     CURRENT_SENSE = 5
+    ' Names the Ralsator (019) tables use.
+    No_Card = NOT_AVIALBLE
+    EMERGENCY_CARD = EMERGENCY
+    HIGH_CURRENT_CARD = CURRENT_SENSE
+    MISC_CARD = 6
+    LOW_CURRENT_CARD = 7
 End Enum

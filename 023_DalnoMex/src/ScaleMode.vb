@@ -10,4 +10,7 @@ Public Enum ScaleMode
     SEXED_THREE_SCALES = SEXED
     SEXED_ONE_SCALE = MIXED
     MIXED_ALL_SCALES = MIXED
+    ' Names the Ralsator (019) tables use.
+    ENUM_DUAL_SCALE = SEXED
+    ENUM_DEFINED_IN_SETTINGS = UN_KNOWN
 End Enum

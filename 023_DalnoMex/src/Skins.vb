@@ -13,4 +13,18 @@ Public Enum VentMode As Byte
     ' The menu file's mode letters (014 clsControllerMenu).
     P = PRECISION
     S = STANDARD
+    ' Mode of a controller run from another one (019 Digitals).
+    Slave = 2
+    ' Further vent modes of the Ralsator (019) controllers, in the order the tables name them.
+    Classic_Mechanic
+    NDF_Advanced
+    PITCH
+    Volume
+    RVT_1C
+    PRP
+    Negative
+    PlatinumMode
+    Inhouse
+    OutHouse
+    PRIMARY = PITCH
 End Enum

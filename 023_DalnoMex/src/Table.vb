@@ -97,6 +97,24 @@ Public Enum TableVersion
     VersionOld = Ver_0
     Version20 = Ver_1
     VersionEntity = Ver_2
+    ' Names of the AC2000 tables (013).
+    Version0 = Ver_0
+    Version1 = Ver_1
+    Version2 = Ver_2
+    Version3 = Ver_3
+    first = Ver_1
+    third = Ver_3
+    ' Names the Ralsator (019) tables use.
+    Ver1 = Ver_1
+    Ver10 = Ver_10
+    VERSION_1 = Ver_1
+    VERSION_2 = Ver_2
+    VERSION_3 = Ver_3
+    ' Names the Ralsator (019) tables use.
+    Release = Ver_10
+    V67 = 67
+    ' Name the Smart tables (028) use.
+    Enum_Smart_Vers1 = Ver_1
 End Enum
 
 ''' <summary>

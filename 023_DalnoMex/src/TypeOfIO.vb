@@ -6,4 +6,9 @@ Public Enum TypeOfIO As Byte
     ''' </summary>
     NONE
     Input_Device = Input
+    IO_Output = Output
+    ''' <summary>
+    ''' Inputs and outputs together (025 asks a device group's size over both).
+    ''' </summary>
+    Both = 3
 End Enum

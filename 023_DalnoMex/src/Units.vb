@@ -2,6 +2,15 @@ Public Enum LengthUnits
     METERIC
     NON_METRIC
     Feet = NON_METRIC
+    meter = METERIC
+    foot = NON_METRIC
+    ' Names the Ralsator (019) tables use.
+    M = METERIC
+    mm = METERIC
+    Ft_In = NON_METRIC
+    ' Names of the pig setup (007).
+    meter_Pig = METERIC
+    feet_pig = NON_METRIC
 End Enum
 
 Public Enum PressureUnits
@@ -14,6 +23,27 @@ Public Enum PressureUnits
     ''' NONE is last (5), not 0, so an unset PressureUnits is MILIBAR.
     ''' </summary>
     NONE
+    ' Names the Ralsator (019) tables use.
+    PSI
+    BAR
+    KPA
+    KG_CM2
+    INCH_HG
+    MM_BA
+    mm_Hg
+    MBAR = MILIBAR
+    CM_H2O = CMWC
+    in_wg = INWC
+    NO_UNITS = NONE
+    Pascal10 = PASCAL
+    ' Names of the AC2000 setup (013).
+    MilliBar = MILIBAR
+    inch_WG = INWC
+    mmH2O = MMWC
+    ' Names of the pig setup (007).
+    Pasckal = PASCAL
+    in_Hg = INCH_HG
+    mm_wg = MMWC
 End Enum
 
 Public Enum RainUnits
@@ -32,6 +62,12 @@ Public Enum TempUnits
     C
     F
     Fahrenheit = F
+    ' Names the Ralsator (019) tables use.
+    Celsius = C
+    Farenheit = F
+    Farenhit = F
+    ' Name the Smart tables (028) use.
+    Celcius = C
 End Enum
 
 Public Enum WeightUnits
@@ -41,4 +77,13 @@ Public Enum WeightUnits
     Pounds = LB
     POUND = LB
     LBS = LB
+    KILOGRAMS = KG
+    ' Names the Ralsator (019) tables use.
+    ENUM_KG = KG
+    KGS = KG
+    Metric = KG
+    Grams = KG
+    ' Names of the pig setup (007).
+    kg_Pig = KG
+    lb_Pig = LB
 End Enum

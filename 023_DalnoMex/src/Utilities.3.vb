@@ -217,6 +217,22 @@ Partial Public Class Utilities
     End Sub
 
 
+    Public Const CHR_SPACE As String = " "
+
+    ''' <summary>
+    ''' Steps Index over a field the layout holds but this table does not use: Data and the buffer
+    ''' stay as they are; Index moves by Data's width, as ElementConverterA would.
+    ''' </summary>
+    Public Shared Sub ElementConverterB(ByVal Data As Object, ByRef Index As Integer)
+        If TypeOf Data Is Short Or TypeOf Data Is UShort Then
+            Index += 2
+        ElseIf TypeOf Data Is Integer Or TypeOf Data Is UInteger Or TypeOf Data Is Single Then
+            Index += 4
+        ElseIf TypeOf Data Is Byte Then
+            Index += 1
+        End If
+    End Sub
+
     Public Shared Sub CreateMDBFile(ByVal file_name As String)
 
 

@@ -92,9 +92,11 @@ Partial Public Class Utilities
 
         objRecord = Nothing
     End Sub
-    Public Shared Sub define_grid_cell_combo(ByVal row_in_grid As Integer, ByVal num_of_combo_items As Integer, ByVal combo_name As String, ByRef combo_rows As Object, Optional ByVal combo_type As Type = Nothing)
+    Public Shared Sub define_grid_cell_combo(ByVal row_in_grid As Integer, ByVal num_of_combo_items As Integer, ByVal combo_name As String, ByRef combo_rows As Object, Optional ByVal combo_type As Type = Nothing, Optional ByVal list As Object = Nothing)
         Dim row_index As Integer = 0
         Dim defined_combo As New combo_def
+
+        defined_combo.kuku = list
 
         defined_combo.grid_row = row_in_grid
         defined_combo.name = combo_name

@@ -4,4 +4,8 @@
 Public Enum VAR_FAN_BY As Byte
     Cycle = 0
     Speed
+    ' Names the Smart settings (028) use.
+    VarFanBy_2_4_Point = Cycle
+    VarFanBySpeed = Speed
+    SENSOR = Speed
 End Enum

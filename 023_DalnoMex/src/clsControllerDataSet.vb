@@ -480,6 +480,13 @@ Public Enum ControllerSubType As Byte
     Controller_Smart_6CV = 5
     Controller_Smart_8C = 6
     Controller_Smart_8CV = 7
+    ' Names the Smart tables (028) use; codes 2/4/6 are the 4, 6 and 8 relay models.
+    eSMART_4 = Controller_Smart_4C
+    eSMART_6 = Controller_Smart_6C
+    eSMART_8 = Controller_Smart_8C
+    ControllerType_Smart = Controller_Smart_4C
+    ControllerType_Smart4 = Controller_Smart_6C
+    ControllerType_Smart6 = Controller_Smart_8C
     NONE = 255
 End Enum
 

@@ -57,6 +57,7 @@ Public Class clsEventsManager
         SETTING_TABLES_EVENTS_START
         DoneRefreshingTable
         RefreshComplete = DoneRefreshingTable
+        FeedInventoryRefreshed
         SETTING_TABLES_EVENTS_END
 
         COLLECT_EVENTS_START

@@ -135,6 +135,13 @@ Public Enum DataGridViewEvents
     CellClick
     CellEnter
     CellEndEdit
+    CellContentClick
+    ' Names the Ralsator (019) tables use.
+    CellMouseEnter
+    CellValueChanged
+    SelectionChanged
+    DownGridSelectionChanged
+    DownGridTextChanged
 End Enum
 #End Region
 
@@ -146,6 +153,11 @@ Public Enum ActionToPerformInUpperLevel
     None
     ShowCalender
     UpdateGrid
+    PerformActionOnGridUpperCell
+    ' Names the Ralsator (019) tables use.
+    [Nothing] = None
+    SelectionChanged
+    ValidateDownGrid
 End Enum
 
 #End Region
@@ -183,6 +195,9 @@ Public Enum DataDirection
     FromGridToStruct = DATA_TO_CONTROLLER
     FROM_OBJECT_TO_PLC = DATA_TO_CONTROLLER
     WriteToStructure = DATA_TO_CONTROLLER
+    ' Names the pig tables (007) use.
+    FromStructToController = DATA_TO_CONTROLLER
+    FromControllerToStruct = DATA_TO_PC
     Copy_From_Table_To_Struct = DATA_TO_CONTROLLER
     ClassToTable = DATA_TO_CONTROLLER
     ToDataTable = DATA_TO_CONTROLLER
@@ -201,6 +216,25 @@ Public Enum DataDirection
     FromBufferToStructure = DATA_TO_PC
     FROM_PLC_TO_OBJECT = DATA_TO_PC
     BufferToStruct = DATA_TO_PC
+    ' Names the Smart tables (028) use.
+    Device_to_DataStructure = DATA_TO_PC
+    RecToPC = DATA_TO_PC
+    DataStructure_to_Device = DATA_TO_CONTROLLER
+    ' Names the AC2000 tables (013) use.
+    GridToBuffer = DATA_TO_CONTROLLER
+    StructureToArray = DATA_TO_CONTROLLER
+    ObjectToByteArray = DATA_TO_CONTROLLER
+    SendToErrLog = DATA_TO_CONTROLLER
+    FromBufferToData = DATA_TO_PC
+    ConvReadFromBuffer = DATA_TO_PC
+    ' Names the AC2000 breeder tables (016) use.
+    WindowsToDevice = DATA_TO_CONTROLLER
+    DeviceToWindows = DATA_TO_PC
+    ' Names the 4.03/4.05 tables (001, 002) use.
+    to_struct = DATA_TO_PC
+    ControllerToWindows = DATA_TO_PC
+    FromByteToData = DATA_TO_PC
+    DataTableToStruct = DATA_TO_CONTROLLER
 End Enum
 #End Region
 
@@ -290,11 +324,21 @@ Public Structure GridCellDefinition
     Dim IsReadOnly As Boolean
 End Structure
 
+''' <summary>
+''' Command IDs the tables name (019 FeedInventory, WeekOfFlock; the same numbers as 020's).
+''' </summary>
+Public Enum TableCommandID
+    CMDweek_flock = 93
+    CMDfeed_inventory = 98
+End Enum
+
 Public Enum GridCellType
     TextBox
     ComboBox
     CheckBox
     NoCellType = TextBox
+    ' Names the Ralsator (019) tables use.
+    CheckBoxCell = CheckBox
 End Enum
 #End Region
 
@@ -316,6 +360,8 @@ Public Enum ActiveFeedBin As Byte
     F_BIN2
     F_BIN3
     F_BIN4
+    ' Names the Ralsator (019) tables use.
+    Feed_Bin_01 = F_BIN1
 End Enum
 
 Public Enum Alarm_Status As Byte
@@ -334,6 +380,10 @@ Public Enum Alarm_Status As Byte
     NoActive = OFF
     INACTIV = OFF
     GONE = OFF
+    ' Names the Ralsator (019) tables use.
+    ALL_ALARMS_ARE_OFF = OFF
+    NO_ACTIVE_ALARM = OFF
+    ATLEAST_ONE_ALARM_IS_ON = _ON
 End Enum
 
 Public Enum CONFIG_SET
@@ -366,6 +416,14 @@ Public Enum CapcityUnits
     M3H
     CFM
     Amp = M3H
+    m_h3 = M3H
+    ' Names the Ralsator (019) tables use.
+    CBM_H = M3H
+    Metric = M3H
+    cubic_meter_per_hour = M3H
+    ' Names of the pig setup (007).
+    M3_PIG = M3H
+    ft3_PIG = CFM
 End Enum
 
 Public Enum BelowMinOrOverMax
@@ -493,6 +551,7 @@ Public Enum Lang
     JAPANESE
     KEY = NONE
     ENG = ENGLISH
+    HE = HEBREW
 End Enum
 #End Region
 
@@ -503,6 +562,14 @@ Public Enum Column_Special_Presentation
     TextColumn
     asdatetime_no_time = DateColumn
     remove_edit_meaning_combobox = TextColumn
+    DashesForValueFour
+    ' Names the Ralsator (019) tables use.
+    Cal_D = DateColumn
+    ShowDecimalZero
+    Minus
+    MaxMinInRangeTT
+    ' Name the 4.05 tables (002) use.
+    Merged
 End Enum
 
 #End Region
@@ -538,6 +605,8 @@ Public Enum ControllerTableFunctionalityType
     Setting_Table
     Calibration_And_Setting
     NONE
+    ' Names the Ralsator (019) tables use.
+    RO
 End Enum
 
 Public Enum ControllerInfoCheckLevel

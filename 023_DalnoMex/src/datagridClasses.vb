@@ -189,6 +189,21 @@ Public Class datagridTable
             Item(rownum, colnum) = v
         End Set
     End Property
+    Public Property CellValue(ByVal rownum As Integer, ByVal colnum As Integer) As Object
+        Get
+            Return Item(rownum, colnum)
+        End Get
+        Set(ByVal v As Object)
+            Item(rownum, colnum) = v
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The value of the row named param_name (see Utilities.GetValueFromGridByName).
+    ''' </summary>
+    Public Function GetValueFromGridByName(ByVal param_name As String) As Object
+        Return Utilities.GetValueFromGridByName(Me, param_name)
+    End Function
 
     Default Public Property Item(ByVal rownum As Integer, ByVal colnum As Integer, Optional ByVal InsertPos As Integer = -1) As Object
         Get

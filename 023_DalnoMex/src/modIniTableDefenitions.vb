@@ -7,6 +7,10 @@ Public Structure combo_def
     Public nof_combo_rows As Integer
     Public type As System.Type
     Public name As String
+    ''' <summary>
+    ''' The combo's own item list (a List or SortedList), when the items are not language keys.
+    ''' </summary>
+    Public kuku As Object
 End Structure
 
 ''' <summary>

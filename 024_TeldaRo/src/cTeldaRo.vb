@@ -44,7 +44,7 @@ Public Class cTeldaRo
         End SyncLock
         If m_frmLogger IsNot Nothing AndAlso Not m_frmLogger.IsDisposed Then
             If m_frmLogger.InvokeRequired Then
-                m_frmLogger.Invoke(New MethodInvoker(Sub() m_frmLogger.txtLogger.Clear()))
+                m_frmLogger.BeginInvoke(New MethodInvoker(AddressOf m_frmLogger.txtLogger.Clear))
             Else
                 m_frmLogger.txtLogger.Clear()
             End If
@@ -79,8 +79,14 @@ Public Class cTeldaRo
             If debugModule <> "" And debugModuleOnly Then Exit Sub
             AppendLine(LogFileName, msg)
         End SyncLock
+        ' Another thread hands the line to the window without waiting, so logging never blocks
+        ' on the window's thread.
         If m_frmLogger IsNot Nothing AndAlso Not m_frmLogger.IsDisposed AndAlso m_frmLogger.IsHandleCreated Then
-            m_frmLogger.ChangeControlText(msg & vbNewLine)
+            If m_frmLogger.InvokeRequired Then
+                m_frmLogger.BeginInvoke(New frmLogger.ChangeControlTextDelegate(AddressOf m_frmLogger.ChangeControlText), msg & vbNewLine)
+            Else
+                m_frmLogger.ChangeControlText(msg & vbNewLine)
+            End If
         End If
     End Sub
 

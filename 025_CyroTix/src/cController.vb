@@ -177,6 +177,9 @@ Public Class cController
     Public Overridable Sub InitiateTablePreferences()
         m_objTablesConfigurator.IsBigEndian = _IsBigEndian
         m_objTablesConfigurator.LangCollection = m_objLanguageControl
+        m_objTablesConfigurator.CurrentUserPassword = PasswordLevel
+        m_objTablesConfigurator.SetForm = modGlobals.g_frmMainForm
+        m_objTablesConfigurator.EventManager = modGlobals.EventManagerObj
     End Sub
 
     Public Overridable Function BuildMenu() As Boolean

@@ -40,7 +40,7 @@ Public Class clsCollectExcelFilesManager
     Private m_ListStrErrors As New Dictionary(Of Integer, String)
     Private m_intCurrentHouseNumber As Integer
     Public Sub New(ByVal CurrentHouseNumber As Integer)
-
+        m_intCurrentHouseNumber = CurrentHouseNumber
 
     End Sub
     Public ReadOnly Property IsRunning As Boolean
@@ -50,6 +50,23 @@ Public Class clsCollectExcelFilesManager
             Return m_objQueue.Count > 0
         End Get
     End Property
+
+    ''' <summary>
+    ''' A collect of one house: the records of its history tables chosen in HouseSet (read into each
+    ''' table's TableDB by the controller) go to its Excel file. With no table chosen nothing is saved.
+    ''' </summary>
+    Public Sub CollectHouse(ByVal Controller As cController, ByVal HouseSet As HouseCollectSet, ByVal EXCELFileFullName As String)
+        Dim dsCollect As New DataSet
+        For Each objTable As Object In Controller.GetCollectHistoryTablesList()
+            Dim strTableName As String = CStr(objTable.TableName)
+            If HouseSet.SelectedTables.Exists(Function(t) t.SelectedForCollect AndAlso t.TableName = strTableName) Then
+                Dim dtRecords As DataTable = CType(objTable.TableDB, DataTable).Copy
+                dtRecords.TableName = strTableName
+                dsCollect.Tables.Add(dtRecords)
+            End If
+        Next
+        If dsCollect.Tables.Count > 0 Then AddCollectResultForSaving(EXCELFileFullName, dsCollect)
+    End Sub
 
     Public Sub AddCollectResultForSaving(ByVal EXCELFileFullName As String, ByVal CollectResultData As DataSet)
         SyncLock m_objLock ' lock operations on the DataSet
@@ -161,10 +178,10 @@ Public Class clsCollectExcelFilesManager
         WriteLoggerFile("HistoryCollectManager", "UpdateExcelDataset", m_intCurrentHouseNumber, 0, " Update the EXCEL  with the new collect result", 0, True, False, "", False, False)
 
         Dim dtCollect As System.Data.DataTable  ' create datatable  of current sheet 
-        ' The RDB database sits in the parent of the "\EXCEL_Files" folder, so
+        ' The RDB database sits in the parent of the "EXCEL_Files" folder, so
         ' C:\H1\EXCEL_Files\a.xlsx gives C:\H1. With several *.RDB files, the last one listed is
         ' used.
-        Dim strFolder = Replace(IO.Path.GetDirectoryName(CollectResult.CollectTargetEXCELFile), "\EXCEL_Files", "")
+        Dim strFolder = Replace(IO.Path.GetDirectoryName(CollectResult.CollectTargetEXCELFile), IO.Path.DirectorySeparatorChar & "EXCEL_Files", "")
         Dim strRDBFileName As String = Nothing
         Dim objFolderInfo As New IO.DirectoryInfo(strFolder)
         For Each objRDBFile As IO.FileInfo In objFolderInfo.GetFiles("*.RDB")

@@ -14,6 +14,7 @@ Public Class ConfigurationSet
     <XmlIgnore()> Public save_load_set As New SaveLoadSettingsSet
     Public main_screen_set As New MainScreenSettings
     Public DebugSet As Debug_Parameters
+    Public SensorsDBSet As New SensorsDBManager.SensorsDBSettings
 
     Public Sub New()
         DebugSet.Initialize()

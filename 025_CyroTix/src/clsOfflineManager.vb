@@ -119,7 +119,12 @@ Public Class clsOfflineManager
             .ControllerVersionMinor = 0
             .ControllerVersionRevision = 0
         End With
+        EmptyControllerInfo.VentMode = ""
+        ' The placeholder is written in place of the controller being added, which then follows it.
+        Dim objControllerInfo As ControllerInfoForDemo = m_objControllerInfo
+        m_objControllerInfo = EmptyControllerInfo
         AddControllerToTemplate()
+        m_objControllerInfo = objControllerInfo
     End Sub
     Private Sub AddElementToTemplate(ByRef parent As XElement, ByRef child As XElement, Optional ByVal DoSave As Boolean = False)
         parent.Add(child)
@@ -410,16 +415,33 @@ Public Class clsOfflineManager
         DeviceInfo.IsBigEndian = m_objControllerInfo.IsBigEndian
         DeviceInfo.ProtocolVersion = m_objControllerInfo.ProtocolVersion
     End Sub
-    Public Overridable Function ReadData(ByRef buffer As Byte(), Primary As Byte, TableCommand As Byte, TableSize As UInt16, Offset As UInt16, TableVersion As TableVersion, ScaleMode As String) As Boolean
+    ''' <summary>
+    ''' The table's saved buffer, for cTable's offline read (called as cTable calls it: no offset).
+    ''' The controller and table elements found are put back into the working template.
+    ''' </summary>
+    Public Overridable Function ReadData(ByRef buffer As Byte(), Primary As Byte, TableCommand As Byte, TableSize As UInt16, TableVersion As TableVersion, ScaleMode As String) As Boolean
         ' ReDim gives TableSize + 1 bytes (TableSize 10 gives 11), but the buffer is then
         ' replaced, so its final length comes from the stored hex data.
         ReDim buffer(TableSize)
         FindControllerInActiveTemplate(Primary)
-        Dim OfflineTableInfo As New OfflineTableInfo("", TableCommand, TableVersion, "", "", ScaleMode)
+        m_objTableInfo = New OfflineTableInfo("", TableCommand, TableVersion, "", "", ScaleMode)
         FindTableInTemplate()
+        m_objTableDataElementNode = m_objTableElementNode.Element("Data")
+        AddElementToTemplate(m_objControllerNodeElement, m_objTableElementNode)
+        AddElementToTemplate(m_objTemplateElement, m_objControllerNodeElement)
+        If m_objTableDataElementNode Is Nothing Then Return False
         buffer = HexToBytes(m_objTableDataElementNode.Value)
         Return True
     End Function
+
+    ''' <summary>
+    ''' Saves a table's buffer, as read from the controller, under the controller last added with
+    ''' AddController, in its type's template.
+    ''' </summary>
+    Public Sub AddTable(TableName As String, TableCommand As Byte, TableVersion As TableVersion, Buffer As Byte(), ScaleMode As String)
+        m_objTableInfo = New OfflineTableInfo(TableName, TableCommand, TableVersion, BytesToHex(Buffer), "", ScaleMode)
+        AddTableToTemplate()
+    End Sub
 
 
 End Class

@@ -48,6 +48,9 @@ Public Class frmMain
     ''' </summary>
     Public Function SelectFarm() As Boolean
         Using frmFarm As New frmConnectToFarm
+            ' The dialog hides itself while frmAddListLocal is open; Mono leaves a modal dialog
+            ' that was hidden under another one disabled when it shows again.
+            'AddHandler frmFarm.VisibleChanged, Sub() If frmFarm.Visible Then frmFarm.Enabled = True
             If frmFarm.ShowDialog(Me) <> Windows.Forms.DialogResult.OK Then Return False
         End Using
         config_set.Save()
@@ -65,6 +68,7 @@ Public Class frmMain
         lstHouses.Items.Clear()
         dgvMainScreen.Rows.Clear()
         frmConnecting.DefInstance.show_abort()
+        AddHandler frmConnecting.DefInstance.AbortConnection_Event, AddressOf AbortConnection
         Application.DoEvents()
         Try
             If Not modScan.ConnectToFarm() Then
@@ -74,6 +78,7 @@ Public Class frmMain
             Dim intFound As Integer = modScan.ScanHouses(1, config_set.comm_set.LastControllerToScan)
             DisplayUserMessage(Language("COMMON_Houses_Found") & " " & intFound, 0, True, True, True)
         Finally
+            RemoveHandler frmConnecting.DefInstance.AbortConnection_Event, AddressOf AbortConnection
             frmConnecting.DefInstance.Close()
         End Try
         btnLoadSettings.Enabled = mySite.current_node IsNot Nothing
@@ -81,6 +86,10 @@ Public Class frmMain
             lstHouses.SelectedIndex = 0
             tmrMainScreen.Start()
         End If
+    End Sub
+
+    Private Sub AbortConnection()
+        modScan.AbortScan = True
     End Sub
 
     Private Sub HouseFound(ByVal Controller As cController)

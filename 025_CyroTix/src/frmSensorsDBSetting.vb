@@ -10,7 +10,8 @@ Public Class frmSensorsDBSetting
     Private m_intControlLeft As Integer
     Private m_intControlsCounter As Integer
     Private m_intNufControlsColumns As Integer
-    Private m_objListSiteHouseInfo As SortedDictionary(Of Integer, DalnoMex.ControllerInfo)
+    Private m_objListSiteHouseInfo As New SortedDictionary(Of Integer, DalnoMex.ControllerInfo)
+    Private m_dicHousesUploadDef As New Dictionary(Of Integer, HouseTablesUploadDef)
 
     Private m_intCounter As Integer = 0
     Private m_objTempTime As Date
@@ -18,12 +19,20 @@ Public Class frmSensorsDBSetting
     Private m_boolCountingEnable As Boolean
 
 #Region "Form Controls Event Handlers"
+    Private Sub frmSensorsDBSetting_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        LoadActiveAndIntervalSetting()
+        LoadHousesData(mySite.Controllers)
+    End Sub
+
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
         g_objSensorsDBManager.EnableDisableUpload = Me.chkActivate.Checked
         ' Combo items are added from COLLECT_RESULOTION value 5 upward, so index 0 maps to 5. This
         ' offset must match the loop in LoadActiveAndIntervalSetting.
         g_objSensorsDBManager.UploadIntervals = CType(Me.cmbUploadResulotion.SelectedIndex + 5, COLLECT_RESULOTION)
         g_objSensorsDBManager.UpLoadTime = Me.txtOnceADayTime.Text
+        For Each objUploadDef As HouseTablesUploadDef In m_dicHousesUploadDef.Values
+            g_objSensorsDBManager.SaveHouseTablesDef(objUploadDef)
+        Next
 
         Me.Close()
     End Sub
@@ -73,6 +82,7 @@ Public Class frmSensorsDBSetting
         m_intCurrentHouse = 0
 
         For Each objHouse As cController In ExistHouseInSite
+            LoadDefaultTablesDefFromDB(objHouse.ControllerInfo, clsSensorsDBManager.SensorsTableKey(objHouse.ControllerInfo))
         Next
 
         For Each objHouse As DalnoMex.ControllerInfo In m_objListSiteHouseInfo.Values
@@ -112,6 +122,7 @@ Public Class frmSensorsDBSetting
 
         ' SortedDictionary.Add throws if this ControllerID is already listed.
         m_objListSiteHouseInfo.Add(HouseInfo.ControllerID, HouseInfo)
+        m_dicHousesUploadDef(HouseInfo.ControllerID) = objUploadDef
 
     End Sub
 
@@ -143,10 +154,23 @@ Public Class frmSensorsDBSetting
         LoadHouseTables()
     End Sub
 
+    ''' <summary>
+    ''' One check box per sensors table of the current house, one under the other.
+    ''' </summary>
     Private Sub LoadHouseTables()
+        Dim intTop As Integer = 20
+        grpTables.Controls.Clear()
+        grpTables.Text = "House " & m_intCurrentHouse
+        For Each objTableDef As TableUploadSetting In m_dicHousesUploadDef(m_intCurrentHouse).TablesDef
+            AddCheckBoxToGroupBox(grpTables, objTableDef.TableName, objTableDef.TableOrder, grpTables.Width - 20, intTop, 10, objTableDef.TableSelectForUpload, AddressOf HandleTableChkboxClick)
+            intTop += 19
+        Next
     End Sub
 
     Private Sub HandleTableChkboxClick(ByVal sender As Object, ByVal e As EventArgs)
+        For Each objTableDef As TableUploadSetting In m_dicHousesUploadDef(m_intCurrentHouse).TablesDef
+            If objTableDef.TableOrder = CInt(sender.Tag) Then objTableDef.TableSelectForUpload = CType(sender, CheckBox).Checked
+        Next
     End Sub
 
     Private Sub AddCheckBoxToGroupBox(ByRef grpBox As GroupBox, ByVal Text As String, ByVal TableOrder As Integer, ByVal width As Integer, ByVal top As Integer, ByVal left As Integer, ByVal CheckState As Boolean, ByVal CheckBoxClickHandler As EventHandler)

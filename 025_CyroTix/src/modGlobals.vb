@@ -15,6 +15,12 @@ Public Module modGlobals
     Public TableObj As Object
     Public SetTableObj As Object
     Public EventManagerObj As clsEventsManager
+    Public ApplicationTimersClassObj As New clsApplicationTimers
+    ''' <summary>
+    ''' The relay test table of the Platinum family (PlatinumPro.RelaysTest), made on first use.
+    ''' </summary>
+    Public g_objRelaysTest As Object
+    Public g_objSensorsDBManager As SensorsDBManager.clsSensorsDBManager
 
     Public Const LANGUAGE_FILE As String = "Common.csv"
     Public Const ALARM_LANGUAGE_FILE As String = "Alarm.csv"
@@ -31,10 +37,12 @@ Public Module modGlobals
         Language = Utilities.Load_International_Msg(config_set.global_set.languageIndex, modConsts.LanguageFolder & LANGUAGE_FILE, Nothing)
         Language_Alarm = Utilities.Load_International_Msg(config_set.global_set.languageIndex, modConsts.LanguageFolder & ALARM_LANGUAGE_FILE, Nothing)
         EventManagerObj = New clsEventsManager
+        g_objSensorsDBManager = New SensorsDBManager.clsSensorsDBManager(config_set.SensorsDBSet)
     End Sub
 
     ''' <summary>
-    ''' The language files ship beside the program; the user's language folder gets those it lacks.
+    ''' The language files ship beside the program; the user's language folder gets those it lacks
+    ''' or holds older.
     ''' </summary>
     Private Sub CopyMissingLanguageFiles()
         Dim strShipped As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LanguageFiles")
@@ -42,7 +50,9 @@ Public Module modGlobals
         IO.Directory.CreateDirectory(modConsts.LanguageFolder)
         For Each strFile As String In IO.Directory.GetFiles(strShipped)
             Dim strTarget As String = modConsts.LanguageFolder & IO.Path.GetFileName(strFile)
-            If Not IO.File.Exists(strTarget) Then IO.File.Copy(strFile, strTarget)
+            If Not IO.File.Exists(strTarget) OrElse IO.File.GetLastWriteTimeUtc(strTarget) < IO.File.GetLastWriteTimeUtc(strFile) Then
+                IO.File.Copy(strFile, strTarget, True)
+            End If
         Next
     End Sub
 

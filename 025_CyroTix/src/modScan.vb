@@ -7,6 +7,10 @@ Public Module modScan
 
     Public CommunicationManagerObj As CommunicationManager
     Public Event HouseFound(ByVal Controller As cController)
+    ''' <summary>
+    ''' Set by the Abort button of frmConnecting; the scan stops before its next ping.
+    ''' </summary>
+    Public AbortScan As Boolean
 
     ''' <summary>
     ''' Opens the transport of the current connection type and the protocol over it. False when it
@@ -24,7 +28,7 @@ Public Module modScan
         mySite.CurrentConnectionType = config_set.comm_set.conn_type
         Disconnect()
         With config_set.comm_set
-            CommunicationManagerObj = New CommunicationManager(Protocols.CyroTixProtocol, enumTransporter, 0, Nothing, Nothing, Nothing, EventManagerObj, modConsts.LogsFolder, enumError, ,
+            CommunicationManagerObj = New CommunicationManager(Protocols.CyroTixProtocol, enumTransporter, 0, AddressOf ConnectionComplete, AddressOf ConnectionShutDown, AddressOf ConnectionShutDown, EventManagerObj, modConsts.LogsFolder, enumError, ,
                                                                .ProtocolBlockSize, 30000, .SerialPort, .BaudRate, , , , , , .IPAddress, .IPPort)
         End With
         If enumError <> CommunicationErrorCodes.CE_None Then
@@ -34,6 +38,14 @@ Public Module modScan
         End If
         Return True
     End Function
+
+    Private Sub ConnectionComplete(ByVal Succeeded As Boolean)
+        WriteLoggerFile("modScan", "ConnectionComplete", , , "Connected: " & Succeeded, , config_set.DebugSet.LogScanProcess)
+    End Sub
+
+    Private Sub ConnectionShutDown(ByVal Succeeded As Boolean)
+        WriteLoggerFile("modScan", "ConnectionShutDown", , , "Disconnected: " & Succeeded, , config_set.DebugSet.LogScanProcess)
+    End Sub
 
     Public Sub Disconnect()
         mySite.Clear()
@@ -49,7 +61,10 @@ Public Module modScan
     ''' </summary>
     Public Function ScanHouses(ByVal First As Integer, ByVal Last As Integer) As Integer
         Dim intFound As Integer = 0
+        AbortScan = False
         For intController As Integer = First To Last
+            Application.DoEvents()
+            If AbortScan Then Exit For
             Dim intProtocolVersion As Integer, intType As Integer, boolBigEndian As Boolean
             If Not CommunicationManagerObj.Ping(intController, intProtocolVersion, intType, boolBigEndian) Then Continue For
             WriteLoggerFile("modScan", "ScanHouses", CByte(intController), , "Controller " & intController & " type " & intType & " answered", , config_set.DebugSet.LogScanProcess)

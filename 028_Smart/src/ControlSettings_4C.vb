@@ -4,7 +4,7 @@ Imports DalnoMex
 Imports DalnoMex.Utilities
 
 Partial Public Class ControlSettings_4C
-    Inherits cSmartTable
+    Inherits SolnoLio.cSmartTable
 
     Private m_dgt As datagridTable
     Protected header_rows As Byte()
@@ -583,14 +583,14 @@ Partial Public Class ControlSettings_4C
                         ' it uses SM_Setting17. For any other sensor 3 function no
                         ' VAR_HEAT1.Sensor row is added, and the group goes straight on to the
                         ' voltage limits.
-                        Case cSmartTable.TemperatureSensor3Function.Room_Temp
+                        Case SolnoLio.cSmartTable.TemperatureSensor3Function.Room_Temp
                             .AddRow()
                             .Item(header_rows_count, 0) = Language("SM_Setting80")
                             .Item(header_rows_count, 1) = m_structSettings_4.VAR_HEAT1.Sensor
                             .Item(header_rows_count, 2) = "m_structSettings_4.VAR_HEAT1.Sensor"
                             .Item(header_rows_count, 3) = increase(header_rows_count)
 
-                        Case cSmartTable.TemperatureSensor3Function.Hum_Set
+                        Case SolnoLio.cSmartTable.TemperatureSensor3Function.Hum_Set
                             .AddRow()
                             .Item(header_rows_count, 0) = Language("SM_Setting17")
                             .Item(header_rows_count, 1) = m_structSettings_4.VAR_HEAT1.Sensor
@@ -617,7 +617,7 @@ Partial Public Class ControlSettings_4C
             ' Each relay adds at most one group, chosen by its configured function. Relay values
             ' not listed here add no rows.
             Select Case m_byteSmartRelay1
-                Case EnumSmartRelay1.FLOOR_HEAT
+                Case Relay1Function.AsFloorHeat
                     .AddRow()
                     Me.header_rows_list.Insert(increase(current_row), header_rows_count)
                     .Item(increase(header_rows_count), 0) = Language("SM_Setting18")
@@ -639,7 +639,7 @@ Partial Public Class ControlSettings_4C
                     ' Unlike the heating group, floor heating always gets a Sensor row:
                     ' SM_Setting80 for Room_Temp and SM_Setting21 for every other function.
                     Select Case m_enumSmartTemp3Function
-                        Case cSmartTable.TemperatureSensor3Function.Room_Temp
+                        Case SolnoLio.cSmartTable.TemperatureSensor3Function.Room_Temp
                             .AddRow()
                             .Item(header_rows_count, 0) = Language("SM_Setting80")
                             .Item(header_rows_count, 1) = m_structSettings_4.Floor_Heat.Sensor
@@ -656,7 +656,7 @@ Partial Public Class ControlSettings_4C
                 ' As MV_FAN, relay 1 shows Mv_Fan1 and relay 2 shows Mv_Fan2. Both use labels
                 ' SM_Setting24 to 26 and 77, and only their headers, SM_Setting22 and
                 ' SM_Setting23, differ.
-                Case EnumSmartRelay1.MV_FAN
+                Case Relay1Function.AsMVFan1
 
                     .AddRow()
                     Me.header_rows_list.Insert(increase(current_row), header_rows_count)
@@ -688,7 +688,7 @@ Partial Public Class ControlSettings_4C
             End Select
 
             Select Case m_byteSmartRelay2
-                Case EnumSmartRelay2.ROOM_HEAT
+                Case Relay2Function.AsRoomHeat
 
                     .AddRow()
                     Me.header_rows_list.Insert(increase(current_row), header_rows_count)
@@ -706,7 +706,7 @@ Partial Public Class ControlSettings_4C
                     .Item(header_rows_count, 2) = "m_structSettings_4.Room_Heat.Temp_Off"
                     .Item(header_rows_count, 3) = increase(header_rows_count)
 
-                Case EnumSmartRelay2.MV_FAN
+                Case Relay2Function.AsMVFan2
                     .AddRow()
                     Me.header_rows_list.Insert(increase(current_row), header_rows_count)
                     .Item(increase(header_rows_count), 0) = Language("SM_Setting23")
@@ -737,7 +737,7 @@ Partial Public Class ControlSettings_4C
             End Select
 
             Select Case m_byteSmartRelay3
-                Case EnumSmartRelay3.COOLING
+                Case Smart4Relay3Function.AsCooling
 
                     .AddRow()
                     Me.header_rows_list.Insert(increase(current_row), header_rows_count)
@@ -777,7 +777,7 @@ Partial Public Class ControlSettings_4C
 
                 ' The ON_OFF_HEAT function of relay 3 is kept in On_Off_Fan1, and that of relay 4
                 ' in On_Off_Fan2.
-                Case EnumSmartRelay3.ON_OFF_HEAT
+                Case Smart4Relay3Function.AsFan3
                     .AddRow()
                     Me.header_rows_list.Insert(increase(current_row), header_rows_count)
                     .Item(increase(header_rows_count), 0) = Language("SM_Setting27")
@@ -796,7 +796,7 @@ Partial Public Class ControlSettings_4C
             End Select
 
             Select Case m_byteSmartRelay4
-                Case EnumSmartRelay4.ON_OFF_HEAT
+                Case Smart4Relay4Function.AsFan3
 
                     .AddRow()
                     Me.header_rows_list.Insert(increase(current_row), header_rows_count)

@@ -3,7 +3,7 @@ Imports SolnoLio
 Imports DalnoMex
 
 Partial Public Class ControlSettings_6C
-    Inherits cSmartTable
+    Inherits SolnoLio.cSmartTable
 
     ''' <summary>
     ''' In-memory copy of one settings record, filled and written back by CopyDataVer5. Some members

@@ -2,7 +2,7 @@ Imports SolnoLio
 Imports DalnoMex.Utilities
 
 Partial Public Class ControlSettings_8C
-    Inherits cSmartTable
+    Inherits SolnoLio.cSmartTable
 
 
     ''' <summary>

@@ -2,7 +2,7 @@ Imports SolnoLio
 Imports DalnoMex
 Imports SolnoLio.cSmartTable.DG_Enumerators
 Partial Public Class ControlSettings_8C
-    Inherits cSmartTable
+    Inherits SolnoLio.cSmartTable
 
     ''' <summary>
     ''' Groups the per-output settings of the controller layout; each field is one output or
@@ -55,7 +55,7 @@ End Class
 
 
 Partial Public Class ControlSystemParameter4
-    Inherits cSmartTable
+    Inherits SolnoLio.cSmartTable
 
     Private m_structSystem_Par_4 As System_Par_4_Struct
     Private m_dgt As datagridTable

@@ -5,7 +5,7 @@ Imports SolnoLio
 Imports DalnoMex
 
 Partial Public Class ControlSystemParameter8
-    Inherits cSmartTable
+    Inherits SolnoLio.cSmartTable
 
     ''' <summary>
     ''' Declaration order is not the byte order of the device record; CopyDataVer5 alone fixes that

@@ -234,8 +234,8 @@ Public Class ControlTargetTemp
                     Case 0, 2
                         ' The limits 0 and 40 are converted to display units, so the range check
                         ' and the message use the user's units.
-                        maxvalue = cUnits.TempToView(40)
-                        minvalue = cUnits.TempToView(0)
+                        maxvalue = Me.TempToView(40)
+                        minvalue = Me.TempToView(0)
                 End Select
 
             Case Smart_Curve.HeatCycle
@@ -276,8 +276,8 @@ Public Class ControlTargetTemp
                         minvalue = dg_table(5, col_num)
                         maxvalue = 999
                     Case 0, 2, 4, 6
-                        maxvalue = cUnits.TempToView(40)
-                        minvalue = cUnits.TempToView(0)
+                        maxvalue = Me.TempToView(40)
+                        minvalue = Me.TempToView(0)
                 End Select
 
         End Select

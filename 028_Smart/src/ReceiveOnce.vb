@@ -34,14 +34,14 @@ Public Class ReceiveOnce
     ''' then.
     ''' </summary>
     Private m_structReceiveOnce As structReceiveOnce
-    Private m_intDevicesGroupIOType As New List(Of DeviceManager.enumIOType)
+    Private m_intDevicesGroupIOType As New List(Of Global.DeviceManager.enumIOType)
 #End Region
     Public Sub New()
         m_intTableCommandID = 12
         ' One NONE entry per DevicesGroups value. The loop variable is Byte, so every enum value
         ' must fit in a Byte.
         For Each enumCurrValue As Byte In [Enum].GetValues(GetType(DevicesGroups))
-            m_intDevicesGroupIOType.Add(DeviceManager.enumIOType.NONE)
+            m_intDevicesGroupIOType.Add(Global.DeviceManager.enumIOType.NONE)
         Next enumCurrValue
         'Relay For Type
         m_listIntNOFRelayForType.Add(SmartType.COND_2_KIND, 4)
@@ -69,9 +69,9 @@ Public Class ReceiveOnce
             Return New List(Of Integer)(m_structReceiveOnce.TotalDevicesInGroup)
         End Get
     End Property
-    Public ReadOnly Property DevicesGroupIOType As List(Of DeviceManager.enumIOType)
+    Public ReadOnly Property DevicesGroupIOType As List(Of Global.DeviceManager.enumIOType)
         Get
-            Return New List(Of DeviceManager.enumIOType)(m_intDevicesGroupIOType)
+            Return New List(Of Global.DeviceManager.enumIOType)(m_intDevicesGroupIOType)
         End Get
     End Property
     Public ReadOnly Property RelaysDevicesID As List(Of Integer)

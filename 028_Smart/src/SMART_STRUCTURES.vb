@@ -93,6 +93,10 @@ Public Structure SM_SET_Curtain
     Dim Diff1 As Single                    ' Diff if outbound between the sensor
     Dim Diff2 As Single                    ' Diff if outbound between the sensor
     Dim Wind_Speed As Single      ' maximal wind speed
+    ' Fields of the Settings table's layout (Settings.CopyCurtainData).
+    Dim OpenDiff, CloseDiff, CloseWindSpeed As Single
+    Dim MinOpen, MaxOpen, ActiveFans, WindDirFrom, WindDirTo, MinOpenWindSpeedIn, MinOpenWindSpeedOut As Int16
+    Dim Min_Vent_Pos_ForFan() As Int16
 End Structure
 
 ' Structure for SM_TIMER
@@ -102,6 +106,8 @@ Public Structure SM_TIMER
     Dim TTime2 As Int16
     Dim Onn As Int16
     Dim Off As Int16
+    ' Fields of the Settings table's layout (Settings.CopyTimerData).
+    Dim FromTime, ToTime, TimeOn, TimeOff As Int16
 End Structure
 
 Public Structure SM_ON_OFF_FAN
@@ -135,6 +141,9 @@ Public Structure SM_MV_FAN
     Dim MV_Off As Single
     Dim temp1, _
         temp2 As Single
+    ' Fields of the Settings table's layout (Settings.CopyMVFansData).
+    Dim TemperatureOn, TemperatureOff As Single
+    Dim FromDay As Int16
 End Structure
 
 Public Structure SM_VAR_HEAT
@@ -175,4 +184,7 @@ Public Structure SM_NATURAL_CON
         TTime2 As Int16
     Dim T_Band, _
         temp1, temp2, Out_Temp1, Out_Temp2, Wind1, Wind2 As Single
+    ' Fields of the Settings table's layout (Settings.CopyNaturalData).
+    Dim TemperatureBand, LoTemperatureDiff, HiTemperatureDiff, LoOutTemperatureDiff, HiOutTemperatureDiff, MaxWindSpeedEnter, ExitWindSpeed As Single
+    Dim FromDay, ToDay, FromTime, ToTime As Int16
 End Structure

@@ -11,7 +11,7 @@ Partial Public Class Settings
     ''' Adds one block of rows for a single curtain, only when m_enumAllowNatural is 1. Otherwise
     ''' the table gets no curtain rows at all.
     ''' </summary>
-    Private Sub AddCurtainsNaturalSetting(ByRef dg_table As datagridTable, ByVal CurtainNumber As Settings.Curtains)
+    Private Sub AddCurtainsNaturalSetting(ByRef dg_table As datagridTable, ByVal CurtainNumber As Curtains)
         If m_enumAllowNatural = 1 Then
             dg_table.AddRow()
             ' Column 0 is the label, column 1 the value, column 2 the field key and column 3 comes
@@ -96,7 +96,7 @@ Partial Public Class Settings
     ''' m_enumAllowNatural is 1. If either check fails, no header and no rows are added.
     ''' </summary>
     Private Sub AddNaturalSetting(ByRef dg_table As datagridTable)
-        If m_objDeviceManager.DeviceGroupExist(Velvono.Smart.DeviceManager.Device.SMART_DEVICE_NATURAL) Then
+        If m_objDeviceManager.DeviceGroupExist(DevicesGroups.CURTAIN_OPEN) Then
             If m_enumAllowNatural = 1 Then
 
                 dg_table.AddRow()

@@ -15,7 +15,7 @@ Partial Public Class Settings
 #Region "Update Structures from table"
        Private Sub UpdateFloorHeatStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
            ' When the group is absent, its settings are left untouched rather than cleared.
-           If (m_objDeviceManager.DeviceGroupExist(DeviceTypes.SM_FLOOR_HEAT)) Then
+           If (m_objDeviceManager.DeviceGroupExist(DevicesGroups.FLOOR_HEAT)) Then
                m_structSettings.FloorHeatSetting.Temp_On = DiffToTransmit(Utilities.GetValueFromGridByName(dg_table, "FloorHeatSetting.Temp_On", 0, 0, m_structSettings.FloorHeatSetting.Temp_On))
                m_structSettings.FloorHeatSetting.Temp_Off = DiffToTransmit(Utilities.GetValueFromGridByName(dg_table, "FloorHeatSetting.Temp_Off", 0, 0, m_structSettings.FloorHeatSetting.Temp_Off))
                ' The row index is found in dg_table but used to read column 1 of dg_display, so
@@ -26,7 +26,7 @@ Partial Public Class Settings
        End Sub
 
        Private Sub UpdateRoomHeatStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
-           If (m_objDeviceManager.DeviceGroupExist(DeviceTypes.SM_ROOM_HEAT)) Then
+           If (m_objDeviceManager.DeviceGroupExist(DevicesGroups.ROOM_HEAT)) Then
                m_structSettings.RoomHeatSetting.Temp_On = DiffToTransmit(Utilities.GetValueFromGridByName(dg_table, "Room_Heat.Temp_On", 0, 0, m_structSettings.RoomHeatSetting.Temp_On))
                m_structSettings.RoomHeatSetting.Temp_Off = DiffToTransmit(Utilities.GetValueFromGridByName(dg_table, "Room_Heat.Temp_Off", 0, 0, m_structSettings.RoomHeatSetting.Temp_Off))
            End If
@@ -56,7 +56,7 @@ Partial Public Class Settings
        End Sub
 
        Private Sub UpdateCoolingStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
-           If (m_objDeviceManager.DeviceGroupExist(DeviceTypes.SM_COOLING)) Then
+           If (m_objDeviceManager.DeviceGroupExist(DevicesGroups.COOL)) Then
                m_structSettings.CoolingSetting.Temp_On = DiffToTransmit(Utilities.GetValueFromGridByName(dg_table, "CoolingSetting.Temp_On", 0, 0, m_structSettings.CoolingSetting.Temp_On))
                m_structSettings.CoolingSetting.Temp_Off = DiffToTransmit(Utilities.GetValueFromGridByName(dg_table, "CoolingSetting.Temp_Off", 0, 0, m_structSettings.CoolingSetting.Temp_Off))
                ' CShort throws when the value is outside -32768 to 32767, and this stops the rest

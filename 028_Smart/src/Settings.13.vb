@@ -31,13 +31,13 @@ Partial Public Class Settings
                     .Min_Vent_Pos5 = Utilities.GetValueFromGridByName(dg_table, "CurtainSetting.VarFanVarSpeedTo#" & ixCurtain + 1, 0, , m_structSettings.CurtainSetting(ixCurtain).Min_Vent_Pos5)
                 End If
 
-                ' Min_Vent_Pos6 and Min_Vent_Pos7 follow controller device groups 0 and 1
+                ' Min_Vent_Pos6 and Min_Vent_Pos7 follow MV fans 1 and 2 (device group MV_FAN)
                 ' respectively.
-                If m_objDeviceManager.DeviceGroupExist(EnumDeviceGroups.Controller, 0) Then
+                If m_objDeviceManager.DeviceGroupExist(DevicesGroups.MV_FAN, 0) Then
                     .Min_Vent_Pos6 = Utilities.GetValueFromGridByName(dg_table, "CurtainSetting.MinVentPosMVFan1#" & ixCurtain + 1, 0, , m_structSettings.CurtainSetting(ixCurtain).Min_Vent_Pos6)
                 End If
 
-                If m_objDeviceManager.DeviceGroupExist(EnumDeviceGroups.Controller, 1) Then
+                If m_objDeviceManager.DeviceGroupExist(DevicesGroups.MV_FAN, 1) Then
                     .Min_Vent_Pos7 = Utilities.GetValueFromGridByName(dg_table, "CurtainSetting.MinVentPosMVFan2#" & ixCurtain + 1, 0, , m_structSettings.CurtainSetting(ixCurtain).Min_Vent_Pos7)
                 End If
 

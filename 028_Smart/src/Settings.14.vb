@@ -46,10 +46,10 @@ Partial Public Class Settings
 
                 ' Each vent position is read only when its relay group is present. Otherwise the
                 ' field keeps the value it already held.
-                If m_objDeviceManager.DeviceGroupExist(3, RELAY_A) Then
+                If m_objDeviceManager.DeviceGroupExist(DevicesGroups.MV_FAN, MV_FAN.Fan1) Then
                     .Min_Vent_Pos6 = Utilities.GetValueFromGridByName(dg_table, "CurtainSetting.MinVentPosMVFan1#" & cont + 1, 0, 0, .Min_Vent_Pos6)
                 End If
-                If m_objDeviceManager.DeviceGroupExist(3, RELAY_B) Then
+                If m_objDeviceManager.DeviceGroupExist(DevicesGroups.MV_FAN, MV_FAN.Fan2) Then
                     .Min_Vent_Pos7 = Utilities.GetValueFromGridByName(dg_table, "CurtainSetting.MinVentPosMVFan2#" & cont + 1, 0, 0, .Min_Vent_Pos7)
                 End If
 

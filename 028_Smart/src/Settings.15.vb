@@ -9,12 +9,12 @@ Partial Public Class Settings
 #Region "Function"
 
     ''' <summary>
-    ''' Runs only when the VARIABLE_HEAT device group exists. Otherwise all five light windows keep
+    ''' Runs only when the LIGHT device group exists. Otherwise all five light windows keep
     ''' their current values.
     ''' </summary>
     Private Sub UpdateLightStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
 
-        If m_objDeviceManager.DeviceGroupExist(DeviceGroup.VARIABLE_HEAT) Then
+        If m_objDeviceManager.DeviceGroupExist(DevicesGroups.LIGHT) Then
             With m_structSettings.LightSetting(0)
                 ' The last argument is the value already stored, so a row missing from the grid
                 ' leaves that window's time as it was.
@@ -233,6 +233,38 @@ Partial Public Class Settings
                 m_intMinValue = 0
         End Select
 
+    End Sub
+
+    ''' <summary>
+    ''' Limits of the natural ventilation rows; the time rows are not range-checked.
+    ''' </summary>
+    Private Sub ValidateNaturalSetting(ByVal structName As String, ByVal ParameterName As String, ByVal RowIndex As Integer, ByVal columnIndex As Integer, ByRef dg_table As datagridTable)
+        Select Case ParameterName
+            Case "FromDay", "ToDay"
+                m_intMinValue = 0 : m_intMaxValue = 999
+            Case "LoTemperatureDiff", "HiTemperatureDiff", "LoOutTemperatureDiff", "HiOutTemperatureDiff"
+                m_intMinValue = DiffToView(-20) : m_intMaxValue = DiffToView(20)
+            Case "TemperatureBand"
+                m_intMinValue = 0 : m_intMaxValue = DiffToView(20)
+            Case "MaxWindSpeedEnter", "ExitWindSpeed"
+                m_intMinValue = 0 : m_intMaxValue = 99
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' Limits of the timer rows: seconds on and off; the time rows are not range-checked.
+    ''' </summary>
+    Private Sub ValidateTimerSetting(ByVal structName As String, ByVal ParameterName As String, ByVal RowIndex As Integer, ByVal columnIndex As Integer, ByRef dg_table As datagridTable)
+        Select Case ParameterName
+            Case "TimeOn", "TimeOff"
+                m_intMinValue = 0 : m_intMaxValue = 999
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' The light rows hold only From/To times, which ValueValidation does not range-check.
+    ''' </summary>
+    Private Sub ValidateLightSetting(ByVal structName As String, ByVal ParameterName As String, ByVal RowIndex As Integer, ByVal columnIndex As Integer, ByRef dg_table As datagridTable)
     End Sub
 
 #End Region

@@ -95,7 +95,7 @@ Partial Public Class Settings
     End Sub
 
     Private Sub AddFloorHeatSetting(ByRef dg_table As datagridTable)
-        If m_objDeviceManager.DeviceGroupExist(DEVICE_GROUP.DEVICE_GROUP_FLOOR_HEAT) Then
+        If m_objDeviceManager.DeviceGroupExist(DevicesGroups.FLOOR_HEAT) Then
             dg_table.AddRow()
             header_rows_list.Insert(Utilities.increase(m_intHeaderRowIndex), m_intRowIndex)
             dg_table(Utilities.increase(m_intRowIndex), 0) = Language.Item("SM_FloorHeat").ToString.ToUpper
@@ -130,7 +130,7 @@ Partial Public Class Settings
     End Sub
 
     Private Sub AddRoomHeatSetting(ByRef dg_table As datagridTable)
-        If m_objDeviceManager.DeviceGroupExist(DEVICE_GROUP.DEVICE_GROUP_ROOM_HEAT) Then
+        If m_objDeviceManager.DeviceGroupExist(DevicesGroups.ROOM_HEAT) Then
             dg_table.AddRow()
             header_rows_list.Insert(Utilities.increase(m_intHeaderRowIndex), m_intRowIndex)
             dg_table(Utilities.increase(m_intRowIndex), 0) = Language.Item("SM_RoomHeat").ToString.ToUpper
@@ -154,7 +154,7 @@ Partial Public Class Settings
     Private Sub AddMVFansSetting(ByRef dg_table As datagridTable, ByVal FanNumber As MV_FAN)
         ' MV fans are checked per fan number, so Fan1 and Fan2 each add their own section only
         ' when installed.
-        If m_objDeviceManager.DeviceGroupExist(DEVICE_GROUP.DEVICE_GROUP_MV_FAN, CShort(FanNumber)) Then
+        If m_objDeviceManager.DeviceGroupExist(DevicesGroups.MV_FAN, CShort(FanNumber)) Then
             dg_table.AddRow()
             header_rows_list.Insert(Utilities.increase(m_intHeaderRowIndex), m_intRowIndex)
             ' Fan numbers are zero-based in the enum. The +1 makes the header and the "#n" keys
@@ -196,7 +196,7 @@ Partial Public Class Settings
     Private Sub AddTimersSetting(ByRef dg_table As datagridTable, ByVal TimerNumber As Integer)
         ' Each timer slot is checked on its own, so a missing timer adds no rows and leaves the
         ' indices of the later sections in order.
-        If m_objDeviceManager.DeviceGroupExist(DEVICE_GROUP.DEVICE_GROUP_TIMER, CShort(TimerNumber)) Then
+        If m_objDeviceManager.DeviceGroupExist(DevicesGroups.TIMER, CShort(TimerNumber)) Then
             dg_table.AddRow()
             header_rows_list.Insert(Utilities.increase(m_intHeaderRowIndex), m_intRowIndex)
             dg_table(Utilities.increase(m_intRowIndex), 0) = Language.Item("SM_Timer").ToString.ToUpper & " " & CStr(TimerNumber + 1)

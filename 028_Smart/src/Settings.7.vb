@@ -10,7 +10,7 @@ Partial Public Class Settings
     ''' the group is also used for the light group.
     ''' </summary>
     Private Sub AddCoolingSetting(ByRef dg_table As datagridTable)
-        If m_objDeviceManager.DeviceGroupExist(eDeviceGroup.COOLING_SETTING, -1) = False Then Exit Sub
+        If m_objDeviceManager.DeviceGroupExist(DevicesGroups.COOL, -1) = False Then Exit Sub
         dg_table.AddRow()
         ' This runs before the title cell's write advances m_intRowIndex, so the recorded number
         ' is the title row itself.
@@ -58,7 +58,7 @@ Partial Public Class Settings
     ''' Reads LightSetting(0) through LightSetting(4), so that array needs at least five entries.
     ''' </summary>
     Private Sub AddLightSetting(ByRef dg_table As datagridTable)
-        If m_objDeviceManager.DeviceGroupExist(mobjSharedClasses.eDeviceGroup.LIGHT_SETTINGS, -1) = False Then Exit Sub
+        If m_objDeviceManager.DeviceGroupExist(DevicesGroups.LIGHT, -1) = False Then Exit Sub
         dg_table.AddRow()
         header_rows_list.Insert(increase(m_intHeaderRowIndex), m_intRowIndex)
         dg_table(increase(m_intRowIndex), 0, -1) = Language("SM_Light").ToString.ToUpper
@@ -133,7 +133,7 @@ Partial Public Class Settings
     ''' OnOffFanSetting.
     ''' </summary>
     Private Sub AddOnOffFansSetting(ByRef dg_table As datagridTable, FanNumber As ON_OFF_FAN)
-        If m_objDeviceManager.DeviceGroupExist(eDeviceGroup.ON_OFF_FAN_SETTING, FanNumber) = False Then Exit Sub
+        If m_objDeviceManager.DeviceGroupExist(DevicesGroups.ON_OFF_FAN, FanNumber) = False Then Exit Sub
         dg_table.AddRow()
         header_rows_list.Insert(increase(m_intHeaderRowIndex), m_intRowIndex)
         ' The title uses the member name with "Fan" removed. For example, a member named Fan2

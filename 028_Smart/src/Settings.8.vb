@@ -9,7 +9,7 @@ Partial Public Class Settings
 #Region "Curtain Setting"
     Private Sub AddCurtainsSetting(ByRef dg_table As DalnoMex.datagridTable, ByVal CurtainNumber As Curtains)
         Dim MVFan As MV_FAN
-        If m_objDeviceManager.DeviceGroupExist(DEVICE_GROUP.Curtains, CurtainNumber) Then
+        If m_objDeviceManager.DeviceGroupExist(DevicesGroups.CURTAIN_OPEN, CurtainNumber) Then
             dg_table.AddRow()
             ' Stores this header's row index at the next header slot. m_intRowIndex has to stay
             ' equal to the number of rows in dg_table, so every AddRow below is matched by one
@@ -60,7 +60,7 @@ Partial Public Class Settings
             End If
             ' The fan group is checked by fixed index, not by curtain, so every installed curtain
             ' gets this row when the fan exists.
-            If m_objDeviceManager.DeviceGroupExist(DEVICE_GROUP.multiVentilation_Fan, CShort(0)) Then
+            If m_objDeviceManager.DeviceGroupExist(DevicesGroups.MV_FAN, CShort(0)) Then
                 dg_table.AddRow()
                 MVFan = MV_FAN.Fan1
                 ' Removing "Fan" from the enum name leaves its number, e.g. Fan1 gives "1".
@@ -71,7 +71,7 @@ Partial Public Class Settings
 
                 dg_table(m_intRowIndex, 3) = Utilities.increase(m_intRowIndex)
             End If
-            If m_objDeviceManager.DeviceGroupExist(DEVICE_GROUP.multiVentilation_Fan, CShort(1)) Then
+            If m_objDeviceManager.DeviceGroupExist(DevicesGroups.MV_FAN, CShort(1)) Then
                 dg_table.AddRow()
                 MVFan = MV_FAN.Fan2
                 dg_table(m_intRowIndex, 0) = Language("SM_Minimum") & " " & Language("SM_Vent") & " " & Language("SM_Fan") & " " & MVFan.ToString().Replace("Fan", "")

@@ -16,7 +16,7 @@ Partial Public Class Settings
     ''' in column 2 and the row number in column 3.
     ''' </summary>
     Private Sub AddCurtainsSettingVer3(ByRef dg_table As datagridTable, ByVal CurtainNumber As Curtains)
-        If (m_objDeviceManager.DeviceGroupExist(DeviceGroupType.Analog_Output, CurtainNumber)) Then
+        If (m_objDeviceManager.DeviceGroupExist(DevicesGroups.CURTAIN_OPEN, CurtainNumber)) Then
             dg_table.AddRow()
             ' Records the heading row's index in header_rows_list so heading rows can be told
             ' apart from setting rows.
@@ -99,7 +99,7 @@ Partial Public Class Settings
 
             End Select
 
-            If (m_objDeviceManager.DeviceGroupExist(DeviceGroupType.MV_Fan, MV_FAN.Fan1)) Then
+            If (m_objDeviceManager.DeviceGroupExist(DevicesGroups.MV_FAN, MV_FAN.Fan1)) Then
                 dg_table.AddRow()
                 ' The label drops "Fan" from the enum name, so Fan1 shows as "1".
                 dg_table(m_intRowIndex, 0) = Language("SM_Minimum") & " " & Language("SM_Vent") & " " & Language("SM_Fan") & " " & MV_FAN.Fan1.ToString.Replace("Fan", "")
@@ -108,7 +108,7 @@ Partial Public Class Settings
                 dg_table(m_intRowIndex, 3) = increase(m_intRowIndex)
             End If
 
-            If (m_objDeviceManager.DeviceGroupExist(DeviceGroupType.MV_Fan, MV_FAN.Fan2)) Then
+            If (m_objDeviceManager.DeviceGroupExist(DevicesGroups.MV_FAN, MV_FAN.Fan2)) Then
                 dg_table.AddRow()
                 dg_table(m_intRowIndex, 0) = Language("SM_Minimum") & " " & Language("SM_Vent") & " " & Language("SM_Fan") & " " & MV_FAN.Fan2.ToString.Replace("Fan", "")
                 dg_table(m_intRowIndex, 1) = m_structSettings.CurtainSetting(CurtainNumber).Min_Vent_Pos7
@@ -148,7 +148,7 @@ Partial Public Class Settings
     ''' Adds one row only if the given on/off fan's device group exists.
     ''' </summary>
     Private Sub AddCurtainsOnOffFanSetting(ByRef dg_table As datagridTable, ByVal CurtainNumber As Curtains, ByVal OnOffFan As ON_OFF_FAN)
-        If (m_objDeviceManager.DeviceGroupExist(DeviceGroupType.On_Off_Fan, OnOffFan)) Then
+        If (m_objDeviceManager.DeviceGroupExist(DevicesGroups.ON_OFF_FAN, OnOffFan)) Then
             dg_table.AddRow()
             ' The label uses the enum name without "Fan", for example Fan5 shows as "5".
             dg_table(m_intRowIndex, 0) = Language("SM_Fan") & " " & OnOffFan.ToString.Replace("Fan", "")

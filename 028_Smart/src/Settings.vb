@@ -41,7 +41,7 @@ Partial Public Class Settings
         ' is configured as a plain sensor. The list therefore holds three or four entries, and the
         ' position of an entry is its selection index.
         m_listStrSensor3Combo.AddRange({Language("SM_Average"), Language("SM_Sensor") & " 1", Language("SM_Sensor") & " 2"})
-        If m_enumTemperatureSensor3Function = Temperature_Sensor_Functions.Sensor Then
+        If m_enumTemperatureSensor3Function = Global.Smart.TemperatureSensor3Function.AsTemperatureSensor3 Then
             m_listStrSensor3Combo.Add(Language("SM_Sensor") & " 3")
         End If
         m_strTempOn = Language("SM_Temperature") & " " & Language("SM_On")

@@ -10,7 +10,7 @@ Partial Public Class Settings
     ''' </summary>
     Private Sub AddVarFanSettingRows(ByRef dg_table As datagridTable)
         ' With no analog output set to VAR_FAN, no rows are added and none of the indexes move.
-        If m_listEnumAnalogOutputsFunctions.Contains(Settings.Analog_Outputs.VAR_FAN) = False Then
+        If m_listEnumAnalogOutputsFunctions.Contains(Analog_Outputs.VAR_FAN) = False Then
             Exit Sub
         End If
 

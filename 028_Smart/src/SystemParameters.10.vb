@@ -269,6 +269,16 @@ Partial Public Class SystemParameters
 
   End Sub
 
+  ''' <summary>
+  ''' The clock row is the only typed entry (the others are drop-down lists): a value that is no
+  ''' hh:mm time gets the last accepted value back.
+  ''' </summary>
+  Private Sub ValueValidationVer1(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
+    If dg_table(row_num, ParamNameColumn).ToString = "System.Time" AndAlso Not IsDate(dg_table(row_num, col_num)) Then
+      dg_table(row_num, col_num) = help_array(row_num, col_num)
+    End If
+  End Sub
+
   Public Overrides Function LoadChart(ByRef dg_table As DalnoMex.datagridTable, ByVal file_path As String, form_title As String) As Boolean
     Return True
   End Function
@@ -303,7 +313,7 @@ Public Class TestDisplayVersion
     End Sub
 
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As DalnoMex.datagridDisplay) As Boolean
-        dg_display.set_ColumnAlignment(1, DataGridViewContentAlignment.MiddleCenter)
+        dg_display.ColumnAlignment(1) = DataGridViewContentAlignment.MiddleCenter
         dg_display.TheDataGrid.ReadOnly = True
         Return True
 

@@ -21,7 +21,7 @@ Partial Public Class SystemParameters
         dg_table(m_intRowIndex, 3) = m_intRowIndex
         ' Each row advances m_intRowIndex exactly once through increase. Skipping or repeating
         ' that step puts the next row's cells on the wrong row.
-        define_grid_cell_combo(increase(m_intRowIndex), m_listStrTempCurve.Count, current_cell_type:="SM_Curve_Point", cell_data:=combo_rows)
+        define_grid_cell_combo(increase(m_intRowIndex), m_listStrTempCurve.Count, "SM_Curve_Point", combo_rows)
 
         '2014-04-06' 
         'line 2 var fan by
@@ -30,7 +30,7 @@ Partial Public Class SystemParameters
         dg_table(m_intRowIndex, 1) = m_listStrVarFanBy(m_structSystemParameters.Var_Fan_By)
         dg_table(m_intRowIndex, 2) = "System.Var_Fan_By"
         dg_table(m_intRowIndex, 3) = m_intRowIndex
-        define_grid_cell_combo(increase(m_intRowIndex), m_listStrVarFanBy.Count, current_cell_type:="SM_VarFanBy", cell_data:=combo_rows)
+        define_grid_cell_combo(increase(m_intRowIndex), m_listStrVarFanBy.Count, "SM_VarFanBy", combo_rows)
 
         'line 3 - Temp3_In_Out
         dg_table.AddRow()
@@ -38,7 +38,7 @@ Partial Public Class SystemParameters
         dg_table(m_intRowIndex, 1) = m_listStrTemp3_In_Out(m_structSystemParameters.Temp3_In_Out)
         dg_table(m_intRowIndex, 2) = "System.Temp3"
         dg_table(m_intRowIndex, 3) = m_intRowIndex
-        define_grid_cell_combo(increase(m_intRowIndex), m_listStrTemp3_In_Out.Count, current_cell_type:="SM_Temp_Sys", cell_data:=combo_rows)
+        define_grid_cell_combo(increase(m_intRowIndex), m_listStrTemp3_In_Out.Count, "SM_Temp_Sys", combo_rows)
 
         Dim intRealyNumber As RelaysNames
         Dim strHeader As String
@@ -63,7 +63,7 @@ Partial Public Class SystemParameters
                 listFromRelay = m_objRelayHelper.GetRelayOptionBYRelayNumber(intRealyNumber, m_enumSmartType, False)
 
                 dg_table(m_intRowIndex, 1) = m_objRelayHelper.GetDeviceIDString(intRealyNumber, dev_id, m_enumSmartType)
-                define_grid_cell_combo(increase(m_intRowIndex), listFromRelay.Count, current_cell_type:="RelayOption", cell_data:=combo_rows, list:=listFromRelay)
+                define_grid_cell_combo(increase(m_intRowIndex), listFromRelay.Count, "RelayOption", combo_rows, Nothing, listFromRelay)
                 ' increase has already moved past this row, so its index is m_intRowIndex - 1.
                 ' SortedList.Add throws on a duplicate key, so the list must be empty before this
                 ' method runs.
@@ -84,9 +84,9 @@ Partial Public Class SystemParameters
         ' option set.
         Select Case m_enumOriginalSmartType
             Case SmartType.Smart_3
-                define_grid_cell_combo(increase(m_intRowIndex), m_listAnalog1.Count, current_cell_type:="SM_Analog1_OutNoTriacNew", cell_data:=combo_rows)
+                define_grid_cell_combo(increase(m_intRowIndex), m_listAnalog1.Count, "SM_Analog1_OutNoTriacNew", combo_rows)
             Case SmartType.Smart_4_Ver_3
-                define_grid_cell_combo(increase(m_intRowIndex), m_listAnalog1.Count, current_cell_type:="SM_Analog1_Out", cell_data:=combo_rows)
+                define_grid_cell_combo(increase(m_intRowIndex), m_listAnalog1.Count, "SM_Analog1_Out", combo_rows)
         End Select
 
 
@@ -98,14 +98,14 @@ Partial Public Class SystemParameters
                 dg_table(m_intRowIndex, 1) = m_listAnalog2(m_structSystemParameters.Ana_Output2)
                 dg_table(m_intRowIndex, 2) = "System.AnalogOutput2"
                 dg_table(m_intRowIndex, 3) = m_intRowIndex
-                define_grid_cell_combo(increase(m_intRowIndex), m_listAnalog2.Count, current_cell_type:="SM_Analog2_Out_New", cell_data:=combo_rows)
+                define_grid_cell_combo(increase(m_intRowIndex), m_listAnalog2.Count, "SM_Analog2_Out_New", combo_rows)
             Case SmartType.Smart_4_Ver_3
                 dg_table.AddRow()
                 dg_table(m_intRowIndex, 0) = Language("SM_System_Table13")
                 dg_table(m_intRowIndex, 1) = m_listAnalog2(m_structSystemParameters.Ana_Output2)
                 dg_table(m_intRowIndex, 2) = "System.AnalogOutput2"
                 dg_table(m_intRowIndex, 3) = m_intRowIndex
-                define_grid_cell_combo(increase(m_intRowIndex), m_listAnalog2.Count, current_cell_type:="SM_Analog2_Out", cell_data:=combo_rows)
+                define_grid_cell_combo(increase(m_intRowIndex), m_listAnalog2.Count, "SM_Analog2_Out", combo_rows)
         End Select
 
 
@@ -116,7 +116,7 @@ Partial Public Class SystemParameters
         dg_table(m_intRowIndex, 1) = m_listStrm_History(m_structSystemParameters.History_Res)
         dg_table(m_intRowIndex, 2) = "System.History"
         dg_table(m_intRowIndex, 3) = m_intRowIndex
-        define_grid_cell_combo(increase(m_intRowIndex), m_listStrm_History.Count, current_cell_type:="SM_Hist_Res", cell_data:=combo_rows)
+        define_grid_cell_combo(increase(m_intRowIndex), m_listStrm_History.Count, "SM_Hist_Res", combo_rows)
 
         'line 19+2 Time
         dg_table.AddRow()
@@ -149,7 +149,7 @@ Partial Public Class SystemParameters
         dg_table(m_intRowIndex, 1) = m_listStrm_Empty_House(m_structSystemParameters.Empty_House)
         dg_table(m_intRowIndex, 2) = "System.Empty.House"
         dg_table(m_intRowIndex, 3) = m_intRowIndex
-        define_grid_cell_combo(increase(m_intRowIndex), m_listStrm_Empty_House.Count, current_cell_type:="SM_NO_YES", cell_data:=combo_rows)
+        define_grid_cell_combo(increase(m_intRowIndex), m_listStrm_Empty_House.Count, "SM_NO_YES", combo_rows)
 
 
         dg_table.AddRow()
@@ -157,7 +157,7 @@ Partial Public Class SystemParameters
         dg_table(m_intRowIndex, 1) = m_listStrTempUnit(m_structSystemParameters.Temp_Unit)
         dg_table(m_intRowIndex, 2) = "System.Temp_Unit"
         dg_table(m_intRowIndex, 3) = m_intRowIndex
-        define_grid_cell_combo(increase(m_intRowIndex), m_listStrTempUnit.Count, current_cell_type:="SM_Temp_Unit", cell_data:=combo_rows)
+        define_grid_cell_combo(increase(m_intRowIndex), m_listStrTempUnit.Count, "SM_Temp_Unit", combo_rows)
 
     End Sub
 

@@ -55,7 +55,7 @@ Partial Public Class SystemParameters
                 ' The I/O index passed is one less than the RelaysNames value. After an "&" row,
                 ' the ID linked here is the hidden relay's, since dvidDeviceID was overwritten
                 ' above.
-                m_objDeviceManager.ConnectDeviceToIO(dvidDeviceID.DeviceID, enumRelayName - 1, DeviceManager.IO_STATE.ENABLE)
+                m_objDeviceManager.ConnectDeviceToIO(dvidDeviceID.DeviceID, enumRelayName - 1, Global.DeviceManager.IO_STATE.ENABLE)
             End If
             intCounter += 1
         Next
@@ -136,7 +136,7 @@ Partial Public Class SystemParameters
                     End If
                 End If
                 ' After an "&" row, this links the hidden relay's device ID.
-                m_objDeviceManager.ConnectDeviceToIO(dvidDeviceID.DeviceID, enumRelayName - 1, DeviceManager.IO_STATE.ENABLE)
+                m_objDeviceManager.ConnectDeviceToIO(dvidDeviceID.DeviceID, enumRelayName - 1, Global.DeviceManager.IO_STATE.ENABLE)
             End If
             intCounter += 1
         Next
@@ -220,7 +220,7 @@ Partial Public Class SystemParameters
                     End If
                 End If
                 ' After an "&" row, this links the hidden relay's device ID.
-                m_objDeviceManager.ConnectDeviceToIO(dvidDeviceID.DeviceID, enumRelayName - 1, DeviceManager.IO_STATE.ENABLE)
+                m_objDeviceManager.ConnectDeviceToIO(dvidDeviceID.DeviceID, enumRelayName - 1, Global.DeviceManager.IO_STATE.ENABLE)
             End If
             intCounter += 1
         Next

@@ -74,7 +74,7 @@ Public Class ControlCalibration
         ' SM_Calibration7 for U909. Any other function leaves all row labels unset.
         Select Case m_enumSmartTemp3Function
 
-            Case DalnoMex.TemperatureSensor3Function.U676_Function
+            Case SolnoLio.cSmartTable.TemperatureSensor3Function.U676_Function
                 dg_display.Item(0, 0) = Language.Item("SM_Calibration0").ToString
                 dg_display.Item(1, 0) = Language.Item("SM_Calibration1").ToString
                 dg_display.Item(2, 0) = Language.Item("SM_Calibration6").ToString
@@ -83,7 +83,7 @@ Public Class ControlCalibration
                 dg_display.Item(5, 0) = Language.Item("SM_Calibration5").ToString
                 dg_display.Item(6, 0) = Language.Item("SM_Calibration8").ToString
 
-            Case DalnoMex.TemperatureSensor3Function.U909_Function
+            Case SolnoLio.cSmartTable.TemperatureSensor3Function.U909_Function
 
                 dg_display.Item(0, 0) = Language.Item("SM_Calibration0").ToString
                 dg_display.Item(1, 0) = Language.Item("SM_Calibration1").ToString
@@ -195,7 +195,7 @@ Public Class SmartCurve
     ''' <summary>
     ''' Fixed read offset passed to MyBase.ReadData for every curve read.
     ''' </summary>
-    Private CURVE_OFFSET As Integer = 3
+    Private CURVE_OFFSET As UShort = 3
 
 #End Region
 

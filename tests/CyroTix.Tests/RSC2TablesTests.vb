@@ -43,6 +43,7 @@ Public Class RSC2TablesTests
     ''' </summary>
     Private Function ReadHistory(ByVal objTable As SolnoLio.cHistoryTable, ByVal Command As Integer, ByVal RecordSize As Integer, ByVal Records As String, ByVal Count As Integer) As System.Data.DataTable
         Dim objPreferences As New SolnoLio.TablesPreferencesInitiator(Connect("controller 9 10 1 1 little", String.Format("history 9 {0} {1} {2}", Command, RecordSize, Records)))
+        objPreferences.DeviceID = 9
         objPreferences.EventManager = New DalnoMex.clsEventsManager
         objPreferences.LangCollection = New DalnoMex.LanguageCollection
         objTable.InitializeTable(objPreferences)
@@ -56,6 +57,7 @@ Public Class RSC2TablesTests
         Loop Until objTable.DoneReadProcess
         objSaver.Join()
         Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
         objTable.ConvertDataFromStructureToDataTable(objGrid)
         Return objGrid.GetDataTable
     End Function
@@ -111,6 +113,7 @@ Public Class RSC2TablesTests
             objTable.ConvertSettingHexStringToByteBuffer(strManual)
             objTable.CopyData(DalnoMex.DataDirection.Receive)
             Dim objGrid As New DalnoMex.datagridTable
+            objGrid.Initialize(New System.Data.DataTable)
             objTable.SetRowsAndColsNum()
             objTable.AddRowsAndColumnsToDatatable(objGrid)
             objTable.ConvertDataFromStructureToDataTable(objGrid)
@@ -147,6 +150,7 @@ Public Class RSC2TablesTests
             objTable.ConvertSettingHexStringToByteBuffer("000203")
             objTable.CopyData(DalnoMex.DataDirection.Receive)
             Dim objGrid As New DalnoMex.datagridTable
+            objGrid.Initialize(New System.Data.DataTable)
             objTable.SetRowsAndColsNum()
             objTable.AddRowsAndColumnsToDatatable(objGrid)
             objTable.ConvertDataFromStructureToDataTable(objGrid)

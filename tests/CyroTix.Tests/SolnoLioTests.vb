@@ -26,8 +26,8 @@ Public Class SolnoLioTests
         Dim records(71) As Byte
         records(0) = 7 : records(2) = 3 : records(18) = 125
         records(36) = 9
-        Dim objPreferences As New SolnoLio.TablesPreferencesInitiator(Connect("controller 9 23 2 22 little", "table 9 60 " & BitConverter.ToString(records).Replace("-", "")))
-        objPreferences.DeviceID = 9
+        Dim objPreferences As New SolnoLio.TablesPreferencesInitiator(Connect("controller 21 23 2 22 little", "table 21 60 " & BitConverter.ToString(records).Replace("-", "")))
+        objPreferences.DeviceID = 21
         objPreferences.EventManager = New DalnoMex.clsEventsManager
         objPreferences.LangCollection = New DalnoMex.LanguageCollection
         Dim objTable As New SolnoLio.PlatinumHistoryMortality
@@ -41,7 +41,7 @@ Public Class SolnoLioTests
         Dim objSaver As New Threading.Thread(AddressOf objTable.DequeueData)
         objSaver.Start()
         Do
-            Assert.True(objTable.ReadData(9, 0, 0))
+            Assert.True(objTable.ReadData(21, 0, 0))
             objTable.ProcessReceivedBlockOfData()
         Loop Until objTable.DoneReadProcess
         objSaver.Join()

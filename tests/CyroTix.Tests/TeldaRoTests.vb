@@ -54,7 +54,6 @@ Public Class TeldaRoTests
             Assert.Contains("written after", box.Text)
         Finally
             frm.Close()
-            DalnoMex.Utilities.CloseLogger()
         End Try
     End Sub
 End Class

@@ -1,0 +1,73 @@
+Public Class RalsatorTests
+
+    ''' <summary>
+    ''' The table preferences fields FeedCalibration takes by name.
+    ''' </summary>
+    Public Class FeedCalibrationPreferences
+        Public Table_Version As Integer = 5
+        Public NumberOfSilos As Byte = 2
+        Public LangCollection As New DalnoMex.LanguageCollection
+    End Class
+
+    Private Function ReadFeedCalibration(ByVal strHex As String, ByRef objGrid As DalnoMex.datagridTable) As Ralsator.FeedCalibration
+        Dim objTable As New Ralsator.FeedCalibration
+        objTable.InitializeTable(New FeedCalibrationPreferences)
+        objTable.ConvertSettingHexStringToByteBuffer(strHex)
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        objGrid = New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Return objTable
+    End Function
+
+    <Fact>
+    Public Sub FeedCalibrationShowsTheAmountsReadAndPacksAnEditedAmount()
+        ' Byte 0 is left empty; per silo: count method (0 pulse, 1 time), a pad byte, the amount
+        ' (Single). Silo 1: pulse, 1.5; silo 2: time, 2.25.
+        Dim strRead As String = "00" & "00" & "00" & "0000C03F" & "01" & "00" & "00001040"
+        Dim objGrid As DalnoMex.datagridTable = Nothing
+        Dim objTable As Ralsator.FeedCalibration = ReadFeedCalibration(strRead, objGrid)
+        Assert.Equal(1.5, CDbl(objGrid(2, 1)))
+        Assert.Equal(2.25, CDbl(objGrid(3, 1)))
+
+        ' Amount 2 edited to 3; the count methods come back from the combo cells as their index.
+        objGrid(3, 1) = 3
+        Dim objView As New System.Windows.Forms.DataGridView
+        objView.ColumnCount = 2
+        objView.Rows.Add("", 0)
+        objView.Rows.Add("", 1)
+        objView.Rows.Add("", 1.5)
+        objView.Rows.Add("", 3)
+        Dim objDisplay As New DalnoMex.datagridDisplay
+        objDisplay.Initialize(objView)
+        objTable.UpdateStruct(objGrid, objDisplay)
+        objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, strRead.Length))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
+        Assert.Equal("00" & "00" & "00" & "0000C03F" & "01" & "00" & "00004040", objTable.ConvertTableBufferToHexString)
+    End Sub
+
+    <Fact>
+    Public Sub FeedCalibrationRefusesAnAmountOutOfRange()
+        Dim objGrid As DalnoMex.datagridTable = Nothing
+        Dim objTable As Ralsator.FeedCalibration = ReadFeedCalibration("00" & "00" & "00" & "0000C03F" & "00" & "00" & "00001040", objGrid)
+        ' The range message is a modal box: close it as soon as it is shown.
+        Dim objTimer As New System.Windows.Forms.Timer With {.Interval = 200}
+        AddHandler objTimer.Tick, Sub()
+                                      For Each objForm As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
+                                          objForm.Close()
+                                      Next
+                                  End Sub
+        objTimer.Start()
+        objGrid(2, 1) = 1000
+        objTable.ValueValidation(2, 1, objGrid)
+        objTimer.Stop()
+        Assert.Equal(1.5, CDbl(objGrid(2, 1)))
+        ' A value inside the range stays.
+        objGrid(2, 1) = 999
+        objTable.ValueValidation(2, 1, objGrid)
+        Assert.Equal(999, CDbl(objGrid(2, 1)))
+    End Sub
+
+End Class

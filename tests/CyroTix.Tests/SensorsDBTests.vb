@@ -1,0 +1,107 @@
+Imports DalnoMex
+
+''' <summary>
+''' Sensors database upload (025 frmSensorsDBSetting, SensorsDBManager) against the service stand-in
+''' (stubs/SensorsDBService). The house is a cController holding real RSC2 tables, as the
+''' controller classes that build them are not in the build.
+''' </summary>
+Public Class SensorsDBTests
+
+    Private Class SensorsHouse
+        Inherits CyroTix.cController
+        Public Tables As New List(Of Object)
+        Public Sub New(ByVal Number As Integer, ByVal Type As ControllerType)
+            MyBase.New(Nothing)
+            SetPingData(Number, Type, 1, False)
+        End Sub
+        Public Overrides Function GetCollectNoneHistoryTablesList() As List(Of Object)
+            Return Tables
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' A fresh Tables.mdb whose PLATINUM_PLUS (23) sensors tables are RangeMode (uploaded or not)
+    ''' and Alarms (not uploaded); the house of the site is house 1 of that type.
+    ''' </summary>
+    Private Shared Function NewSite(ByVal RangeModeUploaded As Boolean) As SensorsHouse
+        modConsts.DBFolder = Path.Combine(Path.GetTempPath(), "sensors_" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+        Utilities.CreateMissingDatabases(modConsts.DBFolder)
+        Utilities.Command_on_database("INSERT INTO [23_SensorsTable] (table_name, UploadTable, TableOrder, TableSensorNames) VALUES ('RangeMode', " & If(RangeModeUploaded, 1, 0) & ", 1, 'Limits')", modConsts.DBFolder & "Tables.mdb")
+        Utilities.Command_on_database("INSERT INTO [23_SensorsTable] (table_name, UploadTable, TableOrder, TableSensorNames) VALUES ('Alarms', 0, 2, 'Alarm')", modConsts.DBFolder & "Tables.mdb")
+        Dim objHouse As New SensorsHouse(1, ControllerType.PLATINUM_PLUS)
+        CyroTix.modGlobals.mySite.Controllers.Clear()
+        CyroTix.modGlobals.mySite.AddController(objHouse)
+        CyroTix.modGlobals.Language = New LanguageCollection
+        Return objHouse
+    End Function
+
+    Private Shared Function TableBoxes(ByVal Form As CyroTix.frmSensorsDBSetting) As Dictionary(Of String, Windows.Forms.CheckBox)
+        Return Form.grpTables.Controls.OfType(Of Windows.Forms.CheckBox).ToDictionary(Function(c) c.Text)
+    End Function
+
+    <Fact>
+    Public Sub TablesChosenInTheFormStayChosenAfterReopening()
+        NewSite(False)
+        CyroTix.modGlobals.g_objSensorsDBManager = New SensorsDBManager.clsSensorsDBManager(New SensorsDBManager.SensorsDBSettings)
+        Using objForm As New CyroTix.frmSensorsDBSetting
+            objForm.Show()
+            Assert.False(TableBoxes(objForm)("RangeMode").Checked)
+            TableBoxes(objForm)("RangeMode").Checked = True
+            objForm.btnSave.PerformClick()
+        End Using
+        Using objForm As New CyroTix.frmSensorsDBSetting
+            objForm.Show()
+            Assert.True(TableBoxes(objForm)("RangeMode").Checked)
+            Assert.False(TableBoxes(objForm)("Alarms").Checked)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Uploads of a house whose RangeMode table is read from the controller stand-in, to the service
+    ''' stand-in; gives what the service received.
+    ''' </summary>
+    Private Shared Function Upload(ByVal Active As Boolean, ParamArray Times() As Date) As List(Of Integer)
+        Dim objHouse As SensorsHouse = NewSite(True)
+        Dim objTable As New RSC2_Tables.RangeModeBroiler
+        objTable.InitializeTable(New SolnoLio.TablesPreferencesInitiator(CollectTests.Connect("controller 1 23 1 1 little", "table 1 37 01640032000000000000000000")))
+        objTable.LangCollection = New LanguageCollection
+        objTable.TableName = "RangeMode"
+        objHouse.Tables.Add(objTable)
+
+        Dim objListener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        objListener.Start()
+        Dim strAddress As String = $"http://127.0.0.1:{CType(objListener.LocalEndpoint, Net.IPEndPoint).Port}/SensorsDB/"
+        objListener.Stop()
+        Dim objService As New SensorsDBService.ServerDAL("")
+        Dim listReceived As New List(Of Integer)
+        Using objHost = SensorsDBService.ServerDAL.Host(objService, strAddress)
+            Dim objSettings As New SensorsDBManager.SensorsDBSettings With {.ServiceAddress = strAddress, .FarmID = 7, .UploadInterval = COLLECT_RESULOTION.One_Hour}
+            Dim objManager As New SensorsDBManager.clsSensorsDBManager(objSettings)
+            objManager.EnableDisableUpload = Active
+            For Each dtTime In Times
+                objManager.UploadIfDue(dtTime)
+                listReceived.Add(objService.Received.Count)
+            Next
+            If objService.Received.Count > 0 Then
+                Dim dtValues As Data.DataTable = objService.GetLastRecords(7, 1).Tables.Cast(Of Data.DataTable).Single
+                Assert.Equal("RangeMode_1", dtValues.TableName)
+                Assert.Equal({"100", "50"}, dtValues.Rows.Cast(Of Data.DataRow).Skip(1).Select(Function(r) CStr(r(1))))
+                Assert.Empty(objService.GetLastRecords(7, 2).Tables)
+            End If
+        End Using
+        Return listReceived
+    End Function
+
+    <Fact>
+    Public Sub UploadAtTheChosenIntervalSendsTheChosenTablesValues()
+        ' Nothing before the hour is up; then the chosen table, once per hour.
+        Dim dtStart As Date = Now
+        Assert.Equal({0, 1, 1, 2}, Upload(True, dtStart.AddMinutes(30), dtStart.AddMinutes(61), dtStart.AddMinutes(62), dtStart.AddMinutes(125)))
+    End Sub
+
+    <Fact>
+    Public Sub WithUploadTurnedOffNothingIsSent()
+        Assert.Equal({0}, Upload(False, Now.AddDays(2)))
+    End Sub
+
+End Class
