@@ -5,7 +5,7 @@ Imports DalnoMex
 Imports SolnoLio
 
 Public Class AnalogSensors
-    Inherits Controller_403_Tables.AnalogSensors
+    Inherits Ralsator.AnalogSensors
 
     Public Sub New()
 

@@ -2,7 +2,7 @@ Imports DalnoMex
 
 Public Class AlarmSetting
     Inherits cPlatinumProTable
-    Private m_objSysAlarmSetting As Sys_Alarm_Setting
+    Private m_objSysAlarmSetting As Ralsator.Sys_Alarm_Setting
     Private m_objAlarmSettingParameters As AlarmSetting_Struct
 
     ''' <summary>

@@ -22,7 +22,7 @@ Public Class AlarmSettingNew
     End Structure
     Protected m_listStructAlarmSetting As New List(Of AlarmSetting_Struct)
 
-    Private m_objSysAlarmSetting As Sys_Alarm_Setting
+    Private m_objSysAlarmSetting As Ralsator.Sys_Alarm_Setting
 
     Private Structure combo_def
         Dim grid_row As Integer
@@ -159,7 +159,7 @@ Public Class AlarmSettingNew
         Next
 
         For row = 0 To header_rows_list.Count - 1
-            dg_display.SetRowAsHeader(header_rows_list(row))
+            dg_display.SetRowAsHeader(header_rows_list(row), 0)
         Next
         For row = 0 To Decimal_rows.Count - 1
             ' Format "0.0" shows one decimal place; for example, 21.25 shows as 21.3.

@@ -26,7 +26,7 @@ Public Class AlarmSettingTableVer4
     '    Declarations
     '-----------------------------
     Protected m_listStructAlarmSetting As New List(Of AlarmSetting_Struct)
-    Dim m_objSysAlarmSetting As Sys_Alarm_Setting
+    Dim m_objSysAlarmSetting As Ralsator.Sys_Alarm_Setting
     Private m_objAlarmSettingParameters As New AlarmSetting_Struct
 
     Dim header_rows() As Byte

@@ -19,7 +19,7 @@ Partial Public Class AlarmSettingTableVer5
     ''' Holds only the records the controller flagged IsDisplay = 1, in the order received.
     ''' </summary>
     Protected m_listStructAlarmSetting As New List(Of AlarmSetting_Struct)
-    Private m_objSysAlarmSetting As Sys_Alarm_Setting
+    Private m_objSysAlarmSetting As Ralsator.Sys_Alarm_Setting
     Private m_objAlarmSettingParameters As AlarmSetting_Struct
 
     Private Structure combo_def
@@ -162,7 +162,7 @@ Partial Public Class AlarmSettingTableVer5
         Next
         'setting the headers color
         For row As Integer = 0 To header_rows_list.Count - 1
-            dg_display.SetRowAsHeader(header_rows_list(row))
+            dg_display.SetRowAsHeader(header_rows_list(row), 0)
 
         Next
         'Setting Decimal in grid

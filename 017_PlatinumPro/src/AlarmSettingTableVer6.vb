@@ -16,7 +16,7 @@ Public Class AlarmSettingTableVer6
 
 
     Protected m_listStructAlarmSetting As New List(Of AlarmSetting_Struct)
-    Private m_objSysAlarmSetting As Sys_Alarm_Setting
+    Private m_objSysAlarmSetting As Ralsator.Sys_Alarm_Setting
     ''' <summary>
     ''' Fields are exchanged with the controller in the order Type, Num, Value, Title, IsDisplay.
     ''' The row field is the only one the converters never read or write; it holds the grid row

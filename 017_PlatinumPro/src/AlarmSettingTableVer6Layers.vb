@@ -10,7 +10,7 @@ Public Class AlarmSettingTableVer6Layers
     ''' </summary>
     Protected m_listStructAlarmSetting As New List(Of AlarmSetting_Struct)
 
-    Private m_objSysAlarmSetting As Sys_Alarm_Setting
+    Private m_objSysAlarmSetting As Ralsator.Sys_Alarm_Setting
     Private m_objAlarmSettingParameters As AlarmSetting_Struct
     Private header_rows() As Byte
     Private header_rows_list As New List(Of Integer)

@@ -21,7 +21,7 @@ Public Class AlarmSettingTableVer7
         Dim row As Byte
     End Structure
     Protected m_listStructAlarmSetting As New List(Of AlarmSetting_Struct)
-    Dim m_objSysAlarmSetting As Sys_Alarm_Setting
+    Dim m_objSysAlarmSetting As Ralsator.Sys_Alarm_Setting
     Dim m_objAlarmSettingParameters As AlarmSetting_Struct
     Dim header_rows As Byte()
     Dim header_rows_list As New List(Of Integer)

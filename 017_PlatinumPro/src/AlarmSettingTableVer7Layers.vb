@@ -10,7 +10,7 @@ Partial Public Class AlarmSettingTableVer7Layers
 
 
     Protected m_listStructAlarmSetting As New List(Of AlarmSetting_Struct)
-    Private m_objSysAlarmSetting As Sys_Alarm_Setting
+    Private m_objSysAlarmSetting As Ralsator.Sys_Alarm_Setting
     Private m_objAlarmSettingParameters As AlarmSetting_Struct
 
     Private header_rows() As Byte
@@ -151,7 +151,7 @@ Partial Public Class AlarmSettingTableVer7Layers
             Next
         Next
         For z1 = 0 To header_rows_list.Count - 1
-            dg_display.SetRowAsHeader(header_rows_list(z1))
+            dg_display.SetRowAsHeader(header_rows_list(z1), 0)
         Next
         ' Temperature, differential and the listed numeric types are shown with one decimal.
         For z1 = 0 To Decimal_rows.Count - 1

@@ -3,7 +3,7 @@ Public Class AlarmSettingTableVer8
     Inherits cPlatinumProTable
 
     Protected m_listStructAlarmSetting As New List(Of AlarmSetting_Struct)
-    Private m_objSysAlarmSetting As Sys_Alarm_Setting
+    Private m_objSysAlarmSetting As Ralsator.Sys_Alarm_Setting
     Private m_objAlarmSettingParameters As AlarmSetting_Struct
 
     Dim header_rows As Byte()

@@ -8,7 +8,7 @@ Public Class AlarmSettingTableVer8Layers
     Inherits cPlatinumProTable
 
     Protected m_listStructAlarmSetting As New List(Of AlarmSetting_Struct)  'List for all the read values 
-    Private m_objSysAlarmSetting As Sys_Alarm_Setting
+    Private m_objSysAlarmSetting As Ralsator.Sys_Alarm_Setting
     Private m_objAlarmSettingParameters As AlarmSetting_Struct
     Private header_rows As Byte()
     Private header_rows_list As New List(Of Integer)
@@ -86,11 +86,11 @@ Public Class AlarmSettingTableVer8Layers
             For i As Integer = 0 To m_intMaxAlarmsParameter - 1
 
                 m_objAlarmSettingParameters = New AlarmSetting_Struct
-                ElementConverterA(conv_buf, m_objAlarmSettingParameters.Type, receive, pointer)
-                ElementConverterA(conv_buf, m_objAlarmSettingParameters.Num, receive, pointer)
-                ElementConverterA(conv_buf, m_objAlarmSettingParameters.Value, receive, pointer)
-                ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, receive, pointer)
-                ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, receive, pointer)
+                ElementConverterA(conv_buf, m_objAlarmSettingParameters.Type, DataDirection.Receive, pointer)
+                ElementConverterA(conv_buf, m_objAlarmSettingParameters.Num, DataDirection.Receive, pointer)
+                ElementConverterA(conv_buf, m_objAlarmSettingParameters.Value, DataDirection.Receive, pointer)
+                ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, DataDirection.Receive, pointer)
+                ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.Receive, pointer)
                 ' Hidden records are dropped here, so the list and anything later sent from it
                 ' hold only displayed records.
                 If m_objAlarmSettingParameters.IsDisplay = 1 Then
@@ -114,11 +114,11 @@ Public Class AlarmSettingTableVer8Layers
         Try
             For i As Integer = 0 To m_listStructAlarmSetting.Count - 1
                 m_objAlarmSettingParameters = m_listStructAlarmSetting.Item(i)
-                ElementConverterA(conv_buf, m_objAlarmSettingParameters.Type, transmit, pointer)
-                ElementConverterA(conv_buf, m_objAlarmSettingParameters.Num, transmit, pointer)
-                ElementConverterA(conv_buf, m_objAlarmSettingParameters.Value, transmit, pointer)
-                ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, transmit, pointer)
-                ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, transmit, pointer)
+                ElementConverterA(conv_buf, m_objAlarmSettingParameters.Type, DataDirection.Transmit, pointer)
+                ElementConverterA(conv_buf, m_objAlarmSettingParameters.Num, DataDirection.Transmit, pointer)
+                ElementConverterA(conv_buf, m_objAlarmSettingParameters.Value, DataDirection.Transmit, pointer)
+                ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, DataDirection.Transmit, pointer)
+                ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.Transmit, pointer)
             Next
 
         Catch ex As Exception
@@ -162,7 +162,7 @@ Public Class AlarmSettingTableVer8Layers
             Next
         Next
         For i = 0 To header_rows_list.Count - 1
-            dg_display.SetRowAsHeader(header_rows_list(i))
+            dg_display.SetRowAsHeader(header_rows_list(i), 0)
         Next
         For i = 0 To Decimal_rows.Count - 1
             ' Temperature, difference and some number rows show one decimal.

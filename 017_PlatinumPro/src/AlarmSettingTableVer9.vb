@@ -24,12 +24,23 @@ Public Class AlarmSettingTableVer9
     End Structure
 
 #Region " Members "
+    ''' <summary>
+    ''' Row kind a record carries in Title.
+    ''' </summary>
+    Private Enum eAlarmTitleTypes As Short
+        AlarmLog = 0
+        ControllerSetting = 1
+        AlarmDialogs = 2
+        time = 3
+        Temperature = 4
+        difference = 5
+    End Enum
     '   Tybe
     '    0 – AL
     '    1 – PSI
     '    2 – T
     '    3 – Diff
-    Dim m_objSysAlarmSetting As Sys_Alarm_Setting
+    Dim m_objSysAlarmSetting As Ralsator.Sys_Alarm_Setting
 
 
     ''' <summary>
@@ -202,7 +213,7 @@ Public Class AlarmSettingTableVer9
             Next
         Next
         For i As Integer = 0 To header_rows_list.Count - 1
-            dg_display.SetRowAsHeader(header_rows_list(i))
+            dg_display.SetRowAsHeader(header_rows_list(i), 0)
         Next
 
         For i As Integer = 0 To Decimal_rows.Count - 1
@@ -493,8 +504,8 @@ Public Class AlarmSettingTableVer9
                                                 dg_table.Item(row, 0, -1) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
                                                 ' Time values are shown in h:m:s form; UpdateStruct
                                                 ' turns the edited text back into a number with
-                                                ' FromTimeToNum.
-                                                dg_table(row, 1, -1) = cpoFromNumToTime((m_listStructAlarmSetting(i).Value), "h:m:s")
+                                                ' FromTimeHHMMSS_ToNum.
+                                                dg_table(row, 1, -1) = FromNumToTime_sec(m_listStructAlarmSetting(i).Value)
                                                 .Item(row, 2, -1) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
                                                 .Item(row, 3, -1) = row
                                         End Select
@@ -506,19 +517,19 @@ Public Class AlarmSettingTableVer9
                                             Case ControllerType.HCFC_PlatinumExpress
                                                 dg_table.AddRow()
                                                 dg_table.Item(row, 0, -1) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
-                                                dg_table(row, 1, -1) = cpoFromNumToTime((m_listStructAlarmSetting(i).Value), "h:m:s")
+                                                dg_table(row, 1, -1) = FromNumToTime_sec(m_listStructAlarmSetting(i).Value)
                                                 .Item(row, 2, -1) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
                                                 .Item(row, 3, -1) = row
                                             Case ControllerType.Platinum_Q
                                                 dg_table.AddRow()
                                                 dg_table.Item(row, 0, -1) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
-                                                dg_table(row, 1, -1) = cpoFromNumToTime((m_listStructAlarmSetting(i).Value), "h:m:s")
+                                                dg_table(row, 1, -1) = FromNumToTime_sec(m_listStructAlarmSetting(i).Value)
                                                 .Item(row, 2, -1) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
                                                 .Item(row, 3, -1) = row
                                             Case Else
                                                 dg_table.AddRow()
                                                 dg_table.Item(row, 0, -1) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
-                                                dg_table(row, 1, -1) = cpoFromNumToTime((m_listStructAlarmSetting(i).Value), "h:m:s")
+                                                dg_table(row, 1, -1) = FromNumToTime_sec(m_listStructAlarmSetting(i).Value)
                                                 .Item(row, 2, -1) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
                                                 .Item(row, 3, -1) = row
                                         End Select
@@ -527,7 +538,7 @@ Public Class AlarmSettingTableVer9
                                     Case Else
                                         dg_table.AddRow()
                                         dg_table.Item(row, 0, -1) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
-                                        dg_table(row, 1, -1) = cpoFromNumToTime((m_listStructAlarmSetting(i).Value), "h:m:s")
+                                        dg_table(row, 1, -1) = FromNumToTime_sec(m_listStructAlarmSetting(i).Value)
                                         .Item(row, 2, -1) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
                                         .Item(row, 3, -1) = row
                                 End Select
@@ -717,7 +728,7 @@ Public Class AlarmSettingTableVer9
 
 
                         Case eAlarmTitleTypes.time
-                            m_objAlarmSettingParameters.Value = FromTimeToNum(CStr(dg_table.Item(m_objAlarmSettingParameters.row, 1, -1)))
+                            m_objAlarmSettingParameters.Value = FromTimeHHMMSS_ToNum(CStr(dg_table.Item(m_objAlarmSettingParameters.row, 1, -1)))
 
 
                         Case eAlarmTitleTypes.Temperature

@@ -33,7 +33,7 @@ Public Class AlarmSettingTableVer9Layers
     ''' Holds only the records received with IsDisplay = 1, in controller order.
     ''' </summary>
     Protected m_listStructAlarmSetting As New List(Of AlarmSetting_Struct)
-    Private m_objSysAlarmSetting As Sys_Alarm_Setting
+    Private m_objSysAlarmSetting As Ralsator.Sys_Alarm_Setting
     Private m_objAlarmSettingParameters As AlarmSetting_Struct
 
     Private header_rows() As Byte
@@ -208,27 +208,27 @@ Public Class AlarmSettingTableVer9Layers
                                         dg_table.AddRow()
                                         ' A "#" in the translated label becomes the 1-based
                                         ' instance number, so Num 0 shows as "1".
-                                        .set(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString).ToString.Replace("#", (m_objAlarmSettingParameters.Num + 1).ToString)
-                                        .set(grid_row, 1) = WeightToView(m_listStructAlarmSetting(i).Value, True)
+                                        .Item(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString).ToString.Replace("#", (m_objAlarmSettingParameters.Num + 1).ToString)
+                                        .Item(grid_row, 1) = WeightToView(m_listStructAlarmSetting(i).Value, True)
                                         ' The instance number is appended to the key so that
                                         ' several records of the same type get distinct keys.
-                                        .set(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString & " " & (m_objAlarmSettingParameters.Num + 1)
-                                        .set(grid_row, 3) = grid_row
+                                        .Item(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString & " " & (m_objAlarmSettingParameters.Num + 1)
+                                        .Item(grid_row, 3) = grid_row
 
                                     Case EnumAlarmSettingTableVer9_Layers.AlarmSetParameters_CalibrationWtPurge
                                         dg_table.AddRow()
-                                        .set(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
-                                        .set(grid_row, 1) = WeightToView(m_listStructAlarmSetting(i).Value, True)
-                                        .set(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
-                                        .set(grid_row, 3) = grid_row
+                                        .Item(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
+                                        .Item(grid_row, 1) = WeightToView(m_listStructAlarmSetting(i).Value, True)
+                                        .Item(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
+                                        .Item(grid_row, 3) = grid_row
 
                                     Case EnumAlarmSettingTableVer9_Layers.AlarmSetParameters_Type
                                         dg_table.AddRow()
-                                        .set(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString) & " " & (m_objAlarmSettingParameters.Num + 1)
-                                        .set(grid_row, 1) = String.Format(m_listStructAlarmSetting(i).Value, "0")
+                                        .Item(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString) & " " & (m_objAlarmSettingParameters.Num + 1)
+                                        .Item(grid_row, 1) = String.Format(m_listStructAlarmSetting(i).Value, "0")
 
-                                        .set(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString & " " & (m_objAlarmSettingParameters.Num + 1)
-                                        .set(grid_row, 3) = grid_row
+                                        .Item(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString & " " & (m_objAlarmSettingParameters.Num + 1)
+                                        .Item(grid_row, 3) = grid_row
 
                                     Case EnumAlarmSettingTableVer9_Layers.AlarmSetParameters_VoltageFrequenzyMaxTimeInEco, _
                                          EnumAlarmSettingTableVer9_Layers.AlarmSetParameters_VoltageFrequenzyMaxTimeInNonEco, _
@@ -237,14 +237,14 @@ Public Class AlarmSettingTableVer9Layers
                                          EnumAlarmSettingTableVer9_Layers.AlarmSetParameters_RunningSpeedMaxTimeInNonEco
 
                                         dg_table.AddRow()
-                                        .set(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
-                                        .set(grid_row, 1) = String.Format(m_listStructAlarmSetting(i).Value, "0:0.0")
+                                        .Item(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
+                                        .Item(grid_row, 1) = String.Format(m_listStructAlarmSetting(i).Value, "0:0.0")
 
-                                        .set(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
+                                        .Item(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
                                         ' These rows are formatted with one decimal in
                                         ' PrepareGridForDisplay.
                                         Decimal_rows.Insert(Utilities.increase(grid_row_1), grid_row)
-                                        .set(grid_row, 3) = grid_row
+                                        .Item(grid_row, 3) = grid_row
 
                                     ' This type and the enum value after it are shown as
                                     ' pressures. The label ends in " (PSI)" when the length unit
@@ -256,12 +256,12 @@ Public Class AlarmSettingTableVer9Layers
                                         If length_unit = LengthUnits.PSI Then
                                             END_STR = " (PSI)"
                                         End If
-                                        .set(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString) & END_STR
-                                        .set(grid_row, 1) = PsiToView(m_listStructAlarmSetting(i).Value)
-                                        .set(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
+                                        .Item(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString) & END_STR
+                                        .Item(grid_row, 1) = PsiToView(m_listStructAlarmSetting(i).Value)
+                                        .Item(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
                                         ' Pressure rows are formatted with two decimals.
                                         LongDecimal_rows.Insert(Utilities.increase(grid_row_2), grid_row)
-                                        .set(grid_row, 3) = grid_row
+                                        .Item(grid_row, 3) = grid_row
 
                                     Case EnumAlarmSettingTableVer9_Layers.AlarmSetParameters_CompressorR_DeltaOil,
                                          EnumAlarmSettingTableVer9_Layers.AlarmSetParameters_CompressorR_DeltaOil + 1
@@ -271,17 +271,17 @@ Public Class AlarmSettingTableVer9Layers
                                         If m_enumPlatinumType = ControllerType.Platinum_Maxi_World Or _
                                            m_enumPlatinumType = ControllerType.Platinum_Midi_World_C Then
                                             dg_table.AddRow()
-                                            .set(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
-                                            .set(grid_row, 1) = String.Format(m_listStructAlarmSetting(i).Value, "0")
-                                            .set(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
-                                            .set(grid_row, 3) = grid_row
+                                            .Item(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
+                                            .Item(grid_row, 1) = String.Format(m_listStructAlarmSetting(i).Value, "0")
+                                            .Item(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
+                                            .Item(grid_row, 3) = grid_row
                                         End If
                                     Case Else
                                         dg_table.AddRow()
-                                        .set(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
-                                        .set(grid_row, 1) = String.Format(m_listStructAlarmSetting(i).Value, "0")
-                                        .set(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
-                                        .set(grid_row, 3) = grid_row
+                                        .Item(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
+                                        .Item(grid_row, 1) = String.Format(m_listStructAlarmSetting(i).Value, "0")
+                                        .Item(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
+                                        .Item(grid_row, 3) = grid_row
 
                                 End Select
 
@@ -297,14 +297,14 @@ Public Class AlarmSettingTableVer9Layers
                                             ' Header rows get no key in column 2 and no row number
                                             ' in column 3. UpdateStruct has no Title 1 branch, so
                                             ' headers are never read back.
-                                            .set(grid_row, 0) = Language("AlarmSetParametersHeader_" & m_objAlarmSettingParameters.Type.ToString)
-                                            .set(grid_row, 1) = ""
+                                            .Item(grid_row, 0) = Language("AlarmSetParametersHeader_" & m_objAlarmSettingParameters.Type.ToString)
+                                            .Item(grid_row, 1) = ""
                                         End If
                                     Case Else
                                         dg_table.AddRow()
                                         header_rows_list.Insert(Utilities.increase(m_intRowIndexForHeader), grid_row)
-                                        .set(grid_row, 0) = Language("AlarmSetParametersHeader_" & m_objAlarmSettingParameters.Type.ToString)
-                                        .set(grid_row, 1) = ""
+                                        .Item(grid_row, 0) = Language("AlarmSetParametersHeader_" & m_objAlarmSettingParameters.Type.ToString)
+                                        .Item(grid_row, 1) = ""
                                 End Select
 
                             Case 2
@@ -312,13 +312,13 @@ Public Class AlarmSettingTableVer9Layers
                                     Case EnumAlarmSettingTableVer9_Layers.AlarmSetParameters_WeekDaysMode
 
                                         dg_table.AddRow()
-                                        .set(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
+                                        .Item(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
                                         ' The stored value is cast to WeekDays, and its name
                                         ' selects the translated text. The combo for this row
                                         ' offers the same 8 names.
-                                        .set(grid_row, 1) = Language("WeekDays_" & CType(m_objAlarmSettingParameters.Value, WeekDays).ToString)
-                                        .set(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
-                                        .set(grid_row, 3) = grid_row
+                                        .Item(grid_row, 1) = Language("WeekDays_" & CType(m_objAlarmSettingParameters.Value, WeekDays).ToString)
+                                        .Item(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
+                                        .Item(grid_row, 3) = grid_row
 
                                         ' The combo row list is read later by
                                         ' PrepareGridForDisplay to turn these cells into
@@ -329,10 +329,10 @@ Public Class AlarmSettingTableVer9Layers
                                          EnumAlarmSettingTableVer9_Layers.AlarmSetParameters_SuctionPressureRelated
 
                                         dg_table.AddRow()
-                                        .set(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
-                                        .set(grid_row, 1) = Language("PP_Related" & m_objAlarmSettingParameters.Value)
-                                        .set(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
-                                        .set(grid_row, 3) = grid_row
+                                        .Item(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
+                                        .Item(grid_row, 1) = Language("PP_Related" & m_objAlarmSettingParameters.Value)
+                                        .Item(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
+                                        .Item(grid_row, 3) = grid_row
 
 
                                         define_grid_cell_combo(grid_row, 2, "Related", combo_rows)
@@ -343,21 +343,21 @@ Public Class AlarmSettingTableVer9Layers
 
 
                                         dg_table.AddRow()
-                                        .set(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
-                                        .set(grid_row, 1) = Language("PP_Yes_No" & m_objAlarmSettingParameters.Value)
-                                        .set(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type
+                                        .Item(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
+                                        .Item(grid_row, 1) = Language("PP_Yes_No" & m_objAlarmSettingParameters.Value)
+                                        .Item(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type
 
-                                        .set(grid_row, 3) = grid_row
+                                        .Item(grid_row, 3) = grid_row
 
                                         define_grid_cell_combo(grid_row, 1, "COMBO_NO_YES", combo_rows)
 
 
                                     Case EnumAlarmSettingTableVer9_Layers.AlarmSetParameters_CompressorsOperationAccordingTo1h
                                         dg_table.AddRow()
-                                        .set(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
-                                        .set(grid_row, 1) = Language("PP_PerMinOrHour" & m_objAlarmSettingParameters.Value)
-                                        .set(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
-                                        .set(grid_row, 3) = grid_row
+                                        .Item(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
+                                        .Item(grid_row, 1) = Language("PP_PerMinOrHour" & m_objAlarmSettingParameters.Value)
+                                        .Item(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
+                                        .Item(grid_row, 3) = grid_row
 
                                         define_grid_cell_combo(grid_row, 1, "PerMinOrHour", combo_rows)
 
@@ -370,34 +370,34 @@ Public Class AlarmSettingTableVer9Layers
                                         ' on Maxi World and Midi World C.
                                         If m_enumPlatinumType = ControllerType.Platinum_Maxi_World Or m_enumPlatinumType = ControllerType.Platinum_Midi_World_C Then
                                             dg_table.AddRow()
-                                            .set(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
-                                            .set(grid_row, 1) = FromNumToTime(m_listStructAlarmSetting(i).Value)
-                                            .set(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
-                                            .set(grid_row, 3) = grid_row
+                                            .Item(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
+                                            .Item(grid_row, 1) = FromNumToTime(m_listStructAlarmSetting(i).Value)
+                                            .Item(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
+                                            .Item(grid_row, 3) = grid_row
                                         End If
                                     Case Else
                                         dg_table.AddRow()
-                                        .set(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
-                                        .set(grid_row, 1) = FromNumToTime(m_listStructAlarmSetting(i).Value)
-                                        .set(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
-                                        .set(grid_row, 3) = grid_row
+                                        .Item(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
+                                        .Item(grid_row, 1) = FromNumToTime(m_listStructAlarmSetting(i).Value)
+                                        .Item(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
+                                        .Item(grid_row, 3) = grid_row
                                 End Select
 
                             Case 4
                                 dg_table.AddRow()
-                                .set(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
-                                .set(grid_row, 1) = TempToView(m_listStructAlarmSetting(i).Value, True)
-                                .set(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
+                                .Item(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
+                                .Item(grid_row, 1) = TempToView(m_listStructAlarmSetting(i).Value, True)
+                                .Item(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
                                 Decimal_rows.Insert(Utilities.increase(grid_row_1), grid_row)
-                                .set(grid_row, 3) = grid_row
+                                .Item(grid_row, 3) = grid_row
 
                             Case 5
                                 dg_table.AddRow()
-                                .set(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
-                                .set(grid_row, 1) = DiffToView(m_listStructAlarmSetting(i).Value)
-                                .set(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
+                                .Item(grid_row, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
+                                .Item(grid_row, 1) = DiffToView(m_listStructAlarmSetting(i).Value)
+                                .Item(grid_row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
                                 Decimal_rows.Insert(Utilities.increase(grid_row_1), grid_row)
-                                .set(grid_row, 3) = grid_row
+                                .Item(grid_row, 3) = grid_row
 
                         End Select
 

@@ -274,7 +274,7 @@ Public Class AnalogSensorsTest
         Next
 
         'call the constructor for the chart
-        m_objChart = New Chart(form_title, file_path, TableCaption, CHART_TYPE.XY_Solid_stright_Line, 0)
+        m_objChart = New Chart(form_title, file_path, TableCaption, table_index.table_input_chart, 0)
         m_objChart.Language = LangCollection
         m_objChart.RealTimeData = True
         m_objChart.DataTable = l_objDataTable

@@ -1,7 +1,7 @@
 Imports DalnoMex
-Imports SolnoLio.cPlatinumProTable
+Imports PlatinumPro.cPlatinumProTable
 Public Class BirdScaleSettingBreeder
-    Inherits SolnoLio.cPlatinumProTable
+    Inherits PlatinumPro.cPlatinumProTable
 
     Public ScaleSetting As ScaleSetting_Struct
     ''' <summary>

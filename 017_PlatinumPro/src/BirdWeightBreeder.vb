@@ -1,5 +1,5 @@
 Imports SolnoLio
-Imports SolnoLio.cPlatinumProTable
+Imports PlatinumPro.cPlatinumProTable
 Imports DalnoMex
 Public Class BirdWeightBreeder
     Inherits cPlatinumProTable

@@ -134,6 +134,15 @@ Public Class GoldPlug
 End Class
 
 ''' <summary>
+''' Record of the wind calibration table (command 228), in buffer order.
+''' </summary>
+Friend Structure WindCalibration_Struct
+    Dim DeviceID As Byte
+    Dim Direction As Short
+    Dim Factor As Short
+End Structure
+
+''' <summary>
 ''' Single read-only row showing the wind direction and its factor.
 ''' </summary>
 Public Class WindCalibration

@@ -172,6 +172,10 @@ Public Class Time
         End Try
     End Sub
 
+    Public Overrides Sub ValueValidation(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
+
+    End Sub
+
     Private Function FromNumToDay(ByRef Day_Renamed As Byte) As String
         Return CStr(Me.Language("WeekDays_" & (CType(Day_Renamed, WeekDays).ToString)))
     End Function

@@ -25,7 +25,7 @@ Public Class FeedInventory : Inherits cPlatinumProTable
 
     Private _WeekOfFlock As WeekOfFlock
 
-    Private m_objActiveFeedBin As ActiveSilo
+    Private m_objActiveFeedBin As Ralsator.ActiveSilo
 
     Public Overrides ReadOnly Property DownGridProperties As DalnoMex.GridProperties
         Get

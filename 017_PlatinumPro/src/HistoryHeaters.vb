@@ -117,7 +117,7 @@ Public Class HistoryHeaters
         Dim local_dt As New DataTable
         local_dt = dg_table.GetDataTable.Copy
 
-        m_objChart = New Chart(local_dt, form_title, file_path, TableCaption, ChartTemplateIndex.Heaters, 0)
+        m_objChart = New Chart(local_dt, form_title, file_path, TableCaption, table_index.HistoryHeaters, 0)
         m_objChart.Language = LangCollection
         m_objChart.Y_ValueType = Dundas.Charting.WinControl.ChartValueTypes.Time
         m_objChart.AllowUpdateChart = False

@@ -136,7 +136,7 @@ Public Class HistoryRadiantHeaters
         ' The chart works on a copy, so it never changes the grid's table.
         local_dt = dg_table.GetDataTable.Copy
 
-        m_objChart = New Chart(local_dt, form_title, file_path, TableCaption, ChartTemplateIndex.RadiantHeater, 0)
+        m_objChart = New Chart(local_dt, form_title, file_path, TableCaption, table_index.HistoryRadiantHeaters, 0)
         m_objChart.Language = LangCollection
         m_objChart.Y_ValueType = Dundas.Charting.WinControl.ChartValueTypes.Time
         m_objChart.AllowUpdateChart = False

@@ -268,7 +268,7 @@ Public Class HistoryScalesBroNew
 
         dt_temp_table = dg_table.GetDataTable.Copy
 
-        m_objChart = New Chart(dt_temp_table, form_title, file_path, TableCaption, GraphTypes.Grain, 0)
+        m_objChart = New ZalviNo.Chart(dt_temp_table, form_title, file_path, TableCaption, table_index.ScaleHistory, 0)
 
 
         m_objChart.Language = LangCollection

@@ -62,14 +62,14 @@ Public Class HistoryViewItemsDefinition
 		End Get
 	End Property
 
-	WriteOnly Property TempConvertor() As modConsts.ValueConvertor
-		Set(ByVal value As modConsts.ValueConvertor)
+	WriteOnly Property TempConvertor() As Controller_406_Tables.modConsts.ValueConvertor
+		Set(ByVal value As Controller_406_Tables.modConsts.ValueConvertor)
 			Dim table_Struct_temp As HistoryViewItemsDefinition_Struct
 			' Each record of the matching group is replaced at the same index, so the list keeps
 			' its order and stays in step with the two name lists.
 			For k As Integer = 0 To m_objHistoryViewSelectedItems.Count - 1
 				Select Case m_objHistoryViewSelectedItems(k).ItemTypeGroup
-					Case modConsts.HISTORY_VIEW_ITEMS_GROUP.TEMPERATURE
+					Case Controller_406_Tables.modConsts.HISTORY_VIEW_ITEMS_GROUP.TEMPERATURE
 						table_Struct_temp = m_objHistoryViewSelectedItems(k)
 						table_Struct_temp.SetConvertor(value)
 						m_objHistoryViewSelectedItems.RemoveAt(k)
@@ -79,12 +79,12 @@ Public Class HistoryViewItemsDefinition
 		End Set
 	End Property
 
-	WriteOnly Property FeedConvertor() As modConsts.ValueConvertor
-		Set(ByVal value As modConsts.ValueConvertor)
+	WriteOnly Property FeedConvertor() As Controller_406_Tables.modConsts.ValueConvertor
+		Set(ByVal value As Controller_406_Tables.modConsts.ValueConvertor)
 			Dim table_Struct_temp As HistoryViewItemsDefinition_Struct
 			For k As Integer = 0 To m_objHistoryViewSelectedItems.Count - 1
 				Select Case m_objHistoryViewSelectedItems(k).ItemTypeGroup
-					Case modConsts.HISTORY_VIEW_ITEMS_GROUP.FEED
+					Case Controller_406_Tables.modConsts.HISTORY_VIEW_ITEMS_GROUP.FEED
 						table_Struct_temp = m_objHistoryViewSelectedItems(k)
 						table_Struct_temp.SetConvertor(value)
 						m_objHistoryViewSelectedItems.RemoveAt(k)
@@ -94,12 +94,12 @@ Public Class HistoryViewItemsDefinition
 		End Set
 	End Property
 
-	WriteOnly Property TimeConvertor() As modConsts.ValueConvertor
-		Set(ByVal value As modConsts.ValueConvertor)
+	WriteOnly Property TimeConvertor() As Controller_406_Tables.modConsts.ValueConvertor
+		Set(ByVal value As Controller_406_Tables.modConsts.ValueConvertor)
 			Dim table_Struct_temp As HistoryViewItemsDefinition_Struct
 			For k As Integer = 0 To m_objHistoryViewSelectedItems.Count - 1
 				Select Case m_objHistoryViewSelectedItems(k).ItemTypeGroup
-					Case modConsts.HISTORY_VIEW_ITEMS_GROUP.TIME
+					Case Controller_406_Tables.modConsts.HISTORY_VIEW_ITEMS_GROUP.TIME
 						table_Struct_temp = m_objHistoryViewSelectedItems(k)
 						table_Struct_temp.SetConvertor(value)
 						m_objHistoryViewSelectedItems.RemoveAt(k)
@@ -109,12 +109,12 @@ Public Class HistoryViewItemsDefinition
 		End Set
 	End Property
 
-	WriteOnly Property WODConvertor() As modConsts.ValueConvertor
-		Set(ByVal value As modConsts.ValueConvertor)
+	WriteOnly Property WODConvertor() As Controller_406_Tables.modConsts.ValueConvertor
+		Set(ByVal value As Controller_406_Tables.modConsts.ValueConvertor)
 			Dim table_Struct_temp As HistoryViewItemsDefinition_Struct
 			For k As Integer = 0 To m_objHistoryViewSelectedItems.Count - 1
 				Select Case m_objHistoryViewSelectedItems(k).ItemTypeGroup
-					Case modConsts.HISTORY_VIEW_ITEMS_GROUP.WOD
+					Case Controller_406_Tables.modConsts.HISTORY_VIEW_ITEMS_GROUP.WOD
 						table_Struct_temp = m_objHistoryViewSelectedItems(k)
 						table_Struct_temp.SetConvertor(value)
 						m_objHistoryViewSelectedItems.RemoveAt(k)

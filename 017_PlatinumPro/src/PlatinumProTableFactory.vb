@@ -34,6 +34,18 @@ Public Class PlatinumProTableFactory
     Protected His_PaltinumType As ControllerType
 
     ''' <summary>
+    ''' The type is set before the map is filled, as the Installation keys depend on it.
+    ''' </summary>
+    Public Sub New(ByVal PlatinumType As ControllerType, ByVal MemoryVersion As TableVersion, ByVal Setting As cProgramConfigData)
+        m_enumPaltinumType = PlatinumType
+        His_PaltinumType = PlatinumType
+        m_intMemoryVersion = CShort(MemoryVersion)
+        m_Setting = Setting
+        m_objTablesMenusFunctions = New SortedList(Of String, Action)
+        SetTablesMenuFunctionsPointers()
+    End Sub
+
+    ''' <summary>
     ''' Returns a new table for the menu and entry, or Nothing when the key is unknown or the
     ''' current controller type and memory version have no table for that entry.
     ''' </summary>

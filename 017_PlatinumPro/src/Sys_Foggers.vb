@@ -8,7 +8,7 @@ Public Class Sys_Foggers
     Inherits cPlatinumProTable
 
 
-    Public m_structFoggers As Sys_Foggers_Struct
+    Public m_structFoggers As Ralsator.Sys_Foggers_Struct
     Public m_structFoggers_New As Sys_Foggers_Struct_Ver2
 
     Public Sub New()

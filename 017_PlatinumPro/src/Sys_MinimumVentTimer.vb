@@ -4,7 +4,7 @@ Imports DalnoMex
 Imports SolnoLio
 Public Class Sys_MinimumVentTimer
     Inherits cPlatinumProTable
-    Public m_structMinVent As Sys_MinVent_Struct
+    Public m_structMinVent As Ralsator.Sys_MinVent_Struct
 
     Const ARRAY_SIZE As Byte = 5
     Dim curtains(ARRAY_SIZE - 1) As Byte

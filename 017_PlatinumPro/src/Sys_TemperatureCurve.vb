@@ -10,7 +10,7 @@ Imports DalnoMex
 Public Class Sys_TemperatureCurve   'page : 1 , Command : 101 ;
     Inherits cPlatinumProTable
 
-    Public m_structSysTempCurve As Sys_TempCurve_Struct
+    Public m_structSysTempCurve As Ralsator.Sys_TempCurve_Struct
     ''' <summary>
     ''' Linked heater tables. Each stays Nothing until InitializeTable or a write-only property sets
     ''' it; the cycle heater can only be set by InitializeTable. TransmitData skips any that are

@@ -27,7 +27,7 @@ End Structure
 Public Class EmergencyStatus
     Inherits cPlatinumProTable
     Private emerg As EmergencyStatus_Struct
-    Private _EmergencyCardsData As Relay_Card_Info
+    Private _EmergencyCardsData As Ralsator.modConsts.Relay_Card_Info
 
     Public Property EmergencyCardsData() As Object
         Get

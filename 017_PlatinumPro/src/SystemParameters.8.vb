@@ -82,7 +82,7 @@ Partial Public Class SystemParameters
 
             ' Zone inlet rows are added only on group controller models. Other models end after
             ' the attic section.
-            If m_enumPlatinumType = ControllerPlatinum.PlatinumBoxType.Gruper_Digital Or m_enumPlatinumType = ControllerPlatinum.PlatinumBoxType.Gruper_Analgoue Then
+            If m_enumPlatinumType = ControllerType.Gruper_Digital Or m_enumPlatinumType = ControllerType.Gruper_Analgoue Then
 
                 UpdateZoneInletSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
 
@@ -164,7 +164,7 @@ Partial Public Class SystemParameters
             Decimal_rows.Insert(increase(Decimal_row_index), row_num)
             .Item(row_num, 3) = increase(row_num)
 
-            If m_enumPlatinumType = ControllerPlatinum.PlatinumBoxType.Gruper_Digital Or m_enumPlatinumType = ControllerPlatinum.PlatinumBoxType.Gruper_Analgoue Then
+            If m_enumPlatinumType = ControllerType.Gruper_Digital Or m_enumPlatinumType = ControllerType.Gruper_Analgoue Then
 
                 UpdateZoneInletSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
 

@@ -22,11 +22,11 @@ Partial Public Class SystemParameters
     Protected m_objSys_VentAndCurtainLevelsTableVer5 As Sys_VentAndCurtainLevelsTableVer5
     Protected m_objSys_VentAndCurtainLevelsTableVer7 As Sys_VentAndCurtainLevelsTableVer7
     Protected m_objSys_Light As Sys_Light
-    Protected m_objFeedQuantityUpdate As FeedQuantityUpdate
+    Protected m_objFeedQuantityUpdate As Ralsator.FeedQuantityUpdate
     Protected m_objFeedQuantity As Sys_NewFeedInventory
-    Protected m_objActiveSilo As ActiveSilo
+    Protected m_objActiveSilo As Ralsator.ActiveSilo
     Protected m_objSys_EmergencySet As Sys_EmergencySet
-    Protected m_objSys_Alarm_Setting As Sys_Alarm_Setting
+    Protected m_objSys_Alarm_Setting As Ralsator.Sys_Alarm_Setting
     Protected m_objSys_CO2 As Object
     Protected m_objSys_CO2_STD As Sys_CO2_STD
     Protected m_objSys_Ammonia_Pre As Sys_Ammonia_Pre

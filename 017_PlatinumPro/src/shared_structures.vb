@@ -71,6 +71,14 @@ Friend Structure MinMaxLevelDay_Struct
 End Structure
 
 <StructLayout(LayoutKind.Sequential, Pack:=1, CharSet:=CharSet.Ansi)> _
+Friend Structure Tunnel_Struct
+    Dim LowTarget As Single
+    Dim HighTarget As Single
+    Dim LowAlarm As Single
+    Dim HighAlarm As Single
+End Structure
+
+<StructLayout(LayoutKind.Sequential, Pack:=1, CharSet:=CharSet.Ansi)> _
 Friend Structure Attic_Struct
     Dim LowTarget As Single
     Dim HighTarget As Single

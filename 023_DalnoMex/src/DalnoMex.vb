@@ -118,6 +118,14 @@ Public Enum ConfigurationType
     Hardware
     Program
     IOMap
+    System_Config
+    TunnelFan
+    ' Names of the Platinum Pro configurator (017/025).
+    HardwareConfiguration = Hardware
+    ProgramConfiguration = Program
+    ControllerInstall = Program
+    IOMapping = IOMap
+    IO_Map = IOMap
 End Enum
 Public Enum DataToCollect
     MainScreen

@@ -103,6 +103,38 @@ Public Enum EnumAlarmSettingTableVer8
     POTENTIOMETER_ALARM_ALLOW_TO_TIME
 
     ENDLIST
+    ' Members the Platinum Pro alarm tables (017 AlarmSettingTableVer8.vb) name; their values follow ENDLIST.
+    MainTimeRange1_Start
+    BathTimeRange1_Start
+    PulldowmTimeMin
+    OilHeaterMax_VELVONO
+    MotorTempMain_VELVONO
+    OilTempMain_VELVONO
+    PulldowmTimeMax
+    MainSignalDifferential_ON_OFF
+    MaxPressureDrop
+    CondenserTemp_High
+    HPSwitchSignal
+    AirFlowDrop
+    MainLowSP
+    MainHighSP
+    Level_Controller_Difference
+    MainSignalDifferential_ON_OFF_Sub_Header
+    MainSignalDifferential_ON_OFF_Sub_Header_For_PLATINUM_LINE_WIT
+    MotorSafety_Sub_header
+    OilReturnStartTime
+    ProductErrorActiveAlarm
+    WeekDayScheduleStart
+    MainTimeHeader
+    BathTimeHeader
+    SuctionPressure_Blockage
+    LLSV360SignalStartTime
+    MainRestoreTime1
+    MainRestoreTime2
+    MainRestoreTime3
+    WeekDayScheduleEnd
+    ProductCutStartTime
+    BathCutStartTime
 End Enum
 
 ''' <summary>
@@ -201,6 +233,29 @@ Public Enum EnumAlarmSettingTableVer8_Layers
     POTENTIOMETER_ALARM_ALLOW_TO_TIME
 
     ENDLIST
+    ' Members the Platinum Pro alarm tables (017 AlarmSettingTableVer8Layers.vb) name; their values follow ENDLIST.
+    ISR_FLOAT
+    INT
+    PREV_NUM
+    NUM_0
+    NUM_1
+    ISR_SUM_DELTA_OIL
+    TARGET_DP_TV_NUM
+    FLOAT_1
+    PSI_FLOAT
+    PSI_ISR_FLOAT
+    PREV_NUM_PLP
+    NUM_PLP
+    NO_COMBO
+    DAY
+    FROM_RELAY
+    TO_RELAY
+    ENABLE
+    NumIsrPlp
+    AFTER_TIME_NumCompLastHour
+    PER_MIN_OR_HOUR
+    DELAY_TIL_RUN
+    CRITICAL_DELAY_TIL_RUN
 End Enum
 
 ''' <summary>
@@ -309,6 +364,80 @@ Public Enum EnumAlarmSettingTableVer9
     ''' </summary>
     ENDLIST
 
+    ' Members the Platinum Pro alarm tables (017 AlarmSettingTableVer9.vb) name; their values follow ENDLIST.
+    AIn_GWA
+    DIn_GWA
+    AOut_GWA
+    AIn_ProgramParameter
+    DIn_ProgramParameter
+    Freeze
+    Defrost_cycle_time
+    MOP_Suction_AI
+    AOut_ProgramParameter
+    DOut_ProgramParameter
+    Load_Sheddings
+    ProgramParameterforAlarm
+    AngleValve1Or2
+    TD1_Minus_TD2
+    Min_Temp
+    Max_Temp
+    Set_temp_diff
+    Prv_Set_Point
+    Slave_Relay_Status
+    MIX_Relay1_Status
+    Aux_Relay2_Status
+    Injection_Method
+    EnIn_Injection_Method
+    EnIn_Application_Type
+    Disable_on_Alarm
+    Disable_on_Standby
+    Open_Soleniod
+    open_discharge_temp_override
+    Disable_Ash
+    Discharge_socket
+    MIX_Enable
+    Aux_Enable
+    Use_Slave_Analog_Inputs
+    Disable_on_shutdown
+    Disable_on_comp_off
+    log_DLT_pressure_supp_menu
+    DLT_menu_pressure_suppression_option
+    Prv_On_Requires_Pumpdown
+    Use_prv_during_shutdown
+    CancelSafetyRelayAlarm
+    StartUp_Time_change_zone
+    Compresser_Type1
+    WeekDay1
+    WeekDay2
+    WeekDay3
+    WeekDay4
+    Cond_type
+    FROST_DURETION
+    TOP_TEMP_TIME
+    TOP_PRESSURE_TIME
+    DELAY_ON_ALARM_TIME
+    H_P_LP_OL_Time
+    FAN_START_DELAY
+    FAN_STOP_DELAY
+    Aout_Offset
+    AOutMin
+    AOutMax
+    SEN_2_MIN
+    SEN_2_MAX
+    SEN_3_MIN
+    SEN_3_MAX
+    DOutMin
+    DOutMax
+    AIn_User_Def_Min
+    AIn_User_Def_Max
+    AIn_GWA_Min
+    AIn_GWA_Max
+    MIN_TEMP_SENSOR_1
+    MAX_TEMP_SENSOR_1
+    TRANS_TYPE
+    pulse_minimum_ON_Time
+    initial_opening
+    GWA_Choice
 End Enum
 
 ''' <summary>
@@ -412,4 +541,25 @@ Public Enum EnumAlarmSettingTableVer9_Layers
 
     ENDLIST
 
+    ' Members the Platinum Pro alarm tables (017 AlarmSettingTableVer9Layers.vb) name; their values follow ENDLIST.
+    AlarmSetParameters_CalibrationWtVacuum
+    AlarmSetParameters_CalibrationWtPurge
+    AlarmSetParameters_Type
+    AlarmSetParameters_VoltageFrequenzyMaxTimeInEco
+    AlarmSetParameters_VoltageFrequenzyMaxTimeInNonEco
+    AlarmSetParameters_DevicesCommProtectionTimeout
+    AlarmSetParameters_RunningSpeedMaxTimeIn
+    AlarmSetParameters_RunningSpeedMaxTimeInNonEco
+    AlarmSetParameters_LowVoltage
+    AlarmSetParameters_CompressorR_DeltaOil
+    AlarmSetParameters_UnitControlStartupTime
+    AlarmSetParameters_WeekDaysMode
+    AlarmSetParameters_Related_Number_Of_Sections
+    AlarmSetParameters_SuctionPressureRelated
+    AlarmSetParameters_DefaultOrHotLine
+    AlarmSetParameters_AmbientCompensation
+    AlarmSetParameters_VoltageFrequenzyMaxActive
+    AlarmSetParameters_CPHEOutOfWorkingEnvelopeActivation
+    AlarmSetParameters_CompressorsOperationAccordingTo1h
+    AlarmSetParameters_UnitControlShutdownTime
 End Enum

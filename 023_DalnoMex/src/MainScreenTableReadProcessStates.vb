@@ -54,4 +54,11 @@ Public Enum MainScreenTableReadProcessStates As Integer
 
     TERMINATE_CYROTIX
 
+    ' What a controller of 025 gives back from ReadAndDisplayMainScreenData.
+    DisplayTable = READ_OK
+    ReadMainScreenSucceeded = READ_OK
+    ReadTableFailed = READ_ERROR
+    ReadMainScreenFailed = READ_ERROR
+    ReadMainScreenDisplayFailed = PARSING_MAIN_SCREEN_DATA_ERROR
+    DisplayCommunicationError = NETWORK_FAILURE
 End Enum

@@ -5,4 +5,6 @@ Public Enum RSC2_TYPES As Byte
     BROILER = 10
     BREEDER = 11
     TURKEY = 12
+    RSC2BROILER = BROILER
+    RSC2BREEDER = BREEDER
 End Enum

@@ -13,4 +13,7 @@ Public Enum ScaleMode
     ' Names the Ralsator (019) tables use.
     ENUM_DUAL_SCALE = SEXED
     ENUM_DEFINED_IN_SETTINGS = UN_KNOWN
+    ' Single-sex flocks of the Platinum Pro scale settings (017 BirdScaleSetting).
+    Males = 3
+    Females = 4
 End Enum

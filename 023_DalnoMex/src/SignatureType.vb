@@ -12,4 +12,11 @@ Public Enum SignatureType
     ''' No slot of its own: cSignature appends the signature after the ones read before.
     ''' </summary>
     Last = NONE
+    ' Names of the Platinum Pro configurator (017/025).
+    ControllerSystem = System
+    ControllerProgramConfig = Program
+    IoMap = DeviceMap
+    Curve = 4
+    Cooling = 5
+    Configuration = 6
 End Enum

@@ -11,6 +11,11 @@ Public Enum LengthUnits
     ' Names of the pig setup (007).
     meter_Pig = METERIC
     feet_pig = NON_METRIC
+    ' Names the PlatinumPro (017) alarm tables use: a non-metric length unit shows pressure in psi.
+    PSI = NON_METRIC
+    English = NON_METRIC
+    US_Adapted = NON_METRIC
+    Inch = NON_METRIC
 End Enum
 
 Public Enum PressureUnits

@@ -205,6 +205,39 @@ Public Class datagridTable
         Return Utilities.GetValueFromGridByName(Me, param_name)
     End Function
 
+    ''' <summary>
+    ''' The row named param_name (see Utilities.GetRowNumFromGridByName).
+    ''' </summary>
+    Public Function GetRowNumFromGridByName(ByVal param_name As String) As Object
+        Return Utilities.GetRowNumFromGridByName(Me, param_name)
+    End Function
+
+    ' More names the PlatinumPro (017) tables use for Item.
+    Public Property m_struct_cell(ByVal rownum As Integer, ByVal colnum As Integer) As Object
+        Get
+            Return Item(rownum, colnum)
+        End Get
+        Set(ByVal v As Object)
+            Item(rownum, colnum) = v
+        End Set
+    End Property
+    Public Property m_data(ByVal rownum As Integer, ByVal colnum As Integer) As Object
+        Get
+            Return Item(rownum, colnum)
+        End Get
+        Set(ByVal v As Object)
+            Item(rownum, colnum) = v
+        End Set
+    End Property
+    Public Property GridCellValue(ByVal rownum As Integer, ByVal colnum As Integer) As Object
+        Get
+            Return Item(rownum, colnum)
+        End Get
+        Set(ByVal v As Object)
+            Item(rownum, colnum) = v
+        End Set
+    End Property
+
     Default Public Property Item(ByVal rownum As Integer, ByVal colnum As Integer, Optional ByVal InsertPos As Integer = -1) As Object
         Get
             Item = dt.Rows(rownum)(colnum)

@@ -36,11 +36,15 @@ Public Enum ErrorSeverity As Byte
     NoError = 0
 End Enum
 
-''' <summary>
-''' A device of a house as the Platinum family lists them.
-''' </summary>
-Public Class BaseDevice
-    Public Name As String
-    Public Number As Integer
-    Public TypeOfIO As TypeOfIO
-End Class
+Namespace Global
+
+    ''' <summary>
+    ''' A device of a house as the Platinum family lists them (global: an Imports line names it).
+    ''' </summary>
+    Public Class BaseDevice
+        Public Name As String
+        Public Number As Integer
+        Public TypeOfIO As DalnoMex.TypeOfIO
+    End Class
+
+End Namespace

@@ -191,6 +191,7 @@ Namespace Global.SensorsDBManager
                 ' As a table is shown: its buffer into its values, then the values into a grid table.
                 objTable.CopyData(DataDirection.Receive)
                 Dim dgTable As New datagridTable
+                dgTable.Initialize(New DataTable)
                 objTable.SetRowsAndColsNum()
                 objTable.AddRowsAndColumnsToDatatable(dgTable)
                 objTable.ConvertDataFromStructureToDataTable(dgTable)

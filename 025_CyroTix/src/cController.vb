@@ -171,7 +171,7 @@ Public Class cController
     End Sub
 
     Public Overridable Function ReadAndDisplayMainScreenData() As MainScreenTableReadProcessStates
-        Return MainScreenTableReadProcessStates.READ_OK
+        Return MainScreenTableReadProcessStates.DisplayTable
     End Function
 
     Public Overridable Sub InitiateTablePreferences()
@@ -241,7 +241,7 @@ Public Class cController
     Protected Overridable Sub StartReadTableProcess()
         If modGlobals.TableObj Is Nothing Then Exit Sub
         If modGlobals.TableObj.ReadData(CByte(m_intControllerNumber), 0) Then
-            modGlobals.TableObj.CopyData(DataDirection.DataToView)
+            modGlobals.TableObj.CopyData(DataDirection.DeviceToView)
         End If
     End Sub
 

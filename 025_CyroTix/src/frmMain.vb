@@ -50,7 +50,7 @@ Public Class frmMain
         Using frmFarm As New frmConnectToFarm
             ' The dialog hides itself while frmAddListLocal is open; Mono leaves a modal dialog
             ' that was hidden under another one disabled when it shows again.
-            'AddHandler frmFarm.VisibleChanged, Sub() If frmFarm.Visible Then frmFarm.Enabled = True
+            AddHandler frmFarm.VisibleChanged, Sub() If frmFarm.Visible Then frmFarm.Enabled = True
             If frmFarm.ShowDialog(Me) <> Windows.Forms.DialogResult.OK Then Return False
         End Using
         config_set.Save()
@@ -81,7 +81,6 @@ Public Class frmMain
             RemoveHandler frmConnecting.DefInstance.AbortConnection_Event, AddressOf AbortConnection
             frmConnecting.DefInstance.Close()
         End Try
-        btnLoadSettings.Enabled = mySite.current_node IsNot Nothing
         If mySite.current_node IsNot Nothing Then
             lstHouses.SelectedIndex = 0
             tmrMainScreen.Start()
@@ -104,6 +103,10 @@ Public Class frmMain
             objNode = objNode.Next
         Next
         mySite.current_node = objNode
+        ' The settings tables form lists the tables of the house; a family without any has none.
+        Dim tables() As SolnoLio.cTable = Nothing
+        objNode.Value.DownloadControllerSettings_CreateTablesList(tables)
+        btnLoadSettings.Enabled = tables IsNot Nothing AndAlso tables.Length > 0
         PollMainScreen()
     End Sub
 
@@ -116,7 +119,8 @@ Public Class frmMain
     ''' </summary>
     Public Sub PollMainScreen()
         If mySite.current_node Is Nothing Then Exit Sub
-        If mySite.current_node.Value.ReadAndDisplayMainScreenData() = MainScreenTableReadProcessStates.NETWORK_FAILURE Then
+        Dim enumState As MainScreenTableReadProcessStates = mySite.current_node.Value.ReadAndDisplayMainScreenData()
+        If enumState = MainScreenTableReadProcessStates.ReadTableFailed OrElse enumState = MainScreenTableReadProcessStates.DisplayCommunicationError Then
             DisplayUserMessage(Language("COMMON_Communication_Error"), 0, True, True, True)
         End If
     End Sub

@@ -42,7 +42,8 @@ Public Class CyroTixStartTests
             If Not Last Then Drive(True, {Sub()
                                              If intDrive <> m_intDrives Then Exit Sub
                                              For Each frmOpen In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Where(Function(f) f.Modal).ToList()
-                                                 frmOpen.Close()
+                                                 frmOpen.Enabled = True
+                                                 frmOpen.DialogResult = System.Windows.Forms.DialogResult.Cancel
                                              Next
                                          End Sub})
             Exit Sub

@@ -63,8 +63,11 @@ Public Class SensorsDBTests
     Private Shared Function Upload(ByVal Active As Boolean, ParamArray Times() As Date) As List(Of Integer)
         Dim objHouse As SensorsHouse = NewSite(True)
         Dim objTable As New RSC2_Tables.RangeModeBroiler
-        objTable.InitializeTable(New SolnoLio.TablesPreferencesInitiator(CollectTests.Connect("controller 1 23 1 1 little", "table 1 37 01640032000000000000000000")))
-        objTable.LangCollection = New LanguageCollection
+        Dim objPreferences As New SolnoLio.TablesPreferencesInitiator(CollectTests.Connect("controller 1 23 1 1 little", "table 1 37 01640032000000000000000000"))
+        objPreferences.LangCollection = New LanguageCollection
+        objTable.InitializeTable(objPreferences)
+        ' Mode Manual, broiler limits 100 and 50; the size comes from the controller's configuration.
+        objTable.TableSize = 13
         objTable.TableName = "RangeMode"
         objHouse.Tables.Add(objTable)
 
