@@ -759,6 +759,17 @@ Public Class cDevicesGroupsManager
         Return m_objWorkingList(GroupName).GroupMaxDevices
     End Function
 
+    ''' <summary>
+    ''' Forms the PlatinumPro (017) tables call without the list: the group's own list (output
+    ''' first, then input) is used.
+    ''' </summary>
+    Public Function MaxDevicesInGroup(GroupName As String) As Int16
+        Return MaxDevicesInGroup(GroupName, GroupTypeOfIO(GroupName))
+    End Function
+    Private Function GroupTypeOfIO(GroupName As String) As TypeOfIO
+        Return If(m_arrayObjDeviceGroupLists(TypeOfIO.Output).ContainsGroup(GroupName), TypeOfIO.Output, TypeOfIO.Input)
+    End Function
+
     Public Function MaxDevicesInGroup(GroupID As Int16, TypeOfIO As TypeOfIO) As Int16
         SetWorkingList(TypeOfIO)
 

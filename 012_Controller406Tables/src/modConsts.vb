@@ -385,6 +385,8 @@ Public Module modConsts
         HUMIDITY = 12
         WATER = 13
         FEED = 14
+        ' Water-on-demand pressure items of the Platinum Pro history view (017).
+        WOD = 20
     End Enum
     ''' <summary>
     ''' It takes and returns Object, so the result's type is not checked at compile time.

@@ -239,10 +239,10 @@ Public Class AnalogSensorsTest
             dg_table.AddData(m_listStructanalogVer2(CShort(i + 1)).AD, i, 2)
 
             ' The formatting depends on the group key name. Temperature goes through
-            ' TempToViewNew. Pressure is shown with one decimal, for example 2.46 as "2.5".
+            ' TempToView. Pressure is shown with one decimal, for example 2.46 as "2.5".
             ' Anything else is rounded to a whole number, for example 23.6 as "24".
             If m_listStructanalogVer2(CShort(i + 1)).GroupName = "Temperature" Then
-                dg_table.AddData(TempToViewNew(m_listStructanalogVer2(CShort(i + 1)).Value), i, 3)
+                dg_table.AddData(TempToView(m_listStructanalogVer2(CShort(i + 1)).Value), i, 3)
             ElseIf m_listStructanalogVer2(CShort(i + 1)).GroupName = "WaterOnDemandPressure" Then
                 dg_table.AddData(String.Format("{0:0.0}", PressureToViewWithoutNone(m_listStructanalogVer2(CShort(i + 1)).Value)), i, 3)
             Else

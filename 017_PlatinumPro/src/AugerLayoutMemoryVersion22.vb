@@ -103,28 +103,28 @@ Public Class AugerLayoutMemoryVersion22
     End Sub
 
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As DalnoMex.datagridDisplay) As Boolean
-        dg_display.set_ColumnAlignment(0, DataGridViewContentAlignment.MiddleCenter)
-        dg_display.set_ColumnAlignment(1, DataGridViewContentAlignment.MiddleCenter)
-        dg_display.set_ColumnAlignment(2, DataGridViewContentAlignment.MiddleCenter)
+        dg_display.ColumnAlignment(0) = DataGridViewContentAlignment.MiddleCenter
+        dg_display.ColumnAlignment(1) = DataGridViewContentAlignment.MiddleCenter
+        dg_display.ColumnAlignment(2) = DataGridViewContentAlignment.MiddleCenter
         dg_display.TheDataGrid.Columns.Item(0).ReadOnly = True
         For x As Integer = 0 To m_intTableTotalColumns - 1
             dg_display.TheDataGrid.Columns.Item(x).HeaderText = Language.Item("PP_AugerTable" & x)
         Next x
-        dg_display.set_ColumnPresentation(1, New DataGridViewComboBoxCell)
-        dg_display.set_ColumnPresentation(2, New DataGridViewComboBoxCell)
+        dg_display.ColumnPresentation(1) = New DataGridViewComboBoxCell
+        dg_display.ColumnPresentation(2) = New DataGridViewComboBoxCell
 
         For i As Integer = 0 To m_intTableTotalRows - 1
             ' NONE is added first, so combo index 0 means no auger and index k maps to
             ' m_intComboList(k - 1) in UpdateStruct.
-            dg_display.set_ComboCellList(i, 1, Language.Item("PP_NONE")) 'This will add none to all the cells
+            dg_display.ComboCellList(i, 1) = Language.Item("PP_NONE") 'This will add none to all the cells
             For j As Short = 0 To m_listOfAuger.Count - 1
-                dg_display.set_ComboCellList(i, 1, m_listOfAuger.Item(j)) 'Add all the auger devices to the cell combo box item
+                dg_display.ComboCellList(i, 1) = m_listOfAuger.Item(j) 'Add all the auger devices to the cell combo box item
             Next j
         Next i
 
         For i As Integer = 0 To m_intTableTotalRows - 1
             For j As Integer = 0 To m_listStrType.Count - 1
-                dg_display.set_ComboCellList(i, 2, m_listStrType.Item(j)) 'Adding the Vehicle type to the combo cell
+                dg_display.ComboCellList(i, 2) = m_listStrType.Item(j) 'Adding the Vehicle type to the combo cell
             Next j
         Next i
 

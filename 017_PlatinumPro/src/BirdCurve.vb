@@ -544,7 +544,7 @@ Public Class BirdCurve
 
         Next
 
-        m_objChart = New ZalviNo.Chart(chart_dt, form_title, max_dd1, file_path, TableCaption,, 0)
+        m_objChart = New ZalviNo.Chart(chart_dt, form_title, max_dd1, file_path, TableCaption, table_index.BirdCurve, 0)
         m_objChart.Language = LangCollection
         m_objChart.AllowUpdateChart = True
         ' Matches the upper weight limit of 99 used in ValueValidation.

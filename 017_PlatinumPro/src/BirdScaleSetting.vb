@@ -452,11 +452,12 @@ Public Class ReferenceWeight
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
         ' The order of these calls fixes the byte layout in conv_buf. Weights 1 and 2 are always
         ' converted; weights 3 and 4 only for table version 2 or later with P_Type set.
-        Utilities.ElementConverterA(Me.conv_buf, Me.m_structReference.reference_weight(0), data_direction)
-        Utilities.ElementConverterA(Me.conv_buf, Me.m_structReference.reference_weight(1), data_direction)
+        Dim index As Integer = 1
+        Utilities.ElementConverterA(Me.conv_buf, Me.m_structReference.reference_weight(0), data_direction, index)
+        Utilities.ElementConverterA(Me.conv_buf, Me.m_structReference.reference_weight(1), data_direction, index)
         If Me.Table_Version >= 2 And Me.P_Type Then
-            Utilities.ElementConverterA(Me.conv_buf, Me.m_structReference.reference_weight(2), data_direction)
-            Utilities.ElementConverterA(Me.conv_buf, Me.m_structReference.reference_weight(3), data_direction)
+            Utilities.ElementConverterA(Me.conv_buf, Me.m_structReference.reference_weight(2), data_direction, index)
+            Utilities.ElementConverterA(Me.conv_buf, Me.m_structReference.reference_weight(3), data_direction, index)
 
         End If
 

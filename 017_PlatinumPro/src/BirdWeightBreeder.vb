@@ -5,6 +5,7 @@ Public Class BirdWeightBreeder
     Inherits cPlatinumProTable
     Public Weight As Weight_Struct
     Public Const CURVE As Integer = 70 ' Max curve size
+    Private m_enumCurveSelectorBre As CurveSelectorBre
     Public Property CurveSelectorBre() As CurveSelectorBre
         Get
             Return MyBase.m_objProgramSetup.CurveSelectorBre

@@ -8,6 +8,7 @@ Public Class BirdWeightBroiler
     ''' Curve arrays and grid rows run 0 To CURVE.
     ''' </summary>
     Public Const CURVE As Integer = 70 ' Max curve size
+    Private m_enumScaleModeBro As ScaleModeBro
     Public Property ScaleModeBro As ScaleModeBro
         Get
             Return m_objProgramSetup.ScaleModeBro

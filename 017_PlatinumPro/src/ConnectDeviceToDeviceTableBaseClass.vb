@@ -382,7 +382,7 @@ Public Class ConnectDeviceToDeviceTableBaseClass
             End If
             'Check if there is an available device to connect
             If (m_listAvailbleSlaveDevicesNumber.Count = 0) Then
-                MessageBox.Show(Language("NO_FREE_NUMBER_AVAILABLE").ToString.Replace("#", m_strSlaveDeviceGroupDisplayName), My.Application.Info.ProductName, vbOKOnly, MessageBoxIcon.Error)
+                MessageBox.Show(Language("NO_FREE_NUMBER_AVAILABLE").ToString.Replace("#", m_strSlaveDeviceGroupDisplayName), My.Application.Info.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 dg_table(row_num, col_num) = help_array(row_num, col_num)
                 Return
             End If

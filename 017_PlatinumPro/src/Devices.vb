@@ -112,6 +112,14 @@ End Class
 Public Class ActiveAlarm
     Inherits cPlatinumProTable
 
+    ''' <summary>
+    ''' What CheckActiveAlarm and CheckResetAlarm report to the screen.
+    ''' </summary>
+    Private Enum Screen_Msg_Code As Byte
+        No_Msg = 0
+        Reset = 1
+        Active = 2
+    End Enum
 
     Structure ActiveAlarm_Struct
         Dim Code As UInt16
@@ -143,7 +151,7 @@ Public Class ActiveAlarm
         enable_send_to = True
         ' The table size comes from the controller and flows into the TableSize setter.
         m_boolReadTableSizeFromController = True
-        AlarmsFile = modConsts.LanguageFolder + "Alarm.csv"
+        AlarmsFile = DalnoMex.modConsts.LanguageFolder + "Alarm.csv"
     End Sub
 
     Public Overrides Property TableSize() As Integer
@@ -273,11 +281,11 @@ Public Class ActiveAlarm
         Dim ResultMessage As String
         Dim j As Integer
 
-        AlarmsFile = modConsts.LanguageFolder + "Alarm.csv"
+        AlarmsFile = DalnoMex.modConsts.LanguageFolder + "Alarm.csv"
 
 
         ' The language file is reloaded on every call, so a language change takes effect at once.
-        LangCollection = Utilities.Load_International_Msg(SelectedLanguage, AlarmsFile)
+        LangCollection = Utilities.Load_International_Msg(SelectedLanguage, AlarmsFile, Nothing)
 
 
         ' Code zero gets a placeholder without a lookup.

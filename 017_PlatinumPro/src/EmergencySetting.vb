@@ -25,6 +25,12 @@ Public Class EmergencySetting
     Private Const TOTAL_COLUMNS As Byte = 5
 
     Private m_listStructRowsData As New List(Of TableRowData)
+    ''' <summary>
+    ''' Combo texts of the operate column: index = mOperation (OTHER rows: off/on; FAN rows: by
+    ''' minimum ventilation/by temperature).
+    ''' </summary>
+    Private m_listStrOnOff As New List(Of String)
+    Private m_listStrMinVentTemp As New List(Of String)
     Private m_structRowsData As TableRowData
     Private m_objSysEmergencySet As Sys_EmergencySet
 
@@ -103,6 +109,8 @@ Public Class EmergencySetting
     Public Overrides Sub InitializeTable(TablePreferncesSet As Object, Optional RelatedObjects As List(Of Object) = Nothing)
 
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
+        m_listStrOnOff = New List(Of String)({CStr(Language("PP_On_Off0")), CStr(Language("PP_On_Off1"))})
+        m_listStrMinVentTemp = New List(Of String)({CStr(Language("PP_Emergency_MinVent")), CStr(Language("PP_Emergency_Temp"))})
 
         ' Related objects are matched by type name, so only an exact Sys_EmergencySet is picked
         ' up.

@@ -55,7 +55,7 @@ Public Class FeedCalibration
 
         Dim CopyDataA As Integer = 1
 
-        Select Case m_intTableVersion
+        Select Case Table_Version
             Case 1
                 ' Version 1 records are System, an unused byte, then Amount. Later versions put
                 ' Amount first. The spare byte goes through tempEnableData so the following fields
@@ -88,7 +88,7 @@ Public Class FeedCalibration
         Dim RowHolder As Integer = 0
         dg_display.TheDataGrid.ReadOnly = True
         dg_display.ColumnAlignment(0) = DataGridViewContentAlignment.MiddleLeft
-        dg_display.TheDataGrid.Columns(0).HeaderText = Language.TranslateString("PP_Feed")
+        dg_display.TheDataGrid.Columns(0).HeaderText = Language("PP_Feed")
         ' Column N (1 to NumOfSilos) belongs to feeder N, and its header is the feeder number. The
         ' factor in row 1 is shown with three decimals.
         For RowHolder = 1 To NumOfSilos
@@ -114,7 +114,7 @@ Public Class FeedCalibration
         If m_enumPlatinumType <> ePlatinumPro_Type.W_Platinum_Compact Then
             dg_display.CellFormat(2, 1) = "{0:0.000}"
             dg_display.CellFormat(3, 1) = "{0:0.000}"
-            If m_intTableVersion >= 3 Then
+            If Table_Version >= 3 Then
                 For index As Byte = 4 To NumOfSilos - 1
                     dg_display.CellFormat(index, 1) = "{0:0.000}"
                 Next
@@ -128,15 +128,15 @@ Public Class FeedCalibration
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
         Dim RowHolder As Integer = 0
 
-        Dim FeedText As New List(Of String)(New String() {Language.TranslateString("PP_Pulse"), Language.TranslateString("PP_Time"), Language.TranslateString("RelayCardTypeNames_CURRENT_SENSE")})
+        Dim FeedText As New List(Of String)(New String() {Language("PP_Pulse"), Language("PP_Time"), Language("RelayCardTypeNames_CURRENT_SENSE")})
         If m_enumPlatinumType = ePlatinumPro_Type.W_Platinum_Compact Then
             ' The translated string is removed by its value, so the current-sense entry is the one
             ' dropped. On Compact, FeedText then holds only pulse and time.
-            FeedText.Remove(Language.TranslateString("RelayCardTypeNames_CURRENT_SENSE"))
+            FeedText.Remove(Language("RelayCardTypeNames_CURRENT_SENSE"))
         End If
 
-        dg_table.Item(0, 0) = Language.TranslateString("PP_Method")
-        dg_table.Item(1, 0) = Language.TranslateString("PP_Factor")
+        dg_table.Item(0, 0) = Language("PP_Method")
+        dg_table.Item(1, 0) = Language("PP_Factor")
 
         For RowHolder = 1 To NumOfSilos
             ' System is used as an index into FeedText: 0 is pulse, 1 is time and 2 is current
@@ -152,19 +152,19 @@ Public Class FeedCalibration
             Language("PP_Pulse"),
               Language("PP_Time")
              }
-        dg_table.AddData(Language("PP_Feed") & " 1 " & Language("PP_CountMethod"), 0)
-        dg_table.AddData(Language("PP_Feed") & " 2 " & Language("PP_CountMethod"), 1)
+        dg_table.AddData(Language("PP_Feed") & " 1 " & Language("PP_CountMethod"), 0, 0)
+        dg_table.AddData(Language("PP_Feed") & " 2 " & Language("PP_CountMethod"), 1, 0)
 
         If m_structFeedCalibration(0).System = 0 Then
-            dg_table.AddData(Language("PP_Feed") & " 1 - " & Language("PP_Service_FeedWater3"), 2)
+            dg_table.AddData(Language("PP_Feed") & " 1 - " & Language("PP_Service_FeedWater3"), 2, 0)
         Else
-            dg_table.AddData(Language("PP_Feed") & " 1 - " & Language("PP_Service_FeedWater4"), 2)
+            dg_table.AddData(Language("PP_Feed") & " 1 - " & Language("PP_Service_FeedWater4"), 2, 0)
         End If
 
         If m_structFeedCalibration(1).System = 0 Then
-            dg_table.AddData(Language("PP_Feed") & " 2 - " & Language("PP_Service_FeedWater3"), 3)
+            dg_table.AddData(Language("PP_Feed") & " 2 - " & Language("PP_Service_FeedWater3"), 3, 0)
         Else
-            dg_table.AddData(Language("PP_Feed") & " 2 - " & Language("PP_Service_FeedWater4"), 3)
+            dg_table.AddData(Language("PP_Feed") & " 2 - " & Language("PP_Service_FeedWater4"), 3, 0)
         End If
 
         dg_table.Item(0, 1) = FeedText(m_structFeedCalibration(0).System)
@@ -186,7 +186,7 @@ Public Class FeedCalibration
     Protected Overrides Sub SetVentPanelProperties()
         m_structVentPanelProperties.CycleHelperStrings.Clear()
         m_structVentPanelProperties.ShowInfoHelper = True
-        m_structVentPanelProperties.InfoHelperString = Language.TranslateString("PP_FeedCalibrationLowerTextRow1") & vbNewLine & Language.TranslateString("PP_FeedCalibrationLowerTextRow2") & vbNewLine & Language.TranslateString("PP_FeedCalibrationLowerTextRow3") & vbNewLine
+        m_structVentPanelProperties.InfoHelperString = Language("PP_FeedCalibrationLowerTextRow1") & vbNewLine & Language("PP_FeedCalibrationLowerTextRow2") & vbNewLine & Language("PP_FeedCalibrationLowerTextRow3") & vbNewLine
 
     End Sub
     Public Overrides Sub ValueValidation(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
@@ -219,7 +219,7 @@ Public Class FeedCalibration
             End Select
 
             If Not Utilities.CheckMinMaxValue(Val, MinVal, MaxVal) Then
-                ShowMinMaxMsg(Language.TranslateString("PB_Message5"), MinVal, MaxVal)
+                ShowMinMaxMsg(Language("PB_Message5"), MinVal, MaxVal)
                 dg_table.Item(row_num, col_num) = help_array(row_num, col_num)
                 Exit Sub
             Else
@@ -282,8 +282,8 @@ Public Class FeedLineCalibration
         dg_display.ColumnAlignment(0) = DataGridViewContentAlignment.MiddleLeft
         dg_display.ColumnAlignment(1) = DataGridViewContentAlignment.MiddleCenter
 
-        dg_display.TheDataGrid.Columns(0).HeaderText = Language.TranslateString("PP_FeedLine_Header0")
-        dg_display.TheDataGrid.Columns(1).HeaderText = Language.TranslateString("PP_FeedLine_Header1")
+        dg_display.TheDataGrid.Columns(0).HeaderText = Language("PP_FeedLine_Header0")
+        dg_display.TheDataGrid.Columns(1).HeaderText = Language("PP_FeedLine_Header1")
 
         ' This uses m_intTableTotalRows, so SetRowsAndColsNum must already have set it to 4.
         For RowHolder = 0 To m_intTableTotalRows - 1
@@ -297,10 +297,10 @@ Public Class FeedLineCalibration
 
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
 
-        dg_table.Item(0, 0) = Language.TranslateString("PP_FeedLine_1")
-        dg_table.Item(1, 0) = Language.TranslateString("PP_FeedLine_2")
-        dg_table.Item(2, 0) = Language.TranslateString("PP_FeedLine_3")
-        dg_table.Item(3, 0) = Language.TranslateString("PP_FeedLine_4")
+        dg_table.Item(0, 0) = Language("PP_FeedLine_1")
+        dg_table.Item(1, 0) = Language("PP_FeedLine_2")
+        dg_table.Item(2, 0) = Language("PP_FeedLine_3")
+        dg_table.Item(3, 0) = Language("PP_FeedLine_4")
 
         dg_table.Item(0, 1) = m_structFeedCalibration.FeedUp1
         dg_table.Item(1, 1) = m_structFeedCalibration.FeedDown1
@@ -350,7 +350,7 @@ Public Class FeedLineCalibration
 
 
         If Not Utilities.CheckMinMaxValue(Val, MinVal, MaxVal) Then
-            ShowMinMaxMsg(Language.TranslateString("PB_Message5"), MinVal, MaxVal)
+            ShowMinMaxMsg(Language("PB_Message5"), MinVal, MaxVal)
             dg_table.Item(row_num, col_num) = help_array(row_num, col_num)
             Exit Sub
         Else
@@ -438,11 +438,11 @@ Public Class WaterCalibration
         ' After this loop RowHolder equals m_intMaxWaterMeterInGroup, so the cool pad and fogger
         ' labels follow the last meter row.
         For RowHolder = 0 To m_intMaxWaterMeterInGroup - 1
-            dg_table.Item(RowHolder, 0) = Language("PP_service_Water_Com") & " " & (RowHolder + 1) & " - " & Language.TranslateString("PP_service_Water_PerPulse_Com")
+            dg_table.Item(RowHolder, 0) = Language("PP_service_Water_Com") & " " & (RowHolder + 1) & " - " & Language("PP_service_Water_PerPulse_Com")
         Next
-        dg_table.Item(RowHolder, 0) = Language("PP_service_Water_CoolPad_Com") & " - " & Language.TranslateString("PP_service_Water_PerPulse_Com")
+        dg_table.Item(RowHolder, 0) = Language("PP_service_Water_CoolPad_Com") & " - " & Language("PP_service_Water_PerPulse_Com")
         RowHolder += 1
-        dg_table.Item(RowHolder, 0) = Language("PP_service_Water_Fogger_Com") & " - " & Language.TranslateString("PP_service_Water_PerPulse_Com")
+        dg_table.Item(RowHolder, 0) = Language("PP_service_Water_Fogger_Com") & " - " & Language("PP_service_Water_PerPulse_Com")
         ' After this loop RowHolder equals the list count. The cool pad and fogger values line up
         ' with their labels only when the list holds exactly one entry per water meter.
         For RowHolder = 0 To m_listWaterCalib.Count - 1

@@ -4,6 +4,13 @@ Imports DevicesGroupsManager
 
 Public Class FeedInventory : Inherits cPlatinumProTable
 
+    ''' <summary>
+    ''' Grid columns before the silo columns (which start at 2).
+    ''' </summary>
+    Private Enum m_col_row_assignment
+        RowNumber = 0
+        DateValue = 1
+    End Enum
 
     Private Structure FeedInventory_Struct
         Dim D_Date As Int16

@@ -50,7 +50,7 @@ Public Class FeedInventoryNew
             Else
                 ' With the feed scale flag set, the extra active-bin row is left out of the
                 ' displayed rows.
-                If Not m_objDevicesGroupsManager.AtLeastOneDeviceInGroupIsConnected("Silo") Then
+                If Not m_objDevicesGroupsManager.AtLeastOneDeviceInGroupIsConnected("Silo", TypeOfIO.Output) Then
                     objDownGridProperties.TotalRows = m_objDtForDownGrid.Rows.Count - 1
                 Else
                     objDownGridProperties.TotalRows = m_objDtForDownGrid.Rows.Count
@@ -80,7 +80,7 @@ Public Class FeedInventoryNew
                 End Select
             End If
         Else
-            m_intNumberOfSilos = m_objDevicesGroupsManager.MaxDevicesInGroup("Silo")
+            m_intNumberOfSilos = m_objDevicesGroupsManager.MaxDevicesInGroup("Silo", TypeOfIO.Output)
             Select Case m_enumPlatinumType
                 Case ControllerType.AP01, ControllerType.AP08 : NumSiloForDisplay = 2
                 Case Else : NumSiloForDisplay = 4
@@ -136,7 +136,7 @@ Public Class FeedInventoryNew
         m_objDtForDownGrid.Rows.Add()
         ' The second down-grid row holds the "V" active-bin markers. It exists only when no silo
         ' device is connected.
-        If Not m_objDevicesGroupsManager.AtLeastOneDeviceInGroupIsConnected("Silo") Then
+        If Not m_objDevicesGroupsManager.AtLeastOneDeviceInGroupIsConnected("Silo", TypeOfIO.Output) Then
             m_objDtForDownGrid.Rows.Add()
         End If
 
@@ -187,7 +187,7 @@ Public Class FeedInventoryNew
 
             dg_display.TheDataGrid.Columns(0).HeaderText = Language("PP_NumberShortcut")
             dg_display.TheDataGrid.Columns(1).HeaderText = Language("PP_Date")
-            dg_display.ColumnSpecialPresentation(1) = Column_Special_Presentation.date_time
+            dg_display.ColumnSpecialPresentation(1, "") = Column_Special_Presentation.date_time
             dg_display.ColumnAlignment(1) = DataGridViewContentAlignment.MiddleCenter
             dg_display.ColumnAlignment(0) = DataGridViewContentAlignment.MiddleCenter
             For ctr = 2 To NumSiloForDisplay + 1
@@ -336,7 +336,7 @@ Public Class FeedInventoryNew
     Private Sub UpdateActiveFeedBin()
         m_objDtForDownGrid.Rows(0).Item(0) = ""
         m_objDtForDownGrid.Rows(0).Item(1) = Language("PP_Update_Feed")
-        If Not m_objDevicesGroupsManager.AtLeastOneDeviceInGroupIsConnected("Silo") Then
+        If Not m_objDevicesGroupsManager.AtLeastOneDeviceInGroupIsConnected("Silo", TypeOfIO.Output) Then
             m_objDtForDownGrid.Rows(1).Item(0) = ""
             m_objDtForDownGrid.Rows(1).Item(1) = Language("PP_Active")
 
@@ -345,12 +345,12 @@ Public Class FeedInventoryNew
             If m_intActiveFeedBin = ActiveFeedBin.Both Then
 
                 For ctr As Integer = 2 To m_objDtForDownGrid.Columns.Count - 1
-                    If Not m_objDevicesGroupsManager.AtLeastOneDeviceInGroupIsConnected("Silo") Then
+                    If Not m_objDevicesGroupsManager.AtLeastOneDeviceInGroupIsConnected("Silo", TypeOfIO.Output) Then
                         m_objDtForDownGrid.Rows(1).Item(ctr) = "V"
                     End If
                 Next
             Else
-                If Not m_objDevicesGroupsManager.AtLeastOneDeviceInGroupIsConnected("Silo") Then
+                If Not m_objDevicesGroupsManager.AtLeastOneDeviceInGroupIsConnected("Silo", TypeOfIO.Output) Then
                     ' Columns 0 and 1 hold labels, so a device number n is marked in column n + 1.
                     Dim SiloNumber As Int16 = m_objDevicesGroupsManager.DeviceNumber(m_intActiveFeedBin)
                     m_objDtForDownGrid.Rows(1).Item(SiloNumber + 1) = "V"

@@ -123,6 +123,7 @@ Public Class FeedScaleProgram_Mem23
 
     Public Sub CopyDataVer4(ByVal data_direction As DalnoMex.DataDirection)
         Dim i As Integer
+        Dim ConverterMemAddress As Integer
 
         ' All these calls share ConverterMemAddress, so their order sets where each field sits in
         ' controller memory. The six totals come before the twenty rows, and moving or adding a

@@ -141,7 +141,7 @@ Public Class GrowthDay
             ' controller's number after UpdateStruct writes a new one.
             m_intCurrentControllerFlockNumber = m_objFlockNum.FlockNumber
 
-            If (m_enumPlatinumType = Constants.PlatinumType.ePlatinum5 Or m_enumPlatinumType = Constants.PlatinumType.ePlatinumIDF100) Then ' Change name of Growthday to Group
+            If (m_enumPlatinumType = ControllerType.Platinum5 Or m_enumPlatinumType = ControllerType.ePlatinumIDF100) Then ' Change name of Growthday to Group
                 For r As Short = 1 To m_intTableTotalRows
                     dg_table.AddData(Language("PP_Day_Group" & Trim(Str(r))), r - 1, 0)
                 Next

@@ -80,7 +80,7 @@ Public Class HK_AirStatus
         dg_display.ColumnAlignment(3) = DataGridViewContentAlignment.MiddleCenter
         dg_display.TheDataGrid.ReadOnly = True
         dg_display.TheDataGrid.ColumnHeadersHeight = 27
-        dg_display.SetRowAsHeader(4)
+        dg_display.SetRowAsHeader(4, 0)
         Return l_showment_layout
 
     End Function

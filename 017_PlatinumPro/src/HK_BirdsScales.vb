@@ -100,57 +100,59 @@ Public Class HK_BirdsScales : Inherits cPlatinumProTable
 
     Public Sub CopyDataVer1(ByVal data_direction As DataDirection)
         Dim i As Integer
+        Dim index As Integer = 1
         Dim spare As Byte
         ' The order is AllowFeed, one spare byte, references, averages, last weights, then counts.
         ' Reordering these calls shifts every later field in the buffer.
-        Utilities.ElementConverterA(conv_buf, m_structHK.AllowFeed, data_direction)
+        Utilities.ElementConverterA(conv_buf, m_structHK.AllowFeed, data_direction, index)
 
         ' The spare byte only keeps the buffer position. Its value is neither stored nor used on
         ' read.
-        Utilities.ElementConverterA(conv_buf, spare, data_direction)
+        Utilities.ElementConverterA(conv_buf, spare, data_direction, index)
 
         ' Version 1 always copies exactly two reference entries, matching the two scales set for
         ' version 1.
         For i = 0 To 1
-            Utilities.ElementConverterA(conv_buf, m_structHK.BirdRef(i), data_direction)
+            Utilities.ElementConverterA(conv_buf, m_structHK.BirdRef(i), data_direction, index)
         Next
 
         ' The bound is inclusive, so Scales + 1 entries are copied, including the average slot.
         For i = 0 To m_intTotalBirdScales
-            Utilities.ElementConverterA(conv_buf, m_structHK.BirdAvg(i), data_direction)
+            Utilities.ElementConverterA(conv_buf, m_structHK.BirdAvg(i), data_direction, index)
         Next
 
         For i = 0 To m_intTotalBirdScales
-            Utilities.ElementConverterA(conv_buf, m_structHK.LastWeight(i), data_direction)
+            Utilities.ElementConverterA(conv_buf, m_structHK.LastWeight(i), data_direction, index)
         Next
 
         For i = 0 To m_intTotalBirdScales
-            Utilities.ElementConverterA(conv_buf, m_structHK.WeighCount(i), data_direction)
+            Utilities.ElementConverterA(conv_buf, m_structHK.WeighCount(i), data_direction, index)
         Next
     End Sub
 
     Public Sub CopyDataVer2(ByVal data_direction As DataDirection)
         Dim i As Integer
+        Dim index As Integer = 1
         Dim spare As Byte
-        Utilities.ElementConverterA(conv_buf, m_structHK.AllowFeed, data_direction)
+        Utilities.ElementConverterA(conv_buf, m_structHK.AllowFeed, data_direction, index)
 
-        Utilities.ElementConverterA(conv_buf, spare, data_direction)
+        Utilities.ElementConverterA(conv_buf, spare, data_direction, index)
 
         ' Only one reference per scale is copied. The average row has no reference.
         For i = 0 To m_intTotalBirdScales - 1
-            Utilities.ElementConverterA(conv_buf, m_structHK.BirdRef(i), data_direction)
+            Utilities.ElementConverterA(conv_buf, m_structHK.BirdRef(i), data_direction, index)
         Next
 
         For i = 0 To m_intTotalBirdScales
-            Utilities.ElementConverterA(conv_buf, m_structHK.BirdAvg(i), data_direction)
+            Utilities.ElementConverterA(conv_buf, m_structHK.BirdAvg(i), data_direction, index)
         Next
 
         For i = 0 To m_intTotalBirdScales
-            Utilities.ElementConverterA(conv_buf, m_structHK.LastWeight(i), data_direction)
+            Utilities.ElementConverterA(conv_buf, m_structHK.LastWeight(i), data_direction, index)
         Next
 
         For i = 0 To m_intTotalBirdScales
-            Utilities.ElementConverterA(conv_buf, m_structHK.WeighCount(i), data_direction)
+            Utilities.ElementConverterA(conv_buf, m_structHK.WeighCount(i), data_direction, index)
         Next
     End Sub
 

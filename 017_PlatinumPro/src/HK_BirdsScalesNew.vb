@@ -101,11 +101,11 @@ Public Class HK_BirdsScalesNew
         Next
         Select Case P_Bro_Or_Bre
             Case True
-                dg_display.SetRowAsHeader(0)
-                dg_display.SetRowAsHeader(2)
+                dg_display.SetRowAsHeader(0, 0)
+                dg_display.SetRowAsHeader(2, 0)
             Case False
-                dg_display.SetRowAsHeader(0)
-                dg_display.SetRowAsHeader(3)
+                dg_display.SetRowAsHeader(0, 0)
+                dg_display.SetRowAsHeader(3, 0)
         End Select
         dg_display.TheDataGrid.ReadOnly = True
         Return True

@@ -18,7 +18,7 @@ Public Class HK_CurtainsStandard
     ''' </summary>
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean
 
-        If m_intMemoryVersion >= 17 And m_enumVentMode = VentMode.Natural_Ventilation Then
+        If m_intMemoryVersion >= 17 And m_enumVentMode = DalnoMex.VentMode.Natural_Ventilation Then
             dg_display.ColumnAlignment(1) = DataGridViewContentAlignment.MiddleCenter
             dg_display.ColumnAlignment(2) = DataGridViewContentAlignment.MiddleCenter
             dg_display.TheDataGrid.ReadOnly = True

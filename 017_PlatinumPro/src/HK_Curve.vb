@@ -56,7 +56,7 @@ Public Class HK_Curve
                 Utilities.ElementConverterA(conv_buf, m_structHK.Precision.MaxLevel, data_direction, index)
                 ' The Standard block is transferred only in STANDARD vent mode. In other modes the
                 ' Standard fields are neither read nor written.
-                If Me.m_enumVentMode = VentMode.STANDARD Then
+                If Me.m_enumVentMode = DalnoMex.VentMode.STANDARD Then
                     Utilities.ElementConverterA(conv_buf, m_structHK.Standard.MinVentOn, data_direction, index)
                     Utilities.ElementConverterA(conv_buf, m_structHK.Standard.MinVentOff, data_direction, index)
                     Utilities.ElementConverterA(conv_buf, m_structHK.Standard.CurtainMin, data_direction, index)
@@ -78,7 +78,7 @@ Public Class HK_Curve
                 Utilities.ElementConverterA(conv_buf, m_structHK.Precision.FloorHeat_2, data_direction, index)
                 Utilities.ElementConverterA(conv_buf, m_structHK.Precision.MinLevel, data_direction, index)
                 Utilities.ElementConverterA(conv_buf, m_structHK.Precision.MaxLevel, data_direction, index)
-                If Me.m_enumVentMode = VentMode.STANDARD Then
+                If Me.m_enumVentMode = DalnoMex.VentMode.STANDARD Then
                     Utilities.ElementConverterA(conv_buf, m_structHK.Standard.MinVentOn, data_direction, index)
                     Utilities.ElementConverterA(conv_buf, m_structHK.Standard.MinVentOff, data_direction, index)
                     Utilities.ElementConverterA(conv_buf, m_structHK.Standard.CurtainMin, data_direction, index)
@@ -101,7 +101,7 @@ Public Class HK_Curve
                 Utilities.ElementConverterA(conv_buf, m_structHK_New.Precision.FloorHeat_2, data_direction, index)
                 Utilities.ElementConverterA(conv_buf, m_structHK_New.Precision.MinLevel, data_direction, index)
                 Utilities.ElementConverterA(conv_buf, m_structHK_New.Precision.MaxLevel, data_direction, index)
-                If Me.m_enumVentMode = VentMode.STANDARD Then
+                If Me.m_enumVentMode = DalnoMex.VentMode.STANDARD Then
                     Utilities.ElementConverterA(conv_buf, m_structHK_New.Standard.MinVentOn, data_direction, index)
                     Utilities.ElementConverterA(conv_buf, m_structHK_New.Standard.MinVentOff, data_direction, index)
                     Utilities.ElementConverterA(conv_buf, m_structHK_New.Standard.CurtainMin, data_direction, index)
@@ -190,7 +190,7 @@ Public Class HK_Curve
         m_intTableTotalColumns = 2
         ' Standard mode ignores the memory version. It gets 8 rows (0 to 7), or 10 when natural
         ' ventilation adds the curtain rows 8 and 9.
-        If Me.m_enumVentMode = VentMode.STANDARD Then
+        If Me.m_enumVentMode = DalnoMex.VentMode.STANDARD Then
             If m_enumNaturalVentilation = YES_NO.YES Then
                 m_intTableTotalRows = 10
             Else
@@ -228,7 +228,7 @@ Public Class HK_Curve
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
         ' Vent mode is checked before controller type, so a pig controller in STANDARD mode still
         ' gets the standard layout.
-        If Me.m_enumVentMode = VentMode.STANDARD Then
+        If Me.m_enumVentMode = DalnoMex.VentMode.STANDARD Then
             ConvertForStandard(dg_table)
         Else
             Select Case Me.m_enumPlatinumType

@@ -106,7 +106,7 @@ Public Class HK_FeedBin
         For i = 0 To NumSiloForDisplay - 1
             dg_table(i, 0) = i + 1
             ' A status byte with no SiloStatus member turns into its number as text before lookup.
-            dg_table(i, 1) = Language(CType(m_structHK.SiloStatus(i), modConsts.SiloStatus).ToString)
+            dg_table(i, 1) = Language(CType(m_structHK.SiloStatus(i), Ralsator.modConsts.SiloStatusHk).ToString)
             ' The weight is rounded to a whole number, e.g. 12.6 shows as "13".
             dg_table(i, 2) = String.Format("{0:0}", WeightToViewNoFormat(m_structHK.SiloWeight(i)))
             dg_table(i, 3) = m_structHK.SiloA2D(i)

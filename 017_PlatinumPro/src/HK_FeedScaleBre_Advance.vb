@@ -140,7 +140,7 @@ Public Class HK_FeedScaleBre_Advance
         Else
             dg_table(0, 1) = m_structHK.ActiveLine + 1
         End If
-        dg_table(1, 1) = WeightToViewHotKey(m_structHK.FeedScaleWeight)
+        dg_table(1, 1) = WeightToView(m_structHK.FeedScaleWeight)
         Dim St, Sec As String
 
         If m_structHK.Stage_Primary = 255 Then
@@ -164,7 +164,7 @@ Public Class HK_FeedScaleBre_Advance
             dg_table(0, 3) = m_structHK.ActiveSiloAuger + 1
         End If
 
-        dg_table(1, 3) = WeightToViewHotKey(m_structHK.InterHopperWeight)
+        dg_table(1, 3) = WeightToView(m_structHK.InterHopperWeight)
 
         ' Unlike the line and the silo auger, 0 also shows dashes here.
         If m_structHK.ActiveLineHopperValveForFilling = 0 Or m_structHK.ActiveLineHopperValveForFilling = 255 Then
@@ -238,14 +238,14 @@ Public Class HK_FeedScaleBre_Advance
         ' 1 to 12 in columns 0-1.
         For T As Double = 0 To m_intTotalLineHopperValve / 2 - 1
             dg_table(6 + T, 0) = Language("PP_LineHopper") & " " & T + 1
-            dg_table(6 + T, 1) = WeightToViewHotKey(m_structHK.LineHoppersWeights(T))
+            dg_table(6 + T, 1) = WeightToView(m_structHK.LineHoppersWeights(T))
         Next
 
         ' The right half starts at index count/2. With 24 valves that gives labels 13 to 24 and
         ' weight indexes 12 to 23.
         For T As Double = 0 To m_intTotalLineHopperValve / 2 - 1
             dg_table(6 + T, 2) = Language("PP_LineHopper") & " " & m_intTotalLineHopperValve / 2 + 1 + T
-            dg_table(6 + T, 3) = WeightToViewHotKey(m_structHK.LineHoppersWeights(m_intTotalLineHopperValve / 2 + T))
+            dg_table(6 + T, 3) = WeightToView(m_structHK.LineHoppersWeights(m_intTotalLineHopperValve / 2 + T))
         Next
 
 

@@ -227,15 +227,15 @@ Public Class HK_Natural
         ' A wind speed of -1 is shown as dashes instead of a number.
         dg_table(0, 1) = IIf(m_structHK.Natural_Sensors.WindSpeed = -1, "- - -", String.Format("{0:0.0}", WindSpeedView(m_structHK.Natural_Sensors.WindSpeed)))
         dg_table(1, 1) = HumToView(m_structHK.Natural_Sensors.WindDir)
-        dg_table(2, 1) = TempToViewNew(m_structHK.Natural_Sensors.OutTemp)
-        dg_table(3, 1) = TempToViewNew(m_structHK.Natural_Sensors.AvgTemp)
+        dg_table(2, 1) = TempToView(m_structHK.Natural_Sensors.OutTemp)
+        dg_table(3, 1) = TempToView(m_structHK.Natural_Sensors.AvgTemp)
 
         dg_table(0, 2) = Language("PP_Target_Temp")
         dg_table(1, 2) = Language("PP_Rain")
         dg_table(2, 2) = Language("PP_Hum_In") & " %"
         dg_table(3, 2) = Language("PP_Hum_Out") & " %"
 
-        dg_table(0, 3) = TempToViewNew(m_structHK.Natural_Sensors.TargetTemp)
+        dg_table(0, 3) = TempToView(m_structHK.Natural_Sensors.TargetTemp)
         dg_table(1, 3) = RainToView(m_structHK.Natural_Sensors.IsRain)
         dg_table(2, 3) = HumToView(m_structHK.Natural_Sensors.HumIn)
         dg_table(3, 3) = HumToView(m_structHK.Natural_Sensors.HumOut)
@@ -321,12 +321,12 @@ Public Class HK_Natural
             For cnt = 1 To m_objDevicesGroupsManager.MaxDevicesInGroup("CurtainOpen", DalnoMex.TypeOfIO.Analog)
                 m_objDtForDownGrid.Rows(0)(cnt) = "Curt" & cnt
                 If m_objDevicesGroupsManager.IsDeviceConnected("CurtainOpen", cnt, DalnoMex.TypeOfIO.Analog) = True Then
-                    m_objDtForDownGrid.Rows(1)(cnt) = TempToViewNew(m_listObjCurtainSet.Item(index1).AverageTemp)
+                    m_objDtForDownGrid.Rows(1)(cnt) = TempToView(m_listObjCurtainSet.Item(index1).AverageTemp)
                     m_objDtForDownGrid.Rows(2)(cnt) = String.Format("{0:0}", m_listObjCurtainSet.Item(index1).CurtainPos)
                     m_objDtForDownGrid.Rows(3)(cnt) = String.Format("{0:0}", m_listObjCurtainSet.Item(index1).TimeToNextStage)
-                    m_objDtForDownGrid.Rows(4)(cnt) = String.Format("{0:0}", TempToViewNew(m_listObjCurtainSet.Item(index1).StepOpenTemp))
+                    m_objDtForDownGrid.Rows(4)(cnt) = String.Format("{0:0}", TempToView(m_listObjCurtainSet.Item(index1).StepOpenTemp))
                     m_objDtForDownGrid.Rows(5)(cnt) = String.Format("{0:0}", m_listObjCurtainSet.Item(index1).StepOpenPos)
-                    m_objDtForDownGrid.Rows(6)(cnt) = String.Format("{0:0}", TempToViewNew(m_listObjCurtainSet.Item(index1).StepCloseTemp))
+                    m_objDtForDownGrid.Rows(6)(cnt) = String.Format("{0:0}", TempToView(m_listObjCurtainSet.Item(index1).StepCloseTemp))
                     m_objDtForDownGrid.Rows(7)(cnt) = String.Format("{0:0}", m_listObjCurtainSet.Item(index1).StepClosePos)
                     m_objDtForDownGrid.Rows(8)(cnt) = String.Format("{0:0}", m_listObjCurtainSet.Item(index1).MinPos)
                     m_objDtForDownGrid.Rows(9)(cnt) = String.Format("{0:0}", m_listObjCurtainSet.Item(index1).MaxPos)
@@ -349,12 +349,12 @@ Public Class HK_Natural
                     ' labels. For example, with 4 curtain slots, tunnel 2 goes in column 6.
                     m_objDtForDownGrid.Rows(0)(TunnelNum + curtains_count) = "Tun" & TunnelNum
                     If m_objDevicesGroupsManager.IsDeviceConnected("TunnelOpen", TunnelNum, DalnoMex.TypeOfIO.Analog) = True Then
-                        m_objDtForDownGrid.Rows(1)(TunnelNum + curtains_count) = TempToViewNew(m_listObjCurtainSet.Item(index1).AverageTemp)
+                        m_objDtForDownGrid.Rows(1)(TunnelNum + curtains_count) = TempToView(m_listObjCurtainSet.Item(index1).AverageTemp)
                         m_objDtForDownGrid.Rows(2)(TunnelNum + curtains_count) = String.Format("{0:0}", m_listObjCurtainSet.Item(index1).CurtainPos)
                         m_objDtForDownGrid.Rows(3)(TunnelNum + curtains_count) = String.Format("{0:0}", m_listObjCurtainSet.Item(index1).TimeToNextStage)
-                        m_objDtForDownGrid.Rows(4)(TunnelNum + curtains_count) = String.Format("{0:0}", TempToViewNew(m_listObjCurtainSet.Item(index1).StepOpenTemp))
+                        m_objDtForDownGrid.Rows(4)(TunnelNum + curtains_count) = String.Format("{0:0}", TempToView(m_listObjCurtainSet.Item(index1).StepOpenTemp))
                         m_objDtForDownGrid.Rows(5)(TunnelNum + curtains_count) = String.Format("{0:0}", m_listObjCurtainSet.Item(index1).StepOpenPos)
-                        m_objDtForDownGrid.Rows(6)(TunnelNum + curtains_count) = String.Format("{0:0}", TempToViewNew(m_listObjCurtainSet.Item(index1).StepCloseTemp))
+                        m_objDtForDownGrid.Rows(6)(TunnelNum + curtains_count) = String.Format("{0:0}", TempToView(m_listObjCurtainSet.Item(index1).StepCloseTemp))
                         m_objDtForDownGrid.Rows(7)(TunnelNum + curtains_count) = String.Format("{0:0}", m_listObjCurtainSet.Item(index1).StepClosePos)
                         m_objDtForDownGrid.Rows(8)(TunnelNum + curtains_count) = String.Format("{0:0}", m_listObjCurtainSet.Item(index1).MinPos)
                         m_objDtForDownGrid.Rows(9)(TunnelNum + curtains_count) = String.Format("{0:0}", m_listObjCurtainSet.Item(index1).MaxPos)

@@ -6,7 +6,7 @@ Imports DalnoMex
 ''' two-column grid of labels and values.
 ''' </summary>
 Public Class HK_TempAndHumidity
-    Inherits SolnoLio.cPlatinumTable
+    Inherits cPlatinumProTable
 
     Dim m_structHK As HK_TempAndHumidity_Struct
     Private m_boolShowWindChill As Boolean = True

@@ -87,7 +87,7 @@ Public Class HistoryEggBelt
             ' caught and shown in a message box.
             For j = 0 To (m_intTableTotalColumns - 1)
                 dg_display.TheDataGrid.Columns(j).HeaderText = m_strListLanguageColumnsNames(j)
-                dg_display.set_ColumnAlignment(j, DataGridViewContentAlignment.MiddleCenter)
+                dg_display.ColumnAlignment(j) = DataGridViewContentAlignment.MiddleCenter
             Next
 
             dg_display.TheDataGrid.ReadOnly = True

@@ -91,7 +91,7 @@ Public Class HistoryEggRoom
             ' alignment.
             For j = 1 To m_strListLanguageColumnsNames.Count - 1
                 dg_display.TheDataGrid.Columns(j).HeaderText = m_strListLanguageColumnsNames(j)
-                dg_display.set_ColumnAlignment(j, DataGridViewContentAlignment.MiddleCenter)
+                dg_display.ColumnAlignment(j) = DataGridViewContentAlignment.MiddleCenter
             Next
 
             dg_display.TheDataGrid.Columns(0).HeaderText = m_strListLanguageColumnsNames(0)

@@ -187,7 +187,7 @@ Public Class HistoryScalesBroNew
 
             For i = 0 To m_intTableTotalColumns - 1
                 dg_display.TheDataGrid.Columns(i).HeaderText = m_strListLanguageColumnsNames(i)
-                dg_display.SetHeaderAlignment(i, HorizontalAlignment.Center)
+                dg_display.TheDataGrid.Columns(i).HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
                 dg_display.ColumnAlignment(i) = DataGridViewContentAlignment.MiddleCenter
             Next
 

@@ -1,6 +1,6 @@
 Imports DalnoMex
 Imports SolnoLio
-Imports Controller_406_Tables.modConsts
+Imports Controller_406_Tables
 
 Public Class HistoryView
     Inherits cPlatinumProHistoryTable

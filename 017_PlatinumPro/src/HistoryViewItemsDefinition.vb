@@ -297,7 +297,7 @@ Public Class HistoryViewItemsDefinition
 
 	Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
 
-		dg_table.AcceptChanges()
+		dg_table.GetDataTable.AcceptChanges()
 		' When the table is empty, its single row is built from the stored structures before being
 		' read below.
 		If m_dtObjTableDB.Rows.Count = 0 Then UpdateDBChanges()

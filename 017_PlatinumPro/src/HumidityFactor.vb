@@ -33,14 +33,14 @@ Public Class HumidityFactor
         ' sets both how many records CopyData reads and how many grid rows there are.
         If (MemoryVersion >= 17) Then
 
-            m_intNOFInstalledHumiditySensor = ((m_objDevicesGroupsManager.MaxDevicesInGroup("HumidityIn") +
-                                                m_objDevicesGroupsManager.MaxDevicesInGroup("HumidityOut")) +
-                                                m_objDevicesGroupsManager.MaxDevicesInGroup("EggRoomHum"))
+            m_intNOFInstalledHumiditySensor = ((m_objDevicesGroupsManager.MaxDevicesInGroup("HumidityIn", TypeOfIO.Input) +
+                                                m_objDevicesGroupsManager.MaxDevicesInGroup("HumidityOut", TypeOfIO.Input)) +
+                                                m_objDevicesGroupsManager.MaxDevicesInGroup("EggRoomHum", TypeOfIO.Input))
 
         Else
 
-            m_intNOFInstalledHumiditySensor = (m_objDevicesGroupsManager.MaxDevicesInGroup("HumidityIn") +
-                                                m_objDevicesGroupsManager.MaxDevicesInGroup("HumidityOut"))
+            m_intNOFInstalledHumiditySensor = (m_objDevicesGroupsManager.MaxDevicesInGroup("HumidityIn", TypeOfIO.Input) +
+                                                m_objDevicesGroupsManager.MaxDevicesInGroup("HumidityOut", TypeOfIO.Input))
         End If
     End Sub
 

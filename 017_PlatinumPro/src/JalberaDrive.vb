@@ -259,7 +259,7 @@ Public Class JalberaDrive
         maximal_value = 0
 
         ' Tunnel fans may use numbers 1 to 20 on Platinum2000 and 1 to 30 on other types.
-        If m_enumPlatinumType = ProductTypes.Platinum2000 Then
+        If m_enumPlatinumType = ControllerType.Platinum2000 Then
             maximal = 20
         Else
             maximal = 30

@@ -261,7 +261,7 @@ Public Class LevelsOfVentilation
             Try
                 ' Vent1-Vent4 become images 0-3, one per FanCycleState. A missing icon is skipped,
                 ' which moves the later images down one index.
-                FanModeImages.Images.Add(New Icon(modConsts.SkinFolder & "\CommonIcons\Vent" & index.ToString & ".ico"))
+                FanModeImages.Images.Add(New Icon(DalnoMex.modConsts.SkinFolder & "\CommonIcons\Vent" & index.ToString & ".ico"))
             Catch ex As Exception
 
             End Try
@@ -839,7 +839,7 @@ Public Class LevelsOfVentilation
         Return deviceCapacity
     End Function
     Private Function ByWeight() As Boolean
-        Return m_objProgramSetup.LevelControl = LevelControl.BY_WEIGHT
+        Return m_objProgramSetup.LevelControl = DalnoMex.LevelControl.BY_WEIGHT
     End Function
     ''' <summary>
     ''' Returns DEVICe_NOT_EXIST for non-fan columns. Only the "TunnelFan" group counts as tunnel;

@@ -4,6 +4,12 @@ Imports System.Windows.Forms
 Public Class LevelsOfVentilationNew
     Inherits cPlatinumProTable
 
+    ''' <summary>
+    ''' InsertPos of datagridTable.Item: the cell itself, no new row.
+    ''' </summary>
+    Private Enum DataGridPartOfRowIndex
+        MainColumn = -1
+    End Enum
     Private Const ON_MAX_VAL As Short = 999
     Private Const OFF_MAX_VAL As Short = 9999
     Protected Const MIN_CHILL As Integer = 28
@@ -196,7 +202,7 @@ Public Class LevelsOfVentilationNew
             ' A missing icon is skipped, which shifts later icons down one index. Image i - 1 is
             ' meant for FanCycleState value i - 1, and PutImages indexes by that value.
             Try
-                FanModeImages.Images.Add(New Icon(modConsts.SkinFolder & "\CommonIcons\Vent" & i.ToString & ".ico"))
+                FanModeImages.Images.Add(New Icon(DalnoMex.modConsts.SkinFolder & "\CommonIcons\Vent" & i.ToString & ".ico"))
             Catch ex As Exception
             End Try
         Next
@@ -915,7 +921,7 @@ DeviceNotInOperation:
     ''' Ventilation by weight hides the on and off columns.
     ''' </summary>
     Private Function ByWeight() As Boolean
-        Return (m_objProgramSetup.LevelControl = LevelControl.Ventilation_by_Weight_PWM)
+        Return (m_objProgramSetup.LevelControl = DalnoMex.LevelControl.Ventilation_by_Weight_PWM)
     End Function
 
 

@@ -488,7 +488,7 @@ Public Class MinMaxLevelDay
             first_day += 1
         Next
 
-        MyBase.m_objChart = New Chart(dt_temp_chart, form_title, first_day, file_path, MyBase.TableCaption, Chart.CurveEditTypes.WDU_SOFT_DAY_MIN_MAX_LEVEL, 0)
+        MyBase.m_objChart = New Chart(dt_temp_chart, form_title, first_day, file_path, MyBase.TableCaption, table_index.MinMaxLevelDay, 0)
         MyBase.m_objChart.Language = LangCollection
         MyBase.m_objChart.AllowUpdateChart = True
         MyBase.m_objChart.MaxYAxis = MAX_LEVEL

@@ -147,4 +147,31 @@ Partial Public Class NippleFlush
         ValueValidationVer(row_num, col_num, dg_table)
     End Sub
 
+    Private Sub ValueValidationVer(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
+        Select Case col_num
+            Case 0 : CheckCell(dg_table, row_num, col_num, True)
+            Case 1 : CheckCell(dg_table, row_num, col_num, False)
+        End Select
+    End Sub
+    ''' <summary>
+    ''' A refused entry gets the last accepted value (help_array) back; an accepted one becomes the
+    ''' new fallback. Time cells take hh:mm, number cells 0 to 999.
+    ''' </summary>
+    Private Sub CheckCell(ByRef dg_table As datagridTable, ByVal row_num As Integer, ByVal col_num As Integer, ByVal is_time As Boolean)
+        Dim cell_value As Object = dg_table.Item(row_num, col_num)
+        Dim text As String = If(IsDBNull(cell_value) OrElse cell_value Is Nothing, "", CStr(cell_value))
+        Dim ok As Boolean
+        If is_time Then
+            Dim parts() As String = text.Split(":"c)
+            ok = parts.Length = 2 AndAlso IsNumeric(parts(0)) AndAlso IsNumeric(parts(1)) AndAlso Val(parts(0)) >= 0 AndAlso Val(parts(0)) <= 23 AndAlso Val(parts(1)) >= 0 AndAlso Val(parts(1)) <= 59
+        ElseIf IsNumeric(text) AndAlso Utilities.CheckMinus(text) Then
+            ok = Utilities.CheckMinMaxValue(text, 0, 999)
+            If Not ok Then Utilities.ShowMinMaxMsg(Language.Item("PB_Message5"), 0, 999)
+        End If
+        If ok Then
+            help_array(row_num, col_num) = cell_value
+        Else
+            dg_table.Item(row_num, col_num) = help_array(row_num, col_num)
+        End If
+    End Sub
 End Class

@@ -32,7 +32,7 @@ Public Class MainScreen
         MyBase.New()
         m_intTableCommandID = 121
         ' Value convertors
-        m_objValueConverterFunc.Add("Temperature", AddressOf TempToView_Int)
+        m_objValueConverterFunc.Add("Temperature", Function(a0 As Object) TempToView_Int(CShort(a0)))
         m_objValueConverterFunc.Add("Weight", Function(a0 As Object) WeightToView(CSng(a0), False))
     End Sub
 
@@ -591,6 +591,21 @@ Public Class MainScreen
     End Sub
 
 #Region "Copy Data"
+    ''' <summary>
+    ''' Reads the alarm block at index: Alarm_Info, then the five alarm entries, and moves index
+    ''' past it.
+    ''' </summary>
+    Private Sub GetAlarmsPart(ByRef index As Integer, ByVal net_alarm As cNetAlarm)
+        Dim alarm As Short
+        ElementConverterA(conv_buf, net_alarm.Alarm_Info, DataDirection.DATA_TO_PC, index)
+        net_alarm.Alarm.Clear()
+        For i As Integer = 0 To 4
+            ElementConverterA(conv_buf, alarm, DataDirection.DATA_TO_PC, index)
+            net_alarm.Alarm.Add(alarm)
+        Next
+        net_alarm.SetAlarmID()
+    End Sub
+
     Public Sub CopyDataVer1(ByVal data_direction As DataDirection)
         ' Reading starts at offset 1 of conv_buf, and the fields are taken in the order of the
         ' calls below, so that order is the buffer layout of this version. Inserting, dropping or

@@ -386,7 +386,7 @@ Public Class PlatinumProTableFactory
             Case ControllerType.Platinum_Broiler_STD, ControllerType.Platinum_Breeders_STD, ControllerType.Platinum_AC2000_Plus, ControllerType.Platinum_Pro_STD, ControllerType.Platinum_Pro_Breeders_STD, ControllerType.Platinum_Legend_STD,
                     ControllerType.Platinum_Layers_STD, ControllerType.Platinum_Pro_Layers_STD, ControllerType.Platinum_Pro_Legend_STD
 
-                m_objTable = New CO2TreatmentSTD(m_intMemoryVersion)
+                m_objTable = New CO2TreatmentSTD() With {.MemoryVersion = m_intMemoryVersion}
 
             Case Else
 
@@ -410,7 +410,7 @@ Public Class PlatinumProTableFactory
     Private Sub CreateAmmonia()
         Select Case m_enumPaltinumType
             Case ControllerType.Platinum_Broiler_STD, ControllerType.Platinum_Breeders_STD, ControllerType.Platinum_AC2000_Plus, ControllerType.Platinum_Pro_STD, ControllerType.Platinum_Pro_Breeders_STD, ControllerType.Platinum_Legend_STD, ControllerType.Platinum_Layers_STD, ControllerType.Platinum_Pro_Layers_STD, ControllerType.Platinum_Pro_Legend_STD
-                m_objTable = New AmmoniaTreatmentSTD(m_intMemoryVersion)
+                m_objTable = New AmmoniaTreatmentSTD() With {.MemoryVersion = m_intMemoryVersion}
             Case Else
                 m_objTable = New AmmoniaTreatmentPre()
         End Select
@@ -514,7 +514,7 @@ Public Class PlatinumProTableFactory
     Private Sub WaterAndFeed()
         Select Case m_intMemoryVersion
             Case 0 To 3
-                m_objTable = New WaterAndFeed()
+                m_objTable = New Ralsator.WaterAndFeed()
             Case 4 To 16
                 m_objTable = New WaterAndFeedNew()
             ' The breeder list here has four types. Layers types take the Case Else branch.
@@ -555,7 +555,7 @@ Public Class PlatinumProTableFactory
     Private Sub Light()
         Select Case m_intMemoryVersion
             Case 0 To 3
-                m_objTable = New LightForFeedDays()
+                m_objTable = New Controller_406_Tables.LightForFeedDays()
             Case 4 To 24
                 m_objTable = New LightForFeedDaysNew()
             Case Else
@@ -569,7 +569,7 @@ Public Class PlatinumProTableFactory
     Private Sub LightForNoFeedDays()
         Select Case m_intMemoryVersion
             Case 0 To 3
-                m_objTable = New LightForNoFeedDays()
+                m_objTable = New Controller_406_Tables.LightForNoFeedDays()
             Case 4 To 24
                 m_objTable = New LightForNoFeedDaysNew()
             Case Else
@@ -590,11 +590,11 @@ Public Class PlatinumProTableFactory
     End Sub
 
     Private Sub Foggers()
-        m_objTable = New Foggers()
+        m_objTable = New Controller_405_Tables.Foggers()
     End Sub
 
     Private Sub ExtraSystems()
-        m_objTable = New ExtraSystems()
+        m_objTable = New Ralsator.ExtraSystems()
     End Sub
 
     Private Sub WaterOnDemand()
@@ -700,7 +700,7 @@ Public Class PlatinumProTableFactory
     End Sub
 
     Private Sub ScaleLayout()
-        m_objTable = New ScaleLayout(m_intMemoryVersion)
+        m_objTable = New Ralsator.ScaleLayout()
     End Sub
 
     Private Sub GeneralSettings()
@@ -738,7 +738,7 @@ Public Class PlatinumProTableFactory
     End Sub
 
     Private Sub ScaleCalibration()
-        m_objTable = New ScaleCalibration(m_intMemoryVersion)
+        m_objTable = New ScaleCalibration() With {.MemoryVersion = m_intMemoryVersion}
     End Sub
 
     Private Sub Last100Weights()
@@ -823,7 +823,7 @@ Public Class PlatinumProTableFactory
                     Case ControllerType.Platinum_AC2000
                         m_objTable = New HistoryFeedAC20003G()
                     Case Else
-                        m_objTable = New HistoryFeed()
+                        m_objTable = New Ralsator.HistoryFeed()
                 End Select
             Case Else
                 Select Case m_enumPaltinumType
@@ -842,7 +842,7 @@ Public Class PlatinumProTableFactory
     End Sub
 
     Private Sub Mortality()
-        m_objTable = New HistoryMortality()
+        m_objTable = New Ralsator.HistoryMortality()
     End Sub
 
     Private Sub Heaters()
@@ -870,7 +870,7 @@ Public Class PlatinumProTableFactory
     End Sub
 
     Private Sub PowerConsumption()
-        m_objTable = New HistoryPowerConsumption()
+        m_objTable = New Controller_405_Tables.HistoryPowerConsumption()
     End Sub
 
     Private Sub HistorySetup()
@@ -931,7 +931,7 @@ Public Class PlatinumProTableFactory
     End Sub
 
     Private Sub DigitalSensorsForTestMenu()
-        m_objTable = New DigitalSensorsTest()
+        m_objTable = New Ralsator.DigitalSensorsTest()
     End Sub
 
     Private Sub AnalogOutPutTest()
@@ -943,7 +943,7 @@ Public Class PlatinumProTableFactory
     End Sub
 
     Private Sub CommunicationTest()
-        m_objTable = New Communication()
+        m_objTable = New PlatinumPro.Communication()
     End Sub
 
     Private Sub HardwareChecklist()
@@ -1122,7 +1122,7 @@ Public Class PlatinumProTableFactory
     End Sub
 
     Private Sub FansAirCapacity()
-        m_objTable = New FanAirCapacity()
+        m_objTable = New Ralsator.FanAirCapacity()
     End Sub
 
     Private Sub JalberaDrive()
@@ -1130,7 +1130,7 @@ Public Class PlatinumProTableFactory
     End Sub
 
     Private Sub HouseDimensions()
-        m_objTable = New HouseDimensions()
+        m_objTable = New Ralsator.HouseDimensions()
     End Sub
 
     Private Sub Communication()
@@ -1162,7 +1162,7 @@ Public Class PlatinumProTableFactory
     End Sub
 
     Private Sub CreateHKAnalogOut()
-        m_objTable = New HK_AnalogOutoputBroiler(m_intMemoryVersion)
+        m_objTable = New HK_AnalogOutoputBroiler()
     End Sub
 
     Private Sub CreateHKZoneInlet()
@@ -1170,11 +1170,11 @@ Public Class PlatinumProTableFactory
     End Sub
 
     Private Sub CreateHKWaterAndFeed()
-        m_objTable = New HK_WaterAndFeed(m_intMemoryVersion)
+        m_objTable = New HK_WaterAndFeed() With {.MemoryVersion = m_intMemoryVersion}
     End Sub
 
     Private Sub CreateHKLight()
-        m_objTable = New HK_LightBase(m_intMemoryVersion)
+        m_objTable = New HK_LightBase() With {.MemoryVersion = m_intMemoryVersion}
     End Sub
 
     Private Sub CreateHKWaterMeter()
@@ -1220,9 +1220,9 @@ Public Class PlatinumProTableFactory
     Private Sub CreateHKBirdScale()
         Select Case m_intMemoryVersion
             Case 0 To 23
-                m_objTable = New HK_BirdsScales(m_intMemoryVersion)
+                m_objTable = New HK_BirdsScales() With {.MemoryVersion = m_intMemoryVersion}
             Case Else
-                m_objTable = New HK_BirdsScalesNew(m_intMemoryVersion)
+                m_objTable = New HK_BirdsScalesNew() With {.MemoryVersion = m_intMemoryVersion}
         End Select
     End Sub
 
@@ -1231,11 +1231,11 @@ Public Class PlatinumProTableFactory
     End Sub
 
     Private Sub CreateHKnatural()
-        m_objTable = New HK_Natural(m_intMemoryVersion)
+        m_objTable = New HK_Natural() With {.MemoryVersion = m_intMemoryVersion}
     End Sub
 
     Private Sub CreateHKEggRoom()
-        m_objTable = New HK_EggRoom()
+        m_objTable = New Controller_408_Tables.HK_EggRoom()
     End Sub
 
     Private Sub CreateHKEggCounter()
@@ -1274,7 +1274,7 @@ Public Class PlatinumProTableFactory
     Public Sub CreateCo2SetPoint()
         Select Case m_enumPaltinumType
             Case ControllerType.Platinum_Broiler_STD, ControllerType.Platinum_Breeders_STD, ControllerType.Platinum_Pro_STD, ControllerType.Platinum_Pro_Breeders_STD, ControllerType.Platinum_Pro_Layers_STD
-                m_objTable = New Sys_CO2_STD(m_intMemoryVersion)
+                m_objTable = New Sys_CO2_STD() With {.MemoryVersion = m_intMemoryVersion}
             Case Else
                 m_objTable = New Sys_CO2()
         End Select
@@ -1293,7 +1293,7 @@ Public Class PlatinumProTableFactory
     End Sub
 
     Private Sub CreateAnalogOutputSetPoint()
-        m_objTable = New Sys_AnalogOutput(m_intMemoryVersion)
+        m_objTable = New Sys_AnalogOutput() With {.MemoryVersion = m_intMemoryVersion}
     End Sub
 
     Private Sub CreateSoftMinSetPoint()
@@ -1362,7 +1362,7 @@ Public Class PlatinumProTableFactory
     End Sub
 
     Private Sub CreateAlarmSetPoint()
-        m_objTable = New Sys_Alarm_Setting()
+        m_objTable = New Ralsator.Sys_Alarm_Setting()
     End Sub
 
     Private Sub CreateNestSetPoint()
@@ -1458,7 +1458,7 @@ Public Class PlatinumProTableFactory
     Private Sub CreateFeedInventorySetPoint()
         Select Case m_intMemoryVersion
             Case 0 To 3
-                m_objTable = New Sys_FeedInventory()
+                m_objTable = New Ralsator.Sys_FeedInventory()
             Case Else
                 m_objTable = New Sys_NewFeedInventory()
         End Select
@@ -1485,7 +1485,7 @@ Public Class PlatinumProTableFactory
     End Sub
 
     Private Sub CreateMinimumVentAndRampingTimerSetPoint()
-        m_objTable = New Sys_MinimumVentAndRampingTimer()
+        m_objTable = New Controller_406_Tables.Sys_MinimumVentAndRampingTimer()
     End Sub
 
     Private Sub CreateWaterOnDemand()
@@ -1502,9 +1502,9 @@ Public Class PlatinumProTableFactory
     Private Sub CreateAmmoniaSetPoint()
         Select Case m_enumPaltinumType
             Case ControllerType.Platinum_Broiler_STD, ControllerType.Platinum_Breeders_STD, ControllerType.Platinum_AC2000_Plus, ControllerType.Platinum_Pro_STD, ControllerType.Platinum_Pro_Breeders_STD, ControllerType.Platinum_Legend_STD, ControllerType.Platinum_Layers_STD, ControllerType.Platinum_Pro_Layers_STD, ControllerType.Platinum_Pro_Legend_STD
-                m_objTable = New Sys_Ammonia_STD(m_intMemoryVersion)
+                m_objTable = New Sys_Ammonia_STD() With {.MemoryVersion = m_intMemoryVersion}
             Case Else
-                m_objTable = New Sys_Ammonia_Pre(m_intMemoryVersion)
+                m_objTable = New Sys_Ammonia_Pre() With {.MemoryVersion = m_intMemoryVersion}
         End Select
     End Sub
 

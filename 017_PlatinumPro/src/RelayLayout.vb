@@ -96,8 +96,8 @@ Public Class RelayLayoutBase
         dg_display.TheDataGrid.ReadOnly = True
 
         dg_display.TheDataGrid.Columns.Item(NC_COLUMM).HeaderText = Language.Item("PP_NormalyClose")
-        dg_display.set_ColumnAlignment(NC_COLUMM, System.Windows.Forms.DataGridViewContentAlignment.MiddleCenter)
-        dg_display.set_ColumnPresentation(NC_COLUMM, New System.Windows.Forms.DataGridViewCheckBoxCell())
+        dg_display.ColumnAlignment(NC_COLUMM) = System.Windows.Forms.DataGridViewContentAlignment.MiddleCenter
+        dg_display.ColumnPresentation(NC_COLUMM) = New System.Windows.Forms.DataGridViewCheckBoxCell()
 
         Return True
     End Function

@@ -189,8 +189,8 @@ Public Class ScaleCalibration
         ' directly.
         For i As Integer = 0 To m_intTableTotalRows - 1
             m_structScaleCalibrationData = m_listStructScaleCalibrationData.Item(i)
-            dg_table.Value(i, 0, -1) = m_structScaleCalibrationData.Channel
-            dg_table.Value(i, 1, -1) = m_objDevicesGroupsManager.GroupNameForDisplay(CUInt(m_structScaleCalibrationData.DeviceID)) + " " + CStr(CInt(m_objDevicesGroupsManager.DeviceNumber(m_structScaleCalibrationData.DeviceID)))
+            dg_table.Item(i, 0, -1) = m_structScaleCalibrationData.Channel
+            dg_table.Item(i, 1, -1) = m_objDevicesGroupsManager.GroupNameForDisplay(CUInt(m_structScaleCalibrationData.DeviceID)) + " " + CStr(CInt(m_objDevicesGroupsManager.DeviceNumber(m_structScaleCalibrationData.DeviceID)))
             ' Scale devices show the factor as a whole number; all other devices show three
             ' decimals.
             Select Case m_objDevicesGroupsManager.GroupNameForDisplay(CUInt(m_structScaleCalibrationData.DeviceID))
@@ -209,12 +209,12 @@ Public Class ScaleCalibration
             End Select
             ' The unit conversion happens before formatting, so the chosen format applies to the
             ' kg value.
-            dg_table.Value(i, 2, -1) = CStr(String.Format(format, CurrFactor))
+            dg_table.Item(i, 2, -1) = CStr(String.Format(format, CurrFactor))
             Select Case AddOffset
                 Case True
                     ' The offset is written to column 3 only when AddOffset is set, which keeps
                     ' this in step with the header set in PrepareGridForDisplay.
-                    dg_table.Value(i, 3, -1) = m_structScaleCalibrationData.Offset
+                    dg_table.Item(i, 3, -1) = m_structScaleCalibrationData.Offset
             End Select
 
 

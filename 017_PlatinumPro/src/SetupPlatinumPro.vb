@@ -15,14 +15,14 @@ Public Class SetupBroiler
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As DalnoMex.datagridDisplay) As Boolean
         MyBase.PrepareGridForDisplay(dg_display)
         ' The cell becomes a combo box before its item list is filled below.
-        dg_display.set_CellPresentation(m_intNaturalVentilationRow, 1, New System.Windows.Forms.DataGridViewComboBoxCell())
+        dg_display.CellPresentation(m_intNaturalVentilationRow, 1) = New System.Windows.Forms.DataGridViewComboBoxCell()
 
         ' Version 1 always offers yes/no. Versions 2 and 3 offer yes/no for the listed
         ' controller types and the NaturalVent range NORMAL to STATIC for all others.
         Select Case MyBase.Table_Version
             Case 1
                 For eData As YES_NO = YES_NO.NO To YES_NO.YES
-                    dg_display.set_ComboCellList(m_intNaturalVentilationRow, 1, Language("PP_Yes_No" & CByte(eData)))
+                    dg_display.ComboCellList(m_intNaturalVentilationRow, 1) = Language("PP_Yes_No" & CByte(eData))
 
                 Next eData
             Case 2, 3
@@ -31,7 +31,7 @@ Public Class SetupBroiler
 
                     Case ControllerType.ANREX_12_6, ControllerType.ANREX_12_Cap, ControllerType.ANREX_Rotem15, ControllerType.RTP_Laying_Cap, ControllerType.RTP_Laying_Line_6, ControllerType.ANREX_12_Cap_XL, ControllerType.RTP_Laying_Cap_XLcap, ControllerType.ANREX_12_Cap_XLcap
                         For eData As YES_NO = YES_NO.NO To YES_NO.YES
-                            dg_display.set_ComboCellList(m_intNaturalVentilationRow, 1, Language("PP_Yes_No" & CByte(eData)))
+                            dg_display.ComboCellList(m_intNaturalVentilationRow, 1) = Language("PP_Yes_No" & CByte(eData))
 
                         Next eData
 
@@ -39,7 +39,7 @@ Public Class SetupBroiler
                     Case Else
 
                         For eData As NaturalVent = NaturalVent.NORMAL To NaturalVent.STATIC
-                            dg_display.set_ComboCellList(m_intNaturalVentilationRow, 1, Language("PP_NaturalVentCombo" & CByte(eData)))
+                            dg_display.ComboCellList(m_intNaturalVentilationRow, 1) = Language("PP_NaturalVentCombo" & CByte(eData))
 
                         Next eData
 

@@ -43,11 +43,11 @@ Public Class SiloSetting
     End Sub
 
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As DalnoMex.datagridDisplay) As Boolean
-        dg_display.set_ColumnAlignment(0, DataGridViewContentAlignment.MiddleLeft)
-        dg_display.set_ColumnAlignment(1, DataGridViewContentAlignment.MiddleCenter)
+        dg_display.ColumnAlignment(0) = DataGridViewContentAlignment.MiddleLeft
+        dg_display.ColumnAlignment(1) = DataGridViewContentAlignment.MiddleCenter
         dg_display.TheDataGrid.Columns.Item(0).ReadOnly = True
 
-        dg_display.set_ColumnFormat(1, "{0:0}")
+        dg_display.ColumnFormat(1) = "{0:0}"
         Return True
     End Function
 

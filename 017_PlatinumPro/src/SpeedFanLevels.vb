@@ -240,8 +240,8 @@ Public Class SpeedFanLevels
             End If
 
             If m_objProgramSetup.FirstTunnelLevel > 0 Then
-                If m_structVentPanelProperties Is Nothing Then
-                    m_structVentPanelProperties = New VentPanelProperties
+                If m_structVentPanelProperties.CycleHelperStrings Is Nothing Then
+                    m_structVentPanelProperties = New VentPanelProperties(0)
                     m_structVentPanelProperties.ShowCapacityHelper = False
                     m_structVentPanelProperties.TunnelHelperString = CStr(language.Item("PP_TunnelLevel"))
                 End If

@@ -281,7 +281,7 @@ Public Class StirFanLevels
         If (Me.m_intTotalStirFan > 0) Then
 
             Me.m_boolShowVentPanel = True
-            Me.m_structVentPanelProperties = New VentPanelProperties
+            Me.m_structVentPanelProperties = New VentPanelProperties(0)
             Me.SetVentPanelProperties()
 
         End If
@@ -348,9 +348,9 @@ Public Class StirFanLevels
 
             Else
 
-                If Me.m_structVentPanelProperties Is Nothing Then
+                If Me.m_structVentPanelProperties.CycleHelperStrings Is Nothing Then
 
-                    Me.m_structVentPanelProperties = New VentPanelProperties
+                    Me.m_structVentPanelProperties = New VentPanelProperties(0)
                     Me.m_structVentPanelProperties.ShowCapacityHelper = False
 
                 End If
@@ -465,9 +465,9 @@ Public Class StirFanLevels
 
             If Me.m_objProgramSetup.FirstTunnelLevel > 0 Then
 
-                If Me.m_structVentPanelProperties Is Nothing Then
+                If Me.m_structVentPanelProperties.CycleHelperStrings Is Nothing Then
 
-                    Me.m_structVentPanelProperties = New VentPanelProperties
+                    Me.m_structVentPanelProperties = New VentPanelProperties(0)
                     Me.m_structVentPanelProperties.ShowCapacityHelper = False
 
                 End If
@@ -620,6 +620,34 @@ Public Class StirFanLevels
 
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' A click on a mode (icon) cell moves the fan of that column to its next working mode for the
+    ''' clicked level (None, Cycle, CycleOn, CycleOff, then None again) and hands the new icon
+    ''' to the upper level. Column m shows device m of m_listStructStirDeviceData.
+    ''' </summary>
+    Protected Sub ChangeImages(ByVal GridData As GridProperties)
+        Dim row As Integer = GridData.EditedCellRow
+        Dim col As Integer = GridData.EditedCellColumn
+        Try
+            If col < 1 OrElse col >= m_listStructStirDeviceData.Count OrElse row < 0 OrElse row >= m_intTableTotalRows Then Exit Sub
+            m_structStirDeviceData = m_listStructStirDeviceData.Item(col)
+            If m_structStirDeviceData.IsSpeedPercentDataDevice Then Exit Sub
+            Dim mode As StirFanWorkingMode = CType(m_structStirDeviceData.Data(CByte(row)), StirFanWorkingMode) + 1
+            If mode > StirFanWorkingMode.CycleOff Then mode = StirFanWorkingMode.None
+            m_structStirDeviceData.Data(CByte(row)) = CByte(mode)
+            With m_objTableGridEventListObject(0)
+                .ActionColumns.Clear()
+                .ActionRows.Clear()
+                DirectCast(.ActionData, List(Of Object)).Clear()
+                .ActionColumns.Add(col)
+                .ActionRows.Add(row)
+                DirectCast(.ActionData, List(Of Object)).Add(PutImages(CByte(mode)))
+            End With
+        Catch ex As Exception
+            Utilities.WriteErrorToFile("StirFanLevels", "ChangeImages", m_intControllerID, m_intTableCommandID, ex.ToString)
+        End Try
     End Sub
 
     Private Sub AddImageCellsToGrid(ByRef dg_display As datagridDisplay)

@@ -469,3 +469,11 @@ Public Class EggRoom
         End If
     End Sub
 End Class
+
+''' <summary>
+''' Vent mode of the controller in which variable heater groups are not offered on the variable
+''' heater card (cPlatinumProDevicesTableBaseClass).
+''' </summary>
+Public Enum eReasonStation As Byte
+    RS_V1 = VentMode.RVT_1C
+End Enum

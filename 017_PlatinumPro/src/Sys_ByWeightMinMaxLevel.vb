@@ -46,6 +46,8 @@ Public Class Sys_ByWeightMinMaxLevel
     ''' assigned.
     ''' </summary>
     Public m_StructMinMaxLevelVer3 As Sys_ByWeightMinMaxLevel_StructVer3
+    ''' <summary>The curve point count last read or taken from the grid.</summary>
+    Private m_enumByWeightCurvePoint As DalnoMex.CurvePoint
     ''' <summary>
     ''' Index 0 is the caption. Entry i labels grid row i - 1.
     ''' </summary>

@@ -38,17 +38,19 @@ Public Class Sys_EmergencySet
 
     Public Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)
 
+        Dim index As Integer = 1
+
         ' The call order is the buffer layout. Dummy keeps its position so the fields after it
         ' stay aligned.
-        ElementConverterA(conv_buf, m_structEmergency.Fans_Delay, data_direction)
-        ElementConverterA(conv_buf, m_structEmergency.Dummy, data_direction)
-        ElementConverterA(conv_buf, m_structEmergency.MV_Day_1_On, data_direction)
-        ElementConverterA(conv_buf, m_structEmergency.MV_Day_1_Off, data_direction)
-        ElementConverterA(conv_buf, m_structEmergency.MV_Day_50_On, data_direction)
-        ElementConverterA(conv_buf, m_structEmergency.MV_Day_50_Off, data_direction)
+        ElementConverterA(conv_buf, m_structEmergency.Fans_Delay, data_direction, index)
+        ElementConverterA(conv_buf, m_structEmergency.Dummy, data_direction, index)
+        ElementConverterA(conv_buf, m_structEmergency.MV_Day_1_On, data_direction, index)
+        ElementConverterA(conv_buf, m_structEmergency.MV_Day_1_Off, data_direction, index)
+        ElementConverterA(conv_buf, m_structEmergency.MV_Day_50_On, data_direction, index)
+        ElementConverterA(conv_buf, m_structEmergency.MV_Day_50_Off, data_direction, index)
 
-        ElementConverterA(conv_buf, m_structEmergency.Backup_Low_Diff, data_direction)
-        ElementConverterA(conv_buf, m_structEmergency.Back_High_Diff, data_direction)
+        ElementConverterA(conv_buf, m_structEmergency.Backup_Low_Diff, data_direction, index)
+        ElementConverterA(conv_buf, m_structEmergency.Back_High_Diff, data_direction, index)
 
     End Sub
 
@@ -59,7 +61,7 @@ Public Class Sys_EmergencySet
 
         ' Rows 2 and up are whole numbers. Rows 0 and 1 are the diffs and get one decimal, set
         ' after the loop.
-        For i As Integer = 2 To Table_Total_Rows - 1
+        For i As Integer = 2 To TableTotalRows - 1
             dg_display.CellFormat(i, 1) = "{0:0}"
         Next
 

@@ -34,12 +34,13 @@ Public Class Sys_Foggers
     ''' on both send and receive.
     ''' </summary>
     Private Sub CopyDataVerVer1(ByVal data_direction As DalnoMex.DataDirection)
-        ElementConverterA(conv_buf, m_structFoggers.FoggMinLevel, data_direction)
-        ElementConverterA(conv_buf, m_structFoggers.FoggMaxLevel, data_direction)
+        Dim index As Integer = 1
+        ElementConverterA(conv_buf, m_structFoggers.FoggMinLevel, data_direction, index)
+        ElementConverterA(conv_buf, m_structFoggers.FoggMaxLevel, data_direction, index)
 
         'structure and table compatible
-        ElementConverterA(conv_buf, m_structFoggers.Foog_Temp_Hyst, data_direction)
-        ElementConverterA(conv_buf, m_structFoggers.Foog_Hum_Hyst, data_direction)
+        ElementConverterA(conv_buf, m_structFoggers.Foog_Temp_Hyst, data_direction, index)
+        ElementConverterA(conv_buf, m_structFoggers.Foog_Hum_Hyst, data_direction, index)
     End Sub
 
     ''' <summary>
@@ -47,20 +48,21 @@ Public Class Sys_Foggers
     ''' come first, then the levels and rotation.
     ''' </summary>
     Private Sub CopyDataVerVer2(ByVal data_direction As DalnoMex.DataDirection)
+        Dim index As Integer = 1
         'structure and table compatible
 
         Dim byte_not_used As Byte
 
-        ElementConverterA(conv_buf, m_structFoggers_New.Foog_Temp_Hyst, data_direction)
-        ElementConverterA(conv_buf, m_structFoggers_New.Foog_Hum_Hyst, data_direction)
-        ElementConverterA(conv_buf, m_structFoggers_New.Fogg_Diff, data_direction)
+        ElementConverterA(conv_buf, m_structFoggers_New.Foog_Temp_Hyst, data_direction, index)
+        ElementConverterA(conv_buf, m_structFoggers_New.Foog_Hum_Hyst, data_direction, index)
+        ElementConverterA(conv_buf, m_structFoggers_New.Fogg_Diff, data_direction, index)
 
-        ElementConverterA(conv_buf, m_structFoggers_New.FoggMinLevel, data_direction)
-        ElementConverterA(conv_buf, m_structFoggers_New.FoggMaxLevel, data_direction)
-        ElementConverterA(conv_buf, m_structFoggers_New.EnableRotation, data_direction)
+        ElementConverterA(conv_buf, m_structFoggers_New.FoggMinLevel, data_direction, index)
+        ElementConverterA(conv_buf, m_structFoggers_New.FoggMaxLevel, data_direction, index)
+        ElementConverterA(conv_buf, m_structFoggers_New.EnableRotation, data_direction, index)
         ' A local placeholder fills the last buffer position so the layout keeps its length.
         ' Whatever it receives is discarded.
-        ElementConverterA(conv_buf, byte_not_used, data_direction)
+        ElementConverterA(conv_buf, byte_not_used, data_direction, index)
     End Sub
 
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As DalnoMex.datagridDisplay) As Boolean

@@ -17,7 +17,9 @@ Public Class Sys_MinimumVentTimer
     End Sub
 
     Public Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)
-        ElementConverterA(conv_buf, m_structMinVent.Curtain, data_direction)
+
+        Dim index As Integer = 1
+        ElementConverterA(conv_buf, m_structMinVent.Curtain, data_direction, index)
     End Sub
 
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As DalnoMex.datagridDisplay) As Boolean

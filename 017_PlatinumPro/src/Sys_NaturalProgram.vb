@@ -104,7 +104,7 @@ Public Class Sys_NaturalProgram
 
 
         For i = 0 To header_rows_list.Count - 1
-            dg_display.SetRowAsHeader(header_rows_list(i))
+            dg_display.SetRowAsHeader(header_rows_list(i), 0)
         Next
 
         ' Only speed rows are in Decimal_rows, and only when the unit is not ReptoStirHigh, so
@@ -273,9 +273,9 @@ Public Class Sys_NaturalProgram
             Select Case field_name
                 Case "SetNatural.DisableStirFan"
                     min_val = 0
-                    ' The 50 limit goes through WindSpeedValidation rather than being compared
+                    ' The 50 limit goes through WindSpeedView rather than being compared
                     ' directly.
-                    max_val = WindSpeedValidation(50)
+                    max_val = WindSpeedView(50)
                 Case "SetNatural.MinimumTime"
                     min_val = 0
                     max_val = 99
@@ -292,14 +292,14 @@ Public Class Sys_NaturalProgram
                     max_val = GetValueFromGridByName(dg_table, "SetNatural.HighWindSpeed", 0) - 1
                 Case "SetNatural.HighWindSpeed"
                     min_val = GetValueFromGridByName(dg_table, "SetNatural.LowWindSpeed", 0) + 1
-                    max_val = WindSpeedValidation(50)
+                    max_val = WindSpeedView(50)
 
                 Case "SetNatural.LowWindSpeedwithRain"
                     min_val = 0
                     max_val = GetValueFromGridByName(dg_table, "SetNatural.HighWindSpeedwithRain", 0) - 1
                 Case "SetNatural.HighWindSpeedwithRain"
                     min_val = GetValueFromGridByName(dg_table, "SetNatural.LowWindSpeedwithRain", 0) + 1
-                    max_val = WindSpeedValidation(50)
+                    max_val = WindSpeedView(50)
             End Select
 
             If Not CheckMinMaxValue(new_val, min_val, max_val) Then

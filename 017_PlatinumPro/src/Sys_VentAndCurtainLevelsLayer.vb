@@ -5,6 +5,9 @@ Public Class Sys_VentAndCurtainLevelsLayer
 
     Inherits Sys_VentAndCurtainLevels
 
+    ''' <summary>The zone inlet mode of the last read zone inlet set points.</summary>
+    Protected m_enumZoneInletOpMode As ZoneInletOperationMode
+
     Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
         m_strCurtainsTunnelStepDisplayString = "Sys_CurtainsSetup_Struct.TunnelCurtain_Step"

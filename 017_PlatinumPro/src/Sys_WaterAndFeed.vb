@@ -199,7 +199,6 @@ Public Class Sys_WaterAndFeed
 
       m_enumCycleDays = m_structWaterAndFeed.FeedCycle + 1 '' Day 0 = feed cycle 0 = 1 day
       m_objProgramSetup.FeedByQuantity = m_structWaterAndFeed.Quantity
-      m_objProgramSetup.FeedByQuantity = m_enumFeedByQuantity
 
       m_boolFeedCycleInCycle = False
       If (m_structWaterAndFeed.FeedCycle > CycleDays.Daily) Then
@@ -475,6 +474,21 @@ Public Class Sys_WaterAndFeed
       End If
       ' Always rebuilds and pushes the down grid, even when the cycle choice did not change.
       UpdateDownGrid(True)
+   End Sub
+
+   ''' <summary>
+   ''' Folds the edited water windows (row 1 of the water grid built by
+   ''' PrepareWaterOnNoFeedDaysGridForDisplay: start, stop, start, stop) back into the structure.
+   ''' </summary>
+   Private Sub UpdateFeedTime()
+      For Each grid As GridProperties In m_objMoreGridData
+         If grid.Data Is Nothing OrElse grid.Data.Rows.Count < 2 OrElse grid.Data.Columns.Count < 4 Then Continue For
+         For w = 0 To 1
+            m_structWaterAndFeed.WaterFrom(w) = FromTimeToNum(CStr(grid.Data.Rows(1)(2 * w)))
+            m_structWaterAndFeed.WaterTo(w) = FromTimeToNum(CStr(grid.Data.Rows(1)(2 * w + 1)))
+         Next
+         Exit For
+      Next
    End Sub
 
    ''' <summary>

@@ -230,7 +230,7 @@ Partial Public Class SystemParameters
 
             ' Zone inlet rows are added only for RCS and RCSPlus. They continue from the current
             ' row_num and the shared list indices.
-            If Me.m_enumPlatinumType = Enums.PlatinumType.RCS Or Me.m_enumPlatinumType = Enums.PlatinumType.RCSPlus Then
+            If Me.m_enumPlatinumType = ControllerType.RCS Or Me.m_enumPlatinumType = ControllerType.RCSPlus Then
                 UpdateZoneInletSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
             End If
 

@@ -92,7 +92,7 @@ Partial Public Class SystemParameters
                     Case ControllerType.Pig_450, ControllerType.Pig_900
                         UpdateStructPigs(dg_table, dg_display)
                     Case Else
-                        If Me.m_enumVentMode = VentMode.Precision Then
+                        If Me.m_enumVentMode = DalnoMex.VentMode.Precision Then
                             ' Only the two breeder PRC types get the breeder precision layout;
                             ' other Precision controllers share the plain one.
                             If Me.m_enumPlatinumType = ControllerType.Breeder_Slave_PRC Or Me.m_enumPlatinumType = ControllerType.Breeder_Master_PRC Then

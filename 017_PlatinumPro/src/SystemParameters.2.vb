@@ -171,7 +171,7 @@ Partial Public Class SystemParameters
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
         Select Case m_intMemoryVersion
             Case 0 To 7
-                If VentMode = Modes.Precision Then
+                If VentMode = DalnoMex.VentMode.PRECISION Then
                     UpdateDataGridPrecision(dg_table)
                 Else
                     UpdateDataGridVerStandard(dg_table)
@@ -181,7 +181,7 @@ Partial Public Class SystemParameters
                     Case CType(1106, ControllerType), CType(1117, ControllerType)
                         UpdateDataGridPigs(dg_table)
                     Case Else
-                        If VentMode = Modes.Precision Then
+                        If VentMode = DalnoMex.VentMode.PRECISION Then
                             If m_enumPlatinumType = CType(1116, ControllerType) Or m_enumPlatinumType = CType(1102, ControllerType) Then
                                 UpdateDataGridPrecisionBreeder(dg_table)
                             Else
@@ -221,9 +221,9 @@ Partial Public Class SystemParameters
         UpdatePressureSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
 
         ' Only these two level-control modes add a section; any other mode adds neither.
-        If m_objProgramSetup.LevelControl = LevelControl.VentLeveByWeight Then
+        If m_objProgramSetup.LevelControl = DalnoMex.LevelControl.VentLeveByWeight Then
             UpdateVentLevelsByWeghtSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
-        ElseIf m_objProgramSetup.LevelControl = LevelControl.MinMaxLEVEL Then
+        ElseIf m_objProgramSetup.LevelControl = DalnoMex.LevelControl.MinMaxLEVEL Then
             UpdateMinMaxLevelSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
         End If
 
@@ -439,9 +439,9 @@ Partial Public Class SystemParameters
         End If
         UpdatePressureSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
 
-        If m_objProgramSetup.LevelControl = LevelControl.VentLeveByWeight Then
+        If m_objProgramSetup.LevelControl = DalnoMex.LevelControl.VentLeveByWeight Then
             UpdateVentLevelsByWeghtSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
-        ElseIf m_objProgramSetup.LevelControl = LevelControl.MinMaxLEVEL Then
+        ElseIf m_objProgramSetup.LevelControl = DalnoMex.LevelControl.MinMaxLEVEL Then
             UpdateMinMaxLevelSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
         End If
 

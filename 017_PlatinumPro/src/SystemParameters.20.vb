@@ -197,7 +197,7 @@ Partial Public Class SystemParameters
             ' The by-weight levels are read only when LevelControl is ByWeightCurve. Versions 1
             ' and 2 fill m_StructMinMaxLevel, and every other version fills
             ' m_StructMinMaxLevelVer3.
-            If m_objProgramSetup.LevelControl = LevelControl.ByWeightCurve Then
+            If m_objProgramSetup.LevelControl = DalnoMex.LevelControl.ByWeightCurve Then
                 Select Case m_objSys_VentilationLevelsByWeight.Table_Version
 
                     Case TableVersion.Version1, TableVersion.Version2

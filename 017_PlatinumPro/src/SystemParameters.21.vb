@@ -143,14 +143,14 @@ Partial Public Class SystemParameters
          m_objSys_StaticPressure.m_structSysPressure.AtticAdvanceOpen = GetValueFromGridByName(dg_table, "Sys_StaticPressure_Struct.AtticAdvanceOpen")
          ' Only by-weight and by-temperature level control write anything here. Any other mode
          ' leaves both the by-weight structure and the soft minimum set point untouched.
-         If m_objProgramSetup.LevelControl = LevelControl.ByWeight Then
+         If m_objProgramSetup.LevelControl = DalnoMex.LevelControl.ByWeight Then
             Select Case m_objSys_VentilationLevelsByWeight.Table_Version
                Case TableVersion.number1, TableVersion.number2
                   ' The warm value goes through DiffToTransmit but the cold value through
                   ' TempToTransmit. Swapping the converters would change the number sent.
                   m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevel.WarmTemperature = DiffToTransmit(GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.WarmTemperature"))
                   m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevel.ColdTemperature = TempToTransmit(GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.ColdTemperature"))
-                  m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevel.AirChange = AirWeightConvertor(GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.AirChange"))
+                  m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevel.AirChange = AirWeightConvertor(GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.AirChange"), DataDirection.Weight)
                   ' CShort accepts only -32768..32767. A value outside that range throws here.
                   m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevel.CycleTime = CShort(GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.CycleTime"))
                   m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevel.OnTime = CShort(GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.OnTime"))
@@ -170,14 +170,14 @@ Partial Public Class SystemParameters
                      m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevelVer3.MedTemperature = TempToTransmit(GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.MedTemperature"))
                   End If
                   m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevelVer3.ColdTemperature = TempToTransmit(GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.ColdTemperature"))
-                  m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevelVer3.AirChange = AirWeightConvertor(GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.AirChange"))
+                  m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevelVer3.AirChange = AirWeightConvertor(GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.AirChange"), DataDirection.Weight)
                   m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevelVer3.CycleTime = CShort(GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.CycleTime"))
                   m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevelVer3.OnTime = CShort(GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.OnTime"))
                   m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevelVer3.OffTime = CShort(GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.OffTime"))
                   m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevelVer3.HumCo2Percent = CShort(GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.HumCo2Percent"))
                   m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevelVer3.NumOfCurvePoints = GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.NumOfCurvePoints")
             End Select
-         ElseIf m_objProgramSetup.LevelControl = LevelControl.ByTemperature Then
+         ElseIf m_objProgramSetup.LevelControl = DalnoMex.LevelControl.ByTemperature Then
             UpdateSoftMinSetPoint(dg_table, dg_display)
          End If
          m_objSys_VentilationLevels.Maxlevels = GetValueFromGridByName(dg_table, "Sys_VentLevels_Struct.Max_levels")

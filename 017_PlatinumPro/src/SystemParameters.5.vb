@@ -64,7 +64,7 @@ Partial Public Class SystemParameters
 
             ' Tunnel and standard modes produce different row counts. Row numbers after this point
             ' therefore depend on VentMode, and the section cannot assume fixed rows.
-            If VentMode = VentilationModes.Tunnel Then
+            If VentMode = DalnoMex.VentMode.Tunnel Then
                 dg_table.AddRow()
                 .Item(row_num, 0) = Language("Static_pressure_Set_Low_Incoming_Air")
                 .Item(row_num, 1) = DiffToView(Me.m_objSys_StaticPressure.m_structSysPressure.Pressure_Low_Temp)
@@ -98,7 +98,7 @@ Partial Public Class SystemParameters
 
             ' Tunnel mode adds two rows here, while standard mode adds three, including the Motor
             ' combo.
-            If VentMode = VentilationModes.Tunnel Then
+            If VentMode = DalnoMex.VentMode.Tunnel Then
                 dg_table.AddRow()
                 .Item(row_num, 0) = Language("Sys_StaticPressure_Struct.Min_Level_Low_Press")
                 .Item(row_num, 1) = Me.m_objSys_StaticPressure.m_structSysPressure.Min_Level_Low_Press
@@ -140,7 +140,7 @@ Partial Public Class SystemParameters
 
             ' Tunnel ends the section with AtticAdvanceOpen, and standard mode ends it with the
             ' SecondPressureFan combo row.
-            If VentMode = VentilationModes.Tunnel Then
+            If VentMode = DalnoMex.VentMode.Tunnel Then
                 dg_table.AddRow()
                 .Item(row_num, 0) = Language("Sys_StaticPressure_Struct.AtticAdvanceOpen")
                 .Item(row_num, 1) = Me.m_objSys_StaticPressure.m_structSysPressure.AtticAdvanceOpen

@@ -32,7 +32,7 @@ Partial Public Class SystemParameters
                 dg(row_num, 3) = utilities.increase(row_num)
                 ' The tunnel curtain stop-fan row is left out for these three models. Versions
                 ' 11–16 always show it.
-                If m_enumPlatinumType <> DeviceType.GO_Tunnel_LS2 And m_enumPlatinumType <> DeviceType.Tunnel_148Flex And m_enumPlatinumType <> DeviceType.Tunnel_148_Plus Then
+                If m_enumPlatinumType <> ControllerType.GO_Tunnel_LS2 And m_enumPlatinumType <> ControllerType.Tunnel_148Flex And m_enumPlatinumType <> ControllerType.Tunnel_148_Plus Then
 
                     dg_table.AddRow()
                     dg(row_num, 0) = Language.Item("Sys_CurtainsSetup_Struct.TR_Curt_Stop_Fan")
@@ -250,7 +250,7 @@ Partial Public Class SystemParameters
 
         End Select
 
-        If m_enumPlatinumType = DeviceType.GO_Tunnel_LS2 Or m_enumPlatinumType = DeviceType.Tunnel_148Flex Then
+        If m_enumPlatinumType = ControllerType.GO_Tunnel_LS2 Or m_enumPlatinumType = ControllerType.Tunnel_148Flex Then
             UpdateZoneInletSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         End If
 

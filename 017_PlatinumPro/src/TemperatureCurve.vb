@@ -146,8 +146,8 @@ Public Class TemperatureCurve
 
         Select Case Table_Version
             Case 1, 2
-                ' This parses as (VentMode = VentMode.Old) = True, a plain equality test.
-                If m_objProgramSetup.VentMode = VentMode.Old = True Then
+                ' This parses as (VentMode = DalnoMex.VentMode.Old) = True, a plain equality test.
+                If m_objProgramSetup.VentMode = DalnoMex.VentMode.Old = True Then
                     dg_display.TheDataGrid.Columns(DAY_COL).HeaderText = Language("PP_Day").ToString
                     dg_display.TheDataGrid.Columns(TARGET_COL).HeaderText = Language("PP_Temp_Curve1").ToString
                     dg_display.TheDataGrid.Columns(HEAT_COL).HeaderText = Language("PP_Temp_Curve2").ToString
@@ -192,7 +192,7 @@ Public Class TemperatureCurve
                 End If
 
             Case Else
-                If m_objProgramSetup.VentMode = VentMode.Old = True Then
+                If m_objProgramSetup.VentMode = DalnoMex.VentMode.Old = True Then
                     dg_display.TheDataGrid.Columns(DAY_COL).HeaderText = Language("PP_Day").ToString
                     dg_display.TheDataGrid.Columns(TARGET_COL).HeaderText = Language("PP_Temp_Curve1").ToString
                     dg_display.TheDataGrid.Columns(HEAT_COL).HeaderText = Language("PP_Temp_Curve2").ToString & " " & Language("PP_OFF").ToString
@@ -245,7 +245,7 @@ Public Class TemperatureCurve
         m_intTableTotalRows = 15
         Select Case Table_Version
             Case 1, 2
-                If m_objProgramSetup.VentMode = VentMode.Old = True Then
+                If m_objProgramSetup.VentMode = DalnoMex.VentMode.Old = True Then
                     ' Old vent mode on versions 1 and 2 shows Day, target, heat, tunnel, low and
                     ' high alarm, plus one column per connected floor heater. For example, 2
                     ' heaters give 8 columns.
@@ -260,7 +260,7 @@ Public Class TemperatureCurve
                 End If
 
             Case Else
-                If m_objProgramSetup.VentMode = VentMode.Old = True Then
+                If m_objProgramSetup.VentMode = DalnoMex.VentMode.Old = True Then
                     ' Version 3 adds the tunnel high alarm column. With 2 floor heaters that makes
                     ' 9 columns, the floor heat ones at 7 and 8.
                     m_intTableTotalColumns = 7
@@ -290,7 +290,7 @@ Public Class TemperatureCurve
                     ' In new vent mode the grid shows only the target and alarms: HEAT_COL holds
                     ' Lo_Alarm and TUNNEL_COL holds Hi_Alarm. The column constants name the old
                     ' vent layout only.
-                    If m_objProgramSetup.VentMode = VentMode.Old Then
+                    If m_objProgramSetup.VentMode = DalnoMex.VentMode.Old Then
                         dg_table.AddData(m_objTemperatureCurve.Day, i, DAY_COL)
                         dg_table.AddData(TempToView(m_objTemperatureCurve.Vent), i, TARGET_COL)
                         dg_table.AddData(TempToView(m_objTemperatureCurve.Heat), i, HEAT_COL)
@@ -319,7 +319,7 @@ Public Class TemperatureCurve
                 For i = 0 To m_intTableTotalRows - 1
 
                     m_objTemperatureCurve = m_listStructTemperatureCurve_Ver3(i + 1)
-                    If m_objProgramSetup.VentMode = VentMode.Old Then
+                    If m_objProgramSetup.VentMode = DalnoMex.VentMode.Old Then
                         dg_table.AddData(m_objTemperatureCurve.Day, i, DAY_COL)
                         dg_table.AddData(TempToView(m_objTemperatureCurve.Vent), i, TARGET_COL)
                         dg_table.AddData(TempToView(m_objTemperatureCurve.Heat), i, HEAT_COL)
@@ -369,7 +369,7 @@ Public Class TemperatureCurve
 
                 For i = 0 To m_intTableTotalRows - 1
                     m_objTemperatureCurve = New TemperatureCurve_Struct()
-                    If m_objProgramSetup.VentMode = VentMode.Old Then
+                    If m_objProgramSetup.VentMode = DalnoMex.VentMode.Old Then
                         m_objTemperatureCurve.Day = CShort(dg_table(i, DAY_COL))
                         m_objTemperatureCurve.Vent = TempToTransmit(CSng(dg_table(i, TARGET_COL)))
                         m_objTemperatureCurve.Heat = TempToTransmit(CSng(dg_table(i, HEAT_COL)))
@@ -419,7 +419,7 @@ Public Class TemperatureCurve
                 For i = 0 To m_intTableTotalRows - 1
                     m_objTemperatureCurve = New TemperatureCurve_Struct_Ver3()
 
-                    If m_objProgramSetup.VentMode = VentMode.Old Then
+                    If m_objProgramSetup.VentMode = DalnoMex.VentMode.Old Then
                         m_objTemperatureCurve.Day = CShort(dg_table(i, DAY_COL))
                         m_objTemperatureCurve.Vent = TempToTransmit(CSng(dg_table(i, TARGET_COL)))
                         m_objTemperatureCurve.Heat = TempToTransmit(CSng(dg_table(i, HEAT_COL)))
@@ -488,7 +488,7 @@ Public Class TemperatureCurve
 
         Select Case Table_Version
             Case 1, 2
-                If Me.m_objProgramSetup.VentMode = VentMode.NEW Then  ' NEW VENT
+                If Me.m_objProgramSetup.VentMode = DalnoMex.VentMode.NEW Then  ' NEW VENT
                     Select Case col_num
                         Case 0
 
@@ -676,7 +676,7 @@ Public Class TemperatureCurve
                     End Select
                 End If
             Case Else
-                If Me.m_objProgramSetup.VentMode = VentMode.NEW Then  ' NEW VENT
+                If Me.m_objProgramSetup.VentMode = DalnoMex.VentMode.NEW Then  ' NEW VENT
                     Select Case col_num
                         Case 0
                             ' Memory versions 1 to 21 allow days down to -2. Any other value,

@@ -276,8 +276,8 @@ Public Class VentAndCurtainLevelsLayer
             If m_objProgramSetup.FirstTunnelLevel > 0 Then
                 m_boolShowVentPanel = True
                 ' Created once and reused on later displays.
-                If m_structVentPanelProperties Is Nothing Then
-                    m_structVentPanelProperties = New VentPanelProperties
+                If m_structVentPanelProperties.CycleHelperStrings Is Nothing Then
+                    m_structVentPanelProperties = New VentPanelProperties(0)
                     m_structVentPanelProperties.TunnelHelperString = Language.Item("PP_TunnelLevel")
                 End If
                 m_structVentPanelProperties.ShowTunnelHelper = True

@@ -59,6 +59,10 @@ Public Class WaterFeedLightBaseClassNew
         LIGHT = 3
         SILO = 4
         LIGHT_DIMMER = 5
+        ' Names the subclasses use.
+        TimeBranch = TO_TIME
+        TimeRange = FROM_TIME
+        Data = SILO
     End Enum
 
     ''' <summary>

@@ -122,7 +122,7 @@ Public Class WaterFeedLightBaseClassVer24
                         m_structColumnTemplate.mFormat = m_listStrColumnsForamt(m_listenumTableDevicesGroup(intIndex))
 
                         m_structColumnTemplate.mDeviceName = m_listStrTableDevicesGroup(intIndex)
-                        m_structColumnTemplate.mDeviceID = m_objDevicesGroupsManager.ToDeviceID(m_structColumnTemplate.mDeviceName, iDeviceNumber, CARD_KIND.IO_CARD)
+                        m_structColumnTemplate.mDeviceID = m_objDevicesGroupsManager.ToDeviceID(m_structColumnTemplate.mDeviceName, iDeviceNumber, DeviceIOType.Output)
                         m_structColumnTemplate.mDeviceDisplayName = m_objDevicesGroupsManager.GroupNameForDisplay(m_structColumnTemplate.mDeviceID)
                         m_structColumnTemplate.mDeviceDisplayName &= " " + CStr(iDeviceNumber)
                         m_structColumnTemplate.mDeviceNumber = iDeviceNumber
@@ -267,7 +267,7 @@ Public Class WaterFeedLightBaseClassVer24
                         If m_objProgramSetup.FeedByQuantity Then
                             m_structRowLayout.AddColumn(COLUMN_TYPE.FROM_TIME, FromNumToTime(m_structDeviceData.StartTime))
                         Else
-                            m_structRowLayout.AddColumn(COLUMN_TYPE.FROM_TIME, FromNumToTimesecNew(m_structDeviceData.StartTime))
+                            m_structRowLayout.AddColumn(COLUMN_TYPE.FROM_TIME, FromNumToTime_sec(m_structDeviceData.StartTime))
                         End If
                     Case Else
                         m_structRowLayout.AddColumn(COLUMN_TYPE.FROM_TIME, FromNumToTime(m_structDeviceData.StartTime))
@@ -319,7 +319,7 @@ Public Class WaterFeedLightBaseClassVer24
             Select Case m_enumPlatinumType  ' m_enumControllerFamily <-- Change to m_enumPlatinumType b/c problem with 60012CODE in 3000
                 Case 1107, 1115, 1119
 
-                    m_structDeviceData.EndTime = FromTimeHHMMSS_ToNumNew(m_structRowLayout.GetColumsData("TO_TIME", m_intEndTimeColumn))
+                    m_structDeviceData.EndTime = FromTimeHHMMSS_ToNum(m_structRowLayout.GetColumsData("TO_TIME", m_intEndTimeColumn))
 
                 Case Else
                     m_structDeviceData.EndTime = FromTimeToNum(m_structRowLayout.GetColumsData("TO_TIME", m_intEndTimeColumn))
@@ -341,7 +341,7 @@ Public Class WaterFeedLightBaseClassVer24
                     If m_objProgramSetup.FeedByQuantity Then
                         m_structDeviceData.StartTime = FromTimeToNum(m_structRowLayout.GetColumsData("FROM_TIME", FROM_TIME_COLUMN))
                     Else
-                        m_structDeviceData.StartTime = FromTimeHHMMSS_ToNumNew(m_structRowLayout.GetColumsData("FROM_TIME", FROM_TIME_COLUMN))
+                        m_structDeviceData.StartTime = FromTimeHHMMSS_ToNum(m_structRowLayout.GetColumsData("FROM_TIME", FROM_TIME_COLUMN))
                     End If
 
                 Case Else
@@ -562,6 +562,9 @@ Public Class WaterFeedLightBaseClassVer24
         SILO = 4
         LIGHT_DIMMER = 5
 
+        ' Names the subclasses use.
+        START_TIME = FROM_TIME
+        EMPTY_INTERVAL = TO_TIME
     End Enum
 
     Public Structure structDeviceData

@@ -319,10 +319,10 @@ Public Class WaterOnDemand
             m_listStructWaterOnDemand.RemoveAt(i)
 
             ' CShort and CSng throw on non-numeric cell text, and this version has no handler.
-            m_structWaterOnDemand.Day = CShort((dg_table.GridCellValue(i, 0, True)))
-            m_structWaterOnDemand.FromTime = (Utilities.FromTimeToNum(CStr(dg_table.GridCellValue(i, 1, True))))
-            m_structWaterOnDemand.ToTime = (Utilities.FromTimeToNum(CStr(dg_table.GridCellValue(i, 2, True))))
-            m_structWaterOnDemand.Valve = CSng((dg_table.GridCellValue(i, 3, True)))
+            m_structWaterOnDemand.Day = CShort((dg_table.Item(i, 0, True)))
+            m_structWaterOnDemand.FromTime = (Utilities.FromTimeToNum(CStr(dg_table.Item(i, 1, True))))
+            m_structWaterOnDemand.ToTime = (Utilities.FromTimeToNum(CStr(dg_table.Item(i, 2, True))))
+            m_structWaterOnDemand.Valve = CSng((dg_table.Item(i, 3, True)))
             m_listStructWaterOnDemand.Insert(i, m_structWaterOnDemand)
         Next
     End Sub
@@ -338,14 +338,14 @@ Public Class WaterOnDemand
                 m_structWaterOnDemand = m_listStructWaterOnDemandVer2(i)
                 m_listStructWaterOnDemandVer2.RemoveAt(i)
 
-                m_structWaterOnDemand.Day = CShort((dg_table.GridCellValue(i, 0, True)))
-                m_structWaterOnDemand.FromTime = (Utilities.FromTimeToNum(CStr(dg_table.GridCellValue(i, 1, True))))
+                m_structWaterOnDemand.Day = CShort((dg_table.Item(i, 0, True)))
+                m_structWaterOnDemand.FromTime = (Utilities.FromTimeToNum(CStr(dg_table.Item(i, 1, True))))
 
                 Dim byteColumnNumber As Byte = 2
                 For shtIndex As Int16 = 0 To m_structWaterOnDemand.Active.count - 1
                     ' Only the exact text "False" clears a flag. Any other value, including an
                     ' empty cell, sets it to 1.
-                    If dg_table.GridCellValue(i, byteColumnNumber, True) = "False" Then
+                    If dg_table.Item(i, byteColumnNumber, True) = "False" Then
                         m_structWaterOnDemand.Active(shtIndex) = 0
                     Else
                         m_structWaterOnDemand.Active(shtIndex) = 1
@@ -356,7 +356,7 @@ Public Class WaterOnDemand
                 If m_objDevicesGroupsManager.AtLeastOneDeviceInGroupIsConnected("WOD", TypeOfIO.Output, CARD_KIND.PRESSURE_TRANSDUCER) Then
                     ' The pressure column is the one right after the last valve column, and
                     ' the value is converted back from the display unit before it is stored.
-                    CType(m_structWaterOnDemand, WaterOnDemand_Struct_Ver2).Pressure = PressureToTransmit(CSng(dg_table.GridCellValue(i, byteColumnNumber, True)))
+                    CType(m_structWaterOnDemand, WaterOnDemand_Struct_Ver2).Pressure = PressureToTransmit(CSng(dg_table.Item(i, byteColumnNumber, True)))
                 End If
                 m_listStructWaterOnDemandVer2.Insert(i, m_structWaterOnDemand)
             Next

@@ -16,6 +16,7 @@ Public Class cPlatinumProHistoryTable : Inherits cHistoryTable
     Protected m_objIOMap As IOMap
     Protected m_objHardwareSetup As CardsConfigData
     Protected m_listStrHistoryViewItems As List(Of String)
+    Protected m_intMemoryVersion As Short
 #End Region
 
 #Region "Class Properties"
@@ -36,7 +37,7 @@ Public Class cPlatinumProHistoryTable : Inherits cHistoryTable
             ' This is read before the version is checked. DevicesGroupsManager must therefore
             ' be set before any assignment, even for versions 1 to 10, which ignore the count;
             ' on Nothing this call throws.
-            device_count_sensor = m_objDevicesGroupsManager.MaxDevicesInGroup("Temperature", TypeOfIO.Analog)
+            device_count_sensor = m_objDevicesGroupsManager.MaxDevicesInGroup("Temperature", TypeOfIO.Input)
 
             ' There are three groups of layouts. Versions 1 to 10 get a fixed list. Versions
             ' 11 to 17 get 6, 18 or 36 sensors plus WOD. Every other version, including 0 and
@@ -256,6 +257,15 @@ Public Class cPlatinumProHistoryTable : Inherits cHistoryTable
     ''' The HistoryViewItems setter reads the temperature group count from this manager, so set
     ''' it first.
     ''' </summary>
+    Public Property MemoryVersion() As Short
+        Get
+            Return m_intMemoryVersion
+        End Get
+        Set(value As Short)
+            m_intMemoryVersion = value
+        End Set
+    End Property
+
     Public Property DevicesGroupsManager() As DevicesGroupsManager.cDevicesGroupsManager
         Get
             Return m_objDevicesGroupsManager

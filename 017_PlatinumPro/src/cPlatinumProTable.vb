@@ -20,11 +20,24 @@ Public Class cPlatinumProTable
     ''' InitializeTable then asks the controller for the command's size.
     ''' </summary>
     Protected m_boolReadTableSizeFromController As Boolean
-    Protected m_boolAdvanceFeed As Boolean
+    Protected m_boolAdvanecFeed As Boolean
     Protected m_boolFeedArea As Boolean
     Protected m_boolEnableChill As Boolean
     Protected m_boolIsFeedScale As Boolean
     Protected m_sngWodReduce As Single
+    ' The installation settings ProgramConfig decodes for the other tables.
+    Protected m_enumZoneInletOpMode As ZoneInletOperationMode
+    Protected m_enumByWeightCurvePoint As CurvePoint
+    Protected m_enumWinSpeedUnit As SpeedUnits
+    Protected m_enumHeatMode As VarHeatMode
+    Protected m_enumHeatCycle As YES_NO
+    Protected m_intFirstTunnelLevel As Byte
+    Protected m_initBirds As Single
+    Protected m_intSwitchChangeFlag As Byte
+    Protected m_intTempReminderFlag As Byte
+    Protected m_enumCurveSelectorBre As CurveSelectorBre
+    Protected m_enumScaleModeBro As ScaleModeBro
+    Protected m_enumFeedByQuantity As Byte
 #End Region
 
 #Region "Class Properties"
@@ -77,10 +90,10 @@ Public Class cPlatinumProTable
 
     Public Property AdvanceFeed() As Boolean
         Get
-            Return m_boolAdvanceFeed
+            Return m_boolAdvanecFeed
         End Get
         Set(value As Boolean)
-            m_boolAdvanceFeed = value
+            m_boolAdvanecFeed = value
         End Set
     End Property
 
@@ -111,6 +124,33 @@ Public Class cPlatinumProTable
         End Set
     End Property
 
+    Public Property ZoneInletOpMode() As ZoneInletOperationMode
+        Get
+            Return m_enumZoneInletOpMode
+        End Get
+        Set(value As ZoneInletOperationMode)
+            m_enumZoneInletOpMode = value
+        End Set
+    End Property
+
+    Public Property ByWeightCurvePoint() As CurvePoint
+        Get
+            Return m_enumByWeightCurvePoint
+        End Get
+        Set(value As CurvePoint)
+            m_enumByWeightCurvePoint = value
+        End Set
+    End Property
+
+    Public Property HeatMode() As VarHeatMode
+        Get
+            Return m_enumHeatMode
+        End Get
+        Set(value As VarHeatMode)
+            m_enumHeatMode = value
+        End Set
+    End Property
+
     Public Property WodReduce() As Single
         Get
             Return m_sngWodReduce
@@ -131,11 +171,11 @@ Public Class cPlatinumProTable
     Protected m_enumDataDirection As DataDirection
 
     ''' <summary>
-    ''' Resets the buffer position and fills the table from conv_buf (DATA_TO_PC), or conv_buf
-    ''' from the table.
+    ''' Fills the table from conv_buf (DATA_TO_PC), or conv_buf from the table; the record starts
+    ''' after the header byte.
     ''' </summary>
     Public Overrides Sub CopyData(data_direction As DataDirection)
-        m_intBufferIndex = 0
+        m_intBufferIndex = 1
         m_enumDataDirection = data_direction
         If data_direction = DataDirection.DATA_TO_PC Then
             CopyDataForReceive()

@@ -5,6 +5,7 @@
 ''' </summary>
 Public Class cPlatinumTableFactoryWrapper
     Inherits cPlatinumProTable
+    Implements IPlatinumTableFactory
 
     Protected m_objActiveObject As cTable
     Protected m_objTablePreferncesSet As Object
@@ -22,7 +23,7 @@ Public Class cPlatinumTableFactoryWrapper
         End Set
     End Property
 
-    Public Overridable Function CreateTable(ByVal TablePreferncesSet As Object) As cTable
+    Public Overridable Function CreateTable(ByVal TablePreferncesSet As Object) As cTable Implements IPlatinumTableFactory.CreateTable
         Return Nothing
     End Function
 
@@ -41,7 +42,8 @@ Public Class cPlatinumTableFactoryWrapper
         If FromContainerAssembly AndAlso Not String.IsNullOrEmpty(m_strTableContainerAssemblyName) Then
             objAssembly = System.Reflection.Assembly.Load(m_strTableContainerAssemblyName)
         End If
-        Dim objType As Type = objAssembly.GetTypes.FirstOrDefault(Function(x) x.Name = ClassName)
+        Dim objType As Type = objAssembly.GetType(Me.GetType.Namespace & "." & ClassName)
+        If objType Is Nothing Then objType = objAssembly.GetExportedTypes.FirstOrDefault(Function(x) x.Name = ClassName)
         If objType Is Nothing Then Return Nothing
         Dim objTable As Object = Activator.CreateInstance(objType)
         If Initialize AndAlso TypeOf objTable Is cTable Then

@@ -93,7 +93,7 @@ Public Class HK_CurtainsBase
         dg_table(4, RowHeaders.ParamName) = ""
         ' The vent rows are named only in static-pressure mode; otherwise nothing is written to
         ' their name cells here.
-        If m_enumVentMode = VentMode.VentModeStaticPressure Then
+        If m_enumVentMode = DalnoMex.VentMode.VentModeStaticPressure Then
             dg_table(5, RowHeaders.ParamName) = Language("FirstVent")
             dg_table(6, RowHeaders.ParamName) = Language("SecondVent")
         End If
@@ -122,7 +122,7 @@ Public Class HK_CurtainsBase
 
         dg_table(7, RowHeaders.param_default) = ""
 
-        If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen") Then
+        If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 1, TypeOfIO.Output) Then
             ' The stored position is divided by 10 before rounding, e.g. 453 shows as 45.
             dg_table(5, RowHeaders.data_value) = String.Format("{0:0}", m_structHK.VentPosition(8) / 10)
         Else
@@ -131,7 +131,7 @@ Public Class HK_CurtainsBase
         ' Slot 8 is the first inlet, slot 9 the second and slot 10 the attic.
         dg_table(5, RowHeaders.param_default) = m_structHK.StepNo(8)
 
-        If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 2) Then
+        If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 2, TypeOfIO.Output) Then
             dg_table(6, RowHeaders.data_value) = String.Format("{0:0}", m_structHK.VentPosition(9))
         Else
             dg_table(6, RowHeaders.data_value) = ""
@@ -198,7 +198,7 @@ Public Class HK_CurtainsBroiler
 
         ' Twelve rows: side curtains then tunnels in rows 0 to 7, spacer 8, inlets 9 and 10, attic
         ' 11.
-        If m_enumVentMode = VentMode.VentModeStaticPressure Then
+        If m_enumVentMode = DalnoMex.VentMode.VentModeStaticPressure Then
             For loopx = 0 To m_objDevicesGroupsManager.MaxDevicesInGroup("CurtainOpen") - 1
                 dg_table(loopx, RowHeaders.ParamName) = Language("PP_Curtain") & " " & (loopx + 1)
             Next
@@ -218,7 +218,7 @@ Public Class HK_CurtainsBroiler
                 ' add_num is the 1-based device number within the CurtainOpen group. A
                 ' disconnected device shows "---" for its position, but its target and step still
                 ' show.
-                If m_objDevicesGroupsManager.IsDeviceConnected("CurtainOpen", add_num) Then
+                If m_objDevicesGroupsManager.IsDeviceConnected("CurtainOpen", add_num, TypeOfIO.Output) Then
                     dg_table(loopx, RowHeaders.data_value) = String.Format("{0:0}", m_structHK.VentPosition(Device) / 10)
                 Else
                     dg_table(loopx, RowHeaders.data_value) = "---"
@@ -236,7 +236,7 @@ Public Class HK_CurtainsBroiler
             For Device = modConsts.CurtainsDevices.Tunnel_Curtain_1 To 7
                 dg_table(loopx, RowHeaders.param_value) = m_structHK.VentTarget(Device)
 
-                If m_objDevicesGroupsManager.IsDeviceConnected("TunnelOpen", add_num) Then
+                If m_objDevicesGroupsManager.IsDeviceConnected("TunnelOpen", add_num, TypeOfIO.Output) Then
                     dg_table(loopx, RowHeaders.data_value) = String.Format("{0:0}", m_structHK.VentPosition(Device) / 10)
                 Else
                     dg_table(loopx, RowHeaders.data_value) = "---"
@@ -259,7 +259,7 @@ Public Class HK_CurtainsBroiler
             ' Attic has no step number.
             dg_table(11, RowHeaders.param_default) = ""
 
-            If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen") Then
+            If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 1, TypeOfIO.Output) Then
                 dg_table(9, RowHeaders.data_value) = String.Format("{0:0}", m_structHK.VentPosition(8) / 10)
 
             Else
@@ -267,7 +267,7 @@ Public Class HK_CurtainsBroiler
             End If
             dg_table(9, RowHeaders.param_default) = m_structHK.StepNo(8)
 
-            If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 2) Then
+            If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 2, TypeOfIO.Output) Then
                 dg_table(10, RowHeaders.data_value) = String.Format("{0:0}", m_structHK.VentPosition(9) / 10)
             Else
                 dg_table(10, RowHeaders.data_value) = "---"
@@ -319,14 +319,14 @@ Public Class HK_CurtainsBroiler
             dg_table(7, RowHeaders.param_default) = ""
 
 
-            If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen") Then
+            If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 1, TypeOfIO.Output) Then
                 dg_table(5, RowHeaders.data_value) = String.Format("{0:0}", m_structHK.VentPosition(8) / 10)
             Else
                 dg_table(5, RowHeaders.data_value) = "---"
             End If
             dg_table(5, RowHeaders.param_default) = m_structHK.StepNo(8)
 
-            If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 2) Then
+            If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 2, TypeOfIO.Output) Then
                 dg_table(6, RowHeaders.data_value) = String.Format("{0:0}", m_structHK.VentPosition(9) / 10)
             Else
                 dg_table(6, RowHeaders.data_value) = "---"
@@ -347,7 +347,7 @@ Public Class HK_CurtainsBroiler
     Public Overrides Sub SetRowsAndColsNum()
         m_intTableTotalColumns = 4
 
-        If m_enumVentMode = VentMode.VentModeStaticPressure Then
+        If m_enumVentMode = DalnoMex.VentMode.VentModeStaticPressure Then
             m_intTableTotalRows = 12
         Else
             m_intTableTotalRows = 8
@@ -396,7 +396,7 @@ Public Class HK_CurtainsLayers
                 dg_table(loopx, RowHeaders.param_value) = m_structHK.VentTarget(Device)
             End If
 
-            If m_objDevicesGroupsManager.IsDeviceConnected("CurtainOpen", add_num) Then
+            If m_objDevicesGroupsManager.IsDeviceConnected("CurtainOpen", add_num, TypeOfIO.Output) Then
                 dg_table(loopx, RowHeaders.data_value) = String.Format("{0:0}", m_structHK.VentPosition(Device) / 10)
             Else
                 dg_table(loopx, RowHeaders.data_value) = "---"
@@ -416,7 +416,7 @@ Public Class HK_CurtainsLayers
                 dg_table(loopx, RowHeaders.param_value) = m_structHK.VentTarget(Device)
             End If
 
-            If m_objDevicesGroupsManager.IsDeviceConnected("TunnelOpen", add_num) Then
+            If m_objDevicesGroupsManager.IsDeviceConnected("TunnelOpen", add_num, TypeOfIO.Output) Then
                 dg_table(loopx, RowHeaders.data_value) = String.Format("{0:0}", m_structHK.VentPosition(Device) / 10)
             Else
                 dg_table(loopx, RowHeaders.data_value) = "---"
@@ -437,7 +437,7 @@ Public Class HK_CurtainsLayers
         dg_table(11, RowHeaders.param_default) = ""
 
         ' The first inlet is read from slot 8 and shown in tenths rounded, e.g. 453 shows as 45.
-        If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen") Then
+        If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 1, TypeOfIO.Output) Then
             dg_table(9, RowHeaders.data_value) = String.Format("{0:0}", m_structHK.VentPosition(8) / 10)
 
         Else
@@ -445,7 +445,7 @@ Public Class HK_CurtainsLayers
         End If
         dg_table(9, RowHeaders.param_default) = m_structHK.StepNo(8)
 
-        If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 2) Then
+        If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 2, TypeOfIO.Output) Then
             dg_table(10, RowHeaders.data_value) = String.Format("{0:0}", m_structHK.VentPosition(9) / 10)
         Else
             dg_table(10, RowHeaders.data_value) = "---"

@@ -17,8 +17,8 @@ Imports System.ComponentModel
 Public Class BirdInventory
     Inherits cTable
 
-    Private bird_inv As BirdInventory_Struct
-    Private com_bird_inv As ComBirdInv_Struct
+    Private bird_inv As Ralsator.BirdInventory.BirdInventory_Struct
+    Private com_bird_inv As Ralsator.BirdInventory.ComBirdInv_Struct
     ''' <summary>
     ''' Late-bound. If InitializeTable finds no HistoryMortality object, this plain Object stays,
     ''' and the HisMortality calls in UpdateDataGridVer1 throw and are reported by its Catch.

@@ -8,7 +8,7 @@ Imports System.Data.OleDb
 
 
 Public MustInherit Class cHisTable
-    inherits Belrirel.cPlatinumHistory
+    inherits Ralsator.cPlatinumHistory
 
     protected first_day As Short
 

@@ -159,6 +159,63 @@ Public Enum CARD_KIND As Byte
     ''' </summary>
     NORMAL_RELAY_CARD = 12
     Outdoor_Analog = 13
+    ' Names the PlatinumPro (017) tables use.
+    RELAY = RELAY_CARD
+    TypeAlarm_Format = RELAY_CARD
+    TYPE_T = RELAY_CARD
+    INPUT_GENERAL = RELAY_CARD
+    IOFeeder = RELAY_CARD
+    MOTOR_LOOPX = RELAY_CARD
+    Silo = RELAY_CARD
+    FeederCard = RELAY_CARD
+    AUGER = RELAY_CARD
+    TYPE_CPL_NESTS = RELAY_CARD
+    IO_WATER = RELAY_CARD
+    IN_16 = ANALOG_OUT_CARD
+    TypeCycle = ANALOG_OUT_CARD
+    TYPE_KS = ANALOG_OUT_CARD
+    ANALOG_OUT = ANALOG_OUT_CARD
+    ANALOG_Card = ANALOG_OUT_CARD
+    Light_Dimmer8 = ANALOG_OUT_CARD
+    DIMER_CARD = ANALOG_OUT_CARD
+    VirtualCard = VIRTUAL_CARD
+    VIRTUAL = VIRTUAL_CARD
+    IO_16_9 = VIRTUAL_CARD
+    TypeOutputFeedback = VIRTUAL_CARD
+    TYPE_PS = VIRTUAL_CARD
+    Card = NONE_CARD
+    WATER = NONE_CARD
+    ccScales = SCALE_CARD
+    AI = ANALOG_IN_CARD
+    PRESSURE_TRANSDUCER = PRESSURE_CARD
+    ' Names the PlatinumPro (017) tables before M use; JALBERA_DRIVE is its own card kind.
+    JALBERA_DRIVE = 14
+    ANALOG = ANALOG_IN_CARD
+    AnalogCard = ANALOG_IN_CARD
+    [IN] = DIGITAL_IN_CARD
+    auger_card = RELAY_CARD
+    kindPOTENCIOMETER = ANALOG_IN_CARD
+    DigitalInput = DIGITAL_IN_CARD
+    EMM = ZONES_EMERGENCY_CARD
+    REL = RELAY_CARD
+    RLED = RLED_CARD
+    IN1 = ANALOG_IN_CARD
+    DIN = DIGITAL_IN_CARD
+    OUT = ANALOG_OUT_CARD
+    SCL = SCALE_CARD
+    PRF = PRESSURE_CARD
+    ALRM = ALARM_CARD
+    ANLG = JALBERA_DRIVE
+    INPUT_OUTPUT_CARD = JALBERA_DRIVE
+    ANALOG_CONTROL_CARD = ANALOG_OUT_CARD
+    ' Names of the Platinum Pro tables (017).
+    SCALE = SCALE_CARD
+    INPUT = ANALOG_IN_CARD
+    VARIABLE_HEATER = ANALOG_OUT_CARD
+    DB438 = 15
+    relay2module_on_off_plus_manual_1 = 16
+    relayV2_8module = 17
+    triac220V_4module = 18
 End Enum
 Public Enum CurveSelector As Byte
     BROILER
@@ -172,11 +229,23 @@ Public Enum CurveSelectorBre As Byte
     EditFemaleViewOnlyMale
     EditFemaleEditMale
     Auto
+    ' Names the PlatinumPro (017) breeder weight table uses, by the columns each leaves editable (female, male).
+    Full_Auto = Auto
+    Write_Female = ViewOnlyFemaleEditNale
+    Write_Male = ViewOnlyFemaleViewOnlyMale
+    Copy_Male = EditFemaleViewOnlyMale
+    Copy_Female = EditFemaleEditMale
 End Enum
 
 Public Enum CurvePoint As Byte
     CURVEPOINT_2 = 2
     CURVEPOINT_3 = 3
+    ' Names the PlatinumPro (017) tables use.
+    Pre_Mid_Post_Shift = CURVEPOINT_3
+    TCurvePoint_3 = CURVEPOINT_3
+    TwoPoint = CURVEPOINT_2
+    Two = CURVEPOINT_2
+    TmpSP = CURVEPOINT_2
 End Enum
 
 ''' <summary>

@@ -11,4 +11,19 @@ Public Enum LevelControl As Int16
     MinMaxLevelDay = CM_ByDay
     MinMaxLevelByTime = CM_ByTime
     MinMaxLevelWeight = CM_SoftMin
+    ' Names the PlatinumPro (017) tables use.
+    None = CM_ByDay
+    CurveRatio = CM_ByDayCurve
+    Soft = CM_SoftMin
+    WeightDemandUnit = CM_ByWeight
+    ' Names the PlatinumPro (017) tables use.
+    ByWeight = CM_ByWeight
+    ByWeightCurve = CM_ByWeight
+    ByTemperature = CM_SoftMin
+    ' Names the PlatinumPro (017) ventilation levels use.
+    BY_WEIGHT = CM_ByWeight
+    Ventilation_by_Weight_PWM = CM_ByWeight
+    ' Names the PlatinumPro (017) tables use.
+    VentLeveByWeight = CM_ByWeight
+    MinMaxLEVEL = CM_SoftMin
 End Enum

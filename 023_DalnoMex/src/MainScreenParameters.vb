@@ -275,4 +275,52 @@ Public Enum MainScreenParametersKeys
     ''' END_PARAMS is 137, one past the last key, Cool = 136.
     ''' </summary>
     END_PARAMS
+
+    ' The RSC2 scales (025 cControl_RSC2, cControl_RSC2_Turkey); after END_PARAMS so the keys above keep their values.
+    AlarmStatus
+    Day
+    LocalMachineTime
+    RSC_SCALE_Type_1_1
+    RSC_Weight_1_1
+    RSC_Reference_Weight_1_1
+    RSC_Uniformity_1_1
+    RSC_Daily_Gain_1_1
+    RSC_Curve_value_1_1
+    RSC_SD_1_1
+    RSC_Number_of_weights_1
+    RSC_Last_Weight_1_1
+    RSC_Curve_Type_Auto_1_1
+    RSC_Curve_Type_Scale1
+    RSC_SCALE_Type_1_2
+    RSC_Weight_1_2
+    RSC_Reference_Weight_1_2
+    RSC_Uniformity_1_2
+    RSC_Daily_Gain_1_2
+    RSC_Curve_value_1_2
+    RSC_SD_1_2
+    RSC_Number_of_weights_2
+    RSC_Last_Weight_1_2
+    RSC_Curve_Type_Scale2
+    GrowthDay
+    currentTime
+    Scale1ScaleType
+    Scale1AverageWeight
+    Scale1ReferenceWeight
+    Scale1uniformity
+    Scale1DailyGain
+    Scale1CV
+    Scale1SD
+    Scale1NumberOfWeights
+    Scale1LastWeights
+    CurveType
+    Scale2ScaleType
+    Scale2AverageWeight
+    Scale2ReferenceWeight
+    Scale2Uniformity
+    Scale2DailyGain
+    Scale2CV
+    Scale2SD
+    Scale2NumberOfWeights
+    Scale2LastWeights
+    CurveTypeScale2
 End Enum

@@ -33,4 +33,14 @@ Public Enum Memory_Version As Integer
     VER29 = 29
     VER30 = 30
     VER0 = 0
+    ' Names the PlatinumPro (017) tables use.
+    v6_50 = VER6
+    ' Release names the PlatinumPro (017) hot keys use.
+    PRE_R20 = VER0
+    R22B = VER22
+    R23 = VER23
+    R25 = VER25
+    PRE_R31 = VER22
+    Ver_22 = VER22
+    Ver_18 = VER18
 End Enum

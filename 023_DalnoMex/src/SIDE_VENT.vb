@@ -4,4 +4,6 @@
 Public Enum SIDE_VENT
     Vent
     Tunnel_Curtain
+    ' Names the PlatinumPro (017) tables use.
+    TUNNEL = Tunnel_Curtain
 End Enum

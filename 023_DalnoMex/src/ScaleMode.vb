@@ -16,4 +16,17 @@ Public Enum ScaleMode
     ' Single-sex flocks of the Platinum Pro scale settings (017 BirdScaleSetting).
     Males = 3
     Females = 4
+    ' More names of the Platinum Pro tables (017): the bird curve, inventory and scale hot key views.
+    FemaleMale = SEXED
+    OneSex = MIXED
+    FemaleOnly = Females
+    MaleOnly = Males
+    Male_Female = SEXED
+    Total_Weight = MIXED
+    Male = Males
+    Female = Females
+    Kg = SEXED
+    Lbs = MIXED
+    LbsGr = Females
+    KgGr = Males
 End Enum

@@ -27,4 +27,16 @@ Public Enum VentMode As Byte
     Inhouse
     OutHouse
     PRIMARY = PITCH
+    ' Names the PlatinumPro (017) tables use.
+    Old = STANDARD
+    [NEW] = PRECISION
+    VentModeStaticPressure = PRECISION
+    Heater_off = STANDARD
+    PositiveOnly = STANDARD
+    ' Names of the Platinum Pro tables (017).
+    Winter = 13
+    ' Natural ventilation of the Platinum Pro curtain hot key (017).
+    Natural_Ventilation = 14
+    ' Names the PlatinumPro (017) tables use.
+    Tunnel = 13
 End Enum

@@ -115,6 +115,26 @@ Public Enum TableVersion
     V67 = 67
     ' Name the Smart tables (028) use.
     Enum_Smart_Vers1 = Ver_1
+    ' Names the PlatinumPro (017) tables use.
+    number1 = Ver_1
+    number2 = Ver_2
+    number3 = Ver_3
+    _02 = Ver_2
+    _03 = Ver_3
+    TABLE_VERSION_2 = Ver_2
+    ' Names of the Platinum Pro tables (017).
+    Table_V1 = Ver_1
+    Table_V2 = Ver_2
+    Table_V3 = Ver_3
+    Table_V4 = Ver_4
+    Table_V5 = Ver_5
+    Version3_65 = Ver_4
+    Version4 = Ver_5
+    version5 = Ver_6
+    version6 = Ver_7
+    version7 = Ver_8
+    version8 = Ver_9
+    version9 = Ver_10
 End Enum
 
 ''' <summary>

@@ -11,4 +11,37 @@ Public Enum TypeOfIO As Byte
     ''' Inputs and outputs together (025 asks a device group's size over both).
     ''' </summary>
     Both = 3
+    ' Names the PlatinumPro (017) tables use.
+    RELAY = Output
+    Hardware_Index = Output
+    eOutput = Output
+    Output_Device = Output
+    DO_Type = Output
+    eTypeRelayOut = Output
+    TYPE_OUTPUT = Output
+    AnalogOutput = Output
+    ANALOG_OUTPUT = Output
+    type_DigitalInput = Output
+    EIO = Input
+    kindAI = Input
+    Group_EnumType = NONE
+    DURATION_INPUT = NONE
+    ' Names the PlatinumPro (017) tables before M use, by the device list their group sits in.
+    General = Input
+    Inputs = Input
+    DI_OR_AI = Input
+    DO_OR_AO = Output
+    [IN] = Input
+    All = Output
+    IO = Output
+    DIGITAL_OUTPUT = Output
+    Analog = Output
+    WriteRead = Input
+    Input_Output_Card = Output
+    OUT = Output
+    Outputs = Output
+    ' Names of the Platinum Pro tables (017).
+    FirstBank = Input
+    SecondBank = Output
+    in_out = Input
 End Enum

@@ -16,6 +16,8 @@ Public Enum LengthUnits
     English = NON_METRIC
     US_Adapted = NON_METRIC
     Inch = NON_METRIC
+    ' Names the PlatinumPro (017) tables use.
+    units_Feet = NON_METRIC
 End Enum
 
 Public Enum PressureUnits
@@ -49,6 +51,20 @@ Public Enum PressureUnits
     Pasckal = PASCAL
     in_Hg = INCH_HG
     mm_wg = MMWC
+    ' Names the PlatinumPro (017) tables use.
+    NODATA = NONE
+    W_KG_M2 = KG_CM2
+    ATTECHNICALATMOSPHERE = KG_CM2
+    mm_H2O = MMWC
+    inches_WC = INWC
+    Inches_H2O_hun = INWC
+    inches_HG = INCH_HG
+    hPa = MILIBAR
+    Pascal_Pa = PASCAL
+    Pa = PASCAL
+    KPa_hun = KPA
+    ' Names of the Platinum Pro tables (017).
+    Bit = 13
 End Enum
 
 Public Enum RainUnits
@@ -61,6 +77,11 @@ Public Enum SpeedUnits
     KM_H
     MILE_H
     M_SEC
+    ' Names the PlatinumPro (017) tables use.
+    RPM = 3
+    ReptoStirHigh = RPM
+    km_hr = KM_H
+    miles_hr = MILE_H
 End Enum
 
 Public Enum TempUnits
@@ -91,4 +112,6 @@ Public Enum WeightUnits
     ' Names of the pig setup (007).
     kg_Pig = KG
     lb_Pig = LB
+    ' Name the PlatinumPro (017) feed conversion uses.
+    LB_OZ = LB
 End Enum

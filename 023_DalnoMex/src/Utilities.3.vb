@@ -218,6 +218,11 @@ Partial Public Class Utilities
 
 
     Public Const CHR_SPACE As String = " "
+    ''' <summary>
+    ''' Device ID a controller table holds for an empty (not connected) place; the same value as
+    ''' DevicesGroupsManager's NONE_DEVICE_ID.
+    ''' </summary>
+    Public Const NOT_CONNECTED_IO As Integer = &HFFFF00
 
     ''' <summary>
     ''' Steps Index over a field the layout holds but this table does not use: Data and the buffer

@@ -421,6 +421,10 @@ Partial Public Class Utilities
     ''' Check if Value is between minVal and maxVal
     ''' </summary>
     ''' <returns>true if yes, else false</returns>
+    ''' <summary>A number from 0 to 100.</summary>
+    Public Shared Function CheckPercentageValue(ByVal Value As Object) As Boolean
+        Return IsNumeric(Value) AndAlso CheckMinMaxValue(Value, 0, 100)
+    End Function
     Public Shared Function CheckMinMaxValue(ByVal Value As Object, ByVal minVal As Object, ByVal maxVal As Object) As Boolean
         ' Bounds are inclusive: 5 with limits 0 and 5 is True. A value that CSng cannot convert
         ' throws to the caller.

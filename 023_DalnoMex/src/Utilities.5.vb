@@ -268,6 +268,20 @@ Partial Public Class Utilities
         End Select
         Return False
     End Function
+    ''' <summary>
+    ''' True when the relay (device) number stands in the layout (017 HK_StirFanBase).
+    ''' </summary>
+    Public Shared Function RelayExist(ByVal layout() As Object, ByVal relay As Object) As Boolean
+        Return RelayIndex(layout, relay) >= 0
+    End Function
+    ''' <summary>
+    ''' The position of the relay (device) number in the list, -1 when absent.
+    ''' </summary>
+    Public Shared Function RelayIndex(ByVal list() As Object, ByVal relay As Object) As Integer
+        If list Is Nothing Then Return -1
+        SearchedValue = relay
+        Return Array.FindIndex(list, AddressOf FindItemInArray)
+    End Function
     Public Shared Function FindItemInArray(ByVal item As Object) As Boolean
         If item Is Nothing Then Return False
         Dim item_type As String = item.GetType.Name
@@ -387,7 +401,8 @@ Partial Public Class Utilities
         Dim objType As Type = obj.GetType
         Dim SizeField As Int32 = 0
         [sizeof] = 0
-        If objType.IsPrimitive Then
+        ' An enum counts as its underlying type; its own fields are its members.
+        If objType.IsPrimitive OrElse objType.IsEnum Then
             SizeField = Len(obj)
             Return SizeField.ToString
         ElseIf objType.GetFields.Length > 0 Then

@@ -4,4 +4,12 @@
 Public Enum VarHeatMode As Byte
     PROPORTIONAL = 0
     LINEAR
+    ' Names the PlatinumPro (017) tables use.
+    ByTemp = PROPORTIONAL
+    VarHeat = PROPORTIONAL
+    Output_Temperature_diff = PROPORTIONAL
+    By_Heat_Difference_Only = PROPORTIONAL
+    Modulating = PROPORTIONAL
+    SetpointMode = PROPORTIONAL
+    HystMode = LINEAR
 End Enum

@@ -4,9 +4,17 @@
 Public Enum YES_NO
     No
     Yes
+    ' Names the PlatinumPro (017) tables use.
+    AUTO = 2
+    ' Names of the Platinum Pro tables (017).
+    NO_ = No
+    YES_ = Yes
 End Enum
 
 Public Enum ON_OFF
     _Off
     _On
+    ' Names of the Platinum Pro tables (017).
+    OFF = _Off
+    [ON] = _On
 End Enum

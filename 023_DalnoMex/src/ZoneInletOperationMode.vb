@@ -4,4 +4,6 @@
 Public Enum ZoneInletOperationMode As Byte
     PRESSURE = 0
     POSITION
+    ' Names the PlatinumPro (017) tables use.
+    ZONE_INLET_OP_APART = 2
 End Enum

@@ -816,6 +816,13 @@ Public Class clsMainScreenParametersManager
 		UpdateItemData(ItemKey, MainScreenParameterDefinitionStructMembers.value, value)
 	End Sub
 
+	''' <summary>
+	''' The form the controller classes of 025 call; each controller has its own manager.
+	''' </summary>
+	Public Sub UpdateItemValueByKey(ItemKey As MainScreenParametersKeys, value As Object, ControllerNumber As Integer)
+		UpdateItemValueByKey(ItemKey, value)
+	End Sub
+
 	Public Sub UpdateItemNameByKey(ItemKey As MainScreenParametersKeys, value As Object)
 		UpdateItemData(ItemKey, MainScreenParameterDefinitionStructMembers.Name, value)
 	End Sub

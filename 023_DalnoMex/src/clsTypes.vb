@@ -301,6 +301,16 @@ Public Enum ControllerType As Short
     P1104 = _1104
     P1108 = CWT_1108
     P1111 = 1111
+    ' Model the PlatinumPro (017) growth day table names.
+    ePlatinumIDF100 = 490
+    ' Model the PlatinumPro (017) Jalbera drive table names.
+    Platinum2000 = 491
+    ' Models the PlatinumPro (017) system parameters name.
+    GO_Tunnel_LS2 = 520
+    Tunnel_148Flex = 521
+    Tunnel_148_Plus = 522
+    RCS = 523
+    RCSPlus = 524
 End Enum
 
 Public Structure DeviceProtocolPreferences
@@ -404,6 +414,14 @@ Public Enum DataGridViewEvents
     SelectionChanged
     DownGridSelectionChanged
     DownGridTextChanged
+    ' Names the PlatinumPro (017) tables use.
+    CurrentCellChanged = SelectionChanged
+    EditedCellBeingEnded = CellEndEdit
+    ' Grid events the PlatinumPro (017) tables before M register for.
+    CellMouseClick = 20
+    CellValidating = 21
+    ' Names of the Platinum Pro tables (017).
+    CurrentCellDirtyStateChanged = 22
 End Enum
 #End Region
 
@@ -420,6 +438,19 @@ Public Enum ActionToPerformInUpperLevel
     [Nothing] = None
     SelectionChanged
     ValidateDownGrid
+    ' Names the PlatinumPro (017) tables use.
+    ChangeImages = UpdateGrid
+    ActionOnSingleCell = PerformActionOnGridUpperCell
+    ChangeCellContent = PerformActionOnGridUpperCell
+    Cleanup = None
+    ' Actions the PlatinumPro (017) tables before M ask of the upper level.
+    UpdateLowerGrid = 20
+    Validation = 21
+    ValueValidation = Validation
+    InvalidateColumn = 22
+    RaiseValuesChangedEvent = 23
+    ' Names of the Platinum Pro tables (017).
+    UpdateTable = UpdateGrid
 End Enum
 
 #End Region
@@ -575,6 +606,11 @@ Public Enum DataDirection
     DAT_RECEIVE = DATA_TO_PC
     DAT_SEND = DATA_TO_CONTROLLER
     ReadFromControllerBuffer = DATA_TO_PC
+    ' Names of the Platinum Pro tables (017).
+    At_Reading = DATA_TO_PC
+    BufferFromCU = DATA_TO_PC
+    FromStructToTable = DATA_TO_PC
+    FromTableToStruct = DATA_TO_CONTROLLER
 End Enum
 #End Region
 
@@ -683,6 +719,9 @@ Public Enum GridCellType
     None = TextBox
     MaskedTextBox = TextBox
     Combo = ComboBox
+    ' Names the Belrirel (020) tables use.
+    ReadOnly_Cell = TextBox
+    Numeric_Cell = TextBox
 End Enum
 #End Region
 
@@ -706,6 +745,8 @@ Public Enum ActiveFeedBin As Byte
     F_BIN4
     ' Names the Ralsator (019) tables use.
     Feed_Bin_01 = F_BIN1
+    ' Name the PlatinumPro (017) feed inventory uses: feed from every bin.
+    Both = ALL
 End Enum
 
 Public Enum Alarm_Status As Byte
@@ -728,6 +769,14 @@ Public Enum Alarm_Status As Byte
     ALL_ALARMS_ARE_OFF = OFF
     NO_ACTIVE_ALARM = OFF
     ATLEAST_ONE_ALARM_IS_ON = _ON
+    ' Names the PlatinumPro (017) active alarm table uses.
+    NoResponse = NoExist
+    NoActiveAlarmsForAlarmCode = OFF
+    ActiveAlarmsForAlarmCode = _ON
+    ' Names of the Platinum Pro tables (017).
+    NO_Alarms = OFF
+    Controll_Priority1 = _ON
+    Alert_Alarms = 4
 End Enum
 
 Public Enum CONFIG_SET
@@ -896,6 +945,8 @@ Public Enum Lang
     KEY = NONE
     ENG = ENGLISH
     HE = HEBREW
+    ' Name the PlatinumPro (017) tables use.
+    heb = HEBREW
 End Enum
 #End Region
 
@@ -914,6 +965,16 @@ Public Enum Column_Special_Presentation
     MaxMinInRangeTT
     ' Name the 4.05 tables (002) use.
     Merged
+    ' Names the PlatinumPro (017) tables use.
+    Title = TextColumn
+    no_sign_Positive_or_Negative
+    PrecisionView
+    Mask
+    ' Names the PlatinumPro (017) tables before M use.
+    StringPresentation = TextColumn
+    date_time = DateColumn
+    Dashes = DashesForValueFour
+    REG_OFF_UP = DashesForValueFour
 End Enum
 
 #End Region

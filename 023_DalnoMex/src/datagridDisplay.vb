@@ -680,6 +680,20 @@ Public Class datagridDisplay
     End Function
 
     ''' <summary>
+    ''' Length in pixels of a string in the grid's own font.
+    ''' </summary>
+    Public Function GetStringLengthInPixel(ByVal TheString As String) As Short
+        Return CShort(GetStringLengthInPixel(TheString, m_objDataGridView.Font))
+    End Function
+
+    ''' <summary>
+    ''' Width in pixels the grid takes on screen.
+    ''' </summary>
+    Public Function ActualGridWidth() As Short
+        Return CShort(m_objDataGridView.Width)
+    End Function
+
+    ''' <summary>
     ''' configure the table Data Grid and Caption.
     ''' </summary>
     ''' <param name="cap_height">In Pixel</param>

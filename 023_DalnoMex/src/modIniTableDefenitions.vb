@@ -11,6 +11,10 @@ Public Structure combo_def
     ''' The combo's own item list (a List or SortedList), when the items are not language keys.
     ''' </summary>
     Public kuku As Object
+    ''' <summary>
+    ''' Set once the combo cell is in the grid (017/003 SystemParameters skip such rows).
+    ''' </summary>
+    Public ComboAlreadyAddedToGrid As Boolean
 End Structure
 
 ''' <summary>

@@ -2,8 +2,9 @@
 ''' Upload to the sensors database: per house, the tables chosen in frmSensorsDBSetting are read from
 ''' the controller at the chosen interval (or once a day at the chosen hour) and sent to the
 ''' service (SensorsDBWebService.ServerDALClient) at the address of the settings.
-''' The choice of tables is kept per controller type in Tables.mdb, [&lt;type number&gt;_SensorsTable],
-''' beside the [&lt;type number&gt;_&lt;version&gt;] tables of the same types.
+''' The choice of tables is kept per controller type in Tables.mdb, [&lt;type name&gt;_SensorsTable]
+''' (table_name, UploadTable, TableOrder, TableSensorNames); a type without that table has no
+''' tables to upload.
 ''' </summary>
 Namespace Global.SensorsDBManager
 
@@ -94,10 +95,11 @@ Namespace Global.SensorsDBManager
         End Property
 
         ''' <summary>
-        ''' Tables.mdb table of a house's controller type: [&lt;type number&gt;_SensorsTable].
+        ''' Tables.mdb table of a house's controller type: [&lt;type name&gt;_SensorsTable]. (The type
+        ''' number would take the [&lt;type number&gt;_&lt;version&gt;] form of the supported-version tables.)
         ''' </summary>
         Public Shared Function SensorsTableKey(ByVal HouseInfo As ControllerInfo) As String
-            Return CInt([Enum].Parse(GetType(ControllerType), HouseInfo.ControllerType)).ToString
+            Return HouseInfo.ControllerType
         End Function
 
         ''' <summary>

@@ -85,13 +85,19 @@ Public Class ServerDAL
     End Sub
 
     ''' <summary>
-    ''' Hosts the service at Address (http://127.0.0.1:port/path) with a plain BasicHttpBinding.
+    ''' Hosts the service at Address (http://127.0.0.1:port/path) with a plain BasicHttpBinding
+    ''' (self-hosting with BasicHttpBinding works on Mono 6.8).
     ''' </summary>
     Public Shared Function Host(ByVal Service As ServerDAL, ByVal Address As String) As ServiceHost
         Dim objHost As New ServiceHost(Service, New Uri(Address))
         Dim objBinding As New BasicHttpBinding With {.MaxReceivedMessageSize = Integer.MaxValue}
         objHost.AddServiceEndpoint(GetType(IServerDAL), objBinding, "")
-        objHost.Open()
+        ' Mono's Open leaves an ambient transaction on the thread that opens the host (which a
+        ' database connection opened later on that thread would enlist in), so it opens on its own.
+        Dim objOpening As New Threading.Thread(Sub() objHost.Open())
+        objOpening.Start()
+        objOpening.Join()
+        If objHost.State <> CommunicationState.Opened Then Throw New CommunicationException("The service stand-in could not listen at " & Address)
         Return objHost
     End Function
 End Class

@@ -52,11 +52,11 @@ Public Class RalsatorTests
     Public Sub FeedCalibrationRefusesAnAmountOutOfRange()
         Dim objGrid As DalnoMex.datagridTable = Nothing
         Dim objTable As Ralsator.FeedCalibration = ReadFeedCalibration("00" & "00" & "00" & "0000C03F" & "00" & "00" & "00001040", objGrid)
-        ' The range message is a modal box: close it as soon as it is shown.
+        ' The range message is a modal box: close this thread's message box as soon as it shows.
         Dim objTimer As New System.Windows.Forms.Timer With {.Interval = 200}
         AddHandler objTimer.Tick, Sub()
                                       For Each objForm As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
-                                          objForm.Close()
+                                          If Not objForm.InvokeRequired AndAlso objForm.GetType.Name.Contains("MessageBox") Then objForm.Close()
                                       Next
                                   End Sub
         objTimer.Start()

@@ -20,15 +20,17 @@ Public Class SensorsDBTests
     End Class
 
     ''' <summary>
-    ''' A fresh Tables.mdb whose PLATINUM_PLUS (23) sensors tables are RangeMode (uploaded or not)
-    ''' and Alarms (not uploaded); the house of the site is house 1 of that type.
+    ''' House 1, a PLATINUM_PLUS, is the site; a fresh Tables.mdb gives its type the sensors tables
+    ''' RangeMode (uploaded or not) and Alarms (not uploaded).
     ''' </summary>
     Private Shared Function NewSite(ByVal RangeModeUploaded As Boolean) As SensorsHouse
+        Dim objHouse As New SensorsHouse(1, ControllerType.PLATINUM_PLUS)
         modConsts.DBFolder = Path.Combine(Path.GetTempPath(), "sensors_" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
         Utilities.CreateMissingDatabases(modConsts.DBFolder)
-        Utilities.Command_on_database("INSERT INTO [23_SensorsTable] (table_name, UploadTable, TableOrder, TableSensorNames) VALUES ('RangeMode', " & If(RangeModeUploaded, 1, 0) & ", 1, 'Limits')", modConsts.DBFolder & "Tables.mdb")
-        Utilities.Command_on_database("INSERT INTO [23_SensorsTable] (table_name, UploadTable, TableOrder, TableSensorNames) VALUES ('Alarms', 0, 2, 'Alarm')", modConsts.DBFolder & "Tables.mdb")
-        Dim objHouse As New SensorsHouse(1, ControllerType.PLATINUM_PLUS)
+        Dim strTable As String = "[" & objHouse.ControllerInfo.ControllerType & "_SensorsTable]"
+        Utilities.Command_on_database("CREATE TABLE " & strTable & " (table_name TEXT(255), UploadTable BIT, TableOrder INTEGER, TableSensorNames TEXT(255))", modConsts.DBFolder & "Tables.mdb")
+        Utilities.Command_on_database("INSERT INTO " & strTable & " (table_name, UploadTable, TableOrder, TableSensorNames) VALUES ('RangeMode', " & If(RangeModeUploaded, 1, 0) & ", 1, 'Limits')", modConsts.DBFolder & "Tables.mdb")
+        Utilities.Command_on_database("INSERT INTO " & strTable & " (table_name, UploadTable, TableOrder, TableSensorNames) VALUES ('Alarms', 0, 2, 'Alarm')", modConsts.DBFolder & "Tables.mdb")
         CyroTix.modGlobals.mySite.Controllers.Clear()
         CyroTix.modGlobals.mySite.AddController(objHouse)
         CyroTix.modGlobals.Language = New LanguageCollection

@@ -9,14 +9,3 @@ CREATE TABLE [28_010000] (table_name TEXT(255));
 CREATE TABLE [30_010000] (table_name TEXT(255));
 CREATE TABLE [31_010000] (table_name TEXT(255));
 CREATE TABLE [61_010000] (table_name TEXT(255));
--- Per controller type, the tables holding sensors and whether each is uploaded to the sensors database (frmSensorsDBSetting).
-CREATE TABLE [2_SensorsTable] (table_name TEXT(255), UploadTable BIT, TableOrder INTEGER, TableSensorNames TEXT(255));
-CREATE TABLE [3_SensorsTable] (table_name TEXT(255), UploadTable BIT, TableOrder INTEGER, TableSensorNames TEXT(255));
-CREATE TABLE [4_SensorsTable] (table_name TEXT(255), UploadTable BIT, TableOrder INTEGER, TableSensorNames TEXT(255));
-CREATE TABLE [5_SensorsTable] (table_name TEXT(255), UploadTable BIT, TableOrder INTEGER, TableSensorNames TEXT(255));
-CREATE TABLE [8_SensorsTable] (table_name TEXT(255), UploadTable BIT, TableOrder INTEGER, TableSensorNames TEXT(255));
-CREATE TABLE [23_SensorsTable] (table_name TEXT(255), UploadTable BIT, TableOrder INTEGER, TableSensorNames TEXT(255));
-CREATE TABLE [28_SensorsTable] (table_name TEXT(255), UploadTable BIT, TableOrder INTEGER, TableSensorNames TEXT(255));
-CREATE TABLE [30_SensorsTable] (table_name TEXT(255), UploadTable BIT, TableOrder INTEGER, TableSensorNames TEXT(255));
-CREATE TABLE [31_SensorsTable] (table_name TEXT(255), UploadTable BIT, TableOrder INTEGER, TableSensorNames TEXT(255));
-CREATE TABLE [61_SensorsTable] (table_name TEXT(255), UploadTable BIT, TableOrder INTEGER, TableSensorNames TEXT(255));
