@@ -173,6 +173,14 @@ Partial Public Class Utilities
         Dim RetBytes() As Byte
         Dim DTSize, I As Integer
 
+        ' An enum field travels as its underlying integer type.
+        If TypeOf Data_Type Is [Enum] Then
+            Dim objEnumType As Type = Data_Type.GetType
+            Dim objValue As Object = Convert.ChangeType(Data_Type, [Enum].GetUnderlyingType(objEnumType))
+            ElementConverterA(Buff, objValue, ConvertDirection, Index)
+            Data_Type = [Enum].ToObject(objEnumType, objValue)
+            Return
+        End If
 
         If ConvertDirection = DataDirection.DATA_TO_PC Then
             If TypeOf Data_Type Is Short Then

@@ -304,6 +304,14 @@ Partial Public Class Utilities
                 If item.HouseData.IsEqual(SearchedValue, SearchedValueParams(0)) Then
                     Return True
                 End If
+            Case "SaveLoadSettings"
+                If item.FarmName = SearchedValue Then
+                    Return True
+                End If
+            Case "HouseSaveAndLoadSetting"
+                If item.HouseData.IsEqual(SearchedValue, SearchedValueParams(0)) Then
+                    Return True
+                End If
             Case Else
                 ' Any type whose name contains "History" is matched on TableName.
                 If item_type.Contains("History") Then

@@ -80,7 +80,8 @@ Partial Public Class Utilities
 
     ''' <summary>
     ''' Appends a Table element with Table_Version, Table_Length and Table_Data, in that order,
-    ''' under the Controller whose ID is Type_Major_Minor_Revision, then saves the file. On any
+    ''' under the Controller whose ID is Type_House_Major_Minor_Revision (as AddControllerToSettingFile
+    ''' writes it), then saves the file. On any
     ''' failure it logs, returns False and does not save.
     ''' </summary>
     Public Shared Function WriteValueToDataTag(ByVal table_name As String, ByVal TableCommandID As Byte, _
@@ -102,6 +103,7 @@ Partial Public Class Utilities
             ' Example: versions 1, 2 and 3 give an ID ending in _1_2_3. It must equal the ID
             ' attribute text exactly.
             controller_id_str &= controller_info.ControllerType.ToString & "_"
+            controller_id_str += controller_info.ControllerID & "_"
             controller_id_str += controller_info.ControllerVersionMajor & "_"
             controller_id_str += controller_info.ControllerVersionMinor & "_"
             controller_id_str &= controller_info.ControllerVersionRevision.ToString

@@ -185,11 +185,11 @@ Public Class cControl_RSC2
     ''' <returns></returns>
     Protected Function ReadMainScreenTable() As Boolean
         Dim returnStatus As Boolean = True
-        Dim ret As Communication.ProtocolError
+        Dim ret As Boolean
         ' The reload flag is passed to the read and then cleared whether or not the read
         ' succeeded. A protocol reload is therefore requested on one read only.
         ret = m_objMainScreen.ReadMainScreen(m_intControllerNumber, modGlobals.config_set.comm_set.ReloadProtocolConfig)
-        If ret <> Communication.ProtocolError.NoError Then
+        If Not ret Then
             returnStatus = False
         End If
         If modGlobals.config_set.comm_set.ReloadProtocolConfig Then

@@ -298,13 +298,67 @@ Public Structure SitesSaveAndLoad_Settings
 
     End Sub
     Public Sub AddHouseToSite(FarmName As String, HouseControllerInfo As ControllerInfo)
-        If SiteExist(FarmName) Then
-            SiteSaveLoadData(SiteIndex).AddHouse(HouseControllerInfo)
+        If Not SiteExist(FarmName) Then
+            Dim siteSetting As New SaveLoadSettings
+            siteSetting.initialize()
+            siteSetting.FarmName = FarmName
+            SiteSaveLoadData.Add(siteSetting)
+            SiteIndex = SiteSaveLoadData.Count - 1
         End If
+        SiteSaveLoadData(SiteIndex).AddHouse(HouseControllerInfo)
     End Sub
+    ''' <summary>
+    ''' One entry per table of the house's settings tables list, nonzero for a table chosen for the
+    ''' settings file.
+    ''' </summary>
     Public Sub AddSelectedTablesToHouse(FarmName As String, HouseControllerInfo As ControllerInfo, SelectedTable As List(Of Integer))
-
+        Dim listSelected As List(Of Boolean) = GetHouseSelectedTables(FarmName, HouseControllerInfo)
+        If listSelected Is Nothing Then Exit Sub
+        listSelected.Clear()
+        listSelected.AddRange(SelectedTable.Select(Function(value) value <> 0))
     End Sub
+
+    ''' <summary>
+    ''' Writes the house's chosen tables, read from its controller, into the settings file (made
+    ''' when missing) under the house's own Controller element.
+    ''' </summary>
+    Public Function SaveHouseSettingFile(FarmName As String, Controller As cController, FileName As String) As Boolean
+        Dim tables() As SolnoLio.cTable = Nothing
+        Dim listSelected As List(Of Boolean) = GetHouseSelectedTables(FarmName, Controller.ControllerInfo)
+        If listSelected Is Nothing Then Return False
+        Controller.DownloadControllerSettings_CreateTablesList(tables)
+        If Not IO.File.Exists(FileName) Then Call New XDocument(New XElement("Settings")).Save(FileName)
+        If Not Utilities.AddControllerToSettingFile(FileName, Controller.ControllerInfo) Then Return False
+        For i As Integer = 0 To Math.Min(tables.Length, listSelected.Count) - 1
+            If listSelected(i) Then
+                If Not tables(i).ReadData(CByte(Controller.ControlNumber), CUShort(0)) Then Return False
+                If Not tables(i).UpdateXmlSettingsFile(FileName, Controller.ControllerInfo) Then Return False
+            End If
+        Next
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Sends the house's chosen tables, as the settings file holds them for house FileHouseNumber
+    ''' (of the same controller type and version), to the house's controller.
+    ''' </summary>
+    Public Function LoadHouseSettingFile(FarmName As String, Controller As cController, FileName As String, FileHouseNumber As Integer) As Boolean
+        Dim tables() As SolnoLio.cTable = Nothing
+        Dim objHouseSetting As Object = Nothing
+        Dim listSelected As List(Of Boolean) = GetHouseSelectedTables(FarmName, Controller.ControllerInfo)
+        If listSelected Is Nothing Then Return False
+        If Not Utilities.LoadHouseSettingFromFile(FileName, FileHouseNumber, objHouseSetting, Controller.ControllerInfo) Then Return False
+        Controller.DownloadControllerSettings_CreateTablesList(tables)
+        For i As Integer = 0 To Math.Min(tables.Length, listSelected.Count) - 1
+            If listSelected(i) Then
+                Dim strData As String = Utilities.ReadDataTagValue(CByte(tables(i).TableCmd), CType(tables(i).Table_Version, TableVersion), tables(i).TableSize, objHouseSetting)
+                If strData = "" Then Return False
+                tables(i).ConvertSettingHexStringToByteBuffer(strData)
+                If Not tables(i).TransmitData(CByte(Controller.ControlNumber), CUShort(0)) Then Return False
+            End If
+        Next
+        Return True
+    End Function
 
     Public Function GetHouseSelectedTables(FarmName As String, HouseControllerInfo As ControllerInfo) As List(Of Boolean)
         If SiteExist(FarmName) Then
@@ -359,6 +413,7 @@ Public Structure SaveLoadSettings
         If Not HouseExist(HouseData, ControllerInfoCheckLevel.AllFields) Then
             Dim houseSetting As HouseSaveAndLoadSetting
             houseSetting = New HouseSaveAndLoadSetting
+            houseSetting.Initialize()
             houseSetting.HouseData = HouseData
             HousesSaveAndLoadSetting.Add(houseSetting)
         End If

@@ -417,7 +417,8 @@ Public Class clsOfflineManager
     End Sub
     ''' <summary>
     ''' The table's saved buffer, for cTable's offline read (called as cTable calls it: no offset).
-    ''' The controller and table elements found are put back into the working template.
+    ''' The controller and table elements found are put back into the working template; a table not
+    ''' saved gives False.
     ''' </summary>
     Public Overridable Function ReadData(ByRef buffer As Byte(), Primary As Byte, TableCommand As Byte, TableSize As UInt16, TableVersion As TableVersion, ScaleMode As String) As Boolean
         ' ReDim gives TableSize + 1 bytes (TableSize 10 gives 11), but the buffer is then
@@ -427,8 +428,8 @@ Public Class clsOfflineManager
         m_objTableInfo = New OfflineTableInfo("", TableCommand, TableVersion, "", "", ScaleMode)
         FindTableInTemplate()
         m_objTableDataElementNode = m_objTableElementNode.Element("Data")
-        AddElementToTemplate(m_objControllerNodeElement, m_objTableElementNode)
-        AddElementToTemplate(m_objTemplateElement, m_objControllerNodeElement)
+        If m_objTableDataElementNode IsNot Nothing Then AddElementToTemplate(m_objControllerNodeElement, m_objTableElementNode)
+        If m_objControllerNodeElement.HasAttributes Then AddElementToTemplate(m_objTemplateElement, m_objControllerNodeElement)
         If m_objTableDataElementNode Is Nothing Then Return False
         buffer = HexToBytes(m_objTableDataElementNode.Value)
         Return True

@@ -136,6 +136,47 @@ Public Class CollectTests
         Assert.False(boolRaised)
     End Sub
 
+    ''' <summary>
+    ''' A house whose settings tables are one RangeMode table over the given message assembly.
+    ''' </summary>
+    Private Class SettingsHouse
+        Inherits CyroTix.cController
+        Private m_objAssembly As Communication.MessageAssembly
+        Public Sub New(ByVal Number As Integer, ByVal Assembly As Communication.MessageAssembly)
+            MyBase.New(Assembly)
+            m_objAssembly = Assembly
+            SetPingData(Number, ControllerType.PLATINUM_PLUS, 1, False)
+        End Sub
+        Public Overrides Sub DownloadControllerSettings_CreateTablesList(ByRef Tables() As SolnoLio.cTable)
+            Dim objTable As New RSC2_Tables.RangeModeBroiler
+            Dim objPreferences As New SolnoLio.TablesPreferencesInitiator(m_objAssembly)
+            objPreferences.LangCollection = New LanguageCollection
+            objTable.InitializeTable(objPreferences)
+            objTable.TableSize = 13
+            Tables = {objTable}
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub SettingsFileSavedFromOneHouseLoadedIntoAnotherGivesItsControllerTheSameTable()
+        Dim objAssembly = Connect("controller 1 23 1 1 little", "controller 2 23 1 1 little", "table 1 37 0164003200C80096002C01FA00")
+        Dim objHouse1 As New SettingsHouse(1, objAssembly), objHouse2 As New SettingsHouse(2, objAssembly)
+        Dim objSettings As New CyroTix.SitesSaveAndLoad_Settings
+        objSettings.Initialize()
+        For Each objHouse In {objHouse1, objHouse2}
+            objSettings.AddHouseToSite("Farm", objHouse.ControllerInfo)
+            objSettings.AddSelectedTablesToHouse("Farm", objHouse.ControllerInfo, New List(Of Integer) From {1})
+        Next
+        Dim strFile = Path.Combine(Path.GetTempPath(), "settings_" & Guid.NewGuid().ToString("N") & ".xml")
+        Assert.True(objSettings.SaveHouseSettingFile("Farm", objHouse1, strFile))
+        Assert.True(objSettings.LoadHouseSettingFile("Farm", objHouse2, strFile, 1))
+
+        Dim tables() As SolnoLio.cTable = Nothing
+        objHouse2.DownloadControllerSettings_CreateTablesList(tables)
+        Assert.True(tables(0).ReadData(2, 0))
+        Assert.Equal("000164003200C80096002C01FA00", tables(0).ConvertTableBufferToHexString)
+    End Sub
+
     <Fact>
     Public Sub HouseOpenedOfflineShowsTheBufferSavedFromTheController()
         DalnoMex.modConsts.OfflineFolder = Path.Combine(Path.GetTempPath(), "offline_" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
