@@ -94,7 +94,7 @@ Public Class Sys_CO2
         Select Case Table_Version
             Case 1 To 3
                 Dim relay As modConsts.Relays
-                Dim value As Controller_408_Tables.modConsts.Relays
+                Dim value As modConsts.Relays
                 ' Entry 0 holds 0, so combo position 0 stores 0 and the first existing fan is at
                 ' position 1.
                 m_ListEnumFanCombo.Add(0)

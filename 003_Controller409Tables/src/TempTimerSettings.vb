@@ -6,7 +6,7 @@ Imports Controller_405_Tables
 Imports System.Windows.Forms
 
 Public Class TempTimerSettings
-    Inherits Controller_408_Tables.TempTimerSettings
+    Inherits Controller_406_Tables.TempTimerSettings
 
     Public Sub New()
     End Sub

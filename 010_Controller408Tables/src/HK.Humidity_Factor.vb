@@ -1,6 +1,18 @@
 Public Class HumidityFactor
     Inherits Controller_406_Tables.HumidityFactor
 
+    Protected m_enumProductionType As DalnoMex.PP_ProductionType
+
+    ''' <summary>The controller's production type, set from the table preferences.</summary>
+    Public Property ProductionType As DalnoMex.PP_ProductionType
+        Get
+            Return m_enumProductionType
+        End Get
+        Set(value As DalnoMex.PP_ProductionType)
+            m_enumProductionType = value
+        End Set
+    End Property
+
     Public Sub New()
         MyBase.New()
     End Sub

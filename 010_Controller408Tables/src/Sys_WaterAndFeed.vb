@@ -3,7 +3,7 @@ Public Class Sys_WaterAndFeed
     Inherits Controller_403_Tables.Sys_WaterAndFeed
 
     Protected Class WaterAndFeedSetPointStruct
-        Inherits Sys_WaterAndFeed_Struct
+        Inherits Controller_403_Tables.Sys_WaterAndFeed_Struct
         Public Level As Byte
         Public Fan As Byte
         Public Duration As Short

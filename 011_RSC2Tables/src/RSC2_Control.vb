@@ -11,6 +11,8 @@ Public Class FlockBroiler
     Public Sub New()
         m_intTableCommandID = 21
         _ShowColumnsHeader = False
+        ' The byte size of the fields CopyData converts.
+        m_intTotalTableDataSize = 2
     End Sub
     Protected m_intGrowthDay As Int16
 
@@ -78,6 +80,10 @@ Public Class FlockBreeder
     Protected m_byteScaleType1 As Byte
     Protected m_byteScaleType2 As Byte
 
+    Public Sub New()
+        m_intTotalTableDataSize = 4
+    End Sub
+
     Public Overrides Sub CopyData(data_direction As DataDirection)
         Dim DataSize As Integer = 1
         Utilities.ElementConverter(conv_buf, m_intGrowthDay, data_direction, DataSize, IsBigEndian)
@@ -131,6 +137,7 @@ Public Class SystemBro
     Public Sub New()
         m_intTableCommandID = 22
         _ShowColumnsHeader = False
+        m_intTotalTableDataSize = 3
     End Sub
     Protected m_intTime As Int16
     Protected m_byteUnit As Byte
@@ -188,6 +195,7 @@ Public Class SystemParameter
     Public Sub New()
         m_intTableCommandID = 23
         _ShowColumnsHeader = False
+        m_intTotalTableDataSize = 1
     End Sub
     Protected m_byteCurveType As Byte
 
@@ -254,6 +262,7 @@ Public Class SystemParameterBre
     Public Sub New()
         m_intTableCommandID = 23
         _ShowColumnsHeader = False
+        m_intTotalTableDataSize = 2
     End Sub
     Protected m_byteCurveScale1 As Byte
     Protected m_byteCurveScale2 As Byte

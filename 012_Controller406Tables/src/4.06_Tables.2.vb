@@ -51,7 +51,7 @@ Public Class Sys_Temp_Curve
 
         res = MyBase.PrepareGridForDisplay(dg_display)
         If Not m_objSysVariabletHeaters Is Nothing Then
-            If m_enumVentMode = VentMode.CO2 Then
+            If m_enumVentMode = DalnoMex.VentMode.PRECISION Then
                 dg_display.CellFormat(13, 1) = "{0:0.0}"
                 dg_display.CellFormat(14, 1) = "{0:0.0}"
                 dg_display.SetRowAsHeader(12, 0)
@@ -62,9 +62,9 @@ Public Class Sys_Temp_Curve
     Public Overrides Sub SetRowsAndColsNum()
         MyBase.SetRowsAndColsNum()
 
-        ' These are three extra rows, shown only in CO2 mode: row 12 is the header, row 13 is
+        ' These are three extra rows, shown only in the precision (CO2) mode: row 12 is the header, row 13 is
         ' low and row 14 is high.
-        If Not m_objSysVariabletHeaters Is Nothing And m_enumVentMode = VentMode.CO2 Then
+        If Not m_objSysVariabletHeaters Is Nothing And m_enumVentMode = DalnoMex.VentMode.PRECISION Then
 
             m_intTableTotalRows += 3
 
@@ -75,7 +75,7 @@ Public Class Sys_Temp_Curve
         MyBase.ConvertDataFromStructureToDataTable(dg_table)
 
         If Not m_objSysVariabletHeaters Is Nothing Then
-            If m_enumVentMode = VentMode.CO2 Then
+            If m_enumVentMode = DalnoMex.VentMode.PRECISION Then
                 'keep left bottom corner free & add values
                 dg_table(12, 0, -1) = Language("PP_Set_Points.Var_Heater0")
                 dg_table(13, 0, -1) = Language("PP_Set_Points.Var_Heater1")
@@ -96,7 +96,7 @@ Public Class Sys_Temp_Curve
 
         MyBase.UpdateStruct(dg_table, dg_display, False)
         If Not m_objSysVariabletHeaters Is Nothing Then
-            If m_enumVentMode = VentMode.CO2 Then
+            If m_enumVentMode = DalnoMex.VentMode.PRECISION Then
                 ' Display values are converted back to transmit units before being stored in
                 ' the struct.
                 m_objSysVariabletHeaters.m_structVariableHeaters.Low_Output_Temp_Diff = DiffToTransmit(CSng(dg_table(13, 1, -1)))

@@ -175,8 +175,8 @@ Public Class StirFanLevels
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
         Me.m_ListboolExistVarSpeedFan.Clear()
         Me.m_listEnumVarSpeed.Clear()
-        ' Only the analog outputs from STIR3 to STIR6 are searched for variable-speed fans.
-        Me.GetExistVarSpeedFans(Ralsator.modConsts.Analog_Outputs.STIR3_Name, Ralsator.modConsts.Analog_Outputs.STIR6_Name)
+        ' Only the analog outputs from VARIABLE_STIR_FAN_1 to VARIABLE_STIR_FAN_4 are searched for variable-speed fans.
+        Me.GetExistVarSpeedFans(Ralsator.modConsts.Analog_Outputs.VARIABLE_STIR_FAN_1, Ralsator.modConsts.Analog_Outputs.VARIABLE_STIR_FAN_4)
         ' Image columns follow one column per variable-speed fan plus one. With two fans they
         ' start at column 3.
         Me.m_intImagesStartColumn = Me.m_listEnumVarSpeed.Count + 1

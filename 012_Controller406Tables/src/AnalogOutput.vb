@@ -29,17 +29,17 @@ Public Class AnalogOutput
         ' mode.
         m_listStrAnalogOutput.Clear()
 
-        ' The loop covers every value from NONE to Pressure, named or not. UpdateStruct reads a
+        ' The loop covers every value from NONE to LIGHT_DIMMER_4, the outputs that are not variable. UpdateStruct reads a
         ' combo position as the enum value, so the list must hold consecutive values starting at
         ' NONE.
-        For ana_out_indx = Analog_Outputs.NONE To Analog_Outputs.Pressure Step 1
+        For ana_out_indx = Analog_Outputs.NONE To Analog_Outputs.LIGHT_DIMMER_4 Step 1
             m_listStrAnalogOutput.Add(ana_out_indx, Language("PP_AnalogOutput" & ana_out_indx.ToString()))
         Next
 
         '------------------------------------------
         ' Insert Variable options:
         '------------------------------------------
-        If m_enumVentMode = VentMode.StaticPresure Then
+        If m_enumVentMode = DalnoMex.VentMode.VentModeStaticPressure Then
             ' Variable outputs are offered only in static pressure mode.
             For ana_out_indx = Analog_Outputs.VARIABLE_STIR_FAN_1 To Analog_Outputs.VARIABLE_AIR_AUGER3 Step 1
                 m_listStrAnalogOutput.Add(ana_out_indx, Language("PP_AnalogOutput" & ana_out_indx.ToString()))

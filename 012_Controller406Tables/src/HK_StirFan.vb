@@ -277,6 +277,15 @@ Partial Public Class HK_StirFan
         Next
 
     End Sub
+    'creates the list of the variable speed stir fans that exist
+    Private Sub GetExistVarSpeedFans()
+        For ind_enum As Ralsator.modConsts.Analog_Outputs = Ralsator.modConsts.Analog_Outputs.VARIABLE_STIR_FAN_1 To Ralsator.modConsts.Analog_Outputs.VARIABLE_STIR_FAN_4
+            Utilities.SearchedValue = ind_enum
+            Dim blnExist As Boolean = Array.Exists(m_arrayAnalogOutputs, AddressOf Utilities.FindItemInArray)
+            If blnExist Then m_listEnumVarSpeed.Add(ind_enum)
+            m_ListboolExistVarSpeedFan.Add(blnExist)
+        Next
+    End Sub
     Private Function RelayExist(ByVal relay As Relays) As Boolean
         ' The search predicate reads the shared SearchedValue, so setting it and searching must
         ' stay together.

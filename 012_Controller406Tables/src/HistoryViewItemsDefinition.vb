@@ -140,7 +140,7 @@ Public Class HistoryViewItemsDefinition
   Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
     MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
     m_objLanguge = Language
-    DirectCast(m_objLanguge, MyCol).langIndex() = Lang.English
+    DirectCast(m_objLanguge, MyCol).langIndex = Lang.English
   End Sub
   Public Overrides Function ReadData(ByVal Primary As Byte, ByVal Secondery As Byte, ByVal offset As UShort) As Boolean
 
@@ -164,6 +164,18 @@ Public Class HistoryViewItemsDefinition
     Else
       Me.CopyData_ForTransmit()
     End If
+  End Sub
+
+  Private Sub CopyData_ForTransmit()
+    ' The same layout as CopyData_ForReceive: per item its selection byte, then its group byte.
+    Dim offset As Integer = 1
+    ReDim conv_buf(struct_size)
+    For objHistoryItem As HISTORY_VIEW_ITEMS = HISTORY_VIEW_ITEMS.GROWTH_DAY To 53
+      Dim YesNoSellection As Byte = m_objHistoryViewItemsDefinition(objHistoryItem).ItemSelected
+      Dim ItemTypeGroup As Byte = m_objHistoryViewItemsDefinition(objHistoryItem).ItemTypeGroup
+      Utilities.ElementConverterA(conv_buf, YesNoSellection, DataDirection.Write, offset)
+      Utilities.ElementConverterA(conv_buf, ItemTypeGroup, DataDirection.Write, offset)
+    Next
   End Sub
 
   Private Sub CopyData_ForReceive()
@@ -253,13 +265,13 @@ Public Class HistoryViewItemsDefinition
       Dim objHistoryItem As HISTORY_VIEW_ITEMS = HISTORY_VIEW_ITEMS.GROWTH_DAY
       While objHistoryItem <= 53
         Dim tmpHistoryViewDefinition As HistoryViewItemsDefinition_Struct = m_objHistoryViewItemsDefinition(objHistoryItem)
-        Dim tmpYesNo As YES_NO = tmpHistoryViewDefinition.ItemSelected()
+        Dim tmpYesNo As YES_NO = tmpHistoryViewDefinition.ItemSelected
         m_objHistoryViewItemsDefinition.Remove(objHistoryItem)
         ' The cell is compared as text, so any value other than "True" counts as not selected.
         If dg_table(objHistoryItem, 1, -1).ToString = "True" Then
-          tmpHistoryViewDefinition.ItemSelected() = YES_NO.YES
+          tmpHistoryViewDefinition.ItemSelected = YES_NO.YES
         Else
-          tmpHistoryViewDefinition.ItemSelected() = YES_NO.NO
+          tmpHistoryViewDefinition.ItemSelected = YES_NO.NO
         End If
         ' The flag is only raised here, so one changed item is enough to bring up the
         ' confirmation.

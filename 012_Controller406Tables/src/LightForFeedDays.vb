@@ -71,7 +71,7 @@ Public Class LightForFeedDays
 
         ' Output columns follow all relay columns. The header, mask and type lists are added to
         ' together, so entry k of each describes the same column.
-        For analog_out_num As Analog_Outputs = Analog_Outputs.LIGHT_OUT1 To Analog_Outputs.LIGHT_OUT4
+        For analog_out_num As Analog_Outputs = Analog_Outputs.LIGHT_DIMMER_1 To Analog_Outputs.LIGHT_DIMMER_4
             SearchedValue = analog_out_num
             If (Array.Exists(m_arrayAnalogOutputs, AddressOf FindItemInArray)) Then
                 m_intTableTotalColumns += 1

@@ -32,9 +32,9 @@ Public Class RelayLayout
         dg_display.TheDataGrid.Columns(1).HeaderText = CStr(Language("PP_R_Layout1"))
         dg_display.TheDataGrid.Columns(0).ReadOnly = True
 
-        ' Only in Ch11 vent mode do columns 2 onward become check box columns showing the mode
+        ' Only in the standard vent mode do columns 2 onward become check box columns showing the mode
         ' bits.
-        If Me.m_enumVentMode = DalnoMex.VentMode.Ch11 Then
+        If Me.m_enumVentMode = DalnoMex.VentMode.STANDARD Then
 
             For i As Integer = 2 To Me.m_intTableTotalColumns - 1
 
@@ -58,7 +58,7 @@ Public Class RelayLayout
         For i As Integer = 0 To Me.m_intTableTotalRows - 1
             dg_table.AddData(i + 1, i, 0)
             dg_table.AddData(Me.GetRelayLanguageString(CInt(Me.Relay(i + 1))), i, 1)
-            If Me.m_enumVentMode = DalnoMex.VentMode.Ch11 Then
+            If Me.m_enumVentMode = DalnoMex.VentMode.STANDARD Then
 
                 ' Each mode bit is reduced to 0 or 1 by dividing by its weight. For example, Mode
                 ' 6 gives 0, 1, 1.

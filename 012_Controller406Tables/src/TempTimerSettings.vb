@@ -10,6 +10,35 @@ Imports System.Windows.Forms
 Public Class TempTimerSettings
     Inherits Controller_405_Tables.TempTimerSettings
 
+    ' Grid columns, and the stage codes (relay codes, as the 4.05 table numbers them) the rows are told apart by.
+    Protected Const COLUMN_STAGE As Integer = 0
+    Protected Const COLUMN_ON As Integer = 1
+    Protected Const COLUMN_OFF As Integer = 2
+    Protected Const COLUMN_TIMER As Integer = 3
+    Private Const RELAY1 As Short = 1
+    Private Const RELAY8 As Short = 8
+    Private Const RELAY9 As Short = 9
+    Private Const RELAY16 As Short = 16
+    Private Const RELAY17_IRRIGATION_1 As Short = 17
+    Private Const RELAY39 As Short = 39
+    Private Const RELAY41_DRIP_1 As Short = 41
+    Private Const RELAY63 As Short = 63
+    Private Const CURTAIN1_OPEN As Short = 118
+    Private Const CURTAIN2_CLOSE As Short = 121
+    Private Const NATURAL As Short = Relays.NATURAL
+    Private Const TUNNEL As Short = Relays.TUNNEL
+    Private Const SET_TEMPERATURE As Short = Relays.SET_TEMPERATURE
+
+    ''' <summary>The STD table's data, which holds the set temperature and the tunnel and natural stages.</summary>
+    Protected Property STDData As Controller_405_Tables.STD_Struct
+        Get
+            Return _STD.STDData
+        End Get
+        Set(value As Controller_405_Tables.STD_Struct)
+            _STD.STDData = value
+        End Set
+    End Property
+
 
     ''' <summary>
     ''' Initialize the table preferences to present in the table (depend on the controller)

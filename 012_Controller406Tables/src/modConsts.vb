@@ -69,6 +69,15 @@ Public Module modConsts
         VARIABLE_HEAT_6
         VARIABLE_HEAT_7
         VARIABLE_HEAT_8
+        ' Outputs the 4.06 controllers add after VARIABLE_HEAT_8.
+        VARIABLE_AIR_AUGER1
+        VARIABLE_AIR_AUGER2
+        VARIABLE_AIR_AUGER3
+        FOGGERS_OP_1
+        FOGGERS_OP_2
+        FOGGERS_OP_3
+        FOGGERS_OP_4
+        FOGGERS_OP_5
     End Enum
 
     ''' <summary>
@@ -387,10 +396,39 @@ Public Module modConsts
         FEED = 14
         ' Water-on-demand pressure items of the Platinum Pro history view (017).
         WOD = 20
+        ' Names the 4.06 history view items use.
+        LEVEL = 15
+        TEMP = TEMPERATURE
     End Enum
     ''' <summary>
     ''' It takes and returns Object, so the result's type is not checked at compile time.
     ''' </summary>
+    ''' <summary>
+    ''' Vent types of the vent and curtain levels table: the relay code of the device's open output.
+    ''' </summary>
+    Public Enum VENTMODES As Short
+        CURTAIN1_USED = Relays.CURT1_Op
+        CURTAIN2_USED = Relays.CURT2_Op
+        CURTAIN3_USED = Relays.CURT3_Op
+        CURTAIN4_USED = Relays.CURT4_OP
+        TENNEL_USED = Relays.TUNNEL_OP
+        ATTIC_USED = Relays.ATTIC_OP
+        VARIABLE_SPEED_VENT_USED = Relays.INLET_OP
+        VARIABLE_SPEED_VENT2_USED = Relays.INLET_OP_2
+    End Enum
+
+    ' Relay mode bits of the relay layout.
+    Public Const BIT_0 As Byte = 1
+    Public Const BIT_1 As Byte = 2
+    Public Const BIT_2 As Byte = 4
+
+    ''' <summary>
+    ''' How many first grid columns a history chart joins into its X axis label.
+    ''' </summary>
+    Public Enum ChartColsForAxisX
+        LINEAR = 1
+    End Enum
+
     Public Delegate Function ValueConvertor(ByVal ValToConvert As Object) As Object
 
 End Module

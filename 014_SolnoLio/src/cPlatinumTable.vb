@@ -33,6 +33,13 @@ Public Class PlatinumHistoryMessages
         control_err_source = Source
         control_err_code = Number
         control_err_time = Time
+        ' Names of 020's history messages (VelvonoGlobals).
+        DD_Number = Number
+        DD_source = Source
+        DD_dayoff = DayOff
+        DD_time = Time
+        DD_timeoff = TimeOff
+        DD_Last = Day
     End Enum
 
     ''' <summary>

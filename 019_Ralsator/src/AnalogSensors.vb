@@ -13,15 +13,15 @@ Public Class AnalogSensors
     ''' should run once per instance.
     ''' </summary>
     Private ARRAY_SIZE As Short = 12
-    Private analog_sensors(ARRAY_SIZE - 1) As Byte
+    Protected analog_sensors(ARRAY_SIZE - 1) As Byte
     Private NOF_SENSORS As Short = 14
-    Private m_strListSensorsNames As New Collection
+    Protected m_strListSensorsNames As New Collection
 
     ''' <summary>
     ''' The position in this list is the code offered in the combo: 0 is None, 1 to 9 are
     ''' temperatures, and 10 to 14 are humidity, circuit breaker and vent positions.
     ''' </summary>
-    Private CARD_1_SENORS() As String = New String() {modConsts.AnalogSensorsCodes.None.ToString, modConsts.AnalogSensorsCodes.Temperature1.ToString, modConsts.AnalogSensorsCodes.Temperature2.ToString, modConsts.AnalogSensorsCodes.Temperature3.ToString,
+    Protected CARD_1_SENORS() As String = New String() {modConsts.AnalogSensorsCodes.None.ToString, modConsts.AnalogSensorsCodes.Temperature1.ToString, modConsts.AnalogSensorsCodes.Temperature2.ToString, modConsts.AnalogSensorsCodes.Temperature3.ToString,
                                                         modConsts.AnalogSensorsCodes.Temperature4.ToString, modConsts.AnalogSensorsCodes.Temperature5.ToString, modConsts.AnalogSensorsCodes.Temperature6.ToString, modConsts.AnalogSensorsCodes.Temperature7.ToString,
                                                         modConsts.AnalogSensorsCodes.Temperature8.ToString, modConsts.AnalogSensorsCodes.Temperature9.ToString,
                                                         modConsts.AnalogSensorsCodes.HumidityIn.ToString, modConsts.AnalogSensorsCodes.HumidityOut.ToString, modConsts.AnalogSensorsCodes.CircuitBreaker.ToString,
@@ -30,7 +30,7 @@ Public Class AnalogSensors
     ''' <summary>
     ''' This list has the same shape as card 1, with temperatures 10 to 18 at positions 1 to 9.
     ''' </summary>
-    Private CARD_2_SENORS() As String = New String() {modConsts.AnalogSensorsCodes.None.ToString, modConsts.AnalogSensorsCodes.Temperature10.ToString, modConsts.AnalogSensorsCodes.Temperature11.ToString, modConsts.AnalogSensorsCodes.Temperature12.ToString,
+    Protected CARD_2_SENORS() As String = New String() {modConsts.AnalogSensorsCodes.None.ToString, modConsts.AnalogSensorsCodes.Temperature10.ToString, modConsts.AnalogSensorsCodes.Temperature11.ToString, modConsts.AnalogSensorsCodes.Temperature12.ToString,
                                                         modConsts.AnalogSensorsCodes.Temperature13.ToString, modConsts.AnalogSensorsCodes.Temperature14.ToString, modConsts.AnalogSensorsCodes.Temperature15.ToString, modConsts.AnalogSensorsCodes.Temperature16.ToString,
                                                         modConsts.AnalogSensorsCodes.Temperature17.ToString, modConsts.AnalogSensorsCodes.Temperature18.ToString,
                                                         modConsts.AnalogSensorsCodes.HumidityIn.ToString, modConsts.AnalogSensorsCodes.HumidityOut.ToString, modConsts.AnalogSensorsCodes.CircuitBreaker.ToString,

@@ -2,13 +2,13 @@
 ''' The cell rules the tables' ValueValidationVerN use. A refused entry gets the last accepted
 ''' value (help_array) back; an accepted one becomes the new fallback.
 ''' </summary>
-Friend Module TableValidation
+Public Module TableValidation
 
     ''' <summary>
     ''' A number from min to max. Empty or non-numeric text is refused silently; a number outside
     ''' the range is refused after the range message.
     ''' </summary>
-    Friend Function CheckNumberCell(ByRef dg_table As datagridTable, ByVal help_array(,) As Object, ByVal row_num As Integer, ByVal col_num As Integer, ByVal min As Single, ByVal max As Single, ByVal range_message As String) As Boolean
+    Public Function CheckNumberCell(ByRef dg_table As datagridTable, ByVal help_array(,) As Object, ByVal row_num As Integer, ByVal col_num As Integer, ByVal min As Single, ByVal max As Single, ByVal range_message As String) As Boolean
         Dim cell_value As Object = dg_table.Item(row_num, col_num)
         If IsDBNull(cell_value) OrElse cell_value Is Nothing OrElse Not IsNumeric(cell_value) OrElse Not Utilities.CheckMinus(cell_value) Then
             dg_table.Item(row_num, col_num) = help_array(row_num, col_num)
@@ -24,7 +24,7 @@ Friend Module TableValidation
     End Function
 
     ''' <summary>A time of day as hh:mm, 00:00 to 23:59.</summary>
-    Friend Function CheckTimeCell(ByRef dg_table As datagridTable, ByVal help_array(,) As Object, ByVal row_num As Integer, ByVal col_num As Integer) As Boolean
+    Public Function CheckTimeCell(ByRef dg_table As datagridTable, ByVal help_array(,) As Object, ByVal row_num As Integer, ByVal col_num As Integer) As Boolean
         Dim cell_value As Object = dg_table.Item(row_num, col_num)
         Dim parts() As String = If(IsDBNull(cell_value) OrElse cell_value Is Nothing, "", CStr(cell_value)).Split(":"c)
         If parts.Length <> 2 OrElse Not IsNumeric(parts(0)) OrElse Not IsNumeric(parts(1)) _
@@ -40,7 +40,7 @@ Friend Module TableValidation
     ''' A cell that held a number must keep holding one; text cells (combo and check box values)
     ''' are left to their controls.
     ''' </summary>
-    Friend Function CheckKeepsNumber(ByRef dg_table As datagridTable, ByVal help_array(,) As Object, ByVal row_num As Integer, ByVal col_num As Integer) As Boolean
+    Public Function CheckKeepsNumber(ByRef dg_table As datagridTable, ByVal help_array(,) As Object, ByVal row_num As Integer, ByVal col_num As Integer) As Boolean
         Dim old_value As Object = help_array(row_num, col_num)
         If IsDBNull(old_value) OrElse old_value Is Nothing OrElse Not IsNumeric(old_value) Then Return True
         Dim cell_value As Object = dg_table.Item(row_num, col_num)
@@ -53,7 +53,7 @@ Friend Module TableValidation
     End Function
 
     ''' <summary>True for the value of a check box cell.</summary>
-    Friend Function IsCheckBoxValue(ByVal value As Object) As Boolean
+    Public Function IsCheckBoxValue(ByVal value As Object) As Boolean
         If IsDBNull(value) OrElse value Is Nothing Then Return False
         Return TypeOf value Is Boolean OrElse CStr(value) = "True" OrElse CStr(value) = "False"
     End Function

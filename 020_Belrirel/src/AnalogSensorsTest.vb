@@ -103,13 +103,13 @@ Public Class AnalogSensorsTest : Inherits cTable
 
             dg_table.AddData(i + 1, i, 0)
             ' Input or output?
-            If m_objPandP.Item(1) <> DevType.NONE Then
+            If m_objPandP(1) <> DevType.NONE Then
                 dg_table.AddData(analog(0, i), i, 1)
             Else
                 dg_table.AddData("- - -", i, 1)
             End If
 
-            If m_objPandP.Item(2) <> DevType.NONE Then
+            If m_objPandP(2) <> DevType.NONE Then
                 dg_table.AddData(analog(1, i), i, 2)
             Else
                 dg_table.AddData("- - -", i, 2)

@@ -131,8 +131,8 @@ Partial Public Class BirdScaleSetting_SEXED
             dg_table(1, 1) = Utilities.FromNumToTime(m_objScaleTimes.EndTime)
             dg_table(2, 1) = scale_sexed.Range(0)
             dg_table(3, 1) = scale_sexed.Range(1)
-            dg_table(4, 1) = WeightToView(m_objRefWeight.Weight(0))
-            dg_table(5, 1) = WeightToView(m_objRefWeight.Weight(1))
+            dg_table(4, 1) = WeightToView(m_objRefWeight(0))
+            dg_table(5, 1) = WeightToView(m_objRefWeight(1))
             UpdateHelpArray(dg_table)
         Catch ex As Exception
             MessageBox.Show(ex.Message, "BirdScaleSetting_SEXED::UpdateDataGridVer5")
@@ -153,8 +153,8 @@ Partial Public Class BirdScaleSetting_SEXED
             m_objScaleTimes.EndTime = Utilities.FromTimeToNum(dg_table(1, 1))
             scale_sexed.Range(0) = dg_display.Item(2, 1)
             scale_sexed.Range(1) = dg_display.Item(3, 1)
-            m_objRefWeight.Weight(0) = WeightToTransmit(dg_table(4, 1))
-            m_objRefWeight.Weight(1) = WeightToTransmit(dg_table(5, 1))
+            m_objRefWeight(0) = WeightToTransmit(dg_table(4, 1))
+            m_objRefWeight(1) = WeightToTransmit(dg_table(5, 1))
         Catch ex As Exception
             MessageBox.Show(ex.Message, "BirdScaleSetting_SEXED::UpdateStructVer2")
         End Try

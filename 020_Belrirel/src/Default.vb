@@ -190,7 +190,7 @@ Public Class HistoryMortality
         tmp_table.Columns.RemoveAt(10)
         tmp_table.Columns.RemoveAt(10)
 
-        m_objChart = New Chart(tmp_table, form_title, file_path, TableCaption, Chart.ChartName.cnCharts, 0)
+        m_objChart = New Chart(tmp_table, form_title, file_path, TableCaption, table_index.HistoryMortality, 0)
         m_objChart.Language = LangCollection
         m_objChart.AllowUpdateChart = False
         m_objChart.ShowUpToMax = True

@@ -107,12 +107,12 @@ Public Class EmergencySetting
 
         ctr_line_start_index = 0
         ' Card 7's relays sit at positions 31 to 35 and are shown in rows 0 to 4.
-        If m_objSwitchCards.Card(7) = DalnoMex.RelayCardType.PH4_AirLFNR Then
+        If m_objSwitchCards(7) = DalnoMex.RelayCardType.PH4_AirLFNR Then
             For k = 0 To 4
                 ' NONE leaves nothing editable. Codes 1 to 40 and 89 to 96 allow only the
                 ' difference. Codes 41 to 87 allow difference, day and an operation list. Codes
                 ' 101 to 185 allow only the operation list. Gray marks read-only cells.
-                relay_check = m_objRelayLayout.ReturnRelay(31 + k)
+                relay_check = m_objRelayLayout(31 + k)
                 If relay_check = modConsts.Relays.NONE Then
                     dg_display.TheDataGrid.Rows(k).Cells(2).ReadOnly = True
                     dg_display.TheDataGrid.Rows(k).Cells(3).ReadOnly = True
@@ -161,9 +161,9 @@ Public Class EmergencySetting
         Else
             air_start_index = 31
         End If
-        If m_objSwitchCards.Card(8) = DalnoMex.RelayCardType.PH4_AirLFNR Then
+        If m_objSwitchCards(8) = DalnoMex.RelayCardType.PH4_AirLFNR Then
             For k = ctr_line_start_index To m_intTableTotalRows - 1
-                relay_check = m_objRelayLayout.ReturnRelay(air_start_index + k)
+                relay_check = m_objRelayLayout(air_start_index + k)
                 If relay_check = modConsts.Relays.NONE Then
                     dg_display.TheDataGrid.Rows(k).Cells(2).ReadOnly = True
                     dg_display.TheDataGrid.Rows(k).Cells(3).ReadOnly = True
@@ -217,7 +217,7 @@ Public Class EmergencySetting
         End If
         ' The table has ten rows only when both slots hold PH4_AirLFNR cards, five per card. With
         ' no emergency card, the previous counts are kept.
-        If m_objSwitchCards.Card(7) = DalnoMex.RelayCardType.PH4_AirLFNR And m_objSwitchCards.Card(8) = DalnoMex.RelayCardType.PH4_AirLFNR Then
+        If m_objSwitchCards(7) = DalnoMex.RelayCardType.PH4_AirLFNR And m_objSwitchCards(8) = DalnoMex.RelayCardType.PH4_AirLFNR Then
             m_intTableTotalRows = 10
         Else
             m_intTableTotalRows = 5
@@ -243,15 +243,15 @@ Public Class EmergencySetting
         ctr_line_start_index = 0
 
 
-        If m_objSwitchCards.Card(7) = DalnoMex.RelayCardType.PH4_AirLFNR Then
+        If m_objSwitchCards(7) = DalnoMex.RelayCardType.PH4_AirLFNR Then
             For i = 0 To 4
                 dg_table.AddData(i + 31, i, 0)
-                dg_table.AddData(Me.GetRelayLanguageString(m_objRelayLayout.ReturnRelay(31 + i)), i, 1)
+                dg_table.AddData(Me.GetRelayLanguageString(m_objRelayLayout(31 + i)), i, 1)
                 ' Difference and day apply only to codes up to 96 other than NONE; other rows show
                 ' blanks.
-                If m_objRelayLayout.ReturnRelay(31 + i) <= 96 And (m_objRelayLayout.ReturnRelay(31 + i) <> modConsts.Relays.NONE) Then
+                If m_objRelayLayout(31 + i) <= 96 And (m_objRelayLayout(31 + i) <> modConsts.Relays.NONE) Then
                     dg_table.AddData(DiffToView(emerg_set(i).Diff), i, 2)
-                    If m_objRelayLayout.ReturnRelay(31 + i) <= 40 Then 'V115
+                    If m_objRelayLayout(31 + i) <= 40 Then 'V115
                         ' Relay codes up to 40 show the difference negated. UpdateStructVer1
                         ' negates it again on the way back, and ValueValidationVer1 limits these
                         ' cells to between DiffToView(-25) and 0. A difference that DiffToView
@@ -259,7 +259,7 @@ Public Class EmergencySetting
                         dg_table.AddData(Val(dg_table.Item(i, 2)) * (-1), i, 2)
                     End If
                     ' Day is shown only for codes 41 to 88.
-                    If m_objRelayLayout.ReturnRelay(31 + i) > 40 And m_objRelayLayout.ReturnRelay(31 + i) < 89 Then
+                    If m_objRelayLayout(31 + i) > 40 And m_objRelayLayout(31 + i) < 89 Then
                         dg_table.AddData(emerg_set(i).Day, i, 3)
                     Else
                         dg_table.AddData("", i, 3)
@@ -272,12 +272,12 @@ Public Class EmergencySetting
 
                 End If
 
-                If m_objRelayLayout.ReturnRelay(31 + i) > 96 Then
+                If m_objRelayLayout(31 + i) > 96 Then
                     ' + binds tighter than &, so the number is added before it is joined to the
                     ' key. Operation 0 gives PPE_Backup1 and Operation 1 gives PPE_Backup2.
                     dg_table.AddData((Me.Language("PPE_Backup" & emerg_set(i).Operation + 1)), i, 4)
                 Else
-                    If (m_objRelayLayout.ReturnRelay(31 + i) > 40 And m_objRelayLayout.ReturnRelay(31 + i) < 89) Then
+                    If (m_objRelayLayout(31 + i) > 40 And m_objRelayLayout(31 + i) < 89) Then
                         ' The same precedence applies with an offset of 3, so these relays use
                         ' PPE_Backup3 and PPE_Backup4, the two items offered in their combo.
                         dg_table.AddData((Me.Language("PPE_Backup" & emerg_set(i).Operation + 3)), i, 4)
@@ -299,17 +299,17 @@ Public Class EmergencySetting
         ' card 8's rows start at grid row 0. For example, with only card 8, grid row 0 shows relay
         ' position 36 and emerg_set(5).
         line_number = 5 'remark in each loop
-        If m_objSwitchCards.Card(8) = DalnoMex.RelayCardType.PH4_AirLFNR Then
+        If m_objSwitchCards(8) = DalnoMex.RelayCardType.PH4_AirLFNR Then
             For i = ctr_line_start_index To m_intTableTotalRows - 1
                 dg_table.AddData(i + air_start_index, i, 0)
-                dg_table.AddData(Me.GetRelayLanguageString(m_objRelayLayout.ReturnRelay(air_start_index + i)), i, 1)
-                If m_objRelayLayout.ReturnRelay(air_start_index + i) <= 96 And (m_objRelayLayout.ReturnRelay(air_start_index + i) <> modConsts.Relays.NONE) Then
+                dg_table.AddData(Me.GetRelayLanguageString(m_objRelayLayout(air_start_index + i)), i, 1)
+                If m_objRelayLayout(air_start_index + i) <= 96 And (m_objRelayLayout(air_start_index + i) <> modConsts.Relays.NONE) Then
                     dg_table.AddData(DiffToView(emerg_set(line_number).Diff), i, 2)
-                    If m_objRelayLayout.ReturnRelay(air_start_index + i) <= 40 Then 'V115
+                    If m_objRelayLayout(air_start_index + i) <= 40 Then 'V115
                         dg_table.AddData(Val(dg_table.Item(i, 2)) * (-1), i, 2)
                     End If
 
-                    If m_objRelayLayout.ReturnRelay(air_start_index + i) > 40 And m_objRelayLayout.ReturnRelay(air_start_index + i) < 89 Then
+                    If m_objRelayLayout(air_start_index + i) > 40 And m_objRelayLayout(air_start_index + i) < 89 Then
                         dg_table.AddData(emerg_set(line_number).Day, i, 3)
                     Else
                         dg_table.AddData("", i, 3)
@@ -323,10 +323,10 @@ Public Class EmergencySetting
 
                 End If
 
-                If m_objRelayLayout.ReturnRelay(air_start_index + i) > 96 Then
+                If m_objRelayLayout(air_start_index + i) > 96 Then
                     dg_table.AddData((Me.Language("PPE_Backup" & emerg_set(line_number).Operation + 1)), i, 4)
                 Else
-                    If (m_objRelayLayout.ReturnRelay(air_start_index + i) > 40 And m_objRelayLayout.ReturnRelay(air_start_index + i) < 89) Then
+                    If (m_objRelayLayout(air_start_index + i) > 40 And m_objRelayLayout(air_start_index + i) < 89) Then
                         dg_table.AddData((Me.Language("PPE_Backup" & emerg_set(line_number).Operation + 3)), i, 4)
                     Else
                         dg_table.AddData("", i, 4)
@@ -356,29 +356,29 @@ Public Class EmergencySetting
         Dim i, line_number As Integer
         ctr_line_start_index = 0
 
-        If m_objSwitchCards.Card(7) = DalnoMex.RelayCardType.PH4_AirLFNR Then
+        If m_objSwitchCards(7) = DalnoMex.RelayCardType.PH4_AirLFNR Then
             For i = 0 To 4
                 ' Fields a relay does not use are not written, so the values read from the
                 ' controller go back unchanged for those fields.
-                If m_objRelayLayout.ReturnRelay(31 + i) <= 96 And (m_objRelayLayout.ReturnRelay(31 + i) <> modConsts.Relays.NONE) Then
+                If m_objRelayLayout(31 + i) <= 96 And (m_objRelayLayout(31 + i) <> modConsts.Relays.NONE) Then
                     emerg_set(i).Diff = DiffToTransmit(dg_table(i, 2))
-                    If m_objRelayLayout.ReturnRelay(31 + i) <= 40 Then 'V115
+                    If m_objRelayLayout(31 + i) <= 40 Then 'V115
                         ' This undoes the sign flip applied for display, so a shown -2.0 is sent
                         ' as the transmit value of 2.0.
                         emerg_set(i).Diff = emerg_set(i).Diff * -1
                     End If
 
-                    If m_objRelayLayout.ReturnRelay(31 + i) > 40 And m_objRelayLayout.ReturnRelay(31 + i) < 89 Then
+                    If m_objRelayLayout(31 + i) > 40 And m_objRelayLayout(31 + i) < 89 Then
                         emerg_set(i).Day = dg_table(i, 3)
                     End If
 
 
                 End If
 
-                If m_objRelayLayout.ReturnRelay(31 + i) > 96 Then
+                If m_objRelayLayout(31 + i) > 96 Then
                     emerg_set(i).Operation = dg_display.Item(i, 4)
                 Else
-                    If ((m_objRelayLayout.ReturnRelay(31 + i) > 40 And m_objRelayLayout.ReturnRelay(31 + i) < 89)) Then
+                    If ((m_objRelayLayout(31 + i) > 40 And m_objRelayLayout(31 + i) < 89)) Then
                         emerg_set(i).Operation = dg_display.Item(i, 4)
 
                     End If
@@ -396,25 +396,25 @@ Public Class EmergencySetting
         ' These indexes must match those in UpdateDataGridVer1, so each row writes back to the
         ' record it was shown from.
         line_number = 5 'remark in each loop
-        If m_objSwitchCards.Card(8) = DalnoMex.RelayCardType.PH4_AirLFNR Then
+        If m_objSwitchCards(8) = DalnoMex.RelayCardType.PH4_AirLFNR Then
             For i = ctr_line_start_index To m_intTableTotalRows - 1
-                If m_objRelayLayout.ReturnRelay(air_start_index + i) <= 96 And (m_objRelayLayout.ReturnRelay(air_start_index + i) <> modConsts.Relays.NONE) Then
+                If m_objRelayLayout(air_start_index + i) <= 96 And (m_objRelayLayout(air_start_index + i) <> modConsts.Relays.NONE) Then
                     emerg_set(line_number).Diff = DiffToTransmit(dg_table(i, 2))
-                    If m_objRelayLayout.ReturnRelay(air_start_index + i) <= 40 Then 'V115
+                    If m_objRelayLayout(air_start_index + i) <= 40 Then 'V115
                         emerg_set(line_number).Diff = emerg_set(line_number).Diff * -1
                     End If
 
-                    If m_objRelayLayout.ReturnRelay(air_start_index + i) > 40 And m_objRelayLayout.ReturnRelay(air_start_index + i) < 89 Then
+                    If m_objRelayLayout(air_start_index + i) > 40 And m_objRelayLayout(air_start_index + i) < 89 Then
                         emerg_set(line_number).Day = dg_table(i, 3)
                     End If
 
 
                 End If
 
-                If m_objRelayLayout.ReturnRelay(air_start_index + i) > 96 Then
+                If m_objRelayLayout(air_start_index + i) > 96 Then
                     emerg_set(line_number).Operation = dg_display.Item(i, 4)
                 Else
-                    If ((m_objRelayLayout.ReturnRelay(air_start_index + i) > 40 And m_objRelayLayout.ReturnRelay(air_start_index + i) < 89)) Then
+                    If ((m_objRelayLayout(air_start_index + i) > 40 And m_objRelayLayout(air_start_index + i) < 89)) Then
                         emerg_set(line_number).Operation = dg_display.Item(i, 4)
 
                     End If
@@ -443,11 +443,11 @@ Public Class EmergencySetting
                 dg_table(row_num, col_num) = help_array(row_num, col_num)
                 Exit Sub
         End Select
-        Select Case m_objSwitchCards.Card(7)
+        Select Case m_objSwitchCards(7)
             Case DalnoMex.RelayCardType.PH4_AirLFNR
                 ' Row plus 31 gives positions 31 to 40 when card 7 is present. Without it only
                 ' card 8's rows exist, so row plus 36 gives 36 to 40.
-                ps = m_objRelayLayout.ReturnRelay(row_num + 31)
+                ps = m_objRelayLayout(row_num + 31)
                 ' Codes 0 to 40 get the negative difference range whatever the column.
                 If ps >= 0 And ps <= 40 Then
                     If (Not CheckMinus(dg_table(row_num, col_num)) Or Not IsNumeric(dg_table(row_num, col_num))) Then
@@ -480,7 +480,7 @@ Public Class EmergencySetting
                     End Select
                 End If
             Case Else
-                cs = m_objRelayLayout.ReturnRelay(row_num + 36)
+                cs = m_objRelayLayout(row_num + 36)
                 If cs >= 0 And cs <= 40 Then
                     If (Not CheckMinus(dg_table(row_num, col_num)) Or Not IsNumeric(dg_table(row_num, col_num))) Then
                         dg_table(row_num, col_num) = help_array(row_num, col_num)

@@ -83,7 +83,7 @@ Inherits ScaleHistory
 
         If m_enumScaleMode = ScaleMode.Unsorted Then
             For i = 0 To m_intTableTotalRows - 1
-                dg_table(i, 1, -1) = Me.GetData(i, Sexed_Devices.Avarage).Weight
+                dg_table(i, 1, -1) = Me.GetSexedData(i, Sexed_Devices.Avarage).Weight
             Next
         Else
             For i = 0 To m_intTableTotalRows - 1

@@ -66,7 +66,7 @@ Public Class GrowthDay
             End If
 
             Dim buf_count As Integer = 1
-            Utilities.ElementConverter(conv_buf, Me.m_intGrowthDay, data_direction, buf_count, Table_Endian.IsBigEndian)
+            Utilities.ElementConverter(conv_buf, Me.m_intGrowthDay, data_direction, buf_count, IsBigEndian)
 
             If (data_direction = DataDirection.FromGuiToController) Then
                 'function will read the global reset even though the value is not important
@@ -132,7 +132,7 @@ Public Class GrowthDay
             Me.m_objFlockNum.CopyData(DalnoMex.DataDirection.FromControllerToGui)
 
             For i As Integer = 1 To Me.m_intTableTotalRows Step 1
-                dg_table.AddData(Me.Language("PPE_Growth_Day" & Trim(Str(i - 1))), i - 1)
+                dg_table.AddData(Me.Language("PPE_Growth_Day" & Trim(Str(i - 1))), i - 1, 0)
             Next
 
             dg_table.AddData(Me.m_intGrowthDay, 0, 1)

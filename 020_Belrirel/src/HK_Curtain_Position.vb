@@ -135,7 +135,7 @@ Public Class HK_Curtain_Position
 
         ' Relay slots run from 1 to 40.
         For cnt = 1 To 40
-            Select Case CType(m_objRelayLayout.Item(cnt), Relays)
+            Select Case CType(m_objRelayLayout(cnt), Relays)
                 Case Relays.CurtainOpen1
                     m_objCurtainRelays(0) = True
                 Case Relays.CurtainOpen2
@@ -169,9 +169,9 @@ Public Class HK_Curtain_Position
         ' consecutive values.
         For cnt = 1 To 8
 
-            If m_objAnalogOutput.Item(cnt) >= AnalogOutputType.CurtainOpen1 AndAlso _
-                        m_objAnalogOutput.Item(cnt) <= AnalogOutputType.CurtainOpen12 Then
-                m_objCurtainRelays(m_objAnalogOutput.Item(cnt) - AnalogOutputType.CurtainOpen1) = True
+            If m_objAnalogOutput(cnt) >= AnalogOutputType.CurtainOpen1 AndAlso _
+                        m_objAnalogOutput(cnt) <= AnalogOutputType.CurtainOpen12 Then
+                m_objCurtainRelays(m_objAnalogOutput(cnt) - AnalogOutputType.CurtainOpen1) = True
 
 
             End If
@@ -186,7 +186,7 @@ Public Class HK_Curtain_Position
 
             If m_objCurtainRelays(cnt) = True Then
                 ' Setup items are 1-based while grid rows are 0-based.
-                dg_table.Item(cnt, 1, -1) = m_objSetCurtain.Item(cnt + 1)
+                dg_table.Item(cnt, 1, -1) = m_objSetCurtain(cnt + 1)
                 ' A value of 0 or less shows as closed and 100 or more as open. Anything else is a
                 ' rounded whole percent, so 37.6 shows as "38".
                 If m_objHotKeys.hot_keys.Curtain(cnt, 0) <= 0 Then

@@ -51,7 +51,7 @@ Public Class HK_NaturalStatus
         ' read. If the transmit fails, False is returned and the hot keys are not read.
         Me.m_objHotKeyFlag.flag = 1
         Me.m_objHotKeyFlag.ReadData(Primery, Secondery, offset)
-        Me.m_objHotKeyFlag.CopyData()
+        Me.m_objHotKeyFlag.CopyData(DataDirection.DATA_TO_CONTROLLER)
         ' The transmit always uses offset 0, whatever offset was passed in.
         If Not Me.m_objHotKeyFlag.TransmitData(Primery, Secondery, 0) Then Return False
         Return Me.m_objHotKeys.ReadData(Primery, Secondery, offset)

@@ -77,7 +77,7 @@ Public Class HistoryAlarms
             curr_secondery = Secondery
             m_objAlarmFlag.ReadData(Primery, Secondery)
             m_objAlarmFlag.Item = 1
-            m_objAlarmFlag.CopyData()
+            m_objAlarmFlag.CopyData(DataDirection.DATA_TO_CONTROLLER)
             ReadDataBool = m_objAlarmFlag.TransmitData(CByte(m_intControllerID), curr_secondery)
 
             ' The index has to be read before the size is set, because it decides how many records
@@ -325,7 +325,7 @@ ExitLine:
             ' bytes of the index.
             ReDim conv_buf((Len(m_intControllerCurrentIndex))) ' Current Index location in DLL file
             ReadData(conv_buf, CByte(m_intControllerID), m_intTableCommandID, conv_buf.Length - 1, 0, Table_Version)
-            Utilities.ElementConverter(conv_buf, m_intControllerCurrentIndex)
+            Utilities.ElementConverter(conv_buf, m_intControllerCurrentIndex, DataDirection.DATA_TO_PC, 1, IsBigEndian)
             ReadCurrentIndexFromController = m_intControllerCurrentIndex
 
         Catch ex As Exception

@@ -137,7 +137,7 @@ Public Class HistoryFeed
         Try
             ' The controller time must be read before the loop, because the growth-day percent
             ' divides by it.
-            m_Time.ReadData(Me.m_intControllerID, curr_secondery, 0)
+            m_Time.ReadData(CByte(Me.m_intControllerID), curr_secondery, 0)
             m_Time.CopyData(DalnoMex.DataDirection.FromByteArrayToStruct)
 
             For row As Integer = 1 To m_intTableTotalRows Step 1
@@ -260,7 +260,7 @@ Public Class HistoryFeed
         table.Columns.RemoveAt(3)
         table.Columns.RemoveAt(4)
 
-        m_objChart = New Chart(table, form_title, file_path, Me.TableCaption, ZalviNo.ChartType.ct_3dBar, 0)
+        m_objChart = New Chart(table, form_title, file_path, Me.TableCaption, table_index.HistoryFeed, 0)
         m_objChart.Language = Me.LangCollection
         m_objChart.AllowUpdateChart = False
         m_objChart.AxisYInterval = 0
@@ -310,7 +310,7 @@ Public Class HistoryFeed
 
             ' The time is read after the records so that UpdateDB stores the current elapsed time
             ' with them.
-            m_Time.ReadData(Me.m_intControllerID, curr_secondery, 0)
+            m_Time.ReadData(CByte(Me.m_intControllerID), curr_secondery, 0)
             m_Time.CopyData(DalnoMex.DataDirection.FromByteArrayToStruct)
 
 
@@ -329,7 +329,7 @@ Public Class HistoryFeed
 
         Try
 
-            m_Time.ReadData(Me.m_intControllerID, curr_secondery, 0)
+            m_Time.ReadData(CByte(Me.m_intControllerID), curr_secondery, 0)
             m_Time.CopyData(DalnoMex.DataDirection.FromByteArrayToStruct)
 
             For i = 1 To his_feed.Length Step 1

@@ -613,10 +613,10 @@ Public Class HistoryView
     ''' </summary>
     Private Function ReadList() As Integer
         Try
-            m_objHistoryPointer.ReadData(m_intControllerID, curr_secondery, 0) 'TO READ LATEST INDEX OF LIST
+            m_objHistoryPointer.ReadData(CByte(m_intControllerID), curr_secondery, 0) 'TO READ LATEST INDEX OF LIST
             m_objHistoryPointer.CopyData(DataDirection.Input)
 
-            m_objHistorySetup.ReadData(m_intControllerID, curr_secondery, 0) 'TO READ LATEST INDEX OF LIST
+            m_objHistorySetup.ReadData(CByte(m_intControllerID), curr_secondery, 0) 'TO READ LATEST INDEX OF LIST
             m_objHistorySetup.CopyData(DataDirection.Input)
 
             Return m_objHistoryPointer.Item
@@ -870,10 +870,10 @@ Public Class HistoryView
         MyBase.UpdateDB()
 
         Try
-            m_objHistorySetup.ReadData(m_intControllerID, curr_secondery, 0) 'TO READ LATEST INDEX OF LIST
+            m_objHistorySetup.ReadData(CByte(m_intControllerID), curr_secondery, 0) 'TO READ LATEST INDEX OF LIST
             m_objHistorySetup.CopyData(DataDirection.Input)
 
-            m_objHistoryPointer.ReadData(m_intControllerID, curr_secondery, 0) 'TO READ LATEST INDEX OF LIST
+            m_objHistoryPointer.ReadData(CByte(m_intControllerID), curr_secondery, 0) 'TO READ LATEST INDEX OF LIST
             m_objHistoryPointer.CopyData(DataDirection.Input)
 
             If collect_last_index <> m_objHistoryPointer.Item Then

@@ -4,7 +4,7 @@ Imports DalnoMex
 Imports DalnoMex.Utilities
 Imports SolnoLio
 
-Public Class HistoryViewItemsDefinition
+Partial Public Class HistoryViewItemsDefinition
     Inherits cPlatinumHistoryBaseClass
     ''' <summary>
     ''' Defins the possible time and temp. items for logging, with their values as well
@@ -333,10 +333,10 @@ Public Class HistoryViewItemsDefinition
         For index = HISTORY_VIEW_ITEMS.LEVEL To HISTORY_VIEW_ITEMS.BROWSER_ITEMS - 1
             ' Grid row is the enum value minus 2. UpdateStruct reads rows from 0 in the same enum
             ' order starting at LEVEL, so the two agree only when LEVEL has value 2.
-            dg_table.Table(index - 2, 0) = Language("HistoryViewItem_" & index.ToString)
+            dg_table(index - 2, 0) = Language("HistoryViewItem_" & index.ToString)
             ' The DB stores YES_NO names as text. The checkbox is ticked only for YES, and the DB
             ' column position is taken as equal to the enum value.
-            dg_table.Table(index - 2, 1) = IIf([Enum].Parse(GetType(YES_NO), CStr(m_dtObjTableDB.Rows(0).Item(CInt(index)))) = YES_NO.YES,
+            dg_table(index - 2, 1) = IIf([Enum].Parse(GetType(YES_NO), CStr(m_dtObjTableDB.Rows(0).Item(CInt(index)))) = YES_NO.YES,
                                                True, False)
         Next
     End Sub
@@ -361,7 +361,7 @@ Public Class HistoryViewItemsDefinition
                 m_objHistoryViewItemsDefinition.Remove(FieldIndex)
                 ' Column 1 is the checkbox column, and any value other than the text True counts
                 ' as NO.
-                If dg_table.Table(row_index, &H1S).ToString = "True" Then
+                If dg_table(row_index, &H1S).ToString = "True" Then
                     item_struct.ItemSelected = YES_NO.YES
                 Else
                     item_struct.ItemSelected = YES_NO.NO
@@ -435,12 +435,12 @@ Public Class HistoryViewItemsDefinition
         ' Each To range matches only if its first member's value is not above the second. Items
         ' outside all ranges fall to NUMBER.
         Select Case Item
-            Case HISTORY_VIEW_ITEMS.TIME : Return HISTORY_VIEW_ITEMS_GROUP.TIME
-            Case HISTORY_VIEW_ITEMS.INSIDE_TEMP_AVG To HISTORY_VIEW_ITEMS.OUT_TEMP_MIN : Return HISTORY_VIEW_ITEMS_GROUP.TEMPERATURE
-            Case HISTORY_VIEW_ITEMS.HUMIDITY_IN_AVG To HISTORY_VIEW_ITEMS.RELATIVE_HUMIDITY_IN_MIN : Return HISTORY_VIEW_ITEMS_GROUP.HUMIDITY
-            Case HISTORY_VIEW_ITEMS.TOTAL_DAILY_FEED : Return HISTORY_VIEW_ITEMS_GROUP.FEED
-            Case HISTORY_VIEW_ITEMS.TOTAL_DAILY_WATER_USAGE : Return HISTORY_VIEW_ITEMS_GROUP.WATER
-            Case HISTORY_VIEW_ITEMS.Wind_Speed To HISTORY_VIEW_ITEMS.Wind_Direction : Return HISTORY_VIEW_ITEMS_GROUP.WIND_SPEED
+            Case HISTORY_VIEW_ITEMS.HISTORY_TIME : Return HISTORY_VIEW_ITEMS_GROUP.TIME
+            Case HISTORY_VIEW_ITEMS.TARGET_TEMP To HISTORY_VIEW_ITEMS.OUTSIDE_MAX : Return HISTORY_VIEW_ITEMS_GROUP.TEMPERATURE
+            Case HISTORY_VIEW_ITEMS.HUMIDITY_IN_MIN To HISTORY_VIEW_ITEMS.HUMIDITY_OUT_MAX : Return HISTORY_VIEW_ITEMS_GROUP.HUMIDITY
+            Case HISTORY_VIEW_ITEMS.FEED_CON : Return HISTORY_VIEW_ITEMS_GROUP.FEED
+            Case HISTORY_VIEW_ITEMS.WATER_CON : Return HISTORY_VIEW_ITEMS_GROUP.WATER
+            Case HISTORY_VIEW_ITEMS.WINDSPEED_AVG To HISTORY_VIEW_ITEMS.WINDDIR_AVG : Return HISTORY_VIEW_ITEMS_GROUP.WIND_SPEED
             Case HISTORY_VIEW_ITEMS.CO2_MIN To HISTORY_VIEW_ITEMS.CO2_AVG : Return HISTORY_VIEW_ITEMS_GROUP.CO2
         End Select
         Return HISTORY_VIEW_ITEMS_GROUP.NUMBER

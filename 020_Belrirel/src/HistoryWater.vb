@@ -15,6 +15,8 @@ Public Class MinMaxAvrageHistoryClass
     ''' </summary>
     Shadows Dim MinMaxAvrageHistory_strct(79) As MinMaxAvrage_Struct
     Protected m_strTableNameForCollect As String
+    ''' <summary>The chart settings the table's chart uses; HistoryHumidity sets its own.</summary>
+    Protected MinMaxAvrage As table_index = table_index.HistoryTemperature
 
 
     Public Sub New()
@@ -473,6 +475,7 @@ Public Class HistoryHumidity
         m_intTableCommandID = 84
         m_strTableName = "Menu_5_2P"
         m_strTableNameForCollect = "tbl_HUMIDITY"
+        MinMaxAvrage = table_index.HistoryHumidity
 
     End Sub
 

@@ -68,15 +68,15 @@ Public Class MinMaxLevel
 
             'Find out The correct data structure and remove unused ones
             Select Case MinMaxLevel
-                Case LevelControl.LC_DIFF_BY_WEIGHT
+                Case LevelControl.CM_ByTime
                     RemoveUnUsedRelatedTables("MinMaxLevelWeight", "MinMaxLevelDay")
-                Case LevelControl.LC_BY_WEIGHT
+                Case LevelControl.CM_ByDay
                     RemoveUnUsedRelatedTables("MinMaxLevelWeight", "MinMaxLevelByTime")
-                Case LevelControl.LC_BY_TIME
+                Case LevelControl.CM_SoftMin
                     RemoveUnUsedRelatedTables("MinMaxLevelWeight", "MinMaxLevelByTime")
-                Case LevelControl.LC_MULTISTAGE_BY_TIME
+                Case LevelControl.CM_ByWeight
                     RemoveUnUsedRelatedTables("MinMaxLevelByTime", "MinMaxLevelDay")
-                Case LevelControl.LC_MULTISTAGE_BY_DAY
+                Case LevelControl.CM_ByFlexWeight
                     RemoveUnUsedRelatedTables("MinMaxLevelByTime", "MinMaxLevelDay")
             End Select
 

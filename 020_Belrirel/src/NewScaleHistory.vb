@@ -16,7 +16,7 @@ End Class
 Public Class Scale2Male1Data
     Inherits SolnoLio.ScaleBaseClass
     Public Sub New()
-        MyBase.New(SolnoLio.ScalesTypes.Male1, 97)
+        MyBase.New(SolnoLio.ScalesTypes.Sacel2Male1, 97)
     End Sub
 End Class
 
@@ -38,6 +38,6 @@ End Class
 Public Class CommonScaleData
     Inherits SolnoLio.ScaleBaseClass
     Public Sub New()
-        MyBase.New(SolnoLio.ScalesTypes.CommonScale, 97)
+        MyBase.New(SolnoLio.ScalesTypes.Common, 97)
     End Sub
 End Class

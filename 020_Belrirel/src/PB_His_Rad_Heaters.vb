@@ -139,13 +139,13 @@ Public Class HistoryHeaters
         Try
             For current_row As Integer = 0 To m_intTableTotalRows - 1
                 ' Day labels start at first_day + 1. With first_day 10, row 0 shows "11".
-                dg_table.SetCellValueByIndex(current_row, 0, (current_row + 1 + first_day).ToString)
+                dg_table(current_row, 0) = (current_row + 1 + first_day).ToString
 
             Next
             For col_Number As Integer = 1 To m_intTableTotalColumns - 1
                 For row_Number As Integer = 0 To m_intTableTotalRows - 1
                     ' Grid column c shows Time(c - 1), because column 0 holds the day.
-                    dg_table.SetCellValueByIndex(row_Number, col_Number, FromNumToTime(history_heaters(row_Number).Time(col_Number - 1)))
+                    dg_table(row_Number, col_Number) = FromNumToTime(history_heaters(row_Number).Time(col_Number - 1))
                 Next
             Next
         Catch ex As Exception
@@ -171,7 +171,7 @@ Public Class HistoryHeaters
         Dim temp_table As New DataTable
         ' The chart gets its own copy of the table, so later grid updates do not reach it.
         temp_table = dg_table.GetDataTable.Copy
-        m_objChart = New Chart(temp_table, form_title, file_path, TableCaption, 10, 0)
+        m_objChart = New ZalviNo.Chart(temp_table, form_title, file_path, TableCaption, 10, 0)
         m_objChart.Language = CType(LangCollection, MyCol)
         m_objChart.Y_ValueType = ChartValueTypes.Time
         m_objChart.AllowUpdateChart = False

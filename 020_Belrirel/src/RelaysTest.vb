@@ -21,7 +21,7 @@ Public Class RelaysTest
         Get
             ' This is the default property, so indexing this object with n gives the type of card
             ' n.
-            Return m_objSwitches.Item(index)
+            Return m_objSwitches(index)
         End Get
     End Property
     '---------------------------------------
@@ -34,10 +34,10 @@ Public Class RelaysTest
         Get
             ' A NONE slot gets an empty label without a language lookup. Any other value builds
             ' the key from the "PPE_Relay_Test" prefix followed by the layout value as text.
-            If m_objRelay_layout.Item(index) = Relays.NONE Then
+            If m_objRelay_layout(index) = Relays.NONE Then
                 Return ""
             Else
-                Return Language.Item("PPE_Relay_Test" & m_objRelay_layout.Item(index)).ToString
+                Return Language.Item("PPE_Relay_Test" & m_objRelay_layout(index)).ToString
             End If
         End Get
     End Property
@@ -56,7 +56,7 @@ Public Class RelaysTest
 
             ' The card type decides which image each status maps to. CARD_3 shows AUTO as 1 and
             ' CLOSE as 2, CARD_2 and CARD_4 swap these to 2 and 1, and CARD_1 is always 0.
-            card_type = CType(m_objSwitches.Item(card_num), RelayCardType)
+            card_type = CType(m_objSwitches(card_num), RelayCardType)
             ' Card types not listed here match no case and return the default 0. So does a
             ' negative index on CARD_5, because VB Mod keeps the sign.
             Select Case card_type

@@ -33,20 +33,19 @@ Friend Structure ScaleMixed_History
 
 
     ''' <summary>
-    ''' The list is chosen by a Sexed_Devices value, while the other methods use Mixed_Devices.
     ''' item_index must be between 0 and Count - 1.
     ''' </summary>
-    Public Sub RemoveItem(ByVal target_device_list As Sexed_Devices, ByVal item_index As Integer)
+    Public Sub RemoveItem(ByVal target_device_list As Mixed_Devices, ByVal item_index As Integer)
         Select Case target_device_list
-            Case Sexed_Devices.Female_1
+            Case Mixed_Devices.Female_1
                 scaleData.Female_1_Data.RemoveAt(item_index)
-            Case Sexed_Devices.Male_1
+            Case Mixed_Devices.Male_1
                 scaleData.Male_1_Data.RemoveAt(item_index)
-            Case Sexed_Devices.Female_2
+            Case Mixed_Devices.Female_2
                 scaleData.Female_2_Data.RemoveAt(item_index)
-            Case Sexed_Devices.Male_2
+            Case Mixed_Devices.Male_2
                 scaleData.Male_2_Data.RemoveAt(item_index)
-            Case Sexed_Devices.Common
+            Case Mixed_Devices.Common
                 scaleData.Common_Data.RemoveAt(item_index)
         End Select
     End Sub

@@ -108,7 +108,7 @@ Public Class Setup
             length_unit = DalnoMex.LengthUnits.Foot
         End If
 
-        pressure_unit = install_setup.Pressure_Unit
+        _PressureUnit = install_setup.Pressure_Unit
         speed_unit = install_setup.Speed_Unit
         weight_unit = install_setup.Weight_Unit
     End Sub
@@ -134,16 +134,16 @@ Public Class Setup
         dg_display.TheDataGrid.Columns(0).ReadOnly = True
         ' Rows 6 and 7 stay plain cells, because they take typed numbers checked in
         ' ValueValidation. All other rows are combo boxes.
-        dg_display.Cell(0, 1) = New DataGridViewComboBoxCell()
-        dg_display.Cell(1, 1) = New DataGridViewComboBoxCell()
-        dg_display.Cell(2, 1) = New DataGridViewComboBoxCell()
-        dg_display.Cell(3, 1) = New DataGridViewComboBoxCell()
-        dg_display.Cell(4, 1) = New DataGridViewComboBoxCell()
-        dg_display.Cell(5, 1) = New DataGridViewComboBoxCell()
-        dg_display.Cell(8, 1) = New DataGridViewComboBoxCell()
-        dg_display.Cell(9, 1) = New DataGridViewComboBoxCell()
-        dg_display.Cell(10, 1) = New DataGridViewComboBoxCell()
-        dg_display.Cell(11, 1) = New DataGridViewComboBoxCell()
+        dg_display.CellPresentation(0, 1) = New DataGridViewComboBoxCell()
+        dg_display.CellPresentation(1, 1) = New DataGridViewComboBoxCell()
+        dg_display.CellPresentation(2, 1) = New DataGridViewComboBoxCell()
+        dg_display.CellPresentation(3, 1) = New DataGridViewComboBoxCell()
+        dg_display.CellPresentation(4, 1) = New DataGridViewComboBoxCell()
+        dg_display.CellPresentation(5, 1) = New DataGridViewComboBoxCell()
+        dg_display.CellPresentation(8, 1) = New DataGridViewComboBoxCell()
+        dg_display.CellPresentation(9, 1) = New DataGridViewComboBoxCell()
+        dg_display.CellPresentation(10, 1) = New DataGridViewComboBoxCell()
+        dg_display.CellPresentation(11, 1) = New DataGridViewComboBoxCell()
         ' Each assignment adds one entry, so the loop bounds set the entry count for each combo.
         ' There are 2 entries here, 3 for speed, 6 for pressure and 13 for history resolution. A
         ' stored value must stay below its count, or its display key will have no matching entry.

@@ -59,6 +59,8 @@ Friend Enum FanWorkingMode
     Continues
     Cycle
     Rotate
+    ManualSlow
+    ManualFast
 End Enum
 Friend Structure FeedBinSetting_Struct
     Dim Resume_Time As Byte
@@ -136,6 +138,7 @@ Public Enum Mixed_Devices
     Female_2
     Male_2
     Avarage
+    Common = Avarage
 End Enum
 Friend Structure NaturalCurtains_Struct
     Dim _Step As Byte
@@ -201,6 +204,7 @@ Public Enum Sexed_Devices
     Scale_1
     Scale_2
     Avarage
+    Common = Avarage
 End Enum
 Friend Structure SiloConst_Struct
     Dim zero As UShort
@@ -362,6 +366,13 @@ Public Enum HISTORY_VIEW_ITEMS_GROUP
     FEED = 14
     WIND_SPEED = 15
     CO2 = 16
+    ' Groups the shared history item scaling (SetDivider) names; no Belrirel item is in them.
+    PRESSURES = 17
+    ENGINE_TRIM_GC = 18
+    SLS = 19
+    DPF = 20
+    SETUP_PARAMS = 21
+    ENGINE_TRIM_RACK = 22
 End Enum
 
 ''' <summary>

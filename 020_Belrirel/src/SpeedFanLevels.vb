@@ -162,7 +162,7 @@ Public Class SpeedFanLevels
 	Private Function AnalogExist(ByVal num As Integer) As Boolean
 		Dim i As Integer
 		For i = 1 To m_objAnalogOutput.AnalogOutCount
-            If m_objAnalogOutput.AnalogOutChNum(i) = num Then Return True
+            If m_objAnalogOutput(i) = num Then Return True
 		Next
 		Return False
 	End Function

@@ -100,8 +100,8 @@ Public Class StaticPressure_Precision
         End Select
 
         ' Rows 0 and 6 are section headers for stages one and two.
-        dg_display.SetRowAsHeader(0) = 0
-        dg_display.SetRowAsHeader(6) = 0
+        dg_display.SetRowAsHeader(0, 0)
+        dg_display.SetRowAsHeader(6, 0)
 
         Return True
     End Function

@@ -206,7 +206,7 @@ Public Class SystemParameters
         Next
 
         For i As Integer = 0 To header_rows_list.Count - 1 'set header row 
-            dg_display.SetRowAsHeader(header_rows_list(i))
+            dg_display.SetRowAsHeader(header_rows_list(i), 0)
         Next
         For i As Integer = 0 To Decimal_rows.Count - 1   'change decimal
             ' Rows in Decimal_rows show one decimal place, so 2.5 stays 2.5 and 3 shows as 3.0.
@@ -1069,7 +1069,7 @@ Public Class SystemParameters
         ' All four layout entries are checked, and any one matching bin type makes the result
         ' True.
         For i As Integer = 0 To 3
-            If m_objScaleLayout(i) = eSilos.eBin50Feed_4 Or m_objScaleLayout(i) = eSilos.eBin5Feed_4 Then feed_bin_define = True
+            If m_objScaleLayout(i) = ScaleType.Feed_Bin_Scale Or m_objScaleLayout(i) = ScaleType.Actual_Feed_Bin_Scale Then feed_bin_define = True
         Next
 
     End Function

@@ -6,6 +6,7 @@ Public Module modConsts
     ''' </summary>
     Public Const TOTAL_AS_RELAY As Short = 40
     Public Const TOTAL_AS_RELAY_80 As Short = 80
+    Public Const minutes_in_day As Integer = 1440
 
     ''' <summary>
     ''' Relays runs from NONE = 0 to AS_RELAY_40 = 185, which is 186 values.
@@ -81,6 +82,11 @@ Public Module modConsts
         CM_ByWeight
         CM_ByFlexWeight
         CM_NONE
+        ' Names Sys_MinMaxLevel uses: MinMaxSoftware + MinMaxSuply is the soft mode (soft difference and
+        ' temperature choice shown); SupplySoftMinMax shows the soft difference alone.
+        MinMaxSoftware = CM_SoftMin
+        MinMaxSuply = CM_ByDay
+        SupplySoftMinMax = CM_ByWeight
     End Enum
 
 
@@ -379,6 +385,37 @@ Public Module modConsts
         TUNNEL_SET = 253
 
         SET_TEMPERATURE = 254
+        ' Names the tables use: RFn is relay function n; the dampers stand for the last fan of their group.
+        RF41 = TUN_FAN1
+        RF56 = TUN_FAN16
+        RF57 = EXH_FAN1
+        RF72 = EXH_FAN16
+        tunnel_fan_on_off = TUN_FAN1
+        exhaust_fan_on_off = EXH_FAN1
+        TUN_DAMPER = TUN_FAN16
+        EXH_DAMPER = EXH_FAN16
+        water_1 = WATER1
+        water_2 = WATER2
+        feed_1 = FEED1
+        feed_2 = FEED2
+        auger_1 = AUGER1
+        auger_2 = AUGER2
+        light_ramp_1 = LIGHT1
+        light_ramp_2 = LIGHT2
+        LightRelay = LIGHT1
+        LightVar = LIGHT2
+        CurtainOpen1 = CURT1_OP
+        CurtainOpen2 = CURT2_OP
+        CurtainOpen3 = CURT3_OP
+        CurtainOpen4 = CURT4_OP
+        CurtainOpen5 = CURT5_OP
+        CurtainOpen6 = CURT6_OP
+        CurtainOpen7 = CURT7_OP
+        CurtainOpen8 = CURT8_OP
+        CurtainOpen9 = CURT9_Op
+        CurtainOpen10 = CURT10_OP
+        CurtainOpen11 = CURT11_OP
+        CurtainOpen12 = CURT12_OP
     End Enum
 
     ''' <summary>
@@ -389,6 +426,9 @@ Public Module modConsts
         VARIABLE_SPEED_2 = 2
         VARIABLE_SPEED_3 = 3
         VARIABLE_SPEED_4 = 4
+        ' Names FanAirCapacity uses for the first and last of the four outputs.
+        FAN_2 = VARIABLE_SPEED_1
+        FAN_5 = VARIABLE_SPEED_4
     End Enum
 
 End Module

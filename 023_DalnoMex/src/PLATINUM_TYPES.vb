@@ -4,6 +4,10 @@
 Public Enum PP_ProductionType As Byte
     PP_BROILER = 0
     PP_BREEDER
+    ' Production types of the 4.08 controllers (010).
+    Platinum_Plus
+    Platinum_RACE
+    Egg_Room
 End Enum
 
 ''' <summary>

@@ -17,6 +17,13 @@ Public Enum PasswordLevel
     VISITOR
     ' Names the Ralsator (019) tables use.
     Master = OWNER
+    ' Names the Belrirel (020) tables use.
+    none = VISITOR
+    User_1 = USER1
+    User_2 = USER2
+    User_3 = USER3
+    User_4 = USER4
+    User_5 = USER5
 End Enum
 
 ''' <summary>

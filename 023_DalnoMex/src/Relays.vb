@@ -21,6 +21,14 @@ Public Enum RelayCardType As Byte
     RelayCard = NO
     OFF_ON_auto = 5
     ON_OFF_auto = 6
+    ' Names the Belrirel (020) tables use: card type codes 1 to 5, and the emergency card of slots 7 and 8.
+    CARD_1 = NO
+    CARD_2 = NC
+    CARD_3 = WINCH
+    CARD_4 = EMERGENCY
+    CARD_5 = OFF_ON_auto
+    PH4_AirLFNR = EMERGENCY
+    BI_2_8_25_IN_3 = EMERGENCY
 End Enum
 
 ''' <summary>
@@ -44,6 +52,14 @@ Public Enum RelayStatus As Byte
     Manual_OVER_CURRENT = 10
     PULSE_OFF = 11
     RESERVE_3 = 12
+    ' Names the Belrirel (020) tables use.
+    AUTO = AUTO_ON
+    workIn_On = AUTO_ON
+    CLOSE = _ON
+    MANUAL_CLOSE = ON_Manual
+    MANUAL_OPEN = Manual
+    NOT_USED = NOT_EXIST
+    ERROR_STATE = FAULT
 End Enum
 
 Public Enum RelayTestStaus
@@ -67,4 +83,6 @@ Public Enum SWITCHED_CARD_TYPE As Byte
     HIGH_CURRENT_CARD = CURRENT_SENSE
     MISC_CARD = 6
     LOW_CURRENT_CARD = 7
+    ' Name the 4.06 relay current table (012) uses for the current sensing card.
+    EXPANDED_RELAY_SWITCH = CURRENT_SENSE
 End Enum

@@ -29,4 +29,10 @@ Public Enum ScaleMode
     Lbs = MIXED
     LbsGr = Females
     KgGr = Males
+    ' Names the Belrirel (020) scale tables use.
+    BYCONTROLLER = UN_KNOWN
+    Unsorted = SEXED
+    [Single] = SEXED
+    MODE_LEGACY = SEXED
+    MODE_M = MIXED
 End Enum

@@ -135,6 +135,8 @@ Public Enum TableVersion
     version7 = Ver_8
     version8 = Ver_9
     version9 = Ver_10
+    ' Name the Belrirel (020) tables use.
+    INITIAL_VERSION = Ver_1
 End Enum
 
 ''' <summary>

@@ -43,6 +43,8 @@ Public Enum PressureUnits
     in_wg = INWC
     NO_UNITS = NONE
     Pascal10 = PASCAL
+    ' Name the 4.06 tables (012) use.
+    NotAvailable = NONE
     ' Names of the AC2000 setup (013).
     MilliBar = MILIBAR
     inch_WG = INWC
@@ -65,6 +67,9 @@ Public Enum PressureUnits
     KPa_hun = KPA
     ' Names of the Platinum Pro tables (017).
     Bit = 13
+    ' Names the Belrirel (020) tables use; metre of water has no conversion.
+    Kg = KG_CM2
+    Meter_wtr = 14
 End Enum
 
 Public Enum RainUnits
@@ -114,4 +119,10 @@ Public Enum WeightUnits
     lb_Pig = LB
     ' Name the PlatinumPro (017) feed conversion uses.
     LB_OZ = LB
+    ' Names the Belrirel (020) tables use.
+    UNITS_LB = LB
+    WT_UT_METRIC = KG
+    Kg_ = KG
+    g = KG
+    GR = KG
 End Enum

@@ -422,6 +422,10 @@ Public Enum DataGridViewEvents
     CellValidating = 21
     ' Names of the Platinum Pro tables (017).
     CurrentCellDirtyStateChanged = 22
+    ' Names the Belrirel (020) tables use.
+    SelectionChange = SelectionChanged
+    CellMouseDown = CellMouseClick
+    DownGridCellValueChanged = DownGridTextChanged
 End Enum
 #End Region
 
@@ -451,6 +455,9 @@ Public Enum ActionToPerformInUpperLevel
     RaiseValuesChangedEvent = 23
     ' Names of the Platinum Pro tables (017).
     UpdateTable = UpdateGrid
+    ' Names the Belrirel (020) tables use.
+    ChangeOwnerDisplayElement = ChangeImages
+    ColumnLock = 24
 End Enum
 
 #End Region
@@ -528,6 +535,8 @@ Public Enum DataDirection
     ControllerToWindows = DATA_TO_PC
     FromByteToData = DATA_TO_PC
     DataTableToStruct = DATA_TO_CONTROLLER
+    ' Name the 4.06 tables (012) use.
+    TABLE_TO_PC = DATA_TO_PC
     ' Name the RSC2 controller of 025 uses.
     DeviceToView = DATA_TO_PC
     ' Names the PlatinumPro (017) tables use.
@@ -611,6 +620,27 @@ Public Enum DataDirection
     BufferFromCU = DATA_TO_PC
     FromStructToTable = DATA_TO_PC
     FromTableToStruct = DATA_TO_CONTROLLER
+    ' Names the Belrirel (020) tables use.
+    FromIntreactive = DATA_TO_PC
+    ToIntreactive = DATA_TO_CONTROLLER
+    Struct2DataArray = DATA_TO_CONTROLLER
+    FromControllerToGui = DATA_TO_PC
+    FromGuiToController = DATA_TO_CONTROLLER
+    FromStructureToGrid = DATA_TO_CONTROLLER
+    FromByteArrayToStructure = DATA_TO_PC
+    FromByteArrayToStruct = DATA_TO_PC
+    ControllerToPC = DATA_TO_PC
+    VelvonoTableToObject = DATA_TO_PC
+    DATA_RECEIVE = DATA_TO_PC
+    DataToStruct = DATA_TO_CONTROLLER
+    Get_Data = DATA_TO_CONTROLLER
+    TABLE_TO_GRID = DATA_TO_PC
+    DataStructToTable = DATA_TO_PC
+    DataFromDevice = DATA_TO_PC
+    StructTOConvBuffer = DATA_TO_CONTROLLER
+    StructureToByteArray = DATA_TO_CONTROLLER
+    RightToLeft = DATA_TO_CONTROLLER
+    FromTableToCollection = DATA_TO_PC
 End Enum
 #End Region
 
@@ -706,6 +736,9 @@ End Structure
 Public Enum TableCommandID
     CMDweek_flock = 93
     CMDfeed_inventory = 98
+    ' The 4.06 history view (012): the Platinum history view and its history index.
+    HISTORY_VIEW = 151
+    REPORTS_HISTORY_VIEW_HISTORY_PROPERTY = 80
 End Enum
 
 Public Enum GridCellType
@@ -732,6 +765,10 @@ End Enum
 Public Enum EXIST_STATUS As Byte
     NOT_EXIST
     EXIST
+    ' Names the 4.06 tables (012) use.
+    NotExists = NOT_EXIST
+    Exists = EXIST
+    DOES_NOT_EXIST = NOT_EXIST
 End Enum
 
 ''' <summary>
@@ -747,6 +784,10 @@ Public Enum ActiveFeedBin As Byte
     Feed_Bin_01 = F_BIN1
     ' Name the PlatinumPro (017) feed inventory uses: feed from every bin.
     Both = ALL
+    ' Names the Belrirel (020) feed inventory uses.
+    BothFeedBinInactive = ALL
+    FeedBin1Active = F_BIN1
+    FeedBin2Active = F_BIN2
 End Enum
 
 Public Enum Alarm_Status As Byte
@@ -777,6 +818,10 @@ Public Enum Alarm_Status As Byte
     NO_Alarms = OFF
     Controll_Priority1 = _ON
     Alert_Alarms = 4
+    ' Names the Belrirel (020) main screen uses.
+    no_alarm = OFF
+    ack_alarm = RESET
+    new_alarm = _ON
 End Enum
 
 Public Enum CONFIG_SET
@@ -817,6 +862,11 @@ Public Enum CapcityUnits
     ' Names of the pig setup (007).
     M3_PIG = M3H
     ft3_PIG = CFM
+    ' Names the Belrirel (020) tables use.
+    RFM = CFM
+    CP_UT_METRIC = M3H
+    M3_H = M3H
+    CMH = M3H
 End Enum
 
 Public Enum BelowMinOrOverMax
@@ -975,6 +1025,9 @@ Public Enum Column_Special_Presentation
     date_time = DateColumn
     Dashes = DashesForValueFour
     REG_OFF_UP = DashesForValueFour
+    ' Names the 4.06/4.09 tables (012, 003) use; the grid draws them as plain columns.
+    BrushAlarm
+    Relay_Storage
 End Enum
 
 #End Region

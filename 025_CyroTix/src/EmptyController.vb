@@ -20,4 +20,12 @@ Public Class EmptyController
         m_strControlTypeLanguageFile = modConsts.LanguageFolder & TablesAssemblyName().Replace(" ", "_") & "_MENU.CSV"
     End Sub
 
+    ''' <summary>
+    ''' The main screen table (made by CreateMainScreenObject) gets the preferences it reads with.
+    ''' </summary>
+    Protected Overrides Sub InitMainScreenTableData()
+        MyBase.InitMainScreenTableData()
+        If m_objMainScreen IsNot Nothing Then m_objMainScreen.InitializeTable(m_objTablesConfigurator)
+    End Sub
+
 End Class

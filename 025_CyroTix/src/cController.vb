@@ -95,6 +95,15 @@ Public Class cController
         End Get
     End Property
 
+    ''' <summary>
+    ''' The controller's menu (built by BuildMenu), shown in the main window.
+    ''' </summary>
+    Public ReadOnly Property ControllerMenus() As SolnoLio.clsControllerMenu
+        Get
+            Return m_objControllerMenus
+        End Get
+    End Property
+
     Public ReadOnly Property MainScreenParametersManager() As clsMainScreenParametersManager
         Get
             Return m_objMainScreenParametersManager
@@ -153,6 +162,7 @@ Public Class cController
         m_boolLoadConfigProcessSucceded = False
         CreateMainScreenObject()
         ReceiveOnce()
+        LoadMainScreenParameters()
         If Not m_boolLoadConfigProcessSucceded Then Return False
         InitiateTablePreferences()
         BuildMenu()
@@ -174,8 +184,20 @@ Public Class cController
         Return MainScreenTableReadProcessStates.DisplayTable
     End Function
 
+    ''' <summary>
+    ''' The main screen values of this controller type and version, from the main screen parameters
+    ''' file of the language folder (the column of the settings' language names them).
+    ''' </summary>
+    Protected Sub LoadMainScreenParameters()
+        Dim strFile As String = modConsts.LanguageFolder & modGlobals.MAIN_SCREEN_PARAMETERS_FILE
+        If Not IO.File.Exists(strFile) Then Exit Sub
+        m_objMainScreenParametersManager = New clsMainScreenParametersManager(strFile, modGlobals.config_set.global_set.languageIndex)
+        m_objMainScreenParametersManager.LoadSpecificTypes(New List(Of Object)({New Object() {m_enumControllerType, m_intControllerVerMajor, m_intControllerVerMinor, m_intControllerVerRevision}}))
+    End Sub
+
     Public Overridable Sub InitiateTablePreferences()
         m_objTablesConfigurator.IsBigEndian = _IsBigEndian
+        m_objTablesConfigurator.DeviceID = m_intControllerNumber
         m_objTablesConfigurator.LangCollection = m_objLanguageControl
         m_objTablesConfigurator.CurrentUserPassword = PasswordLevel
         m_objTablesConfigurator.SetForm = modGlobals.g_frmMainForm
@@ -221,8 +243,13 @@ Public Class cController
         m_objRelatedTableList = _TableRelatedObjectList
     End Sub
 
-    Protected Sub InitMainScreenTableData()
+    ''' <summary>
+    ''' The preferences the main screen table reads before the table preferences are complete.
+    ''' </summary>
+    Protected Overridable Sub InitMainScreenTableData()
         m_objTablesConfigurator.IsBigEndian = _IsBigEndian
+        m_objTablesConfigurator.LangCollection = m_objLanguageControl
+        m_objTablesConfigurator.DeviceID = m_intControllerNumber
     End Sub
 
     Protected Sub InitializeRequestedTableObject(ByVal _TableObj As Object, ByVal TableMultiLanguageName As String)

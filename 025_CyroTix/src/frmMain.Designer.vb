@@ -34,7 +34,11 @@ Partial Class frmMain
         Me.ImgListRelay = New System.Windows.Forms.ImageList(Me.components)
         Me.ImgListLight = New System.Windows.Forms.ImageList(Me.components)
         Me.tmrMainScreen = New System.Windows.Forms.Timer(Me.components)
+        Me.mnuController = New System.Windows.Forms.MenuStrip()
+        Me.lblTable = New System.Windows.Forms.Label()
+        Me.dgvTable = New System.Windows.Forms.DataGridView()
         CType(Me.dgvMainScreen, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.dgvTable, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
         'lblConnectionType
@@ -122,7 +126,7 @@ Partial Class frmMain
         'btnGraph
         '
         Me.btnGraph.Enabled = False
-        Me.btnGraph.Location = New System.Drawing.Point(400, 390)
+        Me.btnGraph.Location = New System.Drawing.Point(810, 390)
         Me.btnGraph.Name = "btnGraph"
         Me.btnGraph.Size = New System.Drawing.Size(85, 25)
         Me.btnGraph.TabIndex = 8
@@ -131,7 +135,7 @@ Partial Class frmMain
         'btnSet
         '
         Me.btnSet.Enabled = False
-        Me.btnSet.Location = New System.Drawing.Point(495, 390)
+        Me.btnSet.Location = New System.Drawing.Point(905, 390)
         Me.btnSet.Name = "btnSet"
         Me.btnSet.Size = New System.Drawing.Size(85, 25)
         Me.btnSet.TabIndex = 9
@@ -141,7 +145,31 @@ Partial Class frmMain
         '
         Me.lblMessage.Location = New System.Drawing.Point(12, 425)
         Me.lblMessage.Name = "lblMessage"
-        Me.lblMessage.Size = New System.Drawing.Size(568, 20)
+        Me.lblMessage.Size = New System.Drawing.Size(978, 20)
+        '
+        'mnuController
+        '
+        Me.mnuController.Dock = System.Windows.Forms.DockStyle.None
+        Me.mnuController.Location = New System.Drawing.Point(590, 45)
+        Me.mnuController.Name = "mnuController"
+        Me.mnuController.Size = New System.Drawing.Size(400, 24)
+        Me.mnuController.TabIndex = 10
+        '
+        'lblTable
+        '
+        Me.lblTable.Location = New System.Drawing.Point(590, 80)
+        Me.lblTable.Name = "lblTable"
+        Me.lblTable.Size = New System.Drawing.Size(400, 20)
+        '
+        'dgvTable
+        '
+        Me.dgvTable.AllowUserToAddRows = False
+        Me.dgvTable.AllowUserToDeleteRows = False
+        Me.dgvTable.Location = New System.Drawing.Point(590, 100)
+        Me.dgvTable.Name = "dgvTable"
+        Me.dgvTable.RowHeadersVisible = False
+        Me.dgvTable.Size = New System.Drawing.Size(400, 280)
+        Me.dgvTable.TabIndex = 11
         '
         'ImgListRelay
         '
@@ -159,7 +187,7 @@ Partial Class frmMain
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 15.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(592, 454)
+        Me.ClientSize = New System.Drawing.Size(1002, 454)
         Me.Controls.Add(Me.lblConnectionType)
         Me.Controls.Add(Me.cmbConnectionType)
         Me.Controls.Add(Me.btnSelectFarm)
@@ -173,11 +201,15 @@ Partial Class frmMain
         Me.Controls.Add(Me.btnGraph)
         Me.Controls.Add(Me.btnSet)
         Me.Controls.Add(Me.lblMessage)
+        Me.Controls.Add(Me.mnuController)
+        Me.Controls.Add(Me.lblTable)
+        Me.Controls.Add(Me.dgvTable)
         Me.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Name = "frmMain"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "CyroTix"
         CType(Me.dgvMainScreen, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.dgvTable, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
@@ -198,5 +230,8 @@ Partial Class frmMain
     Friend WithEvents ImgListRelay As System.Windows.Forms.ImageList
     Friend WithEvents ImgListLight As System.Windows.Forms.ImageList
     Friend WithEvents tmrMainScreen As System.Windows.Forms.Timer
+    Friend WithEvents mnuController As System.Windows.Forms.MenuStrip
+    Friend WithEvents lblTable As System.Windows.Forms.Label
+    Friend WithEvents dgvTable As System.Windows.Forms.DataGridView
 
 End Class

@@ -107,7 +107,70 @@ Public Class frmMain
         Dim tables() As SolnoLio.cTable = Nothing
         objNode.Value.DownloadControllerSettings_CreateTablesList(tables)
         btnLoadSettings.Enabled = tables IsNot Nothing AndAlso tables.Length > 0
+        ShowControllerMenu(objNode.Value)
         PollMainScreen()
+    End Sub
+
+    ''' <summary>
+    ''' The menu the house's controller built: one menu per main menu item, one entry per table. The
+    ''' English captions are the keys the controller opens its tables by.
+    ''' </summary>
+    Private Sub ShowControllerMenu(ByVal Controller As cController)
+        mnuController.Items.Clear()
+        dgvTable.DataSource = Nothing
+        lblTable.Text = ""
+        btnSet.Enabled = False
+        Dim objMenus As SolnoLio.clsControllerMenu = Controller.ControllerMenus
+        If objMenus Is Nothing Then Exit Sub
+        Dim intLanguage As Integer = config_set.global_set.languageIndex
+        Dim listMainKeys As List(Of String) = objMenus.MenuItemsList("Main Menu", Lang.ENGLISH)
+        Dim listMainNames As List(Of String) = objMenus.MenuItemsList("Main Menu", intLanguage)
+        For i As Integer = 0 To listMainKeys.Count - 1
+            Dim strMenu As String = listMainKeys(i)
+            Dim objMenuItem As New ToolStripMenuItem(listMainNames(i))
+            Dim listKeys As List(Of String) = objMenus.MenuItemsList(strMenu, Lang.ENGLISH)
+            Dim listNames As List(Of String) = objMenus.MenuItemsList(strMenu, intLanguage)
+            For j As Integer = 0 To listKeys.Count - 1
+                Dim strKey As String = listKeys(j), strName As String = listNames(j)
+                objMenuItem.DropDownItems.Add(strName, Nothing, Sub() OpenTable(strMenu, strKey, strName))
+            Next
+            mnuController.Items.Add(objMenuItem)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The current house's controller makes, reads and prepares the table of a menu entry; the
+    ''' window then shows it.
+    ''' </summary>
+    Public Sub OpenTable(ByVal MenuName As String, ByVal TableKey As String, ByVal TableName As String)
+        If mySite.current_node Is Nothing Then Exit Sub
+        Dim listGridEvents As New List(Of TableGridEventsHandlerDefinition)
+        mySite.current_node.Value.SetReferenceToRequestedControllerTable(MenuName, TableKey, TableName, listGridEvents)
+        ShowTable(TableName)
+    End Sub
+
+    Private m_objTableGrid As datagridTable
+    Private m_objTableDisplay As datagridDisplay
+
+    ''' <summary>
+    ''' Shows TableObj in the table grid, as the table lays itself out.
+    ''' </summary>
+    Private Sub ShowTable(ByVal TableName As String)
+        dgvTable.DataSource = Nothing
+        btnSet.Enabled = TableObj IsNot Nothing
+        lblTable.Text = If(TableObj Is Nothing, "", TableName)
+        If TableObj Is Nothing Then Exit Sub
+        Dim dtTable As New DataTable
+        m_objTableGrid = New datagridTable
+        m_objTableGrid.Initialize(dtTable)
+        TableObj.SetRowsAndColsNum()
+        TableObj.AddRowsAndColumnsToDatatable(m_objTableGrid)
+        TableObj.ConvertDataFromStructureToDataTable(m_objTableGrid)
+        dgvTable.DataSource = dtTable
+        dgvTable.ColumnHeadersVisible = TableObj.ShowColumnsHeader
+        m_objTableDisplay = New datagridDisplay
+        m_objTableDisplay.Initialize(dgvTable)
+        TableObj.PrepareGridForDisplay(m_objTableDisplay)
     End Sub
 
     Private Sub tmrMainScreen_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrMainScreen.Tick
@@ -148,11 +211,20 @@ Public Class frmMain
     ''' </summary>
     Private Sub btnSet_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSet.Click
         If SetTableObj Is Nothing OrElse mySite.current_node Is Nothing Then Exit Sub
-        mySite.current_node.Value.UpdateVariables()
+        dgvTable.EndEdit()
+        SetTableObj.UpdateStruct(m_objTableGrid, m_objTableDisplay)
         SetTableObj.CopyData(DataDirection.ViewToTransmit)
         If Not SetTableObj.TransmitData(CByte(mySite.current_node.Value.ControlNumber), 0) Then
             DisplayUserMessage(Language("COMMON_Communication_Error"), 0, True, True, True)
+            Exit Sub
         End If
+        ' The controller keeps what the sent table changes (the RSC2 curves come from its system
+        ' parameters only).
+        Try
+            mySite.current_node.Value.UpdateVariables()
+        Catch ex As Exception
+            Utilities.WriteErrorToFile("frmMain", "btnSet_Click", CByte(mySite.current_node.Value.ControlNumber), , ex.ToString)
+        End Try
     End Sub
 
     Private Sub btnLoadSettings_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnLoadSettings.Click

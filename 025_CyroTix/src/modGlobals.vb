@@ -24,6 +24,7 @@ Public Module modGlobals
 
     Public Const LANGUAGE_FILE As String = "Common.csv"
     Public Const ALARM_LANGUAGE_FILE As String = "Alarm.csv"
+    Public Const MAIN_SCREEN_PARAMETERS_FILE As String = "MainScreenParameters.csv"
 
     ''' <summary>
     ''' Logger, databases, settings and language, in the order the later ones use the earlier.

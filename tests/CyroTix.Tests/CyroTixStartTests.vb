@@ -185,7 +185,7 @@ Public Class CyroTixStartTests
     Public Sub TheScanAddsAHouseForEachControllerNumberThatAnswersWithTheTypeItGives()
         StartProgram()
         Dim strSettings As String = Path.GetTempFileName()
-        File.WriteAllLines(strSettings, {"controller 41 10 1 1 little", "controller 43 23 2 1 big"})
+        File.WriteAllLines(strSettings, {"controller 41 10 1 1 little", "table 41 20 0A00", "controller 43 23 2 1 big"})
         Controller.Program.LoadSettings(strSettings)
         config_set.comm_set.conn_type = TransportersType.IPType
         config_set.comm_set.IPPort = CType(Controller.Program.StartListening(0).LocalEndpoint, Net.IPEndPoint).Port

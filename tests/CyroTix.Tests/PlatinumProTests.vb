@@ -1,0 +1,134 @@
+Public Class PlatinumProTests
+
+    ''' <summary>
+    ''' The preference fields the Platinum Pro tables take by name.
+    ''' </summary>
+    Public Class PlatinumPreferences
+        Public PlatinumType As DalnoMex.ControllerType
+        Public MemoryVersion As Short
+        Public LevelControl As Integer
+        Public Configurator As ControllerConfiguration.clsControllerConfiguratorManager
+        Public LangCollection As New DalnoMex.LanguageCollection
+    End Class
+
+    Private Function MenuKeys(ByVal objFactory As PlatinumPro.PlatinumProTableFactory) As List(Of String)
+        Dim objField = GetType(PlatinumPro.PlatinumProTableFactory).GetField("m_objTablesMenusFunctions", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Return New List(Of String)(CType(objField.GetValue(objFactory), SortedList(Of String, Action)).Keys)
+    End Function
+
+    <Fact>
+    Public Sub FactoryCreatesTheTableOfEveryMenuKeyForEveryModelAndVersion()
+        Dim listFailures As New List(Of String)
+        ' The fan tables load their icons from the skin folder; the build ships blank ones.
+        DalnoMex.modConsts.SkinFolder = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Skins") & "\"
+        For Each enumType As DalnoMex.ControllerType In [Enum].GetValues(GetType(DalnoMex.ControllerType)).Cast(Of DalnoMex.ControllerType).Distinct
+            For Each intVersion As Integer In {0, 3, 7, 11, 15, 16, 17, 18, 20, 22, 23, 24, 30}
+                For Each boolAdvanceFeed As Boolean In {False, True}
+                    Dim objConfig As New DalnoMex.cProgramConfigData(CType(intVersion, DalnoMex.Memory_Version))
+                    objConfig.AdvanceFeed = boolAdvanceFeed
+                    ' As 025 cControl_PlatinumPro.4.vb:51 makes it.
+                    Dim objFactory As New PlatinumPro.PlatinumProTableFactory(enumType, CType(intVersion, DalnoMex.TableVersion), objConfig)
+                    For Each strKey As String In MenuKeys(objFactory)
+                        Dim strMenu As String = strKey.Substring(1, strKey.IndexOf("]") - 1)
+                        Try
+                            objFactory.CreateTable(strMenu.ToLower, strKey.Substring(strKey.IndexOf("->") + 2))
+                        Catch ex As Exception
+                            listFailures.Add(enumType.ToString & "/" & intVersion & "/" & strKey & ": " & ex.GetType.Name & " " & ex.Message)
+                        End Try
+                    Next
+                Next
+            Next
+        Next
+        Assert.True(listFailures.Count = 0, String.Join(vbLf, listFailures.Select(Function(x) x.Substring(x.IndexOf("/"c, x.IndexOf("/"c) + 1) + 1)).Distinct.Take(40)))
+    End Sub
+
+    <Fact>
+    Public Sub FactoryPicksTheTableByModelAndVersion()
+        Dim objConfig As New DalnoMex.cProgramConfigData(CType(17, DalnoMex.Memory_Version))
+        Dim objSTD As New PlatinumPro.PlatinumProTableFactory(DalnoMex.ControllerType.Platinum_Pro_STD, DalnoMex.TableVersion.Ver_17, objConfig)
+        Dim objPro As New PlatinumPro.PlatinumProTableFactory(DalnoMex.ControllerType.Platinum_Pro, DalnoMex.TableVersion.Ver_24, objConfig)
+        Assert.IsType(Of PlatinumPro.StaticPressure_Standatd)(objSTD.CreateTable("CONTROL", "Static Pressure"))
+        Assert.IsType(Of PlatinumPro.StaticPressure_Precision)(objPro.CreateTable("CONTROL", "Static Pressure"))
+        Assert.IsType(Of PlatinumPro.Sys_VentAndCurtainLevelsTableVer7)(objPro.CreateTable("SET POINT", "VentAndCurtainLevels"))
+        Assert.Null(objPro.CreateTable("CONTROL", "No Such Table"))
+        ' AC2000 models register the curtain entry under another name.
+        Dim objAC As New PlatinumPro.PlatinumProTableFactory(DalnoMex.ControllerType.Platinum_AC2000, DalnoMex.TableVersion.Ver_17, objConfig)
+        Assert.NotNull(objAC.CreateTable("INSTALLATION", "Vent/Curtain Setup"))
+        Assert.Null(objAC.CreateTable("INSTALLATION", "Curtain Setup"))
+    End Sub
+
+    <Fact>
+    Public Sub ControlModeCreatesThePigOrBroilerTableByName()
+        Dim objPrefs As New PlatinumPreferences With {.PlatinumType = DalnoMex.ControllerType.Platinum_pig, .MemoryVersion = 20}
+        Dim objTable = New PlatinumPro.ControlMode().CreateTable(objPrefs)
+        Assert.IsType(Of PlatinumPro.ControlModePigs)(objTable)
+        Assert.Equal(CShort(20), CType(objTable, PlatinumPro.ControlModePigs).MemoryVersion)
+        objPrefs.PlatinumType = DalnoMex.ControllerType.Platinum_Pro
+        Assert.IsType(Of PlatinumPro.ControlModeBroiler)(New PlatinumPro.ControlMode().CreateTable(objPrefs))
+    End Sub
+
+    <Fact>
+    Public Sub MinMaxLevelCreatesTheTableOfTheLevelControl()
+        Dim objConfigurator = Configurator(Path.GetTempPath, "P")
+        objConfigurator.UpdateConfiguration(DalnoMex.ConfigurationType.Program, New DalnoMex.cProgramConfigData(CType(20, DalnoMex.Memory_Version)))
+        Dim objPrefs As New PlatinumPreferences With {.LevelControl = DalnoMex.LevelControl.CM_ByTime, .Configurator = objConfigurator}
+        Assert.IsType(Of PlatinumPro.MinMaxLevelByTime)(New PlatinumPro.MinMaxLevel().CreateTable(objPrefs))
+        objPrefs.LevelControl = DalnoMex.LevelControl.CM_ByWeight
+        Assert.IsType(Of PlatinumPro.MinMaxLevelWeight)(New PlatinumPro.MinMaxLevel().CreateTable(objPrefs))
+        objPrefs.LevelControl = DalnoMex.LevelControl.CM_ByDay
+        Assert.IsType(Of PlatinumPro.MinMaxLevelDay)(New PlatinumPro.MinMaxLevel().CreateTable(objPrefs))
+    End Sub
+
+    <Fact>
+    Public Sub RadiantHeatersSetPointUnpacksAndPacksItsRecord()
+        ' Byte 0 is the header; then ignition time 30, a pad byte, diff 1.5 and high diff 2.25.
+        Dim strHex As String = "00" & "1E" & "00" & "0000C03F" & "00001040"
+        Dim objTable As New PlatinumPro.Sys_RadiantHeaters
+        objTable.ConvertSettingHexStringToByteBuffer(strHex)
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Assert.Equal(CByte(30), objTable.Ignition_Rad_Time)
+        Assert.Equal(1.5F, objTable.Rad_Diff)
+        Assert.Equal(2.25F, objTable.m_structRadiantHeaters.High_Rad_Diff)
+        objTable.High_Rad_Diff = 4
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
+        Assert.Equal("001E000000C03F00008040", objTable.ConvertTableBufferToHexString.Replace(" ", "").Substring(0, 22).ToUpper)
+    End Sub
+
+    Private Function Configurator(ByVal strFolder As String, ByVal strProgram As String) As ControllerConfiguration.clsControllerConfiguratorManager
+        Dim objInfo As New DalnoMex.ControllerInfo With {.ControllerID = 3}
+        Return New ControllerConfiguration.clsControllerConfiguratorManager(strFolder, "Farm", objInfo, "S1", strProgram, "M1")
+    End Function
+
+    <Fact>
+    Public Sub ConfiguratorSeesASignatureChangeUntilItIsSaved()
+        Dim strFolder As String = Path.Combine(Path.GetTempPath, "PlatinumProTests" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(strFolder)
+        Try
+            Dim objFirst = Configurator(strFolder, "P1")
+            Assert.True(objFirst.SignatureHasChanged(DalnoMex.SignatureType.Program))
+            objFirst.SaveSignature(DalnoMex.SignatureType.Program)
+            Assert.False(Configurator(strFolder, "P1").SignatureHasChanged(DalnoMex.SignatureType.Program))
+            Assert.True(Configurator(strFolder, "P2").SignatureHasChanged(DalnoMex.SignatureType.Program))
+            Assert.True(Configurator(strFolder, "P1").SignatureHasChanged(DalnoMex.SignatureType.IoMap))
+        Finally
+            Directory.Delete(strFolder, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ConfiguratorCountsCardsAndChannelsOfTheHardware()
+        Dim objHardware As New DalnoMex.CardsConfigData
+        objHardware.Add(New DalnoMex.CardAttribute With {.CardKind = DalnoMex.CARD_KIND.RELAY_CARD, .CardSlotNumber = 2, .CardTotalChannels = 8, .CardFirstAbsChannel = 0, .CardSubType = DalnoMex.RelayCardType.NO})
+        objHardware.Add(New DalnoMex.CardAttribute With {.CardKind = DalnoMex.CARD_KIND.RELAY_CARD, .CardSlotNumber = 5, .CardTotalChannels = 4, .CardFirstAbsChannel = 8, .CardSubType = DalnoMex.RelayCardType.WINCH})
+        Dim objManager = Configurator(Path.GetTempPath, "P")
+        Assert.False(objManager.CardExist(DalnoMex.CARD_KIND.RELAY_CARD))
+        objManager.UpdateConfiguration(DalnoMex.ConfigurationType.Hardware, objHardware)
+        Assert.Equal(2, objManager.TotalCards(DalnoMex.CARD_KIND.RELAY_CARD))
+        Assert.Equal(12, objManager.TotalRelays)
+        Assert.Equal(5, objManager.CardSlotNumber(DalnoMex.CARD_KIND.RELAY_CARD, 9))
+        Assert.Equal(2, objManager.ActualChannelNumber(DalnoMex.CARD_KIND.RELAY_CARD, 9))
+        Assert.Equal(DalnoMex.RelayCardType.WINCH, objManager.RelayCardTypeBySlotNumber(5))
+        Assert.Equal(11, objManager.LastExistChannelNumber(DalnoMex.CARD_KIND.RELAY_CARD))
+    End Sub
+
+End Class
