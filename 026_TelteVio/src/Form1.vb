@@ -960,6 +960,7 @@ Public Class Form1
     Private Sub SetWoringFolders()
 
         APP_DATA_FOLDER = System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData) + "\"
+        EXIST_APP_DATA_FOLDER = Me.APP_DATA_FOLDER + Me.PRODUCT_NAME + "\"
 
         LOGS_FOLDER = Me.APP_DATA_FOLDER + Me.PRODUCT_NAME + "\Logs\"
         FilesIO_CreateDirectory(LOGS_FOLDER)
