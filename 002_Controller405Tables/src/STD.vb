@@ -13,7 +13,7 @@ Public Class STD
             Return m_structSTD
         End Get
         Set(value As STD_Struct)
-
+            m_structSTD = value
         End Set
     End Property
 

@@ -103,12 +103,12 @@ Namespace Global.ControllerConfiguration
         End Sub
 
         ''' <summary>
-        ''' Takes the controller's new signatures and lists the kinds that changed in ChangeInfo.
+        ''' With UpdateSignatures takes the controller's new signatures (system, program, IO map);
+        ''' ChangeInfo lists the kinds that differ from the saved ones.
         ''' </summary>
         Public Sub CheckAndUpdateAllSignatures(ByVal Signatures As List(Of String), ByRef ChangeInfo As String, ByVal UpdateSignatures As Boolean)
-            SetCurrentSignatures(Signatures)
+            If UpdateSignatures Then SetCurrentSignatures(Signatures)
             ChangeInfo = String.Join(", ", m_dicCurrentSignatures.Keys.Where(Function(x) SignatureHasChanged(x)).Select(Function(x) x.ToString).ToArray)
-            If UpdateSignatures Then LoadSavedSignatures()
         End Sub
 #End Region
 

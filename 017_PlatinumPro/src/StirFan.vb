@@ -72,14 +72,15 @@ Public Class HK_StirFanBase
         m_intRecordSize = DalnoMex.Utilities.sizeof(m_structLevelCompleteInfo)
         m_structLevelCompleteInfo = Nothing ' != "Nothing". "Nothing" releases the memory and it also frees the variable. we only release the memory.
 
+        m_boolRefreshTable = True
+    End Sub
+    Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
+        ' The devices groups manager comes with the preferences.
+        MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
         ' ::HARD CODED:: Assuming all Stir fans are adjascent
         For i As Byte = 0 To m_objDevicesGroupsManager.GroupDevicesIDs("VarStirFan", TypeOfIO.OUTPUT, True).Count - 1
             m_intVarFanList.Add(m_objDevicesGroupsManager.GroupDevicesIDs("VarStirFan", TypeOfIO.OUTPUT, True).Item(i))
         Next
-
-        m_boolRefreshTable = True
-    End Sub
-    Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
         ' Order matters: variable-speed columns start right after the last stir-fan column, so
         ' stir fans must be collected first.
         GetActualDevices()

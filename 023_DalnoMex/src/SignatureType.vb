@@ -16,7 +16,8 @@ Public Enum SignatureType
     ControllerSystem = System
     ControllerProgramConfig = Program
     IoMap = DeviceMap
-    Curve = 4
-    Cooling = 5
-    Configuration = 6
+    ' The controller's signature table gives these three in the order system, program, IO map.
+    Cooling = System
+    Curve = Program
+    Configuration = DeviceMap
 End Enum

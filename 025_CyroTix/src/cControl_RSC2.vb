@@ -199,6 +199,7 @@ Public Class cControl_RSC2
         ' Values are copied to the view only after a successful read; after a failure the view
         ' keeps the previous values.
         Call m_objMainScreen.CopyData(DalnoMex.DataDirection.DeviceToView)
+        KeepTableForOffline(m_objMainScreen)
         Return True
     End Function
     ''' <summary>
@@ -268,6 +269,7 @@ Public Class cControl_RSC2
             m_enumControllerType = CType(objControllerReciveOnce.Type, ControllerType)
             m_objTablesConfigurator.ControllerType = m_enumRSC2ype
             m_objTablesConfigurator.WeightUnit = objControllerReciveOnce.Unit
+            KeepTableForOffline(objControllerReciveOnce)
 
             ' The reference is released only on a successful read.
             objControllerReciveOnce = Nothing
@@ -654,6 +656,27 @@ Public Class cControl_RSC2
 
         Return returnList
     End Function
+
+    ''' <summary>
+    ''' The settings tables: those of the Control menu that stand for the controller as it is (the
+    ''' curves and references follow its curve mode; the curve tables of auto mode open none).
+    ''' </summary>
+    Public Overrides Sub DownloadControllerSettings_CreateTablesList(ByRef Tables() As SolnoLio.cTable)
+        Dim listTables As New List(Of SolnoLio.cTable)
+        Dim objShown As Object = TableObj
+        For Each strKey As String In {"Flock", "System", "System Parameter", "Weighting Time", "Active Range", "Range Mode"}
+            TableObj = Nothing
+            Me.ControlMenuTables(strKey)
+            If TableObj IsNot Nothing Then
+                Me.InitiateRelatedTable()
+                TableObj.InitializeTable(m_objTablesConfigurator, _TableRelatedObjectList)
+                TableObj.TableName = strKey
+                listTables.Add(TableObj)
+            End If
+        Next
+        TableObj = objShown
+        Tables = listTables.ToArray
+    End Sub
 
     Public Overrides Function SaveAndLoadWhereClauseQuery() As List(Of String)
         Return New List(Of String)({"RSC2"})

@@ -313,6 +313,45 @@ Public Class cController
     End Sub
 
     ''' <summary>
+    ''' The house reads its tables from the buffers the offline manager saved, with no controller.
+    ''' </summary>
+    Public Sub SetOffline(ByVal OfflineManager As clsOfflineManager)
+        m_objTablesConfigurator.OfflineMode = True
+        m_objTablesConfigurator.OfflineManager = OfflineManager
+    End Sub
+
+    Public ReadOnly Property IsOffline() As Boolean
+        Get
+            Return m_objTablesConfigurator.OfflineMode
+        End Get
+    End Property
+
+    Private m_objOfflineSaving As clsOfflineManager
+
+    ''' <summary>
+    ''' Keeps the buffer of a table read from the controller in the house's offline template, so
+    ''' the house opens offline with these values.
+    ''' </summary>
+    Public Sub KeepTableForOffline(ByVal Table As Object)
+        If IsOffline OrElse Table Is Nothing Then Exit Sub
+        Try
+            If m_objOfflineSaving Is Nothing Then
+                IO.Directory.CreateDirectory(modConsts.OfflineFolder)
+                Dim objInfo As New ControllerInfoForDemo
+                objInfo.ControllerData = ControllerInfo
+                objInfo.VentMode = ""
+                objInfo.IsBigEndian = _IsBigEndian
+                objInfo.ProtocolVersion = m_intControllerVerMajor
+                m_objOfflineSaving = New clsOfflineManager
+                m_objOfflineSaving.AddController(objInfo)
+            End If
+            m_objOfflineSaving.AddTable(CStr(Table.TableName), CByte(Table.TableCmd), CType(Table.Table_Version, TableVersion), Utilities.HexToBytes(Table.ConvertTableBufferToHexString), CStr(Table.ScaleMode))
+        Catch ex As Exception
+            Utilities.WriteErrorToFile("cController", "KeepTableForOffline", CByte(m_intControllerNumber), , ex.ToString)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' The tables a settings file holds, one per box of frmLoadSettingTables.
     ''' </summary>
     Public Overridable Sub DownloadControllerSettings_CreateTablesList(ByRef Tables() As SolnoLio.cTable)

@@ -37,6 +37,10 @@ Partial Class frmMain
         Me.mnuController = New System.Windows.Forms.MenuStrip()
         Me.lblTable = New System.Windows.Forms.Label()
         Me.dgvTable = New System.Windows.Forms.DataGridView()
+        Me.btnCollect = New System.Windows.Forms.Button()
+        Me.btnSaveSettingFile = New System.Windows.Forms.Button()
+        Me.btnLoadSettingFile = New System.Windows.Forms.Button()
+        Me.btnOffline = New System.Windows.Forms.Button()
         CType(Me.dgvMainScreen, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.dgvTable, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
@@ -183,6 +187,41 @@ Partial Class frmMain
         '
         Me.tmrMainScreen.Interval = 5000
         '
+        'btnCollect
+        '
+        Me.btnCollect.Enabled = False
+        Me.btnCollect.Location = New System.Drawing.Point(12, 390)
+        Me.btnCollect.Name = "btnCollect"
+        Me.btnCollect.Size = New System.Drawing.Size(110, 25)
+        Me.btnCollect.TabIndex = 12
+        Me.btnCollect.Text = "Collect history"
+        '
+        'btnSaveSettingFile
+        '
+        Me.btnSaveSettingFile.Enabled = False
+        Me.btnSaveSettingFile.Location = New System.Drawing.Point(130, 390)
+        Me.btnSaveSettingFile.Name = "btnSaveSettingFile"
+        Me.btnSaveSettingFile.Size = New System.Drawing.Size(130, 25)
+        Me.btnSaveSettingFile.TabIndex = 13
+        Me.btnSaveSettingFile.Text = "Save settings file..."
+        '
+        'btnLoadSettingFile
+        '
+        Me.btnLoadSettingFile.Enabled = False
+        Me.btnLoadSettingFile.Location = New System.Drawing.Point(268, 390)
+        Me.btnLoadSettingFile.Name = "btnLoadSettingFile"
+        Me.btnLoadSettingFile.Size = New System.Drawing.Size(130, 25)
+        Me.btnLoadSettingFile.TabIndex = 14
+        Me.btnLoadSettingFile.Text = "Load settings file..."
+        '
+        'btnOffline
+        '
+        Me.btnOffline.Location = New System.Drawing.Point(406, 390)
+        Me.btnOffline.Name = "btnOffline"
+        Me.btnOffline.Size = New System.Drawing.Size(100, 25)
+        Me.btnOffline.TabIndex = 15
+        Me.btnOffline.Text = "Open offline"
+        '
         'frmMain
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 15.0!)
@@ -204,6 +243,10 @@ Partial Class frmMain
         Me.Controls.Add(Me.mnuController)
         Me.Controls.Add(Me.lblTable)
         Me.Controls.Add(Me.dgvTable)
+        Me.Controls.Add(Me.btnCollect)
+        Me.Controls.Add(Me.btnSaveSettingFile)
+        Me.Controls.Add(Me.btnLoadSettingFile)
+        Me.Controls.Add(Me.btnOffline)
         Me.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Name = "frmMain"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
@@ -233,5 +276,9 @@ Partial Class frmMain
     Friend WithEvents mnuController As System.Windows.Forms.MenuStrip
     Friend WithEvents lblTable As System.Windows.Forms.Label
     Friend WithEvents dgvTable As System.Windows.Forms.DataGridView
+    Friend WithEvents btnCollect As System.Windows.Forms.Button
+    Friend WithEvents btnSaveSettingFile As System.Windows.Forms.Button
+    Friend WithEvents btnLoadSettingFile As System.Windows.Forms.Button
+    Friend WithEvents btnOffline As System.Windows.Forms.Button
 
 End Class

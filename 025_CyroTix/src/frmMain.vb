@@ -107,6 +107,7 @@ Public Class frmMain
         Dim tables() As SolnoLio.cTable = Nothing
         objNode.Value.DownloadControllerSettings_CreateTablesList(tables)
         btnLoadSettings.Enabled = tables IsNot Nothing AndAlso tables.Length > 0
+        ShowHouseJobs(objNode.Value, tables)
         ShowControllerMenu(objNode.Value)
         PollMainScreen()
     End Sub
@@ -228,6 +229,8 @@ Public Class frmMain
     End Sub
 
     Private Sub btnLoadSettings_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnLoadSettings.Click
+        ' The form shows the house's choice of tables, which must be there first.
+        HouseSaveLoadSet(mySite.current_node.Value)
         Using frmTables As New frmLoadSettingTables
             frmTables.ShowDialog(Me)
         End Using

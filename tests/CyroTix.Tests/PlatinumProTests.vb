@@ -20,6 +20,7 @@ Public Class PlatinumProTests
     Public Sub FactoryCreatesTheTableOfEveryMenuKeyForEveryModelAndVersion()
         Dim listFailures As New List(Of String)
         ' The fan tables load their icons from the skin folder; the build ships blank ones.
+        Dim strSkinFolder As String = DalnoMex.modConsts.SkinFolder
         DalnoMex.modConsts.SkinFolder = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Skins") & "\"
         For Each enumType As DalnoMex.ControllerType In [Enum].GetValues(GetType(DalnoMex.ControllerType)).Cast(Of DalnoMex.ControllerType).Distinct
             For Each intVersion As Integer In {0, 3, 7, 11, 15, 16, 17, 18, 20, 22, 23, 24, 30}
@@ -39,6 +40,7 @@ Public Class PlatinumProTests
                 Next
             Next
         Next
+        DalnoMex.modConsts.SkinFolder = strSkinFolder
         Assert.True(listFailures.Count = 0, String.Join(vbLf, listFailures.Select(Function(x) x.Substring(x.IndexOf("/"c, x.IndexOf("/"c) + 1) + 1)).Distinct.Take(40)))
     End Sub
 
@@ -47,6 +49,7 @@ Public Class PlatinumProTests
         Dim objConfig As New DalnoMex.cProgramConfigData(CType(17, DalnoMex.Memory_Version))
         Dim objSTD As New PlatinumPro.PlatinumProTableFactory(DalnoMex.ControllerType.Platinum_Pro_STD, DalnoMex.TableVersion.Ver_17, objConfig)
         Dim objPro As New PlatinumPro.PlatinumProTableFactory(DalnoMex.ControllerType.Platinum_Pro, DalnoMex.TableVersion.Ver_24, objConfig)
+        Assert.Equal(158, MenuKeys(objPro).Count)
         Assert.IsType(Of PlatinumPro.StaticPressure_Standatd)(objSTD.CreateTable("CONTROL", "Static Pressure"))
         Assert.IsType(Of PlatinumPro.StaticPressure_Precision)(objPro.CreateTable("CONTROL", "Static Pressure"))
         Assert.IsType(Of PlatinumPro.Sys_VentAndCurtainLevelsTableVer7)(objPro.CreateTable("SET POINT", "VentAndCurtainLevels"))

@@ -1,0 +1,70 @@
+''' <summary>
+''' A house's history database (House&lt;n&gt;.RDB in its history folder): one table per history table,
+''' as its records were last read, and HouseGeneralInfo, whose TablesNames lists those tables (the
+''' collect replaces their Excel sheets).
+''' </summary>
+Public Class clsHistoryDBManager
+
+    Private Const GENERAL_INFO_TABLE As String = "HouseGeneralInfo"
+    Private Shared ReadOnly GENERAL_INFO_COLUMNS() As String = {"FarmName", "HouseNumber", "ControllerType", "ControllerName", "VersionMajor", "VersionMinor", "VersionRevision", "IsBigEndian", "GrowthDay", "LastSaved", "ScaleMode", "Language", "DateTimeColumns", "TablesNames"}
+
+    Private m_strFolder As String
+    Private m_strFileName As String
+    Private m_objHouse As ControllerInfo
+    Private m_strFarmName As String
+    Private m_objLock As New Object
+
+    Public Sub New(ByVal Folder As String, ByVal FarmName As String, ByVal House As ControllerInfo)
+        m_strFolder = Folder
+        m_strFarmName = FarmName
+        m_objHouse = House
+        m_strFileName = "House" & House.ControllerID & ".RDB"
+    End Sub
+
+    Private Function OpenDB() As cVelvonoDB
+        IO.Directory.CreateDirectory(m_strFolder)
+        Dim objDB As New cVelvonoDB(m_strFolder, m_strFileName)
+        If Not IO.File.Exists(IO.Path.Combine(m_strFolder, m_strFileName)) Then objDB.CreateDBFile()
+        If Not objDB.FindTable(GENERAL_INFO_TABLE) Then objDB.CreateTable(GENERAL_INFO_TABLE, GENERAL_INFO_COLUMNS)
+        Return objDB
+    End Function
+
+    ''' <summary>
+    ''' The records saved for a history table go back into its TableDB, so its read goes on from the
+    ''' last record saved.
+    ''' </summary>
+    Public Sub LoadHistoryDB(ByVal Table As SolnoLio.cHistoryTable)
+        SyncLock m_objLock
+            Dim dtSaved As DataTable = OpenDB().GetTable(Table.TableName)
+            If dtSaved Is Nothing Then Exit Sub
+            For Each drSaved As DataRow In dtSaved.Rows
+                Dim drRecord As DataRow = Table.TableDB.NewRow
+                For Each dcColumn As DataColumn In Table.TableDB.Columns
+                    If dtSaved.Columns.Contains(dcColumn.ColumnName) AndAlso Not IsDBNull(drSaved(dcColumn.ColumnName)) AndAlso CStr(drSaved(dcColumn.ColumnName)) <> "" Then
+                        drRecord(dcColumn) = drSaved(dcColumn.ColumnName)
+                    End If
+                Next
+                Table.TableDB.Rows.Add(drRecord)
+            Next
+        End SyncLock
+    End Sub
+
+    ''' <summary>
+    ''' A history table's records, as its read leaves them, replace those saved for it.
+    ''' </summary>
+    Public Sub SaveHistoryDB(ByVal Table As DataTable)
+        SyncLock m_objLock
+            Dim objDB As cVelvonoDB = OpenDB()
+            If objDB.FindTable(Table.TableName) Then objDB.DeleteTable(Table.TableName)
+            objDB.CreateTable(Table)
+            Dim listTables As New List(Of String)
+            Dim dtInfo As DataTable = objDB.GetTable(GENERAL_INFO_TABLE)
+            If dtInfo IsNot Nothing AndAlso dtInfo.Rows.Count > 0 Then listTables.AddRange(CStr(dtInfo.Rows(0)("TablesNames")).Split({","c}, StringSplitOptions.RemoveEmptyEntries))
+            If Not listTables.Contains(Table.TableName) Then listTables.Add(Table.TableName)
+            objDB.DeleteTable(GENERAL_INFO_TABLE)
+            objDB.CreateTable(GENERAL_INFO_TABLE, GENERAL_INFO_COLUMNS)
+            objDB.InsertIntoDB(GENERAL_INFO_TABLE, m_strFarmName, m_objHouse.ControllerID.ToString, m_objHouse.ControllerType, m_objHouse.ControllerName, m_objHouse.ControllerVersionMajor.ToString, m_objHouse.ControllerVersionMinor.ToString, m_objHouse.ControllerVersionRevision.ToString, "", "", Now.ToString("s"), "", "", "", String.Join(",", listTables))
+        End SyncLock
+    End Sub
+
+End Class
