@@ -249,6 +249,8 @@ Public Class cDevicesGroupsManager
     'Xml Dom Variable
     Dim AllTypesElement As XElement
     Private Sub SetWorkingList(IOType As TypeOfIO)
+        ' Virtual devices (no IO, as the Platinum silos) are kept with the outputs.
+        If IOType > TypeOfIO.Output Then IOType = TypeOfIO.Output
         m_objWorkingList = m_arrayObjDeviceGroupLists(IOType)
 
     End Sub
@@ -725,7 +727,7 @@ Public Class cDevicesGroupsManager
         End Try
 
     End Function
-    Public Function AtLeastOneDeviceInGroupIsConnected(DeviceGroupName As String, TypeOfIO As TypeOfIO) As Boolean
+    Public Function AtLeastOneDeviceInGroupIsConnected(DeviceGroupName As String, Optional TypeOfIO As TypeOfIO = DalnoMex.TypeOfIO.Output) As Boolean
         Try
 
             SetWorkingList(TypeOfIO)

@@ -611,6 +611,19 @@ Public MustInherit Class cTable : Inherits cUnits
         Return bRes
     End Function
 
+    ''' <summary>
+    ''' Reads one block of the main screen (the Platinum controller class of 025 reads it block by
+    ''' block) into conv_buf at its offset; NackTimeout when the controller did not answer.
+    ''' </summary>
+    Public Function ReadMainScreen(ByVal BlockSize As Integer, ByVal BlockOffset As Integer) As Communication.ProtocolError
+        If conv_buf Is Nothing OrElse conv_buf.Length <= m_intTotalTableDataSize Then ReDim conv_buf(m_intTotalTableDataSize)
+        Dim byteArrayBlock(BlockSize) As Byte
+        If Not Me.m_objCommunicationMessageAssembly.ReadMessage(byteArrayBlock, CByte(m_intControllerID), CByte(m_intTableCommandID), CUShort(BlockSize), CUShort(BlockOffset), CByte(m_enumTableVersion)) Then
+            Return Communication.ProtocolError.NackTimeout
+        End If
+        Array.Copy(byteArrayBlock, 1, conv_buf, BlockOffset + 1, BlockSize)
+        Return Communication.ProtocolError.None
+    End Function
     Public Overridable Function ReadData(ByVal Primary As Byte, ByVal Secondery As Byte, ByVal offset As UShort) As Boolean
         Dim bRes As Boolean = False
         Dim strTableDesc As String
@@ -676,6 +689,12 @@ Public MustInherit Class cTable : Inherits cUnits
     ''' </summary>
     Public Overridable Function ReadData(ByVal Primary As Byte, ByVal offset As UShort) As Boolean
         Return Me.ReadData(Primary, CByte(0), offset)
+    End Function
+    ''' <summary>
+    ''' The whole table from offset 0 (the Platinum controller class, 025, reads so).
+    ''' </summary>
+    Public Function ReadData(ByVal Primary As Byte) As Boolean
+        Return Me.ReadData(Primary, CUShort(0))
     End Function
     Public Overridable Function ReadData(ByVal Primary As Byte, ByVal bytes_to_read As UShort, ByVal offset As UShort) As Boolean
         Return Me.ReadData(Primary, CByte(0), bytes_to_read, offset)

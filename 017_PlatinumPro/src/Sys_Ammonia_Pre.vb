@@ -13,6 +13,15 @@ Public Class Sys_Ammonia_Pre
     Private m_intComboList As List(Of Integer)
     Private m_strSelectedDevice As String
 
+    Public Sub New()
+    End Sub
+
+    ''' <summary>The Platinum controller class (025) names the memory version on creation.</summary>
+    Public Sub New(ByVal MemoryVersion As Integer)
+        Me.New()
+        m_intMemoryVersion = CShort(MemoryVersion)
+    End Sub
+
     ''' <summary>
     ''' Fields are packed in declaration order by CopyDataVer, and sizeof of this class sets the
     ''' table data size, so adding or reordering fields changes the buffer layout.

@@ -6,6 +6,15 @@ Imports DalnoMex
 Public Class Sys_Ammonia_STD
     Inherits cPlatinumProTable
 
+    Public Sub New()
+    End Sub
+
+    ''' <summary>The Platinum controller class (025) names the memory version on creation.</summary>
+    Public Sub New(ByVal MemoryVersion As Integer)
+        Me.New()
+        m_intMemoryVersion = CShort(MemoryVersion)
+    End Sub
+
     Private Structure Ammonia_STD_SetPoint
         Dim Delay As Integer
         Dim MinOffTime As Integer

@@ -13,6 +13,12 @@ Public Class Sys_CO2_STD
         m_intTotalTableDataSize = 4
     End Sub
 
+    ''' <summary>The Platinum controller class (025) names the memory version on creation.</summary>
+    Public Sub New(ByVal MemoryVersion As Integer)
+        Me.New()
+        m_intMemoryVersion = CShort(MemoryVersion)
+    End Sub
+
     ''' <summary>
     ''' The record follows the header byte, its fields in the order declared.
     ''' </summary>

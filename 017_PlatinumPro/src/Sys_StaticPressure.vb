@@ -26,6 +26,12 @@ Public Class Sys_StaticPressure
 
     Public m_structSysPressure As SysPressure_Struct
 
+    Public ReadOnly Property SideVent() As Byte
+        Get
+            Return m_structSysPressure.SideVent
+        End Get
+    End Property
+
     Public Sub New()
         MyBase.New()
         m_intTableCommandID = 105

@@ -13,6 +13,12 @@ Partial Public Class SystemParameters
     Protected m_objSys_VentilationLevelsByWeight As Sys_ByWeightMinMaxLevel
     Protected m_objSys_StirFan As Sys_StirFan
     Protected m_objSys_StaticPressure As Sys_StaticPressure
+
+    Public ReadOnly Property SideVent() As Byte
+        Get
+            Return m_objSys_StaticPressure.m_structSysPressure.SideVent
+        End Get
+    End Property
     Protected m_objSys_CoolPad As Sys_CoolPad
     Protected m_objSys_Foggers As Sys_Foggers
     Protected m_objSys_Humidity As Object

@@ -30,6 +30,14 @@ Public Class FanAirCapacity
         End Get
     End Property
 
+    ''' <summary>
+    ''' The capacities by relay (relay 65 first), as the Platinum program configuration keeps them (025).
+    ''' </summary>
+    Public ReadOnly Property CapacityData() As List(Of ControllerFanAirCapacityData)
+        Get
+            Return fan_capacity.Select(Function(x, i) New ControllerFanAirCapacityData With {.DeviceID = 65 + i, .AirCapacity = x}).ToList
+        End Get
+    End Property
     Public Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)
         If Table_Version >= 5 Then
             CopyDataVer5(data_direction)

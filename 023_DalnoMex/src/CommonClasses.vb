@@ -7,6 +7,13 @@ Public Structure ControllerInfo
     Public ControllerVersionMajor As Integer
     Public ControllerVersionMinor As Integer
     Public ControllerVersionRevision As Integer
+    Public ControllerMemoryVersion As Integer
+    ''' <summary>Other name of ControllerType (025 uses it).</summary>
+    Public ReadOnly Property strControllerType() As String
+        Get
+            Return ControllerType
+        End Get
+    End Property
     ''' <summary>
     '''  Sets the controller's default type to NONE since controllers from the 2014 release on should have a well defined type
     ''' Older versions should set a specific type or upgrade the controller manually
@@ -212,9 +219,14 @@ Public Class MyCol
         End Set
     End Property
 
-    Public ReadOnly Property TheCollection() As Collection
+    ''' <summary>The items by their keys (025 reads key and value).</summary>
+    Public ReadOnly Property TheCollection() As Dictionary(Of String, Object)
         Get
-            Return Col
+            Dim dicItems As New Dictionary(Of String, Object)
+            For i As Integer = 1 To Col.Count
+                dicItems(CStr(Key_Col(i))) = Col(i)
+            Next
+            Return dicItems
         End Get
     End Property
 

@@ -216,6 +216,18 @@ Public Enum CARD_KIND As Byte
     relay2module_on_off_plus_manual_1 = 16
     relayV2_8module = 17
     triac220V_4module = 18
+    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    Analog_Output = ANALOG_OUT_CARD
+    CARD_ANALOG = ANALOG_IN_CARD
+    CARD_AO = ANALOG_OUT_CARD
+    CARD_AS = ANALOG_IN_CARD
+    CARD_DS = DIGITAL_IN_CARD
+    CARD_LIGHT_DIMMER = ANALOG_OUT_CARD
+    CARD_RELAY_OUT = RELAY_CARD
+    ScaleCard = SCALE_CARD
+    HighSpeedRelayCard = 30
+    HighSpeedFansCard = HighSpeedRelayCard
+    InletsOnly = 31
 End Enum
 Public Enum CurveSelector As Byte
     BROILER

@@ -26,4 +26,7 @@ Public Enum LevelControl As Int16
     ' Names the PlatinumPro (017) tables use.
     VentLeveByWeight = CM_ByWeight
     MinMaxLEVEL = CM_SoftMin
+    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    SoftMinimum = CM_SoftMin
+    Tunnel = 6
 End Enum

@@ -61,4 +61,10 @@ Public Enum MainScreenTableReadProcessStates As Integer
     ReadMainScreenFailed = READ_ERROR
     ReadMainScreenDisplayFailed = PARSING_MAIN_SCREEN_DATA_ERROR
     DisplayCommunicationError = NETWORK_FAILURE
+    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    DataDisplayed = READ_OK
+    WAITING = READ_ERROR
+    EXCEPTIONError = UNKNOWN_ERROR
+    DisplayDataException = PARSING_MAIN_SCREEN_DATA_ERROR
+    DoneAndSignature_Changed = RELOAD_CONTROLLER_DATA
 End Enum

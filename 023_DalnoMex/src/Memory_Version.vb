@@ -43,4 +43,38 @@ Public Enum Memory_Version As Integer
     PRE_R31 = VER22
     Ver_22 = VER22
     Ver_18 = VER18
+    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    PlatinumPro_Ver_3 = VER3
+    PlatinumPro_Ver_4 = VER4
+    PlatinumPro_Ver_5 = VER5
+    PlatinumPro_Ver_6 = VER6
+    PlatinumPro_Ver_7 = VER7
+    PlatinumPro_Ver_8 = VER8
+    PlatinumPro_Ver_11 = VER11
+    PlatinumPro_Ver_15 = VER15
+    PlatinumPro_Ver_16 = VER16
+    PlatinumPro_Ver_17 = VER17
+    PlatinumPro_Ver_18 = VER18
+    PlatinumPro_Ver_19 = VER19
+    PlatinumPro_Ver_20 = VER20
+    PlatinumPro_Ver_21 = VER21
+    PlatinumPro_Ver_22 = VER22
+    PlatinumPro_Ver_23 = VER23
+    PlatinumPro_Ver_24 = VER24
+    PlatinumPro_Ver_25 = VER25
+    VER4X = VER4
+    Ver_1 = VER1
+    Ver_11 = VER11
+    Ver_16 = VER16
+    Ver_17 = VER17
+    Ver_23 = VER23
+    Version_010 = VER10
+    Version_17_parameter = VER17
+    Version_25 = VER25
+    Version_7 = VER7
+    Broiler_864_038_SetpointsMinimum = 38
+    Broiler_864_039_NoCo2InBroilers = 39
+    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    Broiler_864_040_AmoniaOnTempSensor_P3 = 40
+    Broiler_864_041_FeedAreaOnTempSensor_P3 = 41
 End Enum

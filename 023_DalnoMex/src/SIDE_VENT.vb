@@ -6,4 +6,7 @@ Public Enum SIDE_VENT
     Tunnel_Curtain
     ' Names the PlatinumPro (017) tables use.
     TUNNEL = Tunnel_Curtain
+    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    NOT_SELECTED = 2
+    YES_ZONE_DEVICE = 3
 End Enum

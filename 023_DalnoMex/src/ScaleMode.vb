@@ -35,4 +35,6 @@ Public Enum ScaleMode
     [Single] = SEXED
     MODE_LEGACY = SEXED
     MODE_M = MIXED
+    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    None = 5
 End Enum

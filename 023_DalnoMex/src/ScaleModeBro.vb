@@ -14,4 +14,6 @@ Public Enum ScaleModeBro As Byte
     Full_Auto = Auto
     Weight_Subtraction_Add = 6
     Weight_Subtraction_Add_Chick = 7
+    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    None = 8
 End Enum

@@ -28,6 +28,33 @@ Public Enum RelayGruop
     Feeders_And_Drinkers
     Stir_Fans
     Tunnel_And_Exh_Funs
+    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    Circulation
+    OpenNipples
+    Lights
+    Fans = Tunnel_And_Exh_Funs
+    Inlets
+    HighSpeedFans
+    StirFans = Stir_Fans
+    VariableStirFans
+    VariableSpeedFans
+    WaterFeedAugerMixAir
+    VariableFans
+    WOD
+    NestOpen
+    ScaleClear
+    Fan = Fans
+    Light = Lights
+    Nest = NestOpen
+    SpeedFan = VariableSpeedFans
+    VariableSpeedFan = VariableSpeedFans
+    WaterOnDemand = WOD
+    Stir_Fan = StirFans
+    Stir_Fan_Relay = StirFans
+    Feeder_Drinker = Feeders_And_Drinkers
+    Feed = WaterFeedAugerMixAir
+    FeedLine = WaterFeedAugerMixAir
+    JalberaDrive = VariableFans
 End Enum
 
 ''' <summary>
@@ -36,4 +63,11 @@ End Enum
 Public Enum RelayGroupExistingStatus
     Group_Exist
     Group_Not_Exist
+    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    Exist = Group_Exist
+    NotExist = Group_Not_Exist
+    Installed = Group_Exist
+    EnableGroup = Group_Exist
+    DisableGroup = Group_Not_Exist
+    Not_Configured = Group_Not_Exist
 End Enum

@@ -39,4 +39,6 @@ Public Enum VentMode As Byte
     Natural_Ventilation = 14
     ' Names the PlatinumPro (017) tables use.
     Tunnel = 13
+    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    Pressure = PRECISION
 End Enum

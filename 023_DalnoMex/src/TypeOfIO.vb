@@ -44,4 +44,7 @@ Public Enum TypeOfIO As Byte
     FirstBank = Input
     SecondBank = Output
     in_out = Input
+    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    IO_Input = Input
+    Virtual = Output
 End Enum

@@ -70,6 +70,8 @@ Public Enum PressureUnits
     ' Names the Belrirel (020) tables use; metre of water has no conversion.
     Kg = KG_CM2
     Meter_wtr = 14
+    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    Disabled = NONE
 End Enum
 
 Public Enum RainUnits

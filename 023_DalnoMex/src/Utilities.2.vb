@@ -355,7 +355,7 @@ Partial Public Class Utilities
         Return LongestColNmSize
     End Function
 
-    Public Shared Function Load_International_Msg(ByVal index_lng As Lang, ByVal file_path As String, ByVal msg_box As Object) As LanguageCollection
+    Public Shared Function Load_International_Msg(ByVal index_lng As Lang, ByVal file_path As String, Optional ByVal msg_box As Object = Nothing) As LanguageCollection
         Dim new_item As ControllerLanguage
         Dim new_Language As New LanguageCollection
 

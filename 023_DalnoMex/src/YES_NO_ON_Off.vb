@@ -9,6 +9,8 @@ Public Enum YES_NO
     ' Names of the Platinum Pro tables (017).
     NO_ = No
     YES_ = Yes
+    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    ZoneDevice = 3
 End Enum
 
 Public Enum ON_OFF

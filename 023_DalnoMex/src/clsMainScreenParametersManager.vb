@@ -872,7 +872,7 @@ Public Class clsMainScreenParametersManager
 		Next
 	End Sub
 
-	Public Sub ResetAllParametersValues()
+	Public Sub ResetAllParametersValues(Optional ByVal ControllerNumber As Integer = 0)
 		For m_intItemIndex = 0 To m_structListMainScreenParamsDef.Count - 1
 			SetMemberDefaultValuesToAllItems(MainScreenParameterDefinitionStructMembers.value, "")
 		Next

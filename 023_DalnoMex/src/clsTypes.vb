@@ -311,6 +311,78 @@ Public Enum ControllerType As Short
     Tunnel_148_Plus = 522
     RCS = 523
     RCSPlus = 524
+    ' Models the Platinum controller class (025 cControl_PlatinumPro) names.
+    AC2000_Breeder_Twins = 600
+    AC2000_Broiler_Single = 601
+    AC2000_Broiler_Twins = 602
+    AC2000_EggCollector_Single = 603
+    AC2000_EggCollector_Twins = 604
+    ControllerType_Platinum_Breed = 605
+    ControllerType_Platinum_Breed2Lay = 606
+    ControllerType_Platinum_Growers = 607
+    ControllerType_Platinum_Layers = 608
+    ControllerType_Platinum_Layers_Floor = 609
+    ControllerType_Platinum_Pullets = 610
+    ControllerType_Platinum_Pullets2Lay = 611
+    ControllerType_Platinum_Turkey = 612
+    Platinum20 = 613
+    Platinum20_5200 = 614
+    Platinum5200 = 615
+    Platinum6000 = 616
+    PlatinumMultiDevice2BroHouse2 = 617
+    PlatinumMultiDeviceBroHouse1Reserved1 = 618
+    PlatinumPLCStandart = 619
+    PlatinumPLC_2 = 620
+    PlatinumPLC_Max = 621
+    PlatinumPLC_for_Breeder = 622
+    PlatinumPigsII = 623
+    PlatinumPro_AC2000_Pigs = 624
+    PlatinumPro_Lite = 625
+    PlatinumPro_Lite_Breeders = 626
+    PlatinumPro_Lite_Layers = 627
+    PlatinumPro_Lite_Turkey = 628
+    Platinum_Farmaster = 629
+    Platinum_Farmaster_1 = 630
+    Platinum_Farmaster_3 = 631
+    Platinum_HH = 632
+    Platinum_HH_Breeder_Vent = 633
+    Platinum_HH_Broiler = 634
+    Platinum_HH_Broiler_Dairy = 635
+    Platinum_PP_Breeder_Tunnel = 636
+    Platinum_PP_Breeder_Vent = 637
+    Platinum_PP_Broiler_Dairy = 638
+    Platinum_PP_Broiler_Tunnel = 639
+    Platinum_PP_Broiler_Vent = 640
+    Platinum_PP_Dairy = 641
+    Platinum_PP_Dairy_Vent = 642
+    Platinum_PP_Diary_Forage_Scale = 643
+    Platinum_Plus_PLCB_30_FI_Single = 644
+    Platinum_Plus_PLCB_30_FI_Twins = 645
+    Platinum_Plus_PLCB_60 = 646
+    Platinum_Plus_Pro_FI_Single = 647
+    Platinum_Plus_Pro_FI_Twins = 648
+    Reserv_4 = 649
+    Reserv_5 = 650
+    Reserv_6 = 651
+    Reserv_9 = 652
+    SELROTO_G20R_PlatniumPro_Poultry_House = 653
+    UniLogicMultiDevice2Bro = 654
+    UniLogicMultiDevice2BroWithAC2000 = 655
+    UniLogicMultiDeviceBro = 656
+    UniLogicMultiDeviceBroBreeder = 657
+    UniLogicMultiDeviceBroBreeder2 = 658
+    UniLogicMultiDeviceCoolBro = 659
+    PlatinumPro = Platinum_Pro
+    PlatinumPro_Broiler = Platinum_Broiler
+    PlatinumPro_Breeders = Platinum_Pro_Breeders
+    PlatinumPro_Layers = Platinum_Pro_Layers
+    PlatinumPro_Turkey = Platinum_Turkey
+    PlatinumPro_AC2000 = Platinum_AC2000
+    PlatinumPigs = Platinum_pig
+    ' Models the Platinum controller class (025 cControl_PlatinumPro) names.
+    PlatinumPro_Layers_30H = 667
+    ' Models the Platinum controller class (025 cControl_PlatinumPro) names.
+    PlatinumPro_Pig = 668
 End Enum
 
 Public Structure DeviceProtocolPreferences
@@ -641,6 +713,12 @@ Public Enum DataDirection
     StructureToByteArray = DATA_TO_CONTROLLER
     RightToLeft = DATA_TO_CONTROLLER
     FromTableToCollection = DATA_TO_PC
+    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    TX = DATA_TO_CONTROLLER
+    FromFieldsToArray = DATA_TO_CONTROLLER
+    FromArrayToFields = DATA_TO_PC
+    FromTableToMemory = DATA_TO_PC
+    DataFromCController = DATA_TO_PC
 End Enum
 #End Region
 
@@ -1096,6 +1174,9 @@ Public Enum CountdownEventsID
     AutoCollectStart
     AutoCollectTurnOffFinishedMessage
     ApplicationShutdown
+    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    UpdateAlarmVisual
+    ClearAlarmVisual
 End Enum
 
 #End Region

@@ -21,11 +21,10 @@ Namespace Global.PlatinumPro
         Protected Sub New(ByVal Command As Short, ByVal RecordBytes As Integer)
             m_intTableCommandID = Command
             m_intRecordBytes = RecordBytes
+            ' A count and up to 64 records after the header byte.
+            m_intTotalTableDataSize = 2 + 64 * RecordBytes
+            m_intRecordSize = RecordBytes
         End Sub
-
-        Public Overloads Function ReadData(ByVal ControllerNumber As Integer) As Boolean
-            Return MyBase.ReadData(CByte(ControllerNumber), CUShort(0))
-        End Function
 
         Public Overloads Sub CopyData()
             CopyData(DataDirection.DATA_TO_PC)
@@ -192,7 +191,9 @@ Namespace Global.PlatinumPro
         Private m_listSignatures As New List(Of Short)
 
         Public Sub New()
-            m_intTableCommandID = 235
+            m_intTableCommandID = 236
+            m_intTotalTableDataSize = 300
+            m_intRecordSize = 1
             TableName = "TABLES SIGNATURES"
         End Sub
 
@@ -207,6 +208,63 @@ Namespace Global.PlatinumPro
         Public Function CompareSignature(ByVal Index As Short, ByVal Signature As Short) As Boolean
             Return Index < m_listSignatures.Count AndAlso m_listSignatures(Index) = Signature
         End Function
+
+    End Class
+
+    ''' <summary>
+    ''' The main screen of memory version 15 and later: the same live values as MainScreen.
+    ''' </summary>
+    Public Class Dashboard
+        Inherits MainScreen
+    End Class
+
+    ''' <summary>
+    ''' The status line of memory version 15 and later, read with the dashboard.
+    ''' </summary>
+    Public Class StatusBar
+        Inherits cPlatinumProTable
+
+        Public Sub New()
+            m_intTableCommandID = 124
+            TableName = "STATUS BAR"
+        End Sub
+
+    End Class
+
+    ''' <summary>
+    ''' The history settings of the alarms, events and daily (power) history; all behaviour comes
+    ''' from HistoryPropertyBaseTable, as 012's HistoryViewHistoryPropertyTable.
+    ''' </summary>
+    Public Class AlarmHistoryPropertyTable
+        Inherits HistoryPropertyBaseTable
+
+        Public Sub New()
+            MyBase.New()
+            m_intTableCommandID = 245
+            m_strTableName = "AlarmTableProperty"
+        End Sub
+
+    End Class
+
+    Public Class EventHistoryPropertyTable
+        Inherits HistoryPropertyBaseTable
+
+        Public Sub New()
+            MyBase.New()
+            m_intTableCommandID = 246
+            m_strTableName = "EventTableProperty"
+        End Sub
+
+    End Class
+
+    Public Class DailyHistoryPropertyTable
+        Inherits HistoryPropertyBaseTable
+
+        Public Sub New()
+            MyBase.New()
+            m_intTableCommandID = 248
+            m_strTableName = "DailyTableProperty"
+        End Sub
 
     End Class
 

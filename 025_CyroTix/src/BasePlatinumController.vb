@@ -13,7 +13,7 @@ Public Class BasePlatinumController
     ''' </summary>
     Protected m_objUpdateVariablesList As New List(Of Object)
     Protected m_listStrTablesWithSetPoint As New List(Of String)
-    Protected m_listStrHotHeysCaptionKeys As New List(Of String)
+    Protected m_listStrHotHeysCaptionKeys As New Dictionary(Of Integer, String)
     Protected m_frmTeperatureReminder As frmTempReminder
     Protected m_objControllerDate As ControllerDate
     Protected m_intControllerMemoryVersion As Integer
@@ -130,6 +130,59 @@ Public Class BasePlatinumController
     ''' </summary>
     Public Overrides Function StartConfigurationLoadProcess() As Boolean
         Return MyBase.StartConfigurationLoadProcess()
+    End Function
+
+    ''' <summary>
+    ''' After the ping: the memory version the controller answers to the version command
+    ''' (the tables and the main screen follow it).
+    ''' </summary>
+    Public Overrides Sub SetPingData(ByVal ControllerNumber As Integer, ByVal Type As Integer, ByVal ProtocolVersion As Integer, ByVal IsBigEndian As Boolean)
+        MyBase.SetPingData(ControllerNumber, Type, ProtocolVersion, IsBigEndian)
+        ' The answer lands after the header byte.
+        Dim byteArrayVersion(1) As Byte
+        If m_objCommincationMessageAssembly IsNot Nothing AndAlso m_objCommincationMessageAssembly.ReadMessage(byteArrayVersion, CByte(ControllerNumber), CByte(1), CUShort(1), CUShort(0), CByte(0)) Then
+            m_intControllerMemoryVersion = byteArrayVersion(1)
+        End If
+    End Sub
+
+    Public Shadows ReadOnly Property ControllerInfo() As ControllerInfo
+        Get
+            Dim info As ControllerInfo = MyBase.ControllerInfo
+            info.ControllerMemoryVersion = m_intControllerMemoryVersion
+            Return info
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The load the scan runs once StartConfigurationLoadProcess accepted the controller and its
+    ''' signatures were read: program setup, hardware, device groups and IO map, the table
+    ''' preferences, the menu and the main screen. False when a configuration read failed.
+    ''' </summary>
+    Public Function LoadConfiguration() As Boolean
+        If Not StartConfigurationLoadProcess() Then Return False
+        InitTablePreferencesBasicData()
+        ReceiveOnce()
+        Dim boolSucceeded As Boolean = m_boolLoadConfigProcessSucceded
+        boolSucceeded = LoadControllerHardwareMap() And boolSucceeded
+        boolSucceeded = LoadDevicesGroupDefinition() And boolSucceeded
+        LoadIOMap()
+        ReadControllerExtraConfigurationData()
+        InitiateTablePreferences()
+        BuildMenu()
+        CreateMainScreenObject()
+        LoadMainScreenParameters()
+        If m_objMainScreenParametersManager IsNot Nothing Then DefaultMainScreen(m_objMainScreenParametersManager)
+        m_boolLoadConfigProcessSucceded = boolSucceeded
+        Return boolSucceeded
+    End Function
+
+    ''' <summary>
+    ''' The family's menu: the entries of the Platinum menu file this model, version and vent
+    ''' mode show.
+    ''' </summary>
+    Public Overrides Function BuildMenu() As Boolean
+        m_objControllerMenus = New SolnoLio.clsControllerMenu(DalnoMex.modConsts.LanguageFolder & "PP_PIGS_PRO_MENU.CSV")
+        Return m_objControllerMenus.BuildMenu(m_enumControllerType, {m_intControllerVerMajor, m_intControllerVerMinor, m_intControllerVerRevision}, VentMode.ToString)
     End Function
 
     Public Overridable Sub SetControllerSignatures(ByVal SystemSignature As String, ByVal ProgramSignature As String, ByVal IOMapSignature As String)

@@ -122,7 +122,7 @@ Partial Public Class cControl_PlatinumPro
         ' g_objRelaysTest is global and created once. Its table is initialized only on that first
         ' creation.
         If g_objRelaysTest Is Nothing Then
-            g_objRelaysTest = New PlatinumPro.RelaysTest()
+            g_objRelaysTest = New Ralsator.RelaysTest()
             InitiateRelatedTable()
             g_objRelaysTest.InitializeTable(m_objTablesConfigurator, _TableRelatedObjectList)
         End If

@@ -111,7 +111,7 @@ Partial Public Class cControl_PlatinumPro
 
         ' The first mode with a connected relay is enough to open the table, and the message is
         ' left unchanged.
-        For Each VentMode In VentModes
+        For Each VentMode As String In VentModes
             If m_objDevicesGroupsManager.AtLeastOneDeviceInGroupIsConnected(VentMode, TypeOfIO.Relay) Then
                 m_boolVentAndCurtainTableCanOpen = True
                 Exit Sub
@@ -160,6 +160,7 @@ Partial Public Class cControl_PlatinumPro
 
             password = New PlatinumPro.Password()
             password.InitializeTable(m_objTablesConfigurator, Nothing)
+            GetCommandSize(password)
 
 
             Dim byteData As Boolean = password.ReadData(m_intControllerNumber, 0)
@@ -649,6 +650,14 @@ Partial Public Class cControl_PlatinumPro
 
 
         Public PressureCardFailed As YES_NO
+
+        ' Set by InitTablePreferencesBasicData and InitiateTablePreferences.
+        Public FeedByQuantity As Byte
+        Public ScaleModeBro As ScaleModeBro
+        Public VentMode As Byte
+        Public TableContainerAssemblyName As String
+        Public FuncCreateReferenceToTableObject As Object
+        Public IsWriteOffLineMode As Boolean
 
 #End Region
 

@@ -50,6 +50,7 @@ Partial Public Class cControl_PlatinumPro
             '#  Read Program configuration  #
             '################################
             ProgramConfigTable.InitializeTable(m_objTablesConfigurator)
+            GetCommandSize(ProgramConfigTable)
             m_boolLoadConfigProcessSucceded = ProgramConfigTable.ReadData(m_intControllerNumber)
             ' Data is copied to memory only after a successful read. A failed read leaves the
             ' previous values in memory.
@@ -83,6 +84,7 @@ Partial Public Class cControl_PlatinumPro
     Private Sub ReadControllerDate()
         Dim objTable As PlatinumPro.WeekOfFlock = New PlatinumPro.WeekOfFlock
         objTable.InitializeTable(m_objTablesConfigurator)
+        GetCommandSize(objTable)
         If objTable.ReadData(m_intControllerNumber) Then
             objTable.CopyData(DataDirection.FromTableToMemory)
             m_objControllerDate.Year = objTable.yy
@@ -102,7 +104,7 @@ Partial Public Class cControl_PlatinumPro
     ''' </summary>
     Protected Overridable Sub ReadFanCapacity()
 
-        Dim objTableFanPercent As PlatinumPro.FanAirCapacity = New PlatinumPro.FanAirCapacity
+        Dim objTableFanPercent As Ralsator.FanAirCapacity = New Ralsator.FanAirCapacity
         Dim boolRes As Boolean = True
 
         objTableFanPercent.InitializeTable(m_objTablesConfigurator)
@@ -123,6 +125,7 @@ Partial Public Class cControl_PlatinumPro
         Dim objTable As PlatinumPro.Sys_StaticPressure = New PlatinumPro.Sys_StaticPressure
 
         objTable.InitializeTable(m_objTablesConfigurator)
+        GetCommandSize(objTable)
         ' On a failed read SideVentSelection keeps its previous value.
         If objTable.ReadData(m_intControllerNumber) Then
             objTable.CopyData(DataDirection.FromTableToMemory)
@@ -192,7 +195,7 @@ Partial Public Class cControl_PlatinumPro
     Public Overrides Sub InitTablePreferencesBasicData()
         m_objTablesConfigurator.IsBigEndian = _IsBigEndian
         m_objTablesConfigurator.IsWriteOffLineMode = _IsWriteOffLineMode
-        m_objTablesConfigurator.controllerid = m_intControllerNumber
+        m_objTablesConfigurator.DeviceID = m_intControllerNumber
         m_objTablesConfigurator.platinumtype = m_enumControllerType
         m_objTablesConfigurator.MemoryVersion = m_intControllerMemoryVersion
 

@@ -205,7 +205,7 @@ Partial Public Class cControl_PlatinumPro
                 If modGlobals.TableObj.GetType().Name.Contains("New") Then
                     _TableRelatedObjectList.Add(New PlatinumPro.Sys_NewFeedInventory())
                 Else
-                    _TableRelatedObjectList.Add(New PlatinumPro.ActiveSilo())
+                    _TableRelatedObjectList.Add(New Ralsator.ActiveSilo())
                 End If
 
             Case "Relay Current Setting"
@@ -224,7 +224,7 @@ Partial Public Class cControl_PlatinumPro
                 RequestedTableKey = ""
                 ' Only controllers at memory version 3 or lower get the alarm setting table added.
                 If m_intControllerMemoryVersion <= 3 Then
-                    _TableRelatedObjectList.Add(New PlatinumPro.Sys_Alarm_Setting())
+                    _TableRelatedObjectList.Add(New Ralsator.Sys_Alarm_Setting())
                 End If
 
             Case "Growth Day And Flock"

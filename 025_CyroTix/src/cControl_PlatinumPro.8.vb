@@ -89,7 +89,7 @@ Partial Public Class cControl_PlatinumPro
                 ' These two types use their own menu file, filtered by version and vent mode; all
                 ' others use the base menu and then prune it.
                 If m_enumControllerType = ControllerType.Platinum_Plus_PLCB_60 Or m_enumControllerType = ControllerType.Platinum_Plus_Pro_FI_Single Then
-                    Me.m_objControllerMenus = New SolnoLio.clsControllerMenu(modConsts.LanguageFolder & "PP_PIGS_PRO_MENU.CSV")
+                    Me.m_objControllerMenus = New SolnoLio.clsControllerMenu(DalnoMex.modConsts.LanguageFolder & "PP_PIGS_PRO_MENU.CSV")
                     Success = Me.m_objControllerMenus.BuildMenu(m_enumControllerType, {m_intControllerVerMajor, m_intControllerVerMinor, m_intControllerVerRevision}, m_objProgramConfigData.VentMode.ToString)
                 Else
                     Success = MyBase.BuildMenu()
@@ -310,7 +310,7 @@ Partial Public Class cControl_PlatinumPro
             Case "Table Of Events"
                 _TableObj = New EventHistoryPropertyTable
             Case "History View"
-                _TableObj = New PlatinumPro.HistoryViewHistoryPropertyTable
+                _TableObj = New Controller_406_Tables.HistoryViewHistoryPropertyTable
             Case "Power Consumption"
                 _TableObj = New PlatinumPro.DailyHistoryPropertyTable
             ' Power Consumption and any unlisted key both use the daily history table.
@@ -319,7 +319,7 @@ Partial Public Class cControl_PlatinumPro
         End Select
         ' Every table created above must derive from HistoryPropertyBaseTable, or this cast
         ' throws.
-        CType(_TableObj, SolnoLio.HistoryPropertyBaseTable).Log = m_boolLogReadHistory
+        CType(_TableObj, SolnoLio.HistoryPropertyBaseTable).LogReadHistory = m_boolLogReadHistory
         InitializeRequestedTableObject(_TableObj, m_strRequestedTableMultiLanguageName)
     End Sub
 

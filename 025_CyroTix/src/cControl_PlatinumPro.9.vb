@@ -378,7 +378,7 @@ Partial Public Class cControl_PlatinumPro
                                 ' The light tables are matched by type, not by name, so a derived
                                 ' class matches too. Every light variant shares the Light set
                                 ' point table.
-                                If TypeOf TableObj Is LightForFeedDays Or TypeOf TableObj Is LightForNoFeedDays Then
+                                If TypeOf TableObj Is Controller_406_Tables.LightForFeedDays Or TypeOf TableObj Is Controller_406_Tables.LightForNoFeedDays Then
                                     'LightForNoFeedDays/LightForFeedDays:
                                     SetTableObj = m_objTablesFactory.CreateTable("SET POINT", "Light")
                                 Else
@@ -524,7 +524,7 @@ Partial Public Class cControl_PlatinumPro
         If CheckTableObjName(TableObj, "FeedInventory", Nothing) Then
             'FeedInventory:
             SetTableObj = m_objTablesFactory.CreateTable("SET POINT", "FeedInventory")
-            _TableRelatedObjectList.Add(New PlatinumPro.FeedQuantityUpdate)
+            _TableRelatedObjectList.Add(New Ralsator.FeedQuantityUpdate)
         Else
             If CheckTableObjName(TableObj, "AlarmSetting", Nothing) Then
                 'AlarmSetting:

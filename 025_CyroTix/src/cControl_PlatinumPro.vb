@@ -361,6 +361,17 @@ Partial Public Class cControl_PlatinumPro
             m_objStatusBar = New PlatinumPro.StatusBar()
         End If
 
+        ' The main screen table takes the preferences and its size, and is read block by block.
+        InitMainScreenTableData()
+        GetCommandSize(m_objMain_Screen)
+        m_objMain_Screen.InitializeTable(m_objTablesConfigurator)
+        GetCommandSize(m_objMain_Screen)
+        m_listObjDataBlocksAttribute.Clear()
+        For intOffset As Integer = 0 To m_objMain_Screen.TableSize - 1 Step modGlobals.config_set.comm_set.ProtocolBlockSize
+            m_listObjDataBlocksAttribute.Add(New CommunicationBlockAttribute With {.BlockNumber = m_listObjDataBlocksAttribute.Count, .BlockOffset = intOffset,
+                                                                                   .BlockSize = Math.Min(modGlobals.config_set.comm_set.ProtocolBlockSize, m_objMain_Screen.TableSize - intOffset)})
+        Next
+
     End Sub
 
     Public Overrides Function ReadAndDisplayMainScreenData() As DalnoMex.MainScreenTableReadProcessStates

@@ -163,8 +163,8 @@ Partial Public Class cControl_PlatinumPro
 
     Private Sub SetSystemParametersRelaytedTableForPRE()
         Me._TableRelatedObjectList.AddRange(New Object() {
-                                        New PlatinumPro.ActiveSilo,
-                                        New PlatinumPro.FeedQuantityUpdate,
+                                        New Ralsator.ActiveSilo,
+                                        New Ralsator.FeedQuantityUpdate,
                                         New PlatinumPro.Sys_TemperatureCurve,
                                         New PlatinumPro.Sys_RadiantHeaters,
                                         New PlatinumPro.Sys_VentilationLevels,
@@ -177,7 +177,7 @@ Partial Public Class cControl_PlatinumPro
                                         New PlatinumPro.Sys_ByWeightMinMaxLevel,
                                         New PlatinumPro.Sys_Light,
                                         New PlatinumPro.Sys_EmergencySet,
-                                        New PlatinumPro.Sys_Alarm_Setting,
+                                        New Ralsator.Sys_Alarm_Setting,
                                         New PlatinumPro.Sys_MinimumVentTimer,
                                         New PlatinumPro.Sys_CO2,
                                         New PlatinumPro.Sys_WaterAndFeed,
@@ -261,8 +261,8 @@ Partial Public Class cControl_PlatinumPro
     Private Sub SetSystemParametersRelaytedTableForSTD()
 
         Me._TableRelatedObjectList.AddRange(New Object() {
-                                        New PlatinumPro.ActiveSilo,
-                                        New PlatinumPro.FeedQuantityUpdate,
+                                        New Ralsator.ActiveSilo,
+                                        New Ralsator.FeedQuantityUpdate,
                                         New PlatinumPro.Sys_NewFeedInventory,
                                         New PlatinumPro.Sys_TemperatureCurve,
                                         New PlatinumPro.Sys_StaticPressure,
@@ -274,7 +274,7 @@ Partial Public Class cControl_PlatinumPro
                                         New PlatinumPro.Sys_WaterAndFeed,
                                         New PlatinumPro.Sys_NewFeedInventory,
                                         New PlatinumPro.Sys_EmergencySet,
-                                        New PlatinumPro.Sys_Alarm_Setting,
+                                        New Ralsator.Sys_Alarm_Setting,
                                         New PlatinumPro.Sys_STDFoggers,
                                         New PlatinumPro.Sys_STDVar_Speed,
                                         New PlatinumPro.Sys_Humidity_STD})

@@ -188,7 +188,7 @@ Public Class cControl_RSC2
         Dim ret As Boolean
         ' The reload flag is passed to the read and then cleared whether or not the read
         ' succeeded. A protocol reload is therefore requested on one read only.
-        ret = m_objMainScreen.ReadMainScreen(m_intControllerNumber, modGlobals.config_set.comm_set.ReloadProtocolConfig)
+        ret = m_objMainScreen.ReadMainScreen(CByte(m_intControllerNumber), modGlobals.config_set.comm_set.ReloadProtocolConfig)
         If Not ret Then
             returnStatus = False
         End If
@@ -658,13 +658,14 @@ Public Class cControl_RSC2
     End Function
 
     ''' <summary>
-    ''' The settings tables: those of the Control menu that stand for the controller as it is (the
-    ''' curves and references follow its curve mode; the curve tables of auto mode open none).
+    ''' The settings tables: the Control menu's flock and system tables (and the breeder's weighting
+    ''' time). The curves and references follow the curve mode; Active Range and Range Mode have no
+    ''' table size in RSC2 Tables.
     ''' </summary>
     Public Overrides Sub DownloadControllerSettings_CreateTablesList(ByRef Tables() As SolnoLio.cTable)
         Dim listTables As New List(Of SolnoLio.cTable)
         Dim objShown As Object = TableObj
-        For Each strKey As String In {"Flock", "System", "System Parameter", "Weighting Time", "Active Range", "Range Mode"}
+        For Each strKey As String In {"Flock", "System", "System Parameter", "Weighting Time"}
             TableObj = Nothing
             Me.ControlMenuTables(strKey)
             If TableObj IsNot Nothing Then

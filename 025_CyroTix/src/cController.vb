@@ -296,6 +296,44 @@ Public Class cController
         Return False
     End Function
 
+    ''' <summary>
+    ''' The house's history folder: its history database, and its Excel files in EXCEL_Files.
+    ''' </summary>
+    Public ReadOnly Property HistoryFolder() As String
+        Get
+            Return IO.Path.Combine(modConsts.HistoryFolder, modGlobals.config_set.global_set.Item(modGlobals.config_set.comm_set.conn_type), "House" & m_intControllerNumber)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Reads into a history table the records its controller holds past those saved in the house's
+    ''' history database: the index table of its key tells how many there are, then block by block,
+    ''' each block's records added on a task that saves the table at the end. A table that is no
+    ''' history table keeps the records it has.
+    ''' </summary>
+    Public Overridable Function ReadHistoryTable(ByVal Table As Object) As Boolean
+        Dim objHistory As SolnoLio.cHistoryTable = TryCast(Table, SolnoLio.cHistoryTable)
+        If objHistory Is Nothing Then Return True
+        If m_objHistoryDBManager Is Nothing Then m_objHistoryDBManager = New clsHistoryDBManager(HistoryFolder, modGlobals.config_set.global_set.Item(modGlobals.config_set.comm_set.conn_type), ControllerInfo)
+        m_objHistoryDBManager.LoadHistoryDB(objHistory)
+        objHistory.SaveHistoryTableDatabaseFunction = AddressOf m_objHistoryDBManager.SaveHistoryDB
+        Dim objIndex As SolnoLio.cTable = Nothing
+        SetReferenceToHistoryDBPropertyCommand(objIndex, objHistory.TableName)
+        If objIndex Is Nothing OrElse Not objIndex.ReadData(CByte(m_intControllerNumber), CUShort(0)) Then Return False
+        objIndex.CopyData(DataDirection.Receive)
+        objHistory.CurrentControllerTableIndex = CType(objIndex, Object).CurrentControllerTableIndex
+        objHistory.StartReadProcess()
+        Dim objSaving As Task = Task.Factory.StartNew(AddressOf objHistory.DequeueData)
+        Dim boolRead As Boolean = True
+        Do Until objHistory.DoneReadProcess()
+            boolRead = objHistory.ReadData(CByte(m_intControllerNumber), 0, CUShort(0))
+            If Not boolRead Then Exit Do
+            objHistory.ProcessReceivedBlockOfData()
+        Loop
+        objSaving.Wait()
+        Return boolRead
+    End Function
+
     Protected Sub SetAvailableTablesForCollect()
         m_listAvailableTablesForCollect.Clear()
         For Each objTable As Object In GetCollectHistoryTablesList()

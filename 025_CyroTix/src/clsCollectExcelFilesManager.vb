@@ -52,14 +52,15 @@ Public Class clsCollectExcelFilesManager
     End Property
 
     ''' <summary>
-    ''' A collect of one house: the records of its history tables chosen in HouseSet (read into each
-    ''' table's TableDB by the controller) go to its Excel file. With no table chosen nothing is saved.
+    ''' A collect of one house: the records of its history tables chosen in HouseSet (the controller
+    ''' reads them into each table's TableDB) go to its Excel file. With no table chosen nothing is saved.
     ''' </summary>
     Public Sub CollectHouse(ByVal Controller As cController, ByVal HouseSet As HouseCollectSet, ByVal EXCELFileFullName As String)
         Dim dsCollect As New DataSet
         For Each objTable As Object In Controller.GetCollectHistoryTablesList()
             Dim strTableName As String = CStr(objTable.TableName)
             If HouseSet.SelectedTables.Exists(Function(t) t.SelectedForCollect AndAlso t.TableName = strTableName) Then
+                If Not Controller.ReadHistoryTable(objTable) Then WriteErrorToFile("clsCollectExcelFilesManager", "CollectHouse", CByte(Controller.ControlNumber), , "Failed to read " & strTableName)
                 Dim dtRecords As DataTable = CType(objTable.TableDB, DataTable).Copy
                 dtRecords.TableName = strTableName
                 dsCollect.Tables.Add(dtRecords)

@@ -25,9 +25,15 @@ Public Class clsHistoryDBManager
         IO.Directory.CreateDirectory(m_strFolder)
         Dim objDB As New cVelvonoDB(m_strFolder, m_strFileName)
         If Not IO.File.Exists(IO.Path.Combine(m_strFolder, m_strFileName)) Then objDB.CreateDBFile()
-        If Not objDB.FindTable(GENERAL_INFO_TABLE) Then objDB.CreateTable(GENERAL_INFO_TABLE, GENERAL_INFO_COLUMNS)
+        If Not objDB.FindTable(GENERAL_INFO_TABLE) Then CreateGeneralInfo(objDB)
         Return objDB
     End Function
+
+    Private Shared Sub CreateGeneralInfo(ByVal DB As cVelvonoDB)
+        DB.OpenConnection()
+        DB.CreateTable(GENERAL_INFO_TABLE, GENERAL_INFO_COLUMNS)
+        DB.CloseConnection()
+    End Sub
 
     ''' <summary>
     ''' The records saved for a history table go back into its TableDB, so its read goes on from the
@@ -62,7 +68,7 @@ Public Class clsHistoryDBManager
             If dtInfo IsNot Nothing AndAlso dtInfo.Rows.Count > 0 Then listTables.AddRange(CStr(dtInfo.Rows(0)("TablesNames")).Split({","c}, StringSplitOptions.RemoveEmptyEntries))
             If Not listTables.Contains(Table.TableName) Then listTables.Add(Table.TableName)
             objDB.DeleteTable(GENERAL_INFO_TABLE)
-            objDB.CreateTable(GENERAL_INFO_TABLE, GENERAL_INFO_COLUMNS)
+            CreateGeneralInfo(objDB)
             objDB.InsertIntoDB(GENERAL_INFO_TABLE, m_strFarmName, m_objHouse.ControllerID.ToString, m_objHouse.ControllerType, m_objHouse.ControllerName, m_objHouse.ControllerVersionMajor.ToString, m_objHouse.ControllerVersionMinor.ToString, m_objHouse.ControllerVersionRevision.ToString, "", "", Now.ToString("s"), "", "", "", String.Join(",", listTables))
         End SyncLock
     End Sub

@@ -78,7 +78,7 @@ Public Class clsOfflineManager
             Try
                 m_strTemplateFileName = CType(NetworkTemplate.Mixed, NetworkTemplate).ToString & "NetworkTemplate.xml"
                 CreateTemplateFile()
-                For Each tType As Byte In [Enum].GetValues(GetType(ControllerType))
+                For Each tType As Short In [Enum].GetValues(GetType(ControllerType))
                     Dim CT As ControllerType = tType
                     ' The enum member with value 0 gets no template file.
                     If CT <> 0 Then

@@ -22,7 +22,7 @@ Partial Class frmMain
     ''' The farm's save/load settings with the house in them, one choice per settings table (a table
     ''' new to the house is chosen).
     ''' </summary>
-    Private Function HouseSaveLoadSet(ByVal Controller As cController) As SitesSaveAndLoad_Settings
+    Friend Function HouseSaveLoadSet(ByVal Controller As cController) As SitesSaveAndLoad_Settings
         Dim objSet As SitesSaveAndLoad_Settings = config_set.save_load_set.Item(config_set.comm_set.conn_type)
         objSet.AddHouseToSite(CurrentFarm, Controller.ControllerInfo)
         Dim tables() As SolnoLio.cTable = Nothing
@@ -96,7 +96,7 @@ Partial Class frmMain
         For Each objTable As Object In objController.GetCollectHistoryTablesList()
             objSet.SelectedTables.Add(New CollectTablesDefinition With {.TableName = CStr(objTable.TableName), .SelectedForCollect = True})
         Next
-        Dim strFolder As String = IO.Path.Combine(modConsts.HistoryFolder, CurrentFarm, Language("COMMON_house") & objController.ControlNumber, "EXCEL_Files")
+        Dim strFolder As String = IO.Path.Combine(objController.HistoryFolder, "EXCEL_Files")
         IO.Directory.CreateDirectory(strFolder)
         If m_objCollectManager Is Nothing Then
             m_objCollectManager = New clsCollectExcelFilesManager(objController.ControlNumber)
@@ -104,7 +104,7 @@ Partial Class frmMain
         End If
         DisplayUserMessage(Language("COMMON_Collect_Started"), objController.ControlNumber, True, True, True)
         Try
-            m_objCollectManager.CollectHouse(objController, objSet, IO.Path.Combine(strFolder, Language("COMMON_house") & objController.ControlNumber & ".xlsx"))
+            m_objCollectManager.CollectHouse(objController, objSet, IO.Path.Combine(strFolder, "House" & objController.ControlNumber & ".xlsx"))
         Catch ex As Exception
             Utilities.WriteErrorToFile("frmMain", "btnCollect_Click", CByte(objController.ControlNumber), , ex.ToString)
             CollectComplete(ex.Message)

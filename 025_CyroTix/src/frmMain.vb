@@ -148,6 +148,7 @@ Public Class frmMain
         Dim listGridEvents As New List(Of TableGridEventsHandlerDefinition)
         mySite.current_node.Value.SetReferenceToRequestedControllerTable(MenuName, TableKey, TableName, listGridEvents)
         ShowTable(TableName)
+        mySite.current_node.Value.KeepTableForOffline(TableObj)
     End Sub
 
     Private m_objTableGrid As datagridTable
@@ -170,7 +171,9 @@ Public Class frmMain
         dgvTable.DataSource = dtTable
         dgvTable.ColumnHeadersVisible = TableObj.ShowColumnsHeader
         m_objTableDisplay = New datagridDisplay
-        m_objTableDisplay.Initialize(dgvTable)
+        Dim objFormat As New datagridFormat
+        objFormat.Initialize(dtTable)
+        m_objTableDisplay.Initialize(dgvTable, lblTable, objFormat, lblTable.Font)
         TableObj.PrepareGridForDisplay(m_objTableDisplay)
     End Sub
 

@@ -79,6 +79,7 @@ Public Module modScan
             End If
             objController.StartConfigurationLoadProcess()
             objController.GetControllerSignature(False, True)
+            If TypeOf objController Is BasePlatinumController Then CType(objController, BasePlatinumController).LoadConfiguration()
             intFound += 1
             RaiseEvent HouseFound(objController)
         Next

@@ -11,13 +11,13 @@ Public Class CyroTixHouseTests
     ''' An RSC2 broiler main screen: alarm off, 12:00, day 21, scale 1 average 2.150 kg, reference
     ''' 2.200, 40 weighings, SD 0.120, uniformity 85, gain 0.060, CV 8, last 2.180; curve Cobb 500.
     ''' </summary>
-    Private Shared ReadOnly MAIN_SCREEN As String = "00" & "D002" & "1500" & "00" & "6608" & "9808" & "2800" & "7800" & "5500" & "3C00" & "0800" & "8408" & "00" & New String("0"c, 32) & "010000"
+    Friend Shared ReadOnly MAIN_SCREEN As String = "00" & "D002" & "1500" & "00" & "6608" & "9808" & "2800" & "7800" & "5500" & "3C00" & "0800" & "8408" & "00" & New String("0"c, 32) & "010000"
 
     ''' <summary>
     ''' Starts the program's globals over folders of their own, points the farm at a stand-in playing
     ''' an RSC2 broiler as house Number, connects and scans that house.
     ''' </summary>
-    Private Shared Function ScanRSC2House(ByVal Number As Integer, ParamArray Tables() As String) As Integer
+    Friend Shared Function ScanRSC2House(ByVal Number As Integer, ParamArray Tables() As String) As Integer
         Dim strRoot As String = Path.Combine(Path.GetTempPath(), "CyroTixHouse" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
         DalnoMex.modConsts.SettingFolder = strRoot & "Setting" & Path.DirectorySeparatorChar
         DalnoMex.modConsts.DBFolder = strRoot & "DB" & Path.DirectorySeparatorChar

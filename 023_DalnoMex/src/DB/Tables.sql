@@ -9,3 +9,7 @@ CREATE TABLE [28_010000] (table_name TEXT(255));
 CREATE TABLE [30_010000] (table_name TEXT(255));
 CREATE TABLE [31_010000] (table_name TEXT(255));
 CREATE TABLE [61_010000] (table_name TEXT(255));
+-- The tables of a controller type uploaded to the sensors database (frmSensorsDBSetting), none for the RSC2 scales.
+CREATE TABLE [RSC2B_SensorsTable] (table_name TEXT(255), UploadTable BIT, TableOrder INTEGER, TableSensorNames TEXT(255));
+CREATE TABLE [RSC2BRE_SensorsTable] (table_name TEXT(255), UploadTable BIT, TableOrder INTEGER, TableSensorNames TEXT(255));
+CREATE TABLE [RSC2T_SensorsTable] (table_name TEXT(255), UploadTable BIT, TableOrder INTEGER, TableSensorNames TEXT(255));

@@ -1,0 +1,120 @@
+Imports CyroTix
+Imports Communication
+
+''' <summary>
+''' A connected Platinum house: the scan finds it on the controller stand-in, asks and checks its
+''' password, loads its configuration, shows its main screen, and a table sent with Set changes it.
+''' </summary>
+Public Class PlatinumHouseTests
+
+    ''' <summary>
+    ''' The controller's commands list: count, then command, version and size of each.
+    ''' </summary>
+    Private Const COMMANDS As String = "0E00" & "9000052C01" & "6900011800" & "5C00010400" & "04000" & "10C00" & "1200010E00" & "EC00012C01" & "E600018201" & "E70001C200" & "E80001C200" &
+                                       "E900010202" & "EA00010202" & "7900012C01" & "1D00016001" & "4200057800"
+    ''' <summary>
+    ''' Main screen (version 1): no alarm, day 21, average temperature 23.5.
+    ''' </summary>
+    Private Shared ReadOnly MAIN_SCREEN As String = New String("0"c, 60) & "1500" & New String("0"c, 20) & "2E09"
+    ''' <summary>
+    ''' Temperature curve (version 1): the leading record, then day 1 at 25, heat 23, cool 28, alarms 20 and 32.
+    ''' </summary>
+    Private Shared ReadOnly CURVE As String = New String("0"c, 44) & "0100" & "0000C841" & "0000B841" & "0000E041" & "0000A041" & "00000042"
+
+    ''' <summary>
+    ''' Starts the program's globals over folders of their own, points the farm at a stand-in playing a
+    ''' Platinum house as number Number with master password Password, connects and scans that house.
+    ''' </summary>
+    Private Shared Function ScanPlatinumHouse(ByVal Number As Integer, ByVal Password As Short, ParamArray Tables() As String) As Integer
+        Dim strRoot As String = Path.Combine(Path.GetTempPath(), "PlatinumHouse" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
+        DalnoMex.modConsts.SettingFolder = strRoot & "Setting" & Path.DirectorySeparatorChar
+        DalnoMex.modConsts.DBFolder = strRoot & "DB" & Path.DirectorySeparatorChar
+        DalnoMex.modConsts.LanguageFolder = strRoot & "LanguageFiles" & Path.DirectorySeparatorChar
+        DalnoMex.modConsts.LogsFolder = strRoot & "Logs" & Path.DirectorySeparatorChar
+        modGlobals.InitGlobals()
+        modGlobals.mySite.Clear()
+        Dim strSettings As String = Path.GetTempFileName()
+        File.WriteAllLines(strSettings, {String.Format("controller {0} 23 5 11 little", Number), String.Format("table {0} 250 {1}", Number, COMMANDS),
+                                         String.Format("table {0} 18 {1:X2}{2:X2}", Number, Password And &HFF, Password >> 8),
+                                         String.Format("table {0} 230 02070100080000010200080000", Number),
+                                         String.Format("table {0} 121 {1}", Number, MAIN_SCREEN)}.Concat(Tables.Select(Function(t) String.Format("table {0} {1}", Number, t))))
+        Controller.Program.LoadSettings(strSettings)
+        config_set.comm_set.conn_type = TransportersType.IPType
+        config_set.comm_set.IPPort = CType(Controller.Program.StartListening(0).LocalEndpoint, Net.IPEndPoint).Port
+        Assert.True(modScan.ConnectToFarm())
+        Return modScan.ScanHouses(Number, Number)
+    End Function
+
+    <Fact>
+    Public Sub TheScanMakesAPlatinumHouseWhoseMainScreenShowsTheControllersValues()
+        Dim objMain As New frmMain
+        Try
+            Assert.Equal(1, ScanPlatinumHouse(31, 0))
+            Dim objHouse As cController = mySite.current_node.Value
+            Assert.Equal("cControl_PlatinumPro", objHouse.GetType.Name)
+            Assert.Equal(11, CType(objHouse, BasePlatinumController).CtrlMemoryVersion)
+            Assert.NotNull(objHouse.ControllerMenus)
+            ' The main screen comes in protocol blocks, one per call.
+            Dim enumState As DalnoMex.MainScreenTableReadProcessStates = objHouse.ReadAndDisplayMainScreenData()
+            If enumState = DalnoMex.MainScreenTableReadProcessStates.READING Then enumState = objHouse.ReadAndDisplayMainScreenData()
+            Assert.Equal(DalnoMex.MainScreenTableReadProcessStates.DataDisplayed, enumState)
+            Dim objValues As DalnoMex.clsMainScreenParametersManager = objHouse.MainScreenParametersManager
+            Assert.Equal("21", CStr(objValues.GetItemValueByKey(DalnoMex.MainScreenParametersKeys.Growth_Day)))
+            Assert.Equal("23.5", CStr(objValues.GetItemValueByKey(DalnoMex.MainScreenParametersKeys.AVERAGE_TEMP)))
+        Finally
+            modScan.Disconnect()
+            objMain.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheHousePasswordIsAskedAndOnlyTheControllersOneOpensIt()
+        Dim objMain As New frmMain
+        Try
+            Assert.Equal(1, ScanPlatinumHouse(32, 0))
+            Dim objHouse As cController = mySite.current_node.Value
+            ' The controller now holds a master password: the house asks for it.
+            Dim strSettings As String = Path.GetTempFileName()
+            File.WriteAllLines(strSettings, {"table 32 18 D204"})
+            Controller.Program.LoadSettings(strSettings)
+            objHouse.CheckPassword()
+            Assert.True(objHouse.AskUserForPWD)
+            objHouse.MainPassword = 0
+            Using frmPassword As New frmLoginPassword
+                frmPassword.controller_to_load = 32
+                frmPassword.Show()
+                Assert.Equal(1234, objHouse(GenericAccess_GFM.ACCESS_LEVEL_USER))
+                frmPassword.txtPassword.Text = "1234"
+                frmPassword.btnOK.PerformClick()
+            End Using
+            Assert.Equal(1234, objHouse.MainPassword)
+            Assert.False(mySite.Password_Cancel)
+        Finally
+            modScan.Disconnect()
+            objMain.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ATemperatureCurveOpenedFromTheMenuAndSentWithSetChangesTheController()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            Assert.Equal(1, ScanPlatinumHouse(33, 0, "29 " & CURVE))
+            objMain.lstHouses.SelectedIndex = 0
+            Dim objCurve As System.Windows.Forms.ToolStripMenuItem = objMain.mnuController.Items.Cast(Of System.Windows.Forms.ToolStripMenuItem).Single(Function(m) m.Text = "CONTROL").DropDownItems.Cast(Of System.Windows.Forms.ToolStripMenuItem).Single(Function(m) m.Text = "Temperature Curve")
+            objCurve.PerformClick()
+            Assert.Equal("25.0", CStr(objMain.dgvTable.Rows(0).Cells(1).Value))
+            objMain.dgvTable.Rows(0).Cells(1).Value = "26"
+            objMain.btnSet.PerformClick()
+
+            ' Opened again, the table is read from the controller anew.
+            objCurve.PerformClick()
+            Assert.Equal("26.0", CStr(objMain.dgvTable.Rows(0).Cells(1).Value))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+End Class
