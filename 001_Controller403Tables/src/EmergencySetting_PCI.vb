@@ -1,5 +1,3 @@
-Imports DalnoMex
-Imports DalnoMex.Utilities
 
 ''' <summary>
 ''' Emergency backup of the relays on the PCI emergency card (command 60): one row per relay, ten

@@ -1,5 +1,3 @@
-Imports DalnoMex
-Imports DalnoMex.Utilities
 
 ''' <summary>
 ''' Live light status (command 130): the signal light, light spike and natural light flags, then per

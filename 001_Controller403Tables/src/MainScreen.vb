@@ -1,5 +1,3 @@
-Imports DalnoMex
-Imports DalnoMex.Utilities
 
 ''' <summary>
 ''' Main status table of the 4.03 controllers (command 121): alarms, vent state, lights, curtains,

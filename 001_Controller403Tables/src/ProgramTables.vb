@@ -1,5 +1,3 @@
-Imports DalnoMex
-Imports DalnoMex.Utilities
 
 ''' <summary>
 ''' Day/time program grids whose relay columns are check boxes (water and feed, light): columns 0

@@ -1,5 +1,3 @@
-Imports DalnoMex
-Imports DalnoMex.Utilities
 
 
 ''' <summary>

@@ -1,5 +1,3 @@
-Imports DalnoMex
-Imports DalnoMex.Utilities
 
 ''' <summary>
 ''' Minimum ventilation level by bird weight (command &amp;H9B): warm and cold set points, air change per

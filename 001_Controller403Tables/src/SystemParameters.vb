@@ -1,4 +1,3 @@
-Imports DalnoMex
 
 ''' <summary>
 ''' System parameters of the 4.03 controllers: one grid over the system sub-tables (the Sys_*

@@ -1,5 +1,3 @@
-Imports DalnoMex
-Imports DalnoMex.Utilities
 
 ''' <summary>
 ''' One-column grid helpers of the 4.03 system sub-tables: a label (the struct field's language key)

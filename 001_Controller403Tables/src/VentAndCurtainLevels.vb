@@ -1,5 +1,3 @@
-Imports DalnoMex
-Imports DalnoMex.Utilities
 
 ''' <summary>
 ''' Vent and curtain positions per ventilation level (command 55): one column per vent device

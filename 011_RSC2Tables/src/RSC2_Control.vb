@@ -1,6 +1,3 @@
-Imports System.Windows.Forms
-Imports DalnoMex
-Imports SolnoLio
 
 ''' <summary>
 ''' Flock table of the broiler model, command ID 21: the growth day in column 1 of its one row.

@@ -1,5 +1,3 @@
-Imports SolnoLio
-Imports DalnoMex
 
 ''' <summary>
 ''' Calibration offsets of the temperature sensors. Calib(1) to Calib(6) belong to sensors 1 to 6

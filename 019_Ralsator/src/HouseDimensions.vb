@@ -1,4 +1,3 @@
-Imports DalnoMex
 
 ''' <summary>
 ''' House dimensions (installation), in the order of DalnoMex.HouseDimention: center height,

@@ -1,4 +1,3 @@
-Imports DalnoMex
 
 ''' <summary>
 ''' The two reference weights of the sexed bird scale (command 79), shown and edited by

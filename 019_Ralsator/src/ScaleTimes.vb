@@ -1,4 +1,3 @@
-Imports DalnoMex
 
 ''' <summary>
 ''' Scale weighing begin and end times (command 136), read and sent together with the bird scale
