@@ -345,7 +345,7 @@ Public Class MessageAssembly
 
     Public Function ReadMessage(ByRef conv_buf() As Byte, _
                                 ByVal ControllerID As Byte, _
-                                ByVal MessageCommand As Byte, _
+                                ByVal MessageCommand As UShort, _
                                 ByVal TotalMessageSize As UInt16, _
                                 ByVal MessageOffset As UInt16, _
                                 ByVal MessageVersion As Byte, _
@@ -466,7 +466,7 @@ Public Class MessageAssembly
     ' NEW DB update
     Public Function ReadHistoryMessage(ByRef conv_buf() As Byte, _
                             ByVal ControllerID As Byte, _
-                            ByVal MessageCommand As Byte, _
+                            ByVal MessageCommand As UShort, _
                             ByVal MessageBlockSize As UInt16, _
                             ByVal MessageOffset As UInt16, _
                             ByVal MessageVersion As Byte, _
@@ -546,7 +546,7 @@ Public Class MessageAssembly
     ' new code
     Public Function TransmitMessage(ByRef conv_buf() As Byte, _
                                     ByVal ControllerID As Byte, _
-                                    ByVal MessageCommand As Byte, _
+                                    ByVal MessageCommand As UShort, _
                                     ByVal TotalMessageSize As UInt16, _
                                     ByVal MessageOffset As UInt16, _
                                     ByVal MessageVersion As Byte, _
@@ -637,7 +637,7 @@ Public Class MessageAssembly
 
     Public Function ReadDBMessage(ByRef conv_buf() As Byte, _
                                   ByVal ControllerID As Byte, _
-                                  ByVal MessageCommand As Byte, _
+                                  ByVal MessageCommand As UShort, _
                                   ByVal TotalRecoredsToRead As ULong, _
                                   ByVal MasterDBIndex As ULong, _
                                   ByVal MessageVersion As Byte) As Boolean

@@ -4,9 +4,9 @@ Namespace CyroTixProtocol
 
     ''' <summary>
     ''' Frame layout of the controller protocol, used by clsRNP and by whatever answers it.
-    ''' Request: Unit, Operation, MessageVersion, MessageCommand, Offset(4), Size(2), Flags,
+    ''' Request: Unit, Operation, MessageVersion, MessageCommand(2), Offset(4), Size(2), Flags,
     ''' the payload of a write, CRC16(2). Reply: Unit, UnitType (bit 7 set for a big endian
-    ''' controller), MessageVersion, MessageCommand, Answer (a ProtocolError code), the data of a
+    ''' controller), MessageVersion, MessageCommand(2), Answer (a ProtocolError code), the data of a
     ''' read answered with NackNoError, CRC16(2). Fields of more than one byte are little endian.
     ''' </summary>
     Public Class RNPFrame
@@ -31,9 +31,9 @@ Namespace CyroTixProtocol
             Operation
             MessageVersion
             MessageCommand
-            Offset
-            Size = 8
-            Flags = 10
+            Offset = 5
+            Size = 9
+            Flags = 11
         End Enum
 
         Public Enum ReplyHeader
@@ -41,25 +41,26 @@ Namespace CyroTixProtocol
             UnitType
             MessageVersion
             MessageCommand
-            Answer
+            Answer = 5
         End Enum
 
-        Public Const REQUEST_HEADER_SIZE As Integer = 11
-        Public Const REPLY_HEADER_SIZE As Integer = 5
+        Public Const REQUEST_HEADER_SIZE As Integer = 12
+        Public Const REPLY_HEADER_SIZE As Integer = 6
         Public Const CRC_SIZE As Integer = 2
         Public Const FIX_COMMAND_SIZE As Integer = 1
         Public Const ENDIAN_MASK As Byte = &H80
         Public Const UNIT_TYPE_MASK As Byte = &H7F
         Public Const FLAG_END_OF_DATA As Byte = &H1
 
-        Public Shared Function BuildRequest(ByVal Unit As Byte, ByVal Operation As Operations, ByVal MessageVersion As Byte, ByVal MessageCommand As Byte,
+        Public Shared Function BuildRequest(ByVal Unit As Byte, ByVal Operation As Operations, ByVal MessageVersion As Byte, ByVal MessageCommand As UShort,
                                             ByVal Offset As UInt32, ByVal Size As UInt16, ByVal EndOfData As Boolean, ByVal Payload() As Byte) As Byte()
             Dim intPayloadSize As Integer = If(Operation = Operations.Write, CInt(Size), 0)
             Dim frame(REQUEST_HEADER_SIZE + intPayloadSize + CRC_SIZE - 1) As Byte
             frame(RequestHeader.Unit) = Unit
             frame(RequestHeader.Operation) = Operation
             frame(RequestHeader.MessageVersion) = MessageVersion
-            frame(RequestHeader.MessageCommand) = MessageCommand
+            frame(RequestHeader.MessageCommand) = CByte(MessageCommand And &HFF)
+            frame(RequestHeader.MessageCommand + 1) = CByte(MessageCommand >> 8)
             For intIndex As Integer = 0 To 3
                 frame(RequestHeader.Offset + intIndex) = CByte((Offset >> (8 * intIndex)) And &HFFUI)
             Next
@@ -75,6 +76,13 @@ Namespace CyroTixProtocol
             Return BitConverter.ToUInt32(New Byte() {Header(RequestHeader.Offset), Header(RequestHeader.Offset + 1), Header(RequestHeader.Offset + 2), Header(RequestHeader.Offset + 3)}, 0)
         End Function
 
+        ''' <summary>
+        ''' Table commands run above 255 (the Platinum tables), so a command takes two bytes.
+        ''' </summary>
+        Public Shared Function RequestCommand(ByVal Header() As Byte) As Integer
+            Return Header(RequestHeader.MessageCommand) Or (CInt(Header(RequestHeader.MessageCommand + 1)) << 8)
+        End Function
+
         Public Shared Function RequestSize(ByVal Header() As Byte) As Integer
             Return Header(RequestHeader.Size) Or (CInt(Header(RequestHeader.Size + 1)) << 8)
         End Function
@@ -86,14 +94,15 @@ Namespace CyroTixProtocol
             Return If(Header(RequestHeader.Operation) = Operations.Write, RequestSize(Header), 0)
         End Function
 
-        Public Shared Function BuildReply(ByVal Unit As Byte, ByVal UnitType As Byte, ByVal MessageVersion As Byte, ByVal MessageCommand As Byte,
+        Public Shared Function BuildReply(ByVal Unit As Byte, ByVal UnitType As Byte, ByVal MessageVersion As Byte, ByVal MessageCommand As UShort,
                                           ByVal Answer As ProtocolError, ByVal Data() As Byte) As Byte()
             Dim intDataSize As Integer = If(Data Is Nothing, 0, Data.Length)
             Dim frame(REPLY_HEADER_SIZE + intDataSize + CRC_SIZE - 1) As Byte
             frame(ReplyHeader.Unit) = Unit
             frame(ReplyHeader.UnitType) = UnitType
             frame(ReplyHeader.MessageVersion) = MessageVersion
-            frame(ReplyHeader.MessageCommand) = MessageCommand
+            frame(ReplyHeader.MessageCommand) = CByte(MessageCommand And &HFF)
+            frame(ReplyHeader.MessageCommand + 1) = CByte(MessageCommand >> 8)
             frame(ReplyHeader.Answer) = CByte(Answer)
             If intDataSize > 0 Then Array.Copy(Data, 0, frame, REPLY_HEADER_SIZE, intDataSize)
             AppendCRC(frame, REPLY_HEADER_SIZE + intDataSize)
@@ -170,7 +179,7 @@ Namespace CyroTixProtocol
             Return True
         End Function
 
-        Public Function ReadMessage(ByRef MessageBuffer() As Byte, ByVal ControllerID As Integer, ByVal MessageCommand As Byte, ByVal MessageSize As Integer,
+        Public Function ReadMessage(ByRef MessageBuffer() As Byte, ByVal ControllerID As Integer, ByVal MessageCommand As UShort, ByVal MessageSize As Integer,
                                     ByVal MessageOffset As Integer, ByVal MessageVersion As Byte, Optional ByVal ReloadProtocolConfig As Boolean = False) As Boolean
             If Not Exchange(Nothing, MessageBuffer, ControllerID, RNPFrame.Operations.Read, MessageVersion, MessageCommand, CUInt(MessageOffset), MessageSize, False, Nothing) Then
                 Return False
@@ -179,7 +188,7 @@ Namespace CyroTixProtocol
             Return True
         End Function
 
-        Public Function TransmitMessage(ByRef MessageBuffer() As Byte, ByVal ControllerID As Integer, ByVal MessageCommand As Byte, ByVal MessageSize As Integer,
+        Public Function TransmitMessage(ByRef MessageBuffer() As Byte, ByVal ControllerID As Integer, ByVal MessageCommand As UShort, ByVal MessageSize As Integer,
                                         ByVal MessageOffset As Integer, ByVal MessageVersion As Byte, ByVal EndOfDataToSend As Boolean) As Boolean
             Return Exchange(Nothing, Nothing, ControllerID, RNPFrame.Operations.Write, MessageVersion, MessageCommand, CUInt(MessageOffset), MessageSize, EndOfDataToSend, MessageBuffer)
         End Function
@@ -187,13 +196,13 @@ Namespace CyroTixProtocol
         ''' <summary>
         ''' Reads BytesToRead bytes of history records following record MasterDBIndex.
         ''' </summary>
-        Public Function ReadDBMessage(ByRef MessageBuffer() As Byte, ByVal ControllerID As Integer, ByVal MessageCommand As Byte, ByVal BytesToRead As ULong,
+        Public Function ReadDBMessage(ByRef MessageBuffer() As Byte, ByVal ControllerID As Integer, ByVal MessageCommand As UShort, ByVal BytesToRead As ULong,
                                       ByVal MasterDBIndex As ULong, ByVal MessageVersion As Byte) As Boolean
             Return Exchange(Nothing, MessageBuffer, ControllerID, RNPFrame.Operations.ReadDB, MessageVersion, MessageCommand, CUInt(MasterDBIndex), CInt(BytesToRead), False, Nothing)
         End Function
 
         Private Function Exchange(ByRef ReplyHeader() As Byte, ByVal ReplyData() As Byte, ByVal ControllerID As Integer, ByVal Operation As RNPFrame.Operations,
-                                  ByVal MessageVersion As Byte, ByVal MessageCommand As Byte, ByVal Offset As UInt32, ByVal Size As Integer,
+                                  ByVal MessageVersion As Byte, ByVal MessageCommand As UShort, ByVal Offset As UInt32, ByVal Size As Integer,
                                   ByVal EndOfData As Boolean, ByVal Payload() As Byte) As Boolean
             SyncLock m_objSyncLock
                 Try
@@ -244,13 +253,13 @@ Namespace CyroTixProtocol
             Return m_objTransport.Receive(Data, Count)
         End Function
 
-        Private Function ReportError(ByVal ErrorCode As ProtocolError, ByVal ControllerID As Integer, ByVal MessageCommand As Byte, ByVal Description As String) As Boolean
+        Private Function ReportError(ByVal ErrorCode As ProtocolError, ByVal ControllerID As Integer, ByVal MessageCommand As UShort, ByVal Description As String) As Boolean
             m_objLogger.WriteErrorToLog("clsRNP", "Exchange", CByte(ControllerID And &HFF), MessageCommand, ErrorCode.ToString & ": " & Description, 0)
             RaiseEvent RNPError(ErrorCode)
             Return False
         End Function
 
-        Private Sub WriteInfo(ByVal ControllerID As Integer, ByVal MessageCommand As Byte, ByVal Text As String)
+        Private Sub WriteInfo(ByVal ControllerID As Integer, ByVal MessageCommand As UShort, ByVal Text As String)
             If m_boolWriteInfoToLog Then m_objLogger.WriteInfoToLog("clsRNP", "", CByte(ControllerID And &HFF), MessageCommand, Text, 0)
         End Sub
     End Class

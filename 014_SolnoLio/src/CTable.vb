@@ -618,7 +618,7 @@ Public MustInherit Class cTable : Inherits cUnits
     Public Function ReadMainScreen(ByVal BlockSize As Integer, ByVal BlockOffset As Integer) As Communication.ProtocolError
         If conv_buf Is Nothing OrElse conv_buf.Length <= m_intTotalTableDataSize Then ReDim conv_buf(m_intTotalTableDataSize)
         Dim byteArrayBlock(BlockSize) As Byte
-        If Not Me.m_objCommunicationMessageAssembly.ReadMessage(byteArrayBlock, CByte(m_intControllerID), CByte(m_intTableCommandID), CUShort(BlockSize), CUShort(BlockOffset), CByte(m_enumTableVersion)) Then
+        If Not Me.m_objCommunicationMessageAssembly.ReadMessage(byteArrayBlock, CByte(m_intControllerID), m_intTableCommandID, CUShort(BlockSize), CUShort(BlockOffset), CByte(m_enumTableVersion)) Then
             Return Communication.ProtocolError.NackTimeout
         End If
         Array.Copy(byteArrayBlock, 1, conv_buf, BlockOffset + 1, BlockSize)

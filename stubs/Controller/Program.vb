@@ -72,9 +72,9 @@ Public Module Program
                 Case "controller"
                     AddController(fields.Skip(1).ToArray)
                 Case "table"
-                    m_dicControllers(CByte(fields(1))).LoadTable(CByte(fields(2)), HexToBytes(fields.Skip(3)))
+                    m_dicControllers(CByte(fields(1))).LoadTable(CInt(fields(2)), HexToBytes(fields.Skip(3)))
                 Case "history"
-                    m_dicControllers(CByte(fields(1))).LoadHistory(CByte(fields(2)), CInt(fields(3)), HexToBytes(fields.Skip(4)))
+                    m_dicControllers(CByte(fields(1))).LoadHistory(CInt(fields(2)), CInt(fields(3)), HexToBytes(fields.Skip(4)))
             End Select
         Next
     End Sub

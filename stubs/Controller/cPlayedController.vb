@@ -7,15 +7,15 @@ Public Class cPlayedController
     Public ProtocolVersion As Byte
     Public MemoryVersion As Byte
     Public BigEndian As Boolean
-    Private m_dicTables As New Dictionary(Of Byte, Byte())
-    Private m_dicHistory As New Dictionary(Of Byte, Byte())
-    Private m_dicRecordSize As New Dictionary(Of Byte, Integer)
+    Private m_dicTables As New Dictionary(Of Integer, Byte())
+    Private m_dicHistory As New Dictionary(Of Integer, Byte())
+    Private m_dicRecordSize As New Dictionary(Of Integer, Integer)
 
-    Public Sub LoadTable(ByVal Command As Byte, ByVal Data() As Byte)
+    Public Sub LoadTable(ByVal Command As Integer, ByVal Data() As Byte)
         m_dicTables(Command) = Data
     End Sub
 
-    Public Sub LoadHistory(ByVal Command As Byte, ByVal RecordSize As Integer, ByVal Records() As Byte)
+    Public Sub LoadHistory(ByVal Command As Integer, ByVal RecordSize As Integer, ByVal Records() As Byte)
         m_dicRecordSize(Command) = RecordSize
         m_dicHistory(Command) = Records
     End Sub
@@ -25,7 +25,7 @@ Public Class cPlayedController
     ''' </summary>
     Public Function Answer(ByVal Frame() As Byte, ByVal PayloadSize As Integer) As Byte()
         Dim byteVersion As Byte = Frame(RNPFrame.RequestHeader.MessageVersion)
-        Dim byteCommand As Byte = Frame(RNPFrame.RequestHeader.MessageCommand)
+        Dim intCommand As Integer = RNPFrame.RequestCommand(Frame)
         Dim intOffset As Long = RNPFrame.RequestOffset(Frame)
         Dim intSize As Integer = RNPFrame.RequestSize(Frame)
         Dim data() As Byte = Nothing
@@ -37,31 +37,31 @@ Public Class cPlayedController
             Else
                 Select Case CType(Frame(RNPFrame.RequestHeader.Operation), RNPFrame.Operations)
                     Case RNPFrame.Operations.Read
-                        If byteCommand = RNPFrame.FixCommands.Ping Then
+                        If intCommand = RNPFrame.FixCommands.Ping Then
                             data = New Byte() {ProtocolVersion}
-                        ElseIf byteCommand = RNPFrame.FixCommands.Version Then
+                        ElseIf intCommand = RNPFrame.FixCommands.Version Then
                             data = New Byte() {MemoryVersion}
                         Else
                             data = New Byte(intSize - 1) {}
-                            Array.Copy(Table(byteCommand, intOffset + intSize), intOffset, data, 0, intSize)
+                            Array.Copy(Table(intCommand, intOffset + intSize), intOffset, data, 0, intSize)
                         End If
                     Case RNPFrame.Operations.Write
-                        If byteCommand <= RNPFrame.FixCommands.Version Then
+                        If intCommand <= RNPFrame.FixCommands.Version Then
                             enumAnswer = ProtocolError.NackReadOnly
                         Else
-                            Array.Copy(Frame, RNPFrame.REQUEST_HEADER_SIZE, Table(byteCommand, intOffset + intSize), intOffset, intSize)
+                            Array.Copy(Frame, RNPFrame.REQUEST_HEADER_SIZE, Table(intCommand, intOffset + intSize), intOffset, intSize)
                         End If
                     Case RNPFrame.Operations.ReadDB
-                        If Not m_dicHistory.ContainsKey(byteCommand) Then
+                        If Not m_dicHistory.ContainsKey(intCommand) Then
                             enumAnswer = ProtocolError.NackBlock
                         Else
                             ' The request offset is the last record index the program holds; records count from 1.
-                            Dim intStart As Long = intOffset * m_dicRecordSize(byteCommand)
-                            If intStart + intSize > m_dicHistory(byteCommand).Length Then
+                            Dim intStart As Long = intOffset * m_dicRecordSize(intCommand)
+                            If intStart + intSize > m_dicHistory(intCommand).Length Then
                                 enumAnswer = ProtocolError.NackRange
                             Else
                                 data = New Byte(intSize - 1) {}
-                                Array.Copy(m_dicHistory(byteCommand), intStart, data, 0, intSize)
+                                Array.Copy(m_dicHistory(intCommand), intStart, data, 0, intSize)
                             End If
                         End If
                     Case Else
@@ -70,13 +70,13 @@ Public Class cPlayedController
             End If
         End SyncLock
 
-        Return RNPFrame.BuildReply(ControllerID, RNPFrame.UnitType(ControllerType, BigEndian), byteVersion, byteCommand, enumAnswer, data)
+        Return RNPFrame.BuildReply(ControllerID, RNPFrame.UnitType(ControllerType, BigEndian), byteVersion, CUShort(intCommand), enumAnswer, data)
     End Function
 
     ''' <summary>
     ''' The memory of a table command, grown with zeros to at least Length bytes.
     ''' </summary>
-    Private Function Table(ByVal Command As Byte, ByVal Length As Long) As Byte()
+    Private Function Table(ByVal Command As Integer, ByVal Length As Long) As Byte()
         Dim byteArrayMemory() As Byte = Nothing
         If Not m_dicTables.TryGetValue(Command, byteArrayMemory) Then byteArrayMemory = New Byte() {}
         If byteArrayMemory.Length < Length Then

@@ -117,4 +117,24 @@ Public Class PlatinumHouseTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ATableWhoseCommandIsAbove255IsSentUnderItsOwnCommand()
+        Dim objMain As New frmMain
+        Try
+            Assert.Equal(1, ScanPlatinumHouse(34, 0))
+            Dim objHouse As cControl_PlatinumPro = CType(mySite.current_node.Value, cControl_PlatinumPro)
+            ' The temperature reminder is command 265.
+            Assert.True(objHouse.UpdateControllerReminderDataNew(21, 24.5, 23))
+            Dim byteArrayReminder(10) As Byte, byteArrayLowCommand(10) As Byte
+            Assert.True(modScan.CommunicationManagerObj.MessageAssembly.ReadMessage(byteArrayReminder, 34, 265, 10, 0, 0))
+            Assert.True(modScan.CommunicationManagerObj.MessageAssembly.ReadMessage(byteArrayLowCommand, 34, 9, 10, 0, 0))
+            Assert.Equal(21, BitConverter.ToInt16(byteArrayReminder, 9))
+            Assert.Equal(24.5F, BitConverter.ToSingle(byteArrayReminder, 5))
+            Assert.All(byteArrayLowCommand, Sub(b) Assert.Equal(0, b))
+        Finally
+            modScan.Disconnect()
+            objMain.Dispose()
+        End Try
+    End Sub
+
 End Class
