@@ -33,7 +33,8 @@ Public Module modGlobals
         Utilities.InitLogger()
         Utilities.StartStopLogger(True)
         Utilities.CreateMissingDatabases(modConsts.DBFolder)
-        CopyMissingLanguageFiles()
+        CopyMissingShippedFiles("LanguageFiles", modConsts.LanguageFolder)
+        CopyMissingShippedFiles("Skins", modConsts.SkinFolder)
         config_set = ConfigurationSet.Load()
         Language = Utilities.Load_International_Msg(config_set.global_set.languageIndex, modConsts.LanguageFolder & LANGUAGE_FILE, Nothing)
         Language_Alarm = Utilities.Load_International_Msg(config_set.global_set.languageIndex, modConsts.LanguageFolder & ALARM_LANGUAGE_FILE, Nothing)
@@ -42,15 +43,15 @@ Public Module modGlobals
     End Sub
 
     ''' <summary>
-    ''' The language files ship beside the program; the user's language folder gets those it lacks
-    ''' or holds older.
+    ''' The language files and skin icons ship beside the program; the user's folder gets those it
+    ''' lacks or holds older.
     ''' </summary>
-    Private Sub CopyMissingLanguageFiles()
-        Dim strShipped As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LanguageFiles")
+    Private Sub CopyMissingShippedFiles(ByVal strFolder As String, ByVal strTargetFolder As String)
+        Dim strShipped As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, strFolder)
         If Not IO.Directory.Exists(strShipped) Then Exit Sub
-        IO.Directory.CreateDirectory(modConsts.LanguageFolder)
-        For Each strFile As String In IO.Directory.GetFiles(strShipped)
-            Dim strTarget As String = modConsts.LanguageFolder & IO.Path.GetFileName(strFile)
+        For Each strFile As String In IO.Directory.GetFiles(strShipped, "*", IO.SearchOption.AllDirectories)
+            Dim strTarget As String = IO.Path.Combine(strTargetFolder, strFile.Substring(strShipped.Length + 1))
+            IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(strTarget))
             If Not IO.File.Exists(strTarget) OrElse IO.File.GetLastWriteTimeUtc(strTarget) < IO.File.GetLastWriteTimeUtc(strFile) Then
                 IO.File.Copy(strFile, strTarget, True)
             End If
