@@ -47,7 +47,7 @@ Public Class AnalogOutput
         ' duplicate key.
         m_listStrAnalogOutput.Clear()
         ' Precision mode offers codes up to DERATE, and other modes only up to FINAL_VENT.
-        If m_enumVentMode = VentMode.Precision Then
+        If m_enumVentMode = DalnoMex.VentMode.Precision Then
             For analog_out As Analog_Outputs = Analog_Outputs.NONE To Analog_Outputs.DERATE
                 m_listStrAnalogOutput.Add(analog_out, Language("PP_AnalogOutput" & analog_out.ToString()))
             Next analog_out
@@ -176,7 +176,7 @@ Public Class AnalogOutput
                         End If
                     Next enum_temp_index
 
-                    If m_boolPlatinumVersion301AndUp And (m_enumVentMode = VentMode.Heat) And flag Then
+                    If m_boolPlatinumVersion301AndUp And (m_enumVentMode = DalnoMex.VentMode.Heat) And flag Then
                         MessageBox.Show(Language("Analog_output_Precision_only_msg"), My.Application.Info.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
                         dg_table(row_num, col_num) = help_array(row_num, col_num)
 

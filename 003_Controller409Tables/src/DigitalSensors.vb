@@ -34,7 +34,7 @@ Public Class DigitalSensors
         For index As Integer = 0 To MyBase.m_intTableTotalRows - 1
             ' Every row gets the same list, filled in enum order from None to Final, and each
             ' code in that range needs a "DigitalSensorsCodes_" language entry.
-            For sensors As DigitalSensorsCodes = DigitalSensorsCodes.None To DigitalSensorsCodes.Final
+            For sensors As DigitalSensorsCodes = DigitalSensorsCodes.None To DigitalSensorsCodes.LowWaterPressure
                 dg_display.ComboCellList(index, 1) = Language("DigitalSensorsCodes_" & sensors.ToString)
             Next sensors
         Next index

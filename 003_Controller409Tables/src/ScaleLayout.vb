@@ -6,6 +6,7 @@ Public Class ScaleLayout : Inherits cPlatinumTable
     Private m_arrScaleLayout(3) As Installed_Scales
 
     Private m_boolSiloSelected As Boolean = False
+    Private m_enumFeedScale As FeedScale = FeedScale.NONE
 
     Public Sub New()
         m_intTableCommandID = 56

@@ -185,7 +185,7 @@ Public Class Sys_CO2
         Select Case Table_Version
             Case 1 To 3
                 dg_display.ColumnAlignment(1) = DataGridViewContentAlignment.MiddleCenter
-                Table_dg_display.TheDataGrid.Columns(0).ReadOnly = True
+                dg_display.TheDataGrid.Columns(0).ReadOnly = True
                 dg_display.CellPresentation(0, 1) = New DataGridViewComboBoxCell
                 dg_display.CellPresentation(1, 1) = New DataGridViewComboBoxCell
 
@@ -196,7 +196,7 @@ Public Class Sys_CO2
                 ' Items are added in list order, so a selected index read back in UpdateStructVer1
                 ' is a position in m_ListEnumFanCombo.
                 For i As Integer = 0 To m_ListEnumFanCombo.Count - 1
-                    dg_display.ComboCellList(1, 1) = SolnoLio.cVelvonoControllerTable.GetRelayLanguageString(m_ListEnumFanCombo.Item(i))
+                    dg_display.ComboCellList(1, 1) = GetRelayLanguageString(m_ListEnumFanCombo.Item(i))
                 Next
 
 
@@ -204,7 +204,7 @@ Public Class Sys_CO2
 
 
                 dg_display.ColumnAlignment(1) = DataGridViewContentAlignment.MiddleCenter
-                Table_dg_display.TheDataGrid.Columns(0).ReadOnly = True
+                dg_display.TheDataGrid.Columns(0).ReadOnly = True
                 dg_display.CellPresentation(0, 1) = New DataGridViewComboBoxCell
 
                 dg_display.ComboCellList(0, 1) = Language.Item("PP_Yes_No0")
@@ -241,7 +241,7 @@ Public Class Sys_CO2
 
         ' The stored byte picks the text key; for example, 0 gives "PP_Yes_No0".
         dg_table(0, 1) = Language("PP_Yes_No" & m_intCO2Treatment)
-        dg_table(1, 1) = SolnoLio.cVelvonoControllerTable.GetRelayLanguageString(Ventilation_Compensation)
+        dg_table(1, 1) = GetRelayLanguageString(Ventilation_Compensation)
 
 
         UpdateHelpArray(dg_table)

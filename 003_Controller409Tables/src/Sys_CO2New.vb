@@ -34,7 +34,7 @@ Public Class Sys_CO2New
 
     Default Public ReadOnly Property ListEnumFanCombo(ByVal Index As Short) As String
         Get
-            Return SolnoLio.cVelvonoControllerTable.GetRelayLanguageString(m_ListEnumFanCombo.Item(Index))
+            Return GetRelayLanguageString(m_ListEnumFanCombo.Item(Index))
         End Get
     End Property
     Public ReadOnly Property ComboListItem(ByVal Index As Short) As String
@@ -182,7 +182,7 @@ Public Class Sys_CO2New
 
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As DalnoMex.datagridDisplay) As Boolean
         dg_display.ColumnAlignment(1) = DataGridViewContentAlignment.MiddleCenter
-        Table_dg_display.TheDataGrid.Columns(0).ReadOnly = True
+        dg_display.TheDataGrid.Columns(0).ReadOnly = True
         dg_display.CellPresentation(0, 1) = New DataGridViewComboBoxCell
 
         dg_display.ComboCellList(0, 1) = Language.Item("PP_Yes_No0")

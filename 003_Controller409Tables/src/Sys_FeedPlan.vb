@@ -2,7 +2,7 @@ Imports DalnoMex
 Imports System.Windows.Forms
 
 Public Class Sys_FeedPlan
-    Inherits SolnoLio.cPlatinumTable
+    Inherits PlatinumPro.cPlatinumProTable
 
     Private Class FeedPlan
         Public StopDiff() As Single
@@ -341,6 +341,52 @@ Public Class Sys_FeedPlan
             help_array(row_num, col_num) = temp_value
 
         End If
+
+    End Sub
+
+    ''' <summary>
+    ''' Version 2 tables show the version 3 row order: StartTime first, then the version 1 rows one
+    ''' lower. The start time and Optimize rows are not numeric and are not checked.
+    ''' </summary>
+    Private Sub ValueValidationVer2(row_num As Integer, col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
+
+        Dim min_value As Object = 0
+        Dim max_value As Object = 0
+        Dim temp_value As Object = dg_table(row_num, col_num, -1)
+
+        If row_num = 0 Or row_num = 7 Then Exit Sub
+
+        If Not CheckMinus(temp_value) Or Not IsNumeric(temp_value) Then
+            dg_table(row_num, col_num, -1) = help_array(row_num, col_num)
+            Exit Sub
+        End If
+
+        Select Case row_num
+            Case 1
+                min_value = WeightToView(0)
+                max_value = WeightToView(9999)
+            Case 2
+                max_value = 255
+            Case 3
+                max_value = 999
+            Case 4 To 6
+                min_value = WeightToView(0)
+                max_value = WeightToView(8)
+            Case 8
+                max_value = 99
+            Case 9
+                max_value = 65535
+            Case Else
+                Exit Sub
+        End Select
+
+        If Not CheckMinMaxValue(temp_value, min_value, max_value) Then
+            ShowMinMaxMsg(MyBase.Language("PP_Message5"), min_value, max_value)
+            dg_table(row_num, col_num, -1) = help_array(row_num, col_num)
+            Exit Sub
+        End If
+
+        help_array(row_num, col_num) = temp_value
 
     End Sub
 

@@ -4,10 +4,11 @@ Imports System.Windows.Forms
 Imports DalnoMex
 Imports DalnoMex.Utilities
 Public Class SystemParameters
-    Inherits Controller_406_Tables.SystemParameters
+    Inherits PlatinumPro.SystemParameters
 
     Private m_objdg_display As datagridDisplay
     Protected m_objSys_CO2New As Sys_CO2New
+    Protected m_objSys_MinimumVentTimer As Object
 
     Public Sub New()
     End Sub
@@ -257,7 +258,7 @@ Public Class SystemParameters
         Next
 
         For i As Integer = 0 To header_rows_list.Count - 1
-            dg_display.SetRowAsHeader(header_rows_list(i))
+            dg_display.SetRowAsHeader(header_rows_list(i), 0)
         Next
 
         For i As Integer = 0 To Decimal_rows.Count - 1
@@ -276,7 +277,7 @@ Public Class SystemParameters
     ''' the row layout and the positions in header_rows_list, combo_rows and Decimal_rows. Moving,
     ''' adding or skipping a step shifts every later row.
     ''' </summary>
-    Public Overrides Sub UpdateDataGridPrecision(ByRef dg_table As datagridTable)
+    Protected Overrides Sub UpdateDataGridPrecision(ByRef dg_table As datagridTable)
 
         Dim row As Integer = 0
         Dim combo_row_index As Integer = 0

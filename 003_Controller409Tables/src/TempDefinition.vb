@@ -22,19 +22,19 @@ Public Class TempDefinition
         For y As Integer = 0 To m_intTableTotalRows - 1
             ' Entries are read 1-based, and the table stops at the first entry whose device is
             ' 0 or less.
-            If m_listStructTemperatureDefinition(y + 1).device <= 0 Then Exit For
+            If temp_definition_ver7(y + 1).device <= 0 Then Exit For
             sensor_count = 1
             For x As Integer = 1 To m_intTableTotalColumns
-                sensor_line = m_listStructTemperatureDefinition(y + 1).sensors And sensor_count
+                sensor_line = temp_definition_ver7(y + 1).sensors And sensor_count
                 sensor_line = sensor_line / mul2(sensor_count)
                 dg_table.AddData(sensor_line, y, x)
             Next x
             ' Growth sensors 59 and 60 are labelled with the group name alone, without a
             ' number appended.
-            If (m_listStructTemperatureDefinition(y + 1).device = Relays.GROWTH_SENS_59) Or (m_listStructTemperatureDefinition(y + 1).device = Relays.GROWTH_SENS_60) Then
-                dg_table(y, 0) = Language("Temp_Def_" & GetSensorGroup(m_listStructTemperatureDefinition(y + 1).device, sensor_num))
+            If (temp_definition_ver7(y + 1).device = Relays.GROWTH_SENS_59) Or (temp_definition_ver7(y + 1).device = Relays.GROWTH_SENS_60) Then
+                dg_table(y, 0) = Language("Temp_Def_" & GetSensorGroup(temp_definition_ver7(y + 1).device, sensor_num))
             Else
-                dg_table(y, 0) = Language("Temp_Def_" & GetSensorGroup(m_listStructTemperatureDefinition(y + 1).device, sensor_num)) & " " & sensor_num
+                dg_table(y, 0) = Language("Temp_Def_" & GetSensorGroup(temp_definition_ver7(y + 1).device, sensor_num)) & " " & sensor_num
             End If
 
         Next y

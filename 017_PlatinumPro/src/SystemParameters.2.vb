@@ -5,9 +5,9 @@ Imports PlatinumPro.PlatinumProTable
 Partial Public Class SystemParameters
     Inherits cPlatinumProTable
 
-    Protected header_rows_list As List(Of Integer)
-    Protected combo_rows As List(Of Object)
-    Protected Decimal_rows As List(Of Object)
+    Protected header_rows_list As New List(Of Integer)
+    Protected combo_rows As New List(Of Object)
+    Protected Decimal_rows As New List(Of Object)
     Protected StartRowToLockCell As Short
 
 

@@ -43,24 +43,24 @@ Partial Public Class SystemParameters
     Protected m_objSys_VariabletHeaters As Sys_VariabletHeaters
     Protected m_objSys_NaturalProgram As Sys_NaturalProgram
     Protected m_objSysSTD_Curtain As Sys_STD_Curtain
-    Protected m_strListActiveFeeder As List(Of String)
-    Protected m_strListVarHeatMode As List(Of String)
-    Protected m_strListFloorHeat As List(Of String)
-    Protected m_strListVentPress As List(Of String)
-    Protected m_strList_SysNaturalProgram As List(Of String)
-    Protected m_strList_SysEnableRotation As List(Of String)
-    Protected m_strList_SysTunnelAsNatural As List(Of String)
-    Protected m_strList_SysStop_Run As List(Of String)
-    Protected m_strList_SysHumTreatmentSTD As List(Of String)
+    Protected m_strListActiveFeeder As New List(Of String)
+    Protected m_strListVarHeatMode As New List(Of String)
+    Protected m_strListFloorHeat As New List(Of String)
+    Protected m_strListVentPress As New List(Of String)
+    Protected m_strList_SysNaturalProgram As New List(Of String)
+    Protected m_strList_SysEnableRotation As New List(Of String)
+    Protected m_strList_SysTunnelAsNatural As New List(Of String)
+    Protected m_strList_SysStop_Run As New List(Of String)
+    Protected m_strList_SysHumTreatmentSTD As New List(Of String)
     Protected m_boolUpdateSilo As Boolean
-    Protected m_listStrInOutAtticText As List(Of String)
-    Protected m_strListTunnel As List(Of String)
-    Protected m_strVentLevel As List(Of String)
-    Protected m_strListAttic_Stop_Fan As List(Of String)
-    Protected m_strListQuantity As List(Of String)
-    Protected m_strListQuantityVer25 As List(Of String)
-    Protected m_strListLight As List(Of String)
-    Protected m_strListZoneInletOperationMode As List(Of String)
+    Protected m_listStrInOutAtticText As New List(Of String)
+    Protected m_strListTunnel As New List(Of String)
+    Protected m_strVentLevel As New List(Of String)
+    Protected m_strListAttic_Stop_Fan As New List(Of String)
+    Protected m_strListQuantity As New List(Of String)
+    Protected m_strListQuantityVer25 As New List(Of String)
+    Protected m_strListLight As New List(Of String)
+    Protected m_strListZoneInletOperationMode As New List(Of String)
     Protected m_objSys_STDFoggers As Sys_STDFoggers
     Protected m_objSys_STDVar_Speed As Sys_STDVar_Speed
     Protected m_objSysFloorHeater As Sys_FloorHeater

@@ -41,4 +41,6 @@ Public Enum VentMode As Byte
     Tunnel = 13
     ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
     Pressure = PRECISION
+    ' Name the 4.09 analog output table (003) uses for the mode without precision outputs.
+    Heat = STANDARD
 End Enum

@@ -107,6 +107,7 @@ Public Enum TableVersion
     ' Names the Ralsator (019) tables use.
     Ver1 = Ver_1
     Ver10 = Ver_10
+    Ver2 = Ver_2
     VERSION_1 = Ver_1
     VERSION_2 = Ver_2
     VERSION_3 = Ver_3

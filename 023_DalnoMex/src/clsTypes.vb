@@ -719,6 +719,9 @@ Public Enum DataDirection
     FromArrayToFields = DATA_TO_PC
     FromTableToMemory = DATA_TO_PC
     DataFromCController = DATA_TO_PC
+    ' Names the 4.09 tables (003) use.
+    TargetToHost = DATA_TO_PC
+    WriteToTable = DATA_TO_CONTROLLER
 End Enum
 #End Region
 

@@ -321,10 +321,15 @@ Partial Public Class cControl_PlatinumPro
         ' throws.
         CType(_TableObj, SolnoLio.HistoryPropertyBaseTable).LogReadHistory = m_boolLogReadHistory
         InitializeRequestedTableObject(_TableObj, m_strRequestedTableMultiLanguageName)
+        _TableObj.InitializeTable(m_objTablesConfigurator, Nothing)
+        GetCommandSize(_TableObj)
     End Sub
 
     Public Overrides Sub SetReferenceToHistoryCommand(ByRef _TableObj As SolnoLio.cTable, ByRef RequestedTableKey As String)
         _TableObj = Me.m_objTablesFactory.CreateTable(m_strSelectedMenu, RequestedTableKey)
+        modGlobals.TableObj = _TableObj
+        ' The preferences name the table being set up (a collect leaves its last table's name there).
+        m_objTablesConfigurator.TableName = _TableObj.TableName
         ' History View also needs its item definitions and a pressure conversion for display.
         If RequestedTableKey = "History View" Then
             _TableRelatedObjectList.Add(New HistoryViewItemsDefinition())
@@ -353,6 +358,24 @@ Partial Public Class cControl_PlatinumPro
         Dim TablesHistoryList As New List(Of Object)()
         Me.Collect_CreateTablesObjects(TablesHistoryList, True)
         Return TablesHistoryList
+    End Function
+
+    ''' <summary>
+    ''' The control tables read as they stand (the sensors database upload picks its tables by name),
+    ''' each set up as a shown table is.
+    ''' </summary>
+    Public Overrides Function GetCollectNoneHistoryTablesList() As List(Of Object)
+        Dim TablesList As New List(Of Object)()
+        For Each Key As String In {"Temperature Curve", "Humidity Treatment", "Static Pressure"}
+            Dim objTable As Object = m_objTablesFactory.CreateTable("CONTROL", Key)
+            If objTable Is Nothing Then Continue For
+            m_objTablesConfigurator.TableName = Key
+            InitializeRequestedTableObject(objTable, Key)
+            objTable.InitializeTable(m_objTablesConfigurator, New List(Of Object))
+            GetCommandSize(objTable)
+            TablesList.Add(objTable)
+        Next
+        Return TablesList
     End Function
 
 #End Region

@@ -71,6 +71,7 @@ Partial Public Class cControl_PlatinumPro
                     ' The save callback is wired before GetTable so that edits to the loaded
                     ' history table are saved through the history database manager. DirectCast
                     ' requires the configurator to be a TablesPreferencesInitiator.
+                    If m_objHistoryDBManager Is Nothing Then m_objHistoryDBManager = New clsHistoryDBManager(HistoryFolder, config_set.global_set.Item(config_set.comm_set.conn_type), ControllerInfo)
                     DirectCast(m_objTablesConfigurator, SolnoLio.TablesPreferencesInitiator).SaveHistoryTableDatabaseFunction = AddressOf m_objHistoryDBManager.SaveHistoryDB
                     m_objHistoryDBManager.GetTable(RequestedTableKey, RequestedTableLangaugeName)
                     Exit Sub

@@ -24,7 +24,7 @@ Public Class cController
     Protected m_objMainScreenParametersManager As clsMainScreenParametersManager
     Protected m_objLanguageControl As Object
     Protected m_objControllerMenus As SolnoLio.clsControllerMenu
-    Protected m_objHistoryDBManager As Object
+    Protected m_objHistoryDBManager As clsHistoryDBManager
     Protected _TableRelatedObjectList As List(Of Object)
     Protected m_objRelatedTableList As List(Of Object)
     Protected m_boolLoadConfigProcessSucceded As Boolean

@@ -160,6 +160,7 @@ Public Class frmMain
     Private Sub ShowTable(ByVal TableName As String)
         dgvTable.DataSource = Nothing
         btnSet.Enabled = TableObj IsNot Nothing
+        btnGraph.Enabled = TableObj IsNot Nothing AndAlso TableObj.EnableDisableGraph
         lblTable.Text = If(TableObj Is Nothing, "", TableName)
         If TableObj Is Nothing Then Exit Sub
         Dim dtTable As New DataTable
@@ -229,6 +230,14 @@ Public Class frmMain
         Catch ex As Exception
             Utilities.WriteErrorToFile("frmMain", "btnSet_Click", CByte(mySite.current_node.Value.ControlNumber), , ex.ToString)
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' The table on show draws its values in a chart window titled after the table and the house.
+    ''' </summary>
+    Private Sub btnGraph_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnGraph.Click
+        If TableObj Is Nothing OrElse mySite.current_node Is Nothing Then Exit Sub
+        TableObj.LoadChart(m_objTableGrid, mySite.current_node.Value.HistoryFolder, lblTable.Text & " - " & Language("COMMON_house") & ":" & mySite.current_node.Value.ControlNumber)
     End Sub
 
     Private Sub btnLoadSettings_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnLoadSettings.Click

@@ -137,4 +137,25 @@ Public Class PlatinumHouseTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub AHistoryOpenedFromTheMenuReadsTheControllersRecordsAndItsChartDrawsThem()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            ' Water history (command 126, version 1, records of 26 bytes): two days; its property table (248) counts 2.
+            Assert.Equal(1, ScanPlatinumHouse(35, 0, "250 1000" & COMMANDS.Substring(4) & "7E00011A00" & "F800010C00", "248 000000000000000002000000"))
+            Dim strSettings As String = Path.GetTempFileName()
+            File.WriteAllLines(strSettings, {"history 35 126 26 " & String.Concat(Enumerable.Repeat("00", 26)) &
+                                             "0100010000000A00000000000000000000000000000064000000" & "0200020000001400000000000000000000000000000096000000"})
+            Controller.Program.LoadSettings(strSettings)
+            objMain.lstHouses.SelectedIndex = 0
+            objMain.mnuController.Items.Cast(Of System.Windows.Forms.ToolStripMenuItem).Single(Function(m) m.Text = "HISTORY").DropDownItems.Cast(Of System.Windows.Forms.ToolStripMenuItem).Single(Function(m) m.Text = "Water").PerformClick()
+            Assert.Equal(2, objMain.dgvTable.Rows.Count)
+            objMain.btnGraph.PerformClick()
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
 End Class

@@ -13,3 +13,8 @@ CREATE TABLE [61_010000] (table_name TEXT(255));
 CREATE TABLE [RSC2B_SensorsTable] (table_name TEXT(255), UploadTable BIT, TableOrder INTEGER, TableSensorNames TEXT(255));
 CREATE TABLE [RSC2BRE_SensorsTable] (table_name TEXT(255), UploadTable BIT, TableOrder INTEGER, TableSensorNames TEXT(255));
 CREATE TABLE [RSC2T_SensorsTable] (table_name TEXT(255), UploadTable BIT, TableOrder INTEGER, TableSensorNames TEXT(255));
+-- The Platinum house's control tables that hold sensors' settings, none uploaded until chosen.
+CREATE TABLE [PLATINUM_PLUS_SensorsTable] (table_name TEXT(255), UploadTable BIT, TableOrder INTEGER, TableSensorNames TEXT(255));
+INSERT INTO [PLATINUM_PLUS_SensorsTable] (table_name, UploadTable, TableOrder, TableSensorNames) VALUES ('Temperature Curve', 0, 1, 'Temperature');
+INSERT INTO [PLATINUM_PLUS_SensorsTable] (table_name, UploadTable, TableOrder, TableSensorNames) VALUES ('Humidity Treatment', 0, 2, 'Humidity');
+INSERT INTO [PLATINUM_PLUS_SensorsTable] (table_name, UploadTable, TableOrder, TableSensorNames) VALUES ('Static Pressure', 0, 3, 'Pressure');
