@@ -60,19 +60,9 @@ Public Class clsHistoryDBManager
     ''' table on show (SetReferenceToHistoryCommand) and reads into it the records past those saved here.
     ''' </summary>
     Public Sub GetTable(ByVal TableKey As String, ByVal TableName As String)
-        Dim dbgT As SolnoLio.cTable = Nothing : mySite.current_node.Value.SetReferenceToHistoryDBPropertyCommand(dbgT, "Water") : Utilities.WriteErrorToFile("DEBUGTMP", "GetTable0", , , dbgT.GetType.FullName & " " & dbgT.TableCmd & " " & dbgT.TableSize) 'DEBUGTMP
         Dim objTable As SolnoLio.cTable = Nothing
-        Try 'DEBUGTMP
         mySite.current_node.Value.SetReferenceToHistoryCommand(objTable, TableKey)
-        Catch ex As Exception 'DEBUGTMP
-            Utilities.WriteErrorToFile("DEBUGTMP", "GetTable1", , , ex.ToString) 'DEBUGTMP
-        End Try 'DEBUGTMP
-        Try 'DEBUGTMP
-        Utilities.WriteErrorToFile("DEBUGTMP", "GetTableN", , , objTable.GetType.FullName & " [" & objTable.TableName & "] " & objTable.TableCmd) 'DEBUGTMP
         If objTable IsNot Nothing Then mySite.current_node.Value.ReadHistoryTable(objTable)
-        Catch ex As Exception 'DEBUGTMP
-            Utilities.WriteErrorToFile("DEBUGTMP", "GetTable", , , ex.ToString) 'DEBUGTMP
-        End Try 'DEBUGTMP
     End Sub
 
     ''' <summary>

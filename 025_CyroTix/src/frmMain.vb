@@ -159,7 +159,7 @@ Public Class frmMain
     ''' </summary>
     Private Sub ShowTable(ByVal TableName As String)
         dgvTable.DataSource = Nothing
-        btnSet.Enabled = TableObj IsNot Nothing
+        btnSet.Enabled = TableObj IsNot Nothing AndAlso Not TypeOf TableObj Is SolnoLio.cHistoryTable
         btnGraph.Enabled = TableObj IsNot Nothing AndAlso TableObj.EnableDisableGraph
         lblTable.Text = If(TableObj Is Nothing, "", TableName)
         If TableObj Is Nothing Then Exit Sub
@@ -167,7 +167,8 @@ Public Class frmMain
         m_objTableGrid = New datagridTable
         m_objTableGrid.Initialize(dtTable)
         TableObj.SetRowsAndColsNum()
-        TableObj.AddRowsAndColumnsToDatatable(m_objTableGrid)
+        ' A history table brings its own columns and records (ConvertDataFromStructureToDataTable).
+        If Not TypeOf TableObj Is SolnoLio.cHistoryTable Then TableObj.AddRowsAndColumnsToDatatable(m_objTableGrid)
         TableObj.ConvertDataFromStructureToDataTable(m_objTableGrid)
         dgvTable.DataSource = dtTable
         dgvTable.ColumnHeadersVisible = TableObj.ShowColumnsHeader

@@ -19,13 +19,13 @@ Public Class PlatinumHouseTests
     ''' <summary>
     ''' Temperature curve (version 1): the leading record, then day 1 at 25, heat 23, cool 28, alarms 20 and 32.
     ''' </summary>
-    Private Shared ReadOnly CURVE As String = New String("0"c, 44) & "0100" & "0000C841" & "0000B841" & "0000E041" & "0000A041" & "00000042"
+    Friend Shared ReadOnly CURVE As String = New String("0"c, 44) & "0100" & "0000C841" & "0000B841" & "0000E041" & "0000A041" & "00000042"
 
     ''' <summary>
     ''' Starts the program's globals over folders of their own, points the farm at a stand-in playing a
     ''' Platinum house as number Number with master password Password, connects and scans that house.
     ''' </summary>
-    Private Shared Function ScanPlatinumHouse(ByVal Number As Integer, ByVal Password As Short, ParamArray Tables() As String) As Integer
+    Friend Shared Function ScanPlatinumHouse(ByVal Number As Integer, ByVal Password As Short, ParamArray Tables() As String) As Integer
         Dim strRoot As String = Path.Combine(Path.GetTempPath(), "PlatinumHouse" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
         DalnoMex.modConsts.SettingFolder = strRoot & "Setting" & Path.DirectorySeparatorChar
         DalnoMex.modConsts.DBFolder = strRoot & "DB" & Path.DirectorySeparatorChar
@@ -142,16 +142,20 @@ Public Class PlatinumHouseTests
         Dim objMain As New frmMain
         Try
             objMain.Show()
-            ' Water history (command 126, version 1, records of 26 bytes): two days; its property table (248) counts 2.
+            ' Water history (command 126, version 1, records of 26 bytes): days 1 and 2; its property table (248) counts 2.
             Assert.Equal(1, ScanPlatinumHouse(35, 0, "250 1000" & COMMANDS.Substring(4) & "7E00011A00" & "F800010C00", "248 000000000000000002000000"))
             Dim strSettings As String = Path.GetTempFileName()
-            File.WriteAllLines(strSettings, {"history 35 126 26 " & String.Concat(Enumerable.Repeat("00", 26)) &
-                                             "0100010000000A00000000000000000000000000000064000000" & "0200020000001400000000000000000000000000000096000000"})
+            File.WriteAllLines(strSettings, {"history 35 126 26 " &
+                                             "0100010000000A00000064000000000000000000000064000000" & "0200020000001400000096000000000000000000000096000000"})
             Controller.Program.LoadSettings(strSettings)
+            DalnoMex.modConsts.HistoryFolder = DalnoMex.modConsts.SettingFolder & "History" & Path.DirectorySeparatorChar
             objMain.lstHouses.SelectedIndex = 0
             objMain.mnuController.Items.Cast(Of System.Windows.Forms.ToolStripMenuItem).Single(Function(m) m.Text = "HISTORY").DropDownItems.Cast(Of System.Windows.Forms.ToolStripMenuItem).Single(Function(m) m.Text = "Water").PerformClick()
-            Assert.Equal(2, objMain.dgvTable.Rows.Count)
             objMain.btnGraph.PerformClick()
+            Dim objChart As ZalviNo.Chart = TableObj.ChartObj
+            ' The cooling water of the two days (the controller counts tenths).
+            Assert.Contains("10,15", objChart.ActiveChart.Series.Cast(Of Dundas.Charting.WinControl.Series).Select(Function(series) String.Join(",", series.Points.Select(Function(p) p.YValues(0)))))
+            objChart.ActiveChart.FindForm.Close()
         Finally
             modScan.Disconnect()
             objMain.Close()
