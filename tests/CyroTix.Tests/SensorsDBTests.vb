@@ -73,10 +73,7 @@ Public Class SensorsDBTests
         objTable.TableName = "RangeMode"
         objHouse.Tables.Add(objTable)
 
-        Dim objListener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        objListener.Start()
-        Dim strAddress As String = $"http://127.0.0.1:{CType(objListener.LocalEndpoint, Net.IPEndPoint).Port}/SensorsDB/"
-        objListener.Stop()
+        Dim strAddress As String = FreeAddress()
         Dim objService As New SensorsDBService.ServerDAL("")
         Dim listReceived As New List(Of Integer)
         Using objHost = SensorsDBService.ServerDAL.Host(objService, strAddress)
@@ -96,6 +93,40 @@ Public Class SensorsDBTests
         End Using
         Return listReceived
     End Function
+
+    Private Shared Function FreeAddress() As String
+        Dim objListener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        objListener.Start()
+        FreeAddress = $"http://127.0.0.1:{CType(objListener.LocalEndpoint, Net.IPEndPoint).Port}/SensorsDB/"
+        objListener.Stop()
+    End Function
+
+    ''' <summary>
+    ''' A Platinum house scanned on the controller stand-in, with the program's manager and the shipped
+    ''' sensors table: the chosen Temperature Curve is read from the controller and the service holds it.
+    ''' </summary>
+    <Fact>
+    Public Sub APlatinumHousesChosenTableIsReadFromItsControllerAndUploaded()
+        Dim objMain As New CyroTix.frmMain
+        Try
+            Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(36, 0, "29 " & PlatinumHouseTests.CURVE))
+            Dim objDef As New SensorsDBManager.HouseTablesUploadDef(CyroTix.modGlobals.mySite.current_node.Value.ControllerInfo)
+            objDef.TablesDef.Add(New SensorsDBManager.TableUploadSetting With {.TableName = "Temperature Curve", .TableSelectForUpload = True})
+            CyroTix.modGlobals.g_objSensorsDBManager.SaveHouseTablesDef(objDef)
+            CyroTix.modGlobals.config_set.SensorsDBSet.ServiceAddress = FreeAddress()
+            Dim objService As New SensorsDBService.ServerDAL("")
+            Using objHost = SensorsDBService.ServerDAL.Host(objService, CyroTix.modGlobals.config_set.SensorsDBSet.ServiceAddress)
+                CyroTix.modGlobals.g_objSensorsDBManager.EnableDisableUpload = True
+                CyroTix.modGlobals.g_objSensorsDBManager.UploadIfDue(Now.AddHours(2))
+                Dim dtValues As Data.DataTable = objService.GetLastRecords(0, 36).Tables.Cast(Of Data.DataTable).Single
+                Assert.Equal("Temperature Curve_36", dtValues.TableName)
+                Assert.Equal("25.0", CStr(dtValues.Rows(0)(1)))
+            End Using
+        Finally
+            CyroTix.modScan.Disconnect()
+            objMain.Dispose()
+        End Try
+    End Sub
 
     <Fact>
     Public Sub UploadAtTheChosenIntervalSendsTheChosenTablesValues()
