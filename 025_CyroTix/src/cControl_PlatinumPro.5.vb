@@ -11,7 +11,7 @@ Partial Public Class cControl_PlatinumPro
     ''' completes. Returns False when no data has ever been loaded, or when a step below throws.
     ''' </summary>
     Private Function LoadControllrtInstallData() As Boolean
-        If m_objConfigurator.SignatureHasChanged(SignatureType.ControllerProgramConfig) Then
+        If m_objConfigurator.SignatureHasChanged(SignatureType.ControllerProgramConfig) OrElse m_objProgramConfigData Is Nothing Then
             Dim objPlatinumProProgramConfig As New ProgramConfig
             'Copy From Controller to objControllerProgramConfig
             ReadProgramConfigFromController(objPlatinumProProgramConfig)
@@ -191,7 +191,7 @@ Partial Public Class cControl_PlatinumPro
             End If
         End If
         ' This also runs when the signature was unchanged, using the config data kept from an
-        ' earlier call. If nothing was ever loaded, the method returns False.
+        ' earlier call. If nothing was loaded (the read above failed), the method returns False.
         If m_objProgramConfigData Is Nothing = False Then
             Dim i As Byte
             ' Adds one zero inventory entry for each silo slot in the group.

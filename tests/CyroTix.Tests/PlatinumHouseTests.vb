@@ -20,13 +20,17 @@ Public Class PlatinumHouseTests
     ''' Temperature curve (version 1): the leading record, then day 1 at 25, heat 23, cool 28, alarms 20 and 32.
     ''' </summary>
     Friend Shared ReadOnly CURVE As String = New String("0"c, 44) & "0100" & "0000C841" & "0000B841" & "0000E041" & "0000A041" & "00000042"
+    ''' <summary>
+    ''' When set, the folder the next scans run in (a new one otherwise).
+    ''' </summary>
+    Private Shared m_strRoot As String
 
     ''' <summary>
     ''' Starts the program's globals over folders of their own, points the farm at a stand-in playing a
     ''' Platinum house as number Number with master password Password, connects and scans that house.
     ''' </summary>
     Friend Shared Function ScanPlatinumHouse(ByVal Number As Integer, ByVal Password As Short, ParamArray Tables() As String) As Integer
-        Dim strRoot As String = Path.Combine(Path.GetTempPath(), "PlatinumHouse" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
+        Dim strRoot As String = If(m_strRoot, Path.Combine(Path.GetTempPath(), "PlatinumHouse" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar)
         DalnoMex.modConsts.SettingFolder = strRoot & "Setting" & Path.DirectorySeparatorChar
         DalnoMex.modConsts.DBFolder = strRoot & "DB" & Path.DirectorySeparatorChar
         DalnoMex.modConsts.LanguageFolder = strRoot & "LanguageFiles" & Path.DirectorySeparatorChar
@@ -62,6 +66,23 @@ Public Class PlatinumHouseTests
             Assert.Equal("21", CStr(objValues.GetItemValueByKey(DalnoMex.MainScreenParametersKeys.Growth_Day)))
             Assert.Equal("23.5", CStr(objValues.GetItemValueByKey(DalnoMex.MainScreenParametersKeys.AVERAGE_TEMP)))
         Finally
+            modScan.Disconnect()
+            objMain.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ASecondScanOfTheSameHouseLoadsItFromTheSavedSignatures()
+        Dim objMain As New frmMain
+        m_strRoot = Path.Combine(Path.GetTempPath(), "PlatinumHouse" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
+        Try
+            Assert.Equal(1, ScanPlatinumHouse(37, 0))
+            modScan.Disconnect()
+            Assert.NotEmpty(Directory.GetFiles(DalnoMex.modConsts.SettingFolder, "*_37_Signatures.txt"))
+            Assert.Equal(1, ScanPlatinumHouse(37, 0))
+            Assert.NotNull(mySite.current_node.Value.ControllerMenus)
+        Finally
+            m_strRoot = Nothing
             modScan.Disconnect()
             objMain.Dispose()
         End Try
