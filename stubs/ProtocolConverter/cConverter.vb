@@ -37,10 +37,10 @@ Public Class cConverter
     End Function
 
     ''' <summary>
-    ''' Makes the req, resp, complete and dump folders, connects to the controllers and starts answering.
+    ''' Makes the req, resp, complete, dump and logs folders, connects to the controllers and starts answering.
     ''' </summary>
     Public Sub Start()
-        For Each strName As String In {"req", "resp", "complete", "dump"}
+        For Each strName As String In {"req", "resp", "complete", "dump", "logs"}
             Directory.CreateDirectory(SubFolder(strName))
         Next
         Dim enumError As CommunicationErrorCodes
@@ -48,7 +48,7 @@ Public Class cConverter
                                                 Sub(b)
                                                 End Sub, Sub(b)
                                                          End Sub, Sub(b)
-                                                                  End Sub, New DalnoMex.clsEventsManager, Path.GetTempPath(), enumError,
+                                                                  End Sub, New DalnoMex.clsEventsManager, SubFolder("logs") & Path.DirectorySeparatorChar, enumError,
                                                 _ServerURL:="127.0.0.1", _ServerAccessPortNumber:=m_intPort)
         If enumError <> CommunicationErrorCodes.CE_None Then Throw New IOException("No controllers at 127.0.0.1:" & m_intPort & " (" & enumError.ToString & ")")
         m_objRNP = DirectCast(m_objManager.MessageAssembly.ProtocolObj, clsRNP)
