@@ -3,7 +3,6 @@
 ' controller stand-in (stubs/Controller) through the program's own protocol (004 clsRNP) over IP.
 ' Start: ProtocolConverter.exe <folder> <controller port> [<controller number> ...]
 ' (the controller numbers on its line, listed by 018's GetControllers).
-Imports System.Threading
 
 Public Module Program
 

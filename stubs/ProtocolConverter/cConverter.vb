@@ -8,8 +8,6 @@
 '   dump. A table's bytes are written in XML as decimal numbers separated by spaces; command 1 of
 '   COMMAND_ACTION lists the controllers that answer, another command the rooms of one controller
 '   (a controller of the controller stand-in has one room).
-Imports System.Threading
-Imports Communication.CyroTixProtocol
 
 Public Class cConverter
 
