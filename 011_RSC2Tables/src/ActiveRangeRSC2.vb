@@ -13,6 +13,7 @@ Public Class ActiveRange
     Sub New()
         MyBase.m_intTableCommandID = 35
         _ShowColumnsHeader = False
+        m_intTotalTableDataSize = 2
         ' Starts with two zero bytes so CopyData can index 0 and 1 before any grid edit. An empty
         ' list would throw there.
         m_lstActiveRange = New List(Of Byte)(New Byte(1) {})

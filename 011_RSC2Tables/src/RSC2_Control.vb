@@ -156,8 +156,9 @@ Public Class SystemBro
         dg_display.CellFormat(0, 1) = "{0:00:00}"
         dg_display.CellPresentation(0, 1) = New DateTimePickerCell
         dg_display.CellPresentation(1, 1) = New DataGridViewComboBoxCell
-        dg_display.ComboCellList(1, 1) = Language("RSC2_Unit" & WeightUnits.KG.ToString)
-        dg_display.ComboCellList(1, 1) = Language("RSC2_Unit" & WeightUnits.LB.ToString)
+        ' The key carries the unit's number: WeightUnits has several names per value.
+        dg_display.ComboCellList(1, 1) = Language("RSC2_Unit" & CInt(WeightUnits.KG))
+        dg_display.ComboCellList(1, 1) = Language("RSC2_Unit" & CInt(WeightUnits.LB))
         Return True
     End Function
     Public Overrides Sub SetRowsAndColsNum()
@@ -167,7 +168,7 @@ Public Class SystemBro
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
         Try
             dg_table.AddData(Utilities.FromNumToTime(m_intTime), 0, 1)
-            dg_table.AddData(Language("RSC2_Unit" & CType(m_byteUnit, WeightUnits).ToString), 1, 1)
+            dg_table.AddData(Language("RSC2_Unit" & m_byteUnit), 1, 1)
             UpdateHelpArray(dg_table)
         Catch ex As Exception
             MessageBox.Show(ex.Message, "System::ConvertDataFromStructureToDataTable")
@@ -330,15 +331,20 @@ Public Class SystemParameterBre
 End Class
 ''' <summary>
 ''' The growth curve the controller follows for the broiler scale or breeder scale 1, command ID
-''' 32: one weight (in thousandths) per day from day 0, as many as the table holds. Shown
-''' read-only.
+''' 32: one weight (in thousandths, two bytes) per day for CURVE_DAYS days from day 0 (a number
+''' assumed). Shown read-only.
 ''' </summary>
 Public Class Curve
     Inherits cRSC2Table
 
+    Public Const CURVE_DAYS As Integer = 450
+
     Public Sub New()
         m_intTableCommandID = 32
         _ShowColumnsHeader = True
+        ' Read in blocks of whole weights.
+        m_intRecordSize = 2
+        m_intTotalTableDataSize = 2 * CURVE_DAYS
     End Sub
     Protected m_lstCurve As New List(Of UInt16)
 

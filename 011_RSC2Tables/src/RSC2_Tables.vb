@@ -14,6 +14,8 @@ Public Class ReferenceBreScale2Auto
         m_intTableCommandID = 30
         ' With no header, the row labels go in column 0.
         _ShowColumnsHeader = False
+        ' The reference is a Single (4 bytes).
+        m_intTotalTableDataSize = 4
     End Sub
     Dim Reference As Single
 
@@ -100,6 +102,7 @@ Public Class ReferenceBreScale2Curve
     Public Sub New()
         m_intTableCommandID = 31
         _ShowColumnsHeader = False
+        m_intTotalTableDataSize = 4
     End Sub
     Dim Reference As Single
 
@@ -174,6 +177,8 @@ Public Class WeightingTime
     Public Sub New()
         m_intTableCommandID = 36
         _ShowColumnsHeader = False
+        ' From and To, two bytes each.
+        m_intTotalTableDataSize = 4
     End Sub
     Protected m_objWeightingTime As WeightingTime_Struct
     Protected Structure WeightingTime_Struct
@@ -249,6 +254,8 @@ Public Class RangeMode
     Public Sub New()
         m_intTableCommandID = 37
         _ShowColumnsHeader = False
+        ' The mode byte and six two-byte limits.
+        m_intTotalTableDataSize = 13
     End Sub
     Protected m_objRangeMode As RangeMode_Struct
     Protected Structure RangeMode_Struct

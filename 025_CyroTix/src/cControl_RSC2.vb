@@ -322,6 +322,7 @@ Public Class cControl_RSC2
                     'create history table
 
                     ' Set save history table method.
+                    If m_objHistoryDBManager Is Nothing Then m_objHistoryDBManager = New clsHistoryDBManager(HistoryFolder, modGlobals.config_set.global_set.Item(modGlobals.config_set.comm_set.conn_type), ControllerInfo)
                     CType(Me.m_objTablesConfigurator, SolnoLio.TablesPreferencesInitiator).SaveHistoryTableDatabaseFunction = AddressOf m_objHistoryDBManager.SaveHistoryDB
                     m_objHistoryDBManager.GetTable(m_strHistoryTableRequestedKey, m_strRequestedTableMultiLanguageName)
 
@@ -528,6 +529,9 @@ Public Class cControl_RSC2
 
         End Select
 
+        ' The history table is the table on show, read with the house's preferences.
+        _TableObj.InitializeTable(m_objTablesConfigurator, Nothing)
+        modGlobals.TableObj = _TableObj
         CType(_TableObj, SolnoLio.cHistoryTable).CurrentControllerTableIndex = m_intRequestedControlleHistoryTableCurrentIndex
         CType(_TableObj, SolnoLio.cHistoryTable).StartReadProcess()
         CType(_TableObj, SolnoLio.cHistoryTable).LogReadHistory = m_boolLogReadHistory
@@ -577,12 +581,13 @@ Public Class cControl_RSC2
     End Function
 
     ''' <summary>
-    ''' TableObj must fill the list with at least three entries, in the order curve type, scale 1,
-    ''' scale 2. A shorter list throws ArgumentOutOfRangeException.
+    ''' The system parameters tables fill the list in the order curve type, scale 1, scale 2; the
+    ''' other tables leave it empty and change no curve.
     ''' </summary>
     Public Overrides Sub UpdateVariables()
         Dim variablesList As New List(Of Object)
         Call TableObj.UpdateVariables(variablesList)
+        If variablesList.Count = 0 Then Exit Sub
         m_byteRSC2CurveType = variablesList(0)
         m_byteRSC2CurveScale1 = variablesList(1)
         m_byteRSC2CurveScale2 = variablesList(2)

@@ -114,6 +114,8 @@ Public Class cControl_RSC2_Turkey : Inherits cControl_RSC2
     End Sub
     Public Overrides Sub SetReferenceToHistoryCommand(ByRef _TableObj As SolnoLio.cTable, ByRef RequestedTableKey As String)
         _TableObj = New RSC2_Tables.HistoryRSC2Bre
+        _TableObj.InitializeTable(m_objTablesConfigurator, Nothing)
+        modGlobals.TableObj = _TableObj
         ' The controller's current history index is set before StartReadProcess is called.
         CType(_TableObj, SolnoLio.cHistoryTable).CurrentControllerTableIndex = m_intRequestedControlleHistoryTableCurrentIndex
         CType(_TableObj, SolnoLio.cHistoryTable).StartReadProcess()

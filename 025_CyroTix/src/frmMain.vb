@@ -176,6 +176,8 @@ Public Class frmMain
         Dim objFormat As New datagridFormat
         objFormat.Initialize(dtTable)
         m_objTableDisplay.Initialize(dgvTable, lblTable, objFormat, lblTable.Font)
+        ' A table shown read-only (a curve, a history) leaves the grid so; the next one decides anew.
+        dgvTable.ReadOnly = False
         TableObj.PrepareGridForDisplay(m_objTableDisplay)
     End Sub
 
@@ -220,6 +222,11 @@ Public Class frmMain
         dgvTable.EndEdit()
         SetTableObj.UpdateStruct(m_objTableGrid, m_objTableDisplay)
         SetTableObj.CopyData(DataDirection.ViewToTransmit)
+        ' Offline there is no controller to send to.
+        If mySite.current_node.Value.IsOffline Then
+            DisplayUserMessage(Language("COMMON_Offline_Not_Sent"), 0, True, True, True)
+            Exit Sub
+        End If
         If Not SetTableObj.TransmitData(CByte(mySite.current_node.Value.ControlNumber), 0) Then
             DisplayUserMessage(Language("COMMON_Communication_Error"), 0, True, True, True)
             Exit Sub
