@@ -664,8 +664,8 @@ Public Class cControl_RSC2
 
     ''' <summary>
     ''' The settings tables: the Control menu's flock and system tables (and the breeder's weighting
-    ''' time). The curves and references follow the curve mode; Active Range and Range Mode have no
-    ''' table size in RSC2 Tables.
+    ''' time). The curves and references follow the curve mode; Active Range and Range Mode are left
+    ''' out.
     ''' </summary>
     Public Overrides Sub DownloadControllerSettings_CreateTablesList(ByRef Tables() As SolnoLio.cTable)
         Dim listTables As New List(Of SolnoLio.cTable)
