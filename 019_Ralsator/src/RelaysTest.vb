@@ -359,6 +359,22 @@ Public Class RelaysTest
         End Get
     End Property
 
+    ''' <summary>
+    ''' The state of each relay as the main screen gives its outputs, relay 1 first (output 0 is
+    ''' no relay).
+    ''' </summary>
+    ''' <value></value>
+    ''' <returns></returns>
+    ''' <remarks></remarks>
+    Public ReadOnly Property RelaysData() As RelayStatus()
+        Get
+            Dim outputs() As RelayStatus = _MainScreen.Outputs
+            Dim relays(outputs.Length - 2) As RelayStatus
+            Array.Copy(outputs, 1, relays, 0, relays.Length)
+            Return relays
+        End Get
+    End Property
+
 #End Region
 
 #Region "Sub / Function"

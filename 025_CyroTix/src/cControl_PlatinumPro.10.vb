@@ -123,7 +123,12 @@ Partial Public Class cControl_PlatinumPro
         ' creation.
         If g_objRelaysTest Is Nothing Then
             g_objRelaysTest = New Ralsator.RelaysTest()
+            ' Its related tables are 019's relay cards, main screen and relay layouts. 019's main
+            ' screen knows its own layouts (6 to 8) only: it reads the main screen command in
+            ' layout 8, whose 210 bytes the controller sends in one block.
+            _TableRelatedObjectList = New List(Of Object)({New Ralsator.SwitchCards, New Ralsator.MainScreen With {.Table_Version = 8}, New Ralsator.RelayLayout, New Ralsator.Sys_RelayLayout})
             InitiateRelatedTable()
+            _TableRelatedObjectList(1).TableSize = 210
             g_objRelaysTest.InitializeTable(m_objTablesConfigurator, _TableRelatedObjectList)
         End If
 

@@ -71,8 +71,9 @@ Partial Public Class cControl_PlatinumPro
         End If
 
         ' The ControllerSystem signature is saved by LoadDevicesGroupDefinition, not here, so
-        ' this check depends on this method running before it.
-        If m_objConfigurator.SignatureHasChanged(SignatureType.ControllerSystem) Then
+        ' this check depends on this method running before it. The cards are read again when this
+        ' configurator holds none yet.
+        If m_objConfigurator.SignatureHasChanged(SignatureType.ControllerSystem) OrElse m_objConfigurator.GetConfiguration(ConfigurationType.HardwareConfiguration) Is Nothing Then
 
             Try
                 objSystemConfig = New PlatinumPro.ControllerSystemConfigurationCommand()
@@ -80,7 +81,7 @@ Partial Public Class cControl_PlatinumPro
 
                 ' Only a fully read system configuration is cached.
                 If m_boolLoadConfigProcessSucceded Then
-                    m_objConfigurator.UpdateConfiguration(ConfigurationType.System_Config, objSystemConfig.GetConfiguration(ConfigurationData.ConfigurationType.System))
+                    m_objConfigurator.UpdateConfiguration(ConfigurationType.HardwareConfiguration, objSystemConfig.GetConfiguration(ConfigurationData.ConfigurationType.System))
                 End If
 
             Catch ex As Exception

@@ -238,9 +238,21 @@ Public Class cController
         If _TableRelatedObjectList IsNot Nothing Then _TableRelatedObjectList.Clear()
     End Sub
 
+    ''' <summary>
+    ''' The related tables the caller put in _TableRelatedObjectList (a new list when there is none)
+    ''' take the preferences, pointed at each in turn, and the list, in which they find by type name
+    ''' the related tables they read with; the preferences then point at the list. Callers set the
+    ''' preferences of their own table again after it.
+    ''' </summary>
     Protected Overridable Sub InitiateRelatedTable()
-        _TableRelatedObjectList = New List(Of Object)
+        If _TableRelatedObjectList Is Nothing Then _TableRelatedObjectList = New List(Of Object)
         m_objRelatedTableList = _TableRelatedObjectList
+        For Each objTable As Object In _TableRelatedObjectList
+            m_objTablesConfigurator.TableName = objTable.TableName
+            m_objTablesConfigurator.TableCaption = objTable.TableCaption
+            objTable.InitializeTable(m_objTablesConfigurator, _TableRelatedObjectList)
+        Next
+        m_objTablesConfigurator.RelatedTables = _TableRelatedObjectList
     End Sub
 
     ''' <summary>

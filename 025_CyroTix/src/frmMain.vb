@@ -17,6 +17,9 @@ Public Class frmMain
     Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If config_set Is Nothing Then InitGlobals()
         Me.Text = My.Application.Info.ProductName
+        ' The relay test's relay pictures: off (image 0) and on (image 1), from the skin.
+        ImgListRelay.Images.Add(New Icon(modConsts.SkinFolder & "\CommonIcons\Relay Off.ico"))
+        ImgListRelay.Images.Add(New Icon(modConsts.SkinFolder & "\CommonIcons\Relay On.ico"))
         lblConnectionType.Text = Language("ConnectTo")
         For Each enumType As TransportersType In m_arrConnectionTypes
             cmbConnectionType.Items.Add(enumType.ToString)

@@ -2,9 +2,11 @@
 ' 127.0.0.1, as a network chip or an IP controller would, answering the program's own protocol
 ' through the framing and CRC of 004 (Communication.CyroTixProtocol.RNPFrame, Communication.CRC16).
 ' Start: Controller.exe <port> [<settings file>] [<id>:<type>:<protocol version>:<memory version>:<little|big> ...]
+' Each line typed on its standard input while it runs is a settings line too (memory changes so).
 ' Settings file lines (# starts a comment):
 '   controller <id> <type> <protocol version> <memory version> <little|big>
-'   table <id> <command> <hex bytes>                    - memory a table command starts with
+'   table <id> <command>[/<version>] <hex bytes>        - memory a table command starts with; with a
+'                                                         version, the memory that version reads
 '   history <id> <command> <record size> <hex bytes>    - stored history records of a command
 Imports System.Net
 Imports System.Net.Sockets
@@ -28,6 +30,11 @@ Public Module Program
         Next
         Dim objListener As TcpListener = StartListening(CInt(args(0)))
         Console.WriteLine("Controllers " & String.Join(",", m_dicControllers.Keys) & " listening on 127.0.0.1:" & CType(objListener.LocalEndpoint, IPEndPoint).Port)
+        Dim strLine As String = Console.ReadLine()
+        Do Until strLine Is Nothing
+            LoadSettingsLine(strLine)
+            strLine = Console.ReadLine()
+        Loop
         Thread.Sleep(Timeout.Infinite)
         Return 0
     End Function
@@ -66,17 +73,22 @@ Public Module Program
 
     Public Sub LoadSettings(ByVal FileName As String)
         For Each strLine As String In File.ReadAllLines(FileName)
-            Dim fields() As String = strLine.Split(New Char() {" "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)
-            If fields.Length = 0 OrElse fields(0).StartsWith("#") Then Continue For
-            Select Case fields(0).ToLower
-                Case "controller"
-                    AddController(fields.Skip(1).ToArray)
-                Case "table"
-                    m_dicControllers(CByte(fields(1))).LoadTable(CInt(fields(2)), HexToBytes(fields.Skip(3)))
-                Case "history"
-                    m_dicControllers(CByte(fields(1))).LoadHistory(CInt(fields(2)), CInt(fields(3)), HexToBytes(fields.Skip(4)))
-            End Select
+            LoadSettingsLine(strLine)
         Next
+    End Sub
+
+    Public Sub LoadSettingsLine(ByVal Line As String)
+        Dim fields() As String = Line.Split(New Char() {" "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)
+        If fields.Length = 0 OrElse fields(0).StartsWith("#") Then Exit Sub
+        Select Case fields(0).ToLower
+            Case "controller"
+                AddController(fields.Skip(1).ToArray)
+            Case "table"
+                Dim strCommand() As String = fields(2).Split("/"c)
+                m_dicControllers(CByte(fields(1))).LoadTable(CInt(strCommand(0)), HexToBytes(fields.Skip(3)), If(strCommand.Length > 1, CInt(strCommand(1)), -1))
+            Case "history"
+                m_dicControllers(CByte(fields(1))).LoadHistory(CInt(fields(2)), CInt(fields(3)), HexToBytes(fields.Skip(4)))
+        End Select
     End Sub
 
     Private Function HexToBytes(ByVal Parts As IEnumerable(Of String)) As Byte()

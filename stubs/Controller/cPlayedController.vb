@@ -11,9 +11,20 @@ Public Class cPlayedController
     Private m_dicHistory As New Dictionary(Of Integer, Byte())
     Private m_dicRecordSize As New Dictionary(Of Integer, Integer)
 
-    Public Sub LoadTable(ByVal Command As Integer, ByVal Data() As Byte)
-        m_dicTables(Command) = Data
+    ''' <summary>
+    ''' The memory of a table command; with a version (not -1), the memory requests of that table
+    ''' version read and write, the others keeping the command's own.
+    ''' </summary>
+    Public Sub LoadTable(ByVal Command As Integer, ByVal Data() As Byte, Optional ByVal Version As Integer = -1)
+        SyncLock Me
+            m_dicTables(Command Or ((Version + 1) << 16)) = Data
+        End SyncLock
     End Sub
+
+    Private Function MemoryKey(ByVal Command As Integer, ByVal Version As Byte) As Integer
+        Dim intKey As Integer = Command Or ((Version + 1) << 16)
+        Return If(m_dicTables.ContainsKey(intKey), intKey, Command)
+    End Function
 
     Public Sub LoadHistory(ByVal Command As Integer, ByVal RecordSize As Integer, ByVal Records() As Byte)
         m_dicRecordSize(Command) = RecordSize
@@ -43,13 +54,13 @@ Public Class cPlayedController
                             data = New Byte() {MemoryVersion}
                         Else
                             data = New Byte(intSize - 1) {}
-                            Array.Copy(Table(intCommand, intOffset + intSize), intOffset, data, 0, intSize)
+                            Array.Copy(Table(MemoryKey(intCommand, byteVersion), intOffset + intSize), intOffset, data, 0, intSize)
                         End If
                     Case RNPFrame.Operations.Write
                         If intCommand <= RNPFrame.FixCommands.Version Then
                             enumAnswer = ProtocolError.NackReadOnly
                         Else
-                            Array.Copy(Frame, RNPFrame.REQUEST_HEADER_SIZE, Table(intCommand, intOffset + intSize), intOffset, intSize)
+                            Array.Copy(Frame, RNPFrame.REQUEST_HEADER_SIZE, Table(MemoryKey(intCommand, byteVersion), intOffset + intSize), intOffset, intSize)
                         End If
                     Case RNPFrame.Operations.ReadDB
                         If Not m_dicHistory.ContainsKey(intCommand) Then
