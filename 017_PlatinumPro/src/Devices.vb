@@ -255,6 +255,22 @@ Public Class ActiveAlarm
         CopyDataForReceive()
     End Sub
 
+    ''' <summary>
+    ''' One record per alarm slot (MaxActiveAlarms): code, state, day and time; a slot whose code
+    ''' is 0 holds no alarm.
+    ''' </summary>
+    Protected Overrides Sub CopyDataForReceive()
+        Dim index As Integer = 1
+        m_listStructActiveAlarm.Clear()
+        For intSlot As Integer = 0 To MaxActiveAlarms - 1
+            ElementConverterA(conv_buf, m_objActiveAlarm.Code, DataDirection.DATA_TO_PC, index)
+            ElementConverterA(conv_buf, m_objActiveAlarm.State, DataDirection.DATA_TO_PC, index)
+            ElementConverterA(conv_buf, m_objActiveAlarm.Day, DataDirection.DATA_TO_PC, index)
+            ElementConverterA(conv_buf, m_objActiveAlarm.Time, DataDirection.DATA_TO_PC, index)
+            If m_objActiveAlarm.Code <> 0 Then m_listStructActiveAlarm.Add(m_objActiveAlarm)
+        Next
+    End Sub
+
     Public Function CheckActiveAlarm() As Byte
         'Check if active alarm is active (state = 1)
         For intAlarm As Integer = 0 To m_listStructActiveAlarm.Count - 1

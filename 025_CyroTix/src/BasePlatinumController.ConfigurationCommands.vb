@@ -212,10 +212,44 @@ Namespace Global.PlatinumPro
     End Class
 
     ''' <summary>
-    ''' The main screen of memory version 15 and later: the same live values as MainScreen.
+    ''' The main screen of memory version 15 and later (command 121): the same live values as
+    ''' MainScreen, and in the table's last two bytes the controller's temperature reminder flag
+    ''' and its alarm flag, each changed by the controller when a new reminder is due or its active
+    ''' alarms (command 7) change.
     ''' </summary>
     Public Class Dashboard
         Inherits MainScreen
+
+        Private m_byteTempReminderFlag As Byte
+        Private m_byteAlarmFlag As Byte
+        ''' <summary>
+        ''' The alarm flag last seen; none before the first read, so the alarms are read once at start.
+        ''' </summary>
+        Private m_intAlarmFlagReference As Integer = -1
+
+        Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
+            MyBase.CopyData(data_direction)
+            m_byteTempReminderFlag = conv_buf(TableSize - 1)
+            m_byteAlarmFlag = conv_buf(TableSize)
+        End Sub
+
+        Public ReadOnly Property TempReminderFlag As Byte
+            Get
+                Return m_byteTempReminderFlag
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' True once each time the alarm flag changes.
+        ''' </summary>
+        Public ReadOnly Property AlarmFlagHasChange As Boolean
+            Get
+                If m_intAlarmFlagReference = m_byteAlarmFlag Then Return False
+                m_intAlarmFlagReference = m_byteAlarmFlag
+                Return True
+            End Get
+        End Property
+
     End Class
 
     ''' <summary>

@@ -232,14 +232,20 @@ Partial Public Class BasePlatinumController
     End Sub
 
     ''' <summary>
-    ''' The alarm status of controllers before memory version 15, from the main screen's alarm part.
+    ''' The alarms of controllers before memory version 15, from the main screen's alarm part
+    ''' (alarms count from 1): their texts go to the main screen's alarm item, and are logged when
+    ''' they change.
     ''' </summary>
     Protected Sub CheckAlarm(ByVal NetAlarm As Object)
         If NetAlarm Is Nothing Then Exit Sub
-        m_listAlarmsNew.Clear()
-        For i As Integer = 0 To NetAlarm.AlarmCount - 1
-            m_listAlarmsNew.Add(NetAlarm.AlarmString(i))
+        NetAlarm.LangCollection = modGlobals.Language_Alarm
+        Dim listAlarms As New List(Of String)
+        For i As Integer = 1 To NetAlarm.AlarmCount
+            listAlarms.Add(NetAlarm.AlarmString(i))
         Next
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Alarm_Status, If(listAlarms.Count = 0, ".....", String.Join(", ", listAlarms)), m_intControllerNumber)
+        If listAlarms.SequenceEqual(m_listAlarmsNew) Then Exit Sub
+        m_listAlarmsNew = listAlarms
         If m_listAlarmsNew.Count > 0 Then DisplayAlarm(Nothing)
     End Sub
 

@@ -2,10 +2,13 @@
 ' 127.0.0.1, as a network chip or an IP controller would, answering the program's own protocol
 ' through the framing and CRC of 004 (Communication.CyroTixProtocol.RNPFrame, Communication.CRC16).
 ' Start: Controller.exe <port> [<settings file>] [<id>:<type>:<protocol version>:<memory version>:<little|big> ...]
-' Settings file lines (# starts a comment):
+' Settings file lines (# starts a comment); the same lines typed on its standard input change the
+' memory while it runs:
 '   controller <id> <type> <protocol version> <memory version> <little|big>
 '   table <id> <command> <hex bytes>                    - memory a table command starts with
+'   bytes <id> <command> <offset> <hex bytes>           - bytes put into a command's memory at offset
 '   history <id> <command> <record size> <hex bytes>    - stored history records of a command
+' Each table write the program sends is printed as "write <id> <command> <offset> <hex bytes>".
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Threading
@@ -28,6 +31,11 @@ Public Module Program
         Next
         Dim objListener As TcpListener = StartListening(CInt(args(0)))
         Console.WriteLine("Controllers " & String.Join(",", m_dicControllers.Keys) & " listening on 127.0.0.1:" & CType(objListener.LocalEndpoint, IPEndPoint).Port)
+        Dim strLine As String = Console.ReadLine()
+        While strLine IsNot Nothing
+            LoadSettingsLine(strLine)
+            strLine = Console.ReadLine()
+        End While
         Thread.Sleep(Timeout.Infinite)
         Return 0
     End Function
@@ -66,17 +74,23 @@ Public Module Program
 
     Public Sub LoadSettings(ByVal FileName As String)
         For Each strLine As String In File.ReadAllLines(FileName)
-            Dim fields() As String = strLine.Split(New Char() {" "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)
-            If fields.Length = 0 OrElse fields(0).StartsWith("#") Then Continue For
-            Select Case fields(0).ToLower
-                Case "controller"
-                    AddController(fields.Skip(1).ToArray)
-                Case "table"
-                    m_dicControllers(CByte(fields(1))).LoadTable(CInt(fields(2)), HexToBytes(fields.Skip(3)))
-                Case "history"
-                    m_dicControllers(CByte(fields(1))).LoadHistory(CInt(fields(2)), CInt(fields(3)), HexToBytes(fields.Skip(4)))
-            End Select
+            LoadSettingsLine(strLine)
         Next
+    End Sub
+
+    Private Sub LoadSettingsLine(ByVal Line As String)
+        Dim fields() As String = Line.Split(New Char() {" "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)
+        If fields.Length = 0 OrElse fields(0).StartsWith("#") Then Exit Sub
+        Select Case fields(0).ToLower
+            Case "controller"
+                AddController(fields.Skip(1).ToArray)
+            Case "table"
+                m_dicControllers(CByte(fields(1))).LoadTable(CInt(fields(2)), HexToBytes(fields.Skip(3)))
+            Case "bytes"
+                m_dicControllers(CByte(fields(1))).LoadBytes(CInt(fields(2)), CInt(fields(3)), HexToBytes(fields.Skip(4)))
+            Case "history"
+                m_dicControllers(CByte(fields(1))).LoadHistory(CInt(fields(2)), CInt(fields(3)), HexToBytes(fields.Skip(4)))
+        End Select
     End Sub
 
     Private Function HexToBytes(ByVal Parts As IEnumerable(Of String)) As Byte()

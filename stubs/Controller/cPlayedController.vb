@@ -15,6 +15,12 @@ Public Class cPlayedController
         m_dicTables(Command) = Data
     End Sub
 
+    Public Sub LoadBytes(ByVal Command As Integer, ByVal Offset As Integer, ByVal Data() As Byte)
+        SyncLock Me
+            Array.Copy(Data, 0, Table(Command, Offset + Data.Length), Offset, Data.Length)
+        End SyncLock
+    End Sub
+
     Public Sub LoadHistory(ByVal Command As Integer, ByVal RecordSize As Integer, ByVal Records() As Byte)
         m_dicRecordSize(Command) = RecordSize
         m_dicHistory(Command) = Records
@@ -50,6 +56,7 @@ Public Class cPlayedController
                             enumAnswer = ProtocolError.NackReadOnly
                         Else
                             Array.Copy(Frame, RNPFrame.REQUEST_HEADER_SIZE, Table(intCommand, intOffset + intSize), intOffset, intSize)
+                            Console.WriteLine("write {0} {1} {2} {3}", ControllerID, intCommand, intOffset, BitConverter.ToString(Frame, RNPFrame.REQUEST_HEADER_SIZE, intSize).Replace("-", ""))
                         End If
                     Case RNPFrame.Operations.ReadDB
                         If Not m_dicHistory.ContainsKey(intCommand) Then
