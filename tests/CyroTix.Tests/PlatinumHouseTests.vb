@@ -10,7 +10,7 @@ Public Class PlatinumHouseTests
     ''' <summary>
     ''' The controller's commands list: count, then command, version and size of each.
     ''' </summary>
-    Private Const COMMANDS As String = "0E00" & "9000052C01" & "6900011800" & "5C00010400" & "04000" & "10C00" & "1200010E00" & "EC00012C01" & "E600018201" & "E70001C200" & "E80001C200" &
+    Friend Const COMMANDS As String = "0E00" & "9000052C01" & "6900011800" & "5C00010400" & "04000" & "10C00" & "1200010E00" & "EC00012C01" & "E600018201" & "E70001C200" & "E80001C200" &
                                        "E900010202" & "EA00010202" & "7900012C01" & "1D00016001" & "4200057800"
     ''' <summary>
     ''' Main screen (version 1): no alarm, day 21, average temperature 23.5.
@@ -24,6 +24,10 @@ Public Class PlatinumHouseTests
     ''' When set, the folder the next scans run in (a new one otherwise).
     ''' </summary>
     Private Shared m_strRoot As String
+    ''' <summary>
+    ''' The memory version the next scanned house plays.
+    ''' </summary>
+    Friend Shared MemoryVersion As Integer = 11
 
     ''' <summary>
     ''' Starts the program's globals over folders of their own, points the farm at a stand-in playing a
@@ -38,7 +42,7 @@ Public Class PlatinumHouseTests
         modGlobals.InitGlobals()
         modGlobals.mySite.Clear()
         Dim strSettings As String = Path.GetTempFileName()
-        File.WriteAllLines(strSettings, {String.Format("controller {0} 23 5 11 little", Number), String.Format("table {0} 250 {1}", Number, COMMANDS),
+        File.WriteAllLines(strSettings, {String.Format("controller {0} 23 5 {1} little", Number, MemoryVersion), String.Format("table {0} 250 {1}", Number, COMMANDS),
                                          String.Format("table {0} 18 {1:X2}{2:X2}", Number, Password And &HFF, Password >> 8),
                                          String.Format("table {0} 230 02070100080000010200080000", Number),
                                          String.Format("table {0} 121 {1}", Number, MAIN_SCREEN)}.Concat(Tables.Select(Function(t) String.Format("table {0} {1}", Number, t))))

@@ -54,4 +54,98 @@ Public Class PlatinumProAlarmTests
         objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
         Assert.Equal("00" & "01000000" & "00000000" & "00003442" & "0000" & "0100" & New String("0"c, 32), objTable.ConvertTableBufferToHexString)
     End Sub
+
+    ''' <summary>
+    ''' Reads the current house's main screen block by block until it is shown, and gives its values.
+    ''' </summary>
+    Private Shared Function ShowMainScreen() As DalnoMex.clsMainScreenParametersManager
+        Dim objHouse As CyroTix.cController = CyroTix.modGlobals.mySite.current_node.Value
+        Dim enumState As DalnoMex.MainScreenTableReadProcessStates
+        Do
+            enumState = objHouse.ReadAndDisplayMainScreenData()
+        Loop While enumState = DalnoMex.MainScreenTableReadProcessStates.READING
+        Assert.Equal(DalnoMex.MainScreenTableReadProcessStates.DataDisplayed, enumState)
+        Return objHouse.MainScreenParametersManager
+    End Function
+
+    Private Shared Sub ChangeController(ByVal Line As String)
+        Dim strSettings As String = Path.GetTempFileName()
+        File.WriteAllLines(strSettings, {Line})
+        Controller.Program.LoadSettings(strSettings)
+    End Sub
+
+    <Fact>
+    Public Sub AMainScreenAlarmShowsItsStatusAndTextUntilTheControllerClearsIt()
+        Dim objMain As New CyroTix.frmMain
+        Try
+            ' Alarm info: one alarm, on; then the alarm High temperature (code 1).
+            Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(40, 0, "121 0101" & "0100"))
+            Dim objValues As DalnoMex.clsMainScreenParametersManager = ShowMainScreen()
+            Assert.Equal("Alarm", CStr(objValues.GetItemValueByKey(DalnoMex.MainScreenParametersKeys.STATUS)))
+            Assert.Equal("High temperature", CStr(objValues.GetItemValueByKey(DalnoMex.MainScreenParametersKeys.Alarm_Status)))
+
+            ChangeController("bytes 40 121 0 0000")
+            objValues = ShowMainScreen()
+            Assert.Equal("No alarm", CStr(objValues.GetItemValueByKey(DalnoMex.MainScreenParametersKeys.STATUS)))
+            Assert.Equal(".....", CStr(objValues.GetItemValueByKey(DalnoMex.MainScreenParametersKeys.Alarm_Status)))
+        Finally
+            CyroTix.modScan.Disconnect()
+            objMain.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AtMemoryVersion15TheDashboardShowsTheControllersValuesAndItsActiveAlarm()
+        Dim objMain As New CyroTix.frmMain
+        PlatinumHouseTests.MemoryVersion = 15
+        Try
+            ' The active alarms (7): ten records of 8 bytes, the first High temperature, active, day 21.
+            Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(41, 0, "250 0F00" & PlatinumHouseTests.COMMANDS.Substring(4) & "0700005000", "7 0100010015000000"))
+            Dim objValues As DalnoMex.clsMainScreenParametersManager = ShowMainScreen()
+            Assert.Equal("21", CStr(objValues.GetItemValueByKey(DalnoMex.MainScreenParametersKeys.Growth_Day)))
+            Assert.Equal("Alarm", CStr(objValues.GetItemValueByKey(DalnoMex.MainScreenParametersKeys.Alarm_Status)))
+
+            ' Cleared, the alarms are read again only once the dashboard's alarm flag (its last byte) changes.
+            ChangeController("bytes 41 7 0 0000")
+            Assert.Equal("Alarm", CStr(ShowMainScreen().GetItemValueByKey(DalnoMex.MainScreenParametersKeys.Alarm_Status)))
+            ChangeController("bytes 41 121 299 01")
+            Assert.Equal("No alarm", CStr(ShowMainScreen().GetItemValueByKey(DalnoMex.MainScreenParametersKeys.Alarm_Status)))
+        Finally
+            PlatinumHouseTests.MemoryVersion = 11
+            CyroTix.modScan.Disconnect()
+            objMain.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AtMemoryVersion15AReminderFlagChangeOpensTheReminderWhoseAnswerIsSentBack()
+        Dim objMain As New CyroTix.frmMain
+        PlatinumHouseTests.MemoryVersion = 15
+        Try
+            ' The reminder (265): previous 23.0, current 25.0, day 21.
+            Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(42, 0, "250 0F00" & PlatinumHouseTests.COMMANDS.Substring(4) & "0901010A00", "265 0000B8410000C8411500"))
+            ShowMainScreen()
+            Assert.Empty(System.Windows.Forms.Application.OpenForms.OfType(Of CyroTix.frmTempReminder))
+
+            ' The dashboard's temperature reminder flag (its last byte but one) changes.
+            ChangeController("bytes 42 121 298 01")
+            ShowMainScreen()
+            Dim frmReminder As CyroTix.frmTempReminder = System.Windows.Forms.Application.OpenForms.OfType(Of CyroTix.frmTempReminder).Single
+            Assert.Contains(" 25 (", frmReminder.lblMessage.Text)
+
+            ' Answered, the reminder goes back to the controller on the next read.
+            ChangeController("table 42 265 00000000000000000000")
+            frmReminder.btnOK.PerformClick()
+            ShowMainScreen()
+            Dim byteArrayReminder(10) As Byte
+            Assert.True(CyroTix.modScan.CommunicationManagerObj.MessageAssembly.ReadMessage(byteArrayReminder, 42, 265, 10, 0, 0))
+            Assert.Equal(25.0F, BitConverter.ToSingle(byteArrayReminder, 5))
+            Assert.Equal(21, BitConverter.ToInt16(byteArrayReminder, 9))
+            frmReminder.Close()
+        Finally
+            PlatinumHouseTests.MemoryVersion = 11
+            CyroTix.modScan.Disconnect()
+            objMain.Dispose()
+        End Try
+    End Sub
 End Class
