@@ -1,9 +1,9 @@
 ' Controller stand-in (stubs/Controller): plays one or more controllers for the program on
 ' 127.0.0.1, as a network chip or an IP controller would, answering the program's own protocol
 ' through the framing and CRC of 004 (Communication.CyroTixProtocol.RNPFrame, Communication.CRC16).
-' Start: Controller.exe <port> [<settings file>] [<id>:<type>:<protocol version>:<memory version>:<little|big> ...]
-' Settings file lines (# starts a comment); the same lines typed on its standard input change the
-' memory while it runs:
+' Start: Controller.exe <port> [<settings file>] [-] [<id>:<type>:<protocol version>:<memory version>:<little|big> ...]
+' Settings file lines (# starts a comment); given the argument "-", it takes the same lines from its
+' standard input while it runs:
 '   controller <id> <type> <protocol version> <memory version> <little|big>
 '   table <id> <command> <hex bytes>                    - memory a table command starts with
 '   bytes <id> <command> <offset> <hex bytes>           - bytes put into a command's memory at offset
@@ -19,11 +19,13 @@ Public Module Program
 
     Function Main(ByVal args() As String) As Integer
         If args.Length < 1 Then
-            Console.WriteLine("Controller <port> [<settings file>] [<id>:<type>:<protocol version>:<memory version>:<little|big> ...]")
+            Console.WriteLine("Controller <port> [<settings file>] [-] [<id>:<type>:<protocol version>:<memory version>:<little|big> ...]")
             Return 1
         End If
         For Each strArg As String In args.Skip(1)
-            If strArg.Contains(":") Then
+            If strArg = "-" Then
+                Continue For
+            ElseIf strArg.Contains(":") Then
                 AddController(strArg.Split(":"c))
             Else
                 LoadSettings(strArg)
@@ -31,7 +33,7 @@ Public Module Program
         Next
         Dim objListener As TcpListener = StartListening(CInt(args(0)))
         Console.WriteLine("Controllers " & String.Join(",", m_dicControllers.Keys) & " listening on 127.0.0.1:" & CType(objListener.LocalEndpoint, IPEndPoint).Port)
-        Dim strLine As String = Console.ReadLine()
+        Dim strLine As String = If(args.Contains("-"), Console.ReadLine(), Nothing)
         While strLine IsNot Nothing
             LoadSettingsLine(strLine)
             strLine = Console.ReadLine()
