@@ -291,6 +291,8 @@ Partial Public Class BasePlatinumController
         m_frmTeperatureReminder.last_day = m_intLastReminderDay
         m_frmTeperatureReminder.CurrentTemperature = m_intControllerCurrentTemperature
         m_frmTeperatureReminder.barn = m_intControllerNumber
+        m_frmTeperatureReminder.TopMost = True
+        If g_frmMainForm IsNot Nothing Then m_frmTeperatureReminder.Location = New Point(g_frmMainForm.Left + (g_frmMainForm.Width - m_frmTeperatureReminder.Width) \ 2, g_frmMainForm.Top + (g_frmMainForm.Height - m_frmTeperatureReminder.Height) \ 2)
         m_frmTeperatureReminder.Show()
     End Sub
 

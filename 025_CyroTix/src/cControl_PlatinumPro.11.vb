@@ -215,6 +215,8 @@ Partial Public Class cControl_PlatinumPro
         If Not DoneFirstLoadSession Then
             Exit Sub
         End If
+        ' A reminder pending from the load is handled here, once.
+        m_boolIsTempReminder = False
 
 
         WriteLoggerFile("cController_PlatinumPro", "CheckReminderNew", m_intControllerNumber, 0, "TempReminderFlag Is Change!", 0, True, True, "", False, True)
