@@ -371,6 +371,7 @@ Partial Public Class cControl_PlatinumPro
         tempReminderTbl.InitializeTable(m_objTablesConfigurator, Nothing)
 
         tempReminderTbl.TableCmd = 265
+        GetCommandSize(tempReminderTbl)
         tempReminderTbl.Day = m_intLastReminderDay
         ' Values are converted to the controller unit and set before FromFieldsToArray, which
         ' builds the bytes that are transmitted.
