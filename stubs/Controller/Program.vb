@@ -1,13 +1,15 @@
 ' Controller stand-in (stubs/Controller): plays one or more controllers for the program on
 ' 127.0.0.1, as a network chip or an IP controller would, answering the program's own protocol
 ' through the framing and CRC of 004 (Communication.CyroTixProtocol.RNPFrame, Communication.CRC16).
-' Start: Controller.exe <port> [<settings file>] [<id>:<type>:<protocol version>:<memory version>:<little|big> ...]
-' Each line typed on its standard input while it runs is a settings line too (memory changes so).
-' Settings file lines (# starts a comment):
+' Start: Controller.exe <port> [<settings file>] [-] [<id>:<type>:<protocol version>:<memory version>:<little|big> ...]
+' Settings file lines (# starts a comment); given the argument "-", it takes the same lines from its
+' standard input while it runs (memory changes so):
 '   controller <id> <type> <protocol version> <memory version> <little|big>
 '   table <id> <command>[/<version>] <hex bytes>        - memory a table command starts with; with a
 '                                                         version, the memory that version reads
+'   bytes <id> <command> <offset> <hex bytes>           - bytes put into a command's memory at offset
 '   history <id> <command> <record size> <hex bytes>    - stored history records of a command
+' Each table write the program sends is printed as "write <id> <command> <offset> <hex bytes>".
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Threading
@@ -18,11 +20,13 @@ Public Module Program
 
     Function Main(ByVal args() As String) As Integer
         If args.Length < 1 Then
-            Console.WriteLine("Controller <port> [<settings file>] [<id>:<type>:<protocol version>:<memory version>:<little|big> ...]")
+            Console.WriteLine("Controller <port> [<settings file>] [-] [<id>:<type>:<protocol version>:<memory version>:<little|big> ...]")
             Return 1
         End If
         For Each strArg As String In args.Skip(1)
-            If strArg.Contains(":") Then
+            If strArg = "-" Then
+                Continue For
+            ElseIf strArg.Contains(":") Then
                 AddController(strArg.Split(":"c))
             Else
                 LoadSettings(strArg)
@@ -30,11 +34,11 @@ Public Module Program
         Next
         Dim objListener As TcpListener = StartListening(CInt(args(0)))
         Console.WriteLine("Controllers " & String.Join(",", m_dicControllers.Keys) & " listening on 127.0.0.1:" & CType(objListener.LocalEndpoint, IPEndPoint).Port)
-        Dim strLine As String = Console.ReadLine()
-        Do Until strLine Is Nothing
+        Dim strLine As String = If(args.Contains("-"), Console.ReadLine(), Nothing)
+        While strLine IsNot Nothing
             LoadSettingsLine(strLine)
             strLine = Console.ReadLine()
-        Loop
+        End While
         Thread.Sleep(Timeout.Infinite)
         Return 0
     End Function
@@ -86,6 +90,8 @@ Public Module Program
             Case "table"
                 Dim strCommand() As String = fields(2).Split("/"c)
                 m_dicControllers(CByte(fields(1))).LoadTable(CInt(strCommand(0)), HexToBytes(fields.Skip(3)), If(strCommand.Length > 1, CInt(strCommand(1)), -1))
+            Case "bytes"
+                m_dicControllers(CByte(fields(1))).LoadBytes(CInt(fields(2)), CInt(fields(3)), HexToBytes(fields.Skip(4)))
             Case "history"
                 m_dicControllers(CByte(fields(1))).LoadHistory(CInt(fields(2)), CInt(fields(3)), HexToBytes(fields.Skip(4)))
         End Select

@@ -26,6 +26,12 @@ Public Class cPlayedController
         Return If(m_dicTables.ContainsKey(intKey), intKey, Command)
     End Function
 
+    Public Sub LoadBytes(ByVal Command As Integer, ByVal Offset As Integer, ByVal Data() As Byte)
+        SyncLock Me
+            Array.Copy(Data, 0, Table(Command, Offset + Data.Length), Offset, Data.Length)
+        End SyncLock
+    End Sub
+
     Public Sub LoadHistory(ByVal Command As Integer, ByVal RecordSize As Integer, ByVal Records() As Byte)
         m_dicRecordSize(Command) = RecordSize
         m_dicHistory(Command) = Records
@@ -61,6 +67,7 @@ Public Class cPlayedController
                             enumAnswer = ProtocolError.NackReadOnly
                         Else
                             Array.Copy(Frame, RNPFrame.REQUEST_HEADER_SIZE, Table(MemoryKey(intCommand, byteVersion), intOffset + intSize), intOffset, intSize)
+                            Console.WriteLine("write {0} {1} {2} {3}", ControllerID, intCommand, intOffset, BitConverter.ToString(Frame, RNPFrame.REQUEST_HEADER_SIZE, intSize).Replace("-", ""))
                         End If
                     Case RNPFrame.Operations.ReadDB
                         If Not m_dicHistory.ContainsKey(intCommand) Then
