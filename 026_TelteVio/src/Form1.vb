@@ -837,7 +837,7 @@ Public Class Form1
                 fileInfoH = New System.IO.FileInfo(fileName)
                 ' This is the folder part after "\History\". For DirectoryName
                 ' "...\CyroTix\History\Archive" it gives "Archive\".
-                srcHistoryByMonth = fileInfoH.DirectoryName.Substring(fileInfoH.DirectoryName.IndexOf("\History\") + "\History\".Length) & "\"
+                srcHistoryByMonth = FolderOf(fileInfoH).Substring(FolderOf(fileInfoH).IndexOf("\History\") + "\History\".Length) & "\"
 
                 ' DateDiff by Day counts day boundaries. A file created on the cutoff day gives 0
                 ' and is marked old (True). Files from the next day on, or already inside an
@@ -903,11 +903,11 @@ Public Class Form1
         Dim fileName As String
         Dim fileInfoH As System.IO.FileInfo
 
-        For Each fileName In My.Computer.FileSystem.GetFiles(Me.TEMP_FOLDER + "History\", FileIO.SearchOption.SearchAllSubDirectories, "*.XML")
+        For Each fileName In My.Computer.FileSystem.GetFiles(Me.TEMP_FOLDER + "History\", FileIO.SearchOption.SearchAllSubDirectories, "*.xml")
             strHistoryFileName = ""
             fileInfoH = New System.IO.FileInfo(fileName)
-            If fileInfoH.DirectoryName.Contains("\History\") Then
-                strHistoryFileName = fileInfoH.DirectoryName.Substring(fileInfoH.DirectoryName.IndexOf("\History\") + "\History\".Length) & "\"
+            If FolderOf(fileInfoH).Contains("\History\") Then
+                strHistoryFileName = FolderOf(fileInfoH).Substring(FolderOf(fileInfoH).IndexOf("\History\") + "\History\".Length) & "\"
             End If
             Logger_WriteToLog("The file " + fileName + " creation date is " + CStr(fileInfoH.CreationTime), "RestoreHistoryFiles")
 
@@ -1043,6 +1043,14 @@ Public Class Form1
 
 #Region "Files IO functions"
 
+    ''' <summary>
+    ''' The folder of a file with "\" between its parts, as the History and Archive tests expect
+    ''' (Mono gives "/").
+    ''' </summary>
+    Private Function FolderOf(ByVal fi As System.IO.FileInfo) As String
+        Return fi.DirectoryName.Replace("/"c, "\"c)
+    End Function
+
     Public Function FileExist(ByVal file_name As Object) As Boolean
         FileExist = My.Computer.FileSystem.FileExists(file_name)
     End Function
@@ -1084,8 +1092,8 @@ Public Class Form1
             For Each file As String In My.Computer.FileSystem.GetFiles(srcDirectory, searchType, fileType)
                 Dim fi As New System.IO.FileInfo(file)
                 ' src and destenation should have the same History folder structure, if exist
-                If fi.DirectoryName.Contains("\History\") Then
-                    srcHistoryByMonth = fi.DirectoryName.Substring(fi.DirectoryName.IndexOf("\History\") + "\History\".Length) & "\"
+                If FolderOf(fi).Contains("\History\") Then
+                    srcHistoryByMonth = FolderOf(fi).Substring(FolderOf(fi).IndexOf("\History\") + "\History\".Length) & "\"
                 End If
                 ' Contains("") is always True, so outside History the subpath is reset to "" here.
                 ' Inside History it is dropped when destDirectory already contains that subfolder.
@@ -1096,7 +1104,7 @@ Public Class Form1
                 ' A file under an Archive folder copied to a non-Archive destination keeps
                 ' everything from "Archive" on. Setting\Archive\a.xml restored to SETTING_FOLDER
                 ' lands in SETTING_FOLDER + "Archive\a.xml".
-                If fi.DirectoryName.Contains("\Archive") And Not destDirectory.Contains("\Archive") Then
+                If FolderOf(fi).Contains("\Archive") And Not destDirectory.Contains("\Archive") Then
                     srcHistoryByMonth = fi.DirectoryName.Substring(fi.DirectoryName.IndexOf("Archive")) & "\"
                 End If
 

@@ -11,6 +11,8 @@ Public Class TelteVioTests
     Private Const NDP_KEY As String = NDP_ROOT & "\NDP\v4\Full"
     Private ReadOnly m_strRoot As String = Path.Combine(Path.GetTempPath(), "teltevio_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly m_strData As String = Path.Combine(m_strRoot, "config", "CyroTix")
+    ' History files in a dated folder and in History\Archive, and an archived setting file.
+    Private ReadOnly m_arrOldFiles As String() = {Path.Combine("History", "2012_05", "House1.xml"), Path.Combine("History", "Archive", "House2.xml"), Path.Combine("Setting", "Archive", "Set1.xml")}
     Private ReadOnly m_dicOldEnv As New Dictionary(Of String, String)
     Private ReadOnly m_strOldDir As String = Environment.CurrentDirectory
     Private ReadOnly m_boolHadFramework As Boolean = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(NDP_ROOT) IsNot Nothing
@@ -34,6 +36,10 @@ Public Class TelteVioTests
         File.WriteAllText(Path.Combine(m_strData, "DB", "FarmList.mdb"), "old farms")
         File.WriteAllText(Path.Combine(m_strData, "DB", "names.mdb"), "old names")
         File.WriteAllText(Path.Combine(m_strData, "Setting", "Config.xml"), "<conn_type>Serial</conn_type>")
+        For Each strFile As String In m_arrOldFiles
+            Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(m_strData, strFile)))
+            File.WriteAllText(Path.Combine(m_strData, strFile), strFile)
+        Next
         ' The wizard looks for old data folders relative to the working folder when no old program is found.
         Environment.CurrentDirectory = m_strRoot
     End Sub
@@ -75,6 +81,8 @@ Public Class TelteVioTests
         Assert.Equal("old names", File.ReadAllText(Path.Combine(m_strData, "DB", "names.mdb")))
         Assert.Equal("<conn_type>Serial</conn_type>", File.ReadAllText(Path.Combine(m_strData, "Setting", "Config.xml")))
         Assert.False(Directory.Exists(Path.Combine(m_strRoot, "temp", "CyroTix")))
+        AssertOldFiles(m_strData)
+        Assert.False(File.Exists(Path.Combine(m_strData, "Setting", "Set1.xml")))
     End Sub
 
     <Fact>
@@ -86,6 +94,15 @@ Public Class TelteVioTests
             Assert.False(frm.cmdBack.Enabled)
         End Using
         Assert.Equal("old farms", File.ReadAllText(Path.Combine(m_strRoot, "temp", "CyroTix", "DB", "FarmList.mdb")))
+        ' The history and archived settings are saved in their folders; the old ones stay untouched.
+        AssertOldFiles(Path.Combine(m_strRoot, "temp", "CyroTix"))
+        AssertOldFiles(m_strData)
+    End Sub
+
+    Private Sub AssertOldFiles(ByVal strFolder As String)
+        For Each strFile As String In m_arrOldFiles
+            Assert.Equal(strFile, File.ReadAllText(Path.Combine(strFolder, strFile)))
+        Next
     End Sub
 
     <Fact>
