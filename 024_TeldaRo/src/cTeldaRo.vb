@@ -51,20 +51,23 @@ Public Class cTeldaRo
         End If
     End Sub
 
-    ''' <summary>Opens the log window with the last lines of the log file; new lines follow.</summary>
+    ''' <summary>
+    ''' Opens the log window with the last lines of the log file (as many as the window keeps), handed
+    ''' to it at once; new lines follow while it is open.
+    ''' </summary>
     Public Sub ShowLoggerWindow()
-        If m_frmLogger Is Nothing OrElse m_frmLogger.IsDisposed Then
-            m_frmLogger = New frmLogger
+        If m_frmLogger Is Nothing OrElse m_frmLogger.IsDisposed Then m_frmLogger = New frmLogger
+        If Not m_frmLogger.Visible Then
             Dim lines() As String = {}
             SyncLock m_objLock
                 If IO.File.Exists(LogFileName) Then lines = IO.File.ReadAllLines(LogFileName, System.Text.Encoding.Default)
             End SyncLock
             Dim first As Integer = Math.Max(0, lines.Length - 1000)
-            For i As Integer = first To lines.Length - 1
-                m_frmLogger.ChangeControlText(lines(i) & vbNewLine)
-            Next
+            m_frmLogger.Show()
+            m_frmLogger.txtLogger.Text = String.Join(vbNewLine, lines, first, lines.Length - first) & If(lines.Length > 0, vbNewLine, "")
+            m_frmLogger.txtLogger.SelectionStart = m_frmLogger.txtLogger.Text.Length
+            m_frmLogger.txtLogger.ScrollToCaret()
         End If
-        m_frmLogger.Show()
         m_frmLogger.BringToFront()
     End Sub
 
@@ -80,8 +83,8 @@ Public Class cTeldaRo
             AppendLine(LogFileName, msg)
         End SyncLock
         ' Another thread hands the line to the window without waiting, so logging never blocks
-        ' on the window's thread.
-        If m_frmLogger IsNot Nothing AndAlso Not m_frmLogger.IsDisposed AndAlso m_frmLogger.IsHandleCreated Then
+        ' on the window's thread. A closed (hidden) window takes no lines.
+        If m_frmLogger IsNot Nothing AndAlso Not m_frmLogger.IsDisposed AndAlso m_frmLogger.IsHandleCreated AndAlso m_frmLogger.Visible Then
             If m_frmLogger.InvokeRequired Then
                 m_frmLogger.BeginInvoke(New frmLogger.ChangeControlTextDelegate(AddressOf m_frmLogger.ChangeControlText), msg & vbNewLine)
             Else

@@ -13,12 +13,21 @@ Friend Class frmLogger
         Else
             ' While frozen, incoming text is dropped, not buffered.
             If Not Me.freeze Then
-                ' Drops the oldest line only when the split gives exactly 1001 pieces.
-                If txtLogger.Text.Split(vbNewLine).Length = 1001 Then
-                    Dim i As Integer = txtLogger.Text.IndexOf(vbNewLine, 1)
-                    txtLogger.Text = txtLogger.Text.Substring(i + vbNewLine.Length)
+                ' The text is appended and the oldest lines past 1000 removed in place (a message may
+                ' bring several lines): setting Text anew makes the box re-read all of it, which takes
+                ' seconds per line under Mono.
+                txtLogger.AppendText(text)
+                Dim strText As String = txtLogger.Text
+                Dim i As Integer = 0
+                For n As Integer = 1002 To strText.Split(vbNewLine).Length
+                    i = strText.IndexOf(vbNewLine, i + 1) + vbNewLine.Length
+                Next
+                If i > 0 Then
+                    ' Mono ignores a selection from 0 again after a removal until another is made.
+                    txtLogger.Select(txtLogger.TextLength, 0)
+                    txtLogger.Select(0, i)
+                    txtLogger.SelectedText = ""
                 End If
-                txtLogger.Text &= text
                 ' Moving the caret to the end before scrolling keeps the newest text in view.
                 txtLogger.SelectionStart = txtLogger.Text.Length
                 txtLogger.ScrollToCaret()
@@ -50,7 +59,7 @@ Friend Class frmLogger
         If Me.freeze Then Me.btnFreeze.Text = "Continue" Else Me.btnFreeze.Text = "Freeze"
     End Sub
 
-    Private Sub frmLogger_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+    Private Sub frmLogger_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize, Me.Shown
         Me.txtLogger.Size = New Size(Me.Size.Width - 20, Me.Size.Height - 80)
         Me.txtLogger.Location = New Point(5, 5)
         ' Buttons sit 10 px apart around the centre; at width 962, Freeze is at x 401 and Close at

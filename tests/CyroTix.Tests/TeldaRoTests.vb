@@ -56,4 +56,34 @@ Public Class TeldaRoTests
             frm.Close()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub LogWindowGetsTheLastLinesWhenOpenAndNoneOnceClosed()
+        Dim dir = NewFolder()
+        Dim log As New TeldaRo.cTeldaRo("Test.Log", dir, Path.Combine(dir, "Archive"), "1.00.00", 5000000)
+        log.ActivateLogger = True
+        For i = 1 To 1200
+            log.WriteLoggerFile("line " & i)
+        Next
+        log.ShowLoggerWindow()
+        Dim frm = CType(GetType(TeldaRo.cTeldaRo).GetField("m_frmLogger", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(log), Form)
+        Try
+            Dim box = frm.Controls.Find("txtLogger", True).Single()
+            Dim lines = Function() box.Text.Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
+            ' The window keeps the last 1000 lines, and drops the oldest as new ones come.
+            Assert.Equal({"line 201", "line 1200"}, {lines()(0), lines().Last()})
+            log.WriteLoggerFile("line 1201")
+            Assert.Equal({"line 202", "line 1201"}, {lines()(0), lines().Last()})
+            Assert.Equal(1000, lines().Length)
+            CType(frm.Controls.Find("btnClose", True).Single(), Button).PerformClick()
+            Assert.False(frm.Visible)
+            log.WriteLoggerFile("written while closed")
+            Assert.Equal("line 1201", lines().Last())
+            ' Opened again, it shows the log as the file holds it.
+            log.ShowLoggerWindow()
+            Assert.Equal({"line 203", "written while closed"}, {lines()(0), lines().Last()})
+        Finally
+            frm.Close()
+        End Try
+    End Sub
 End Class
