@@ -45,6 +45,8 @@ Partial Public Class cControl_PlatinumPro
             m_strSelectedMenu = MenuName.ToUpper
             m_strHistoryTableRequestedKey = RequestedTableKey
             m_strRequestedTableMultiLanguageName = RequestedTableLangaugeName
+            ' The preferences name the table being set up (a collect leaves its last table's name there).
+            m_objTablesConfigurator.TableName = RequestedTableKey
 
             ' TableObj is left as Nothing for HISTORY, so nothing from the old table survives into
             ' the history path.

@@ -80,8 +80,9 @@ Public Class clsOfflineManager
                 CreateTemplateFile()
                 For Each tType As Short In [Enum].GetValues(GetType(ControllerType))
                     Dim CT As ControllerType = tType
-                    ' The enum member with value 0 gets no template file.
-                    If CT <> 0 Then
+                    ' The enum member with value 0 gets no template file, nor the models past a
+                    ' byte (a controller reports its type in one byte).
+                    If CT <> 0 AndAlso tType <= Byte.MaxValue Then
                         m_strTemplateFileName = CT.ToString & "_Template.xml"
                         CreateTemplateFile()
                     End If
