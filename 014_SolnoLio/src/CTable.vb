@@ -617,6 +617,11 @@ Public MustInherit Class cTable : Inherits cUnits
     ''' </summary>
     Public Function ReadMainScreen(ByVal BlockSize As Integer, ByVal BlockOffset As Integer) As Communication.ProtocolError
         If conv_buf Is Nothing OrElse conv_buf.Length <= m_intTotalTableDataSize Then ReDim conv_buf(m_intTotalTableDataSize)
+        ' Offline, every block comes from the whole buffer the offline manager saved.
+        If m_boolOfflineMode Then
+            If m_objOfflineManager.ReadData(conv_buf, CByte(m_intControllerID), m_intTableCommandID, m_intTotalTableDataSize, m_enumTableVersion, m_enumScaleMode) Then Return Communication.ProtocolError.None
+            Return Communication.ProtocolError.NackTimeout
+        End If
         Dim byteArrayBlock(BlockSize) As Byte
         If Not Me.m_objCommunicationMessageAssembly.ReadMessage(byteArrayBlock, CByte(m_intControllerID), m_intTableCommandID, CUShort(BlockSize), CUShort(BlockOffset), CByte(m_enumTableVersion)) Then
             Return Communication.ProtocolError.NackTimeout

@@ -97,12 +97,21 @@ Partial Public Class BasePlatinumController
         Const RECORD_BYTES As Integer = 5
         m_dicCommandSizes = New Dictionary(Of Short, KeyValuePair(Of Integer, Integer))
         Try
-            Dim byteArrayCount(2) As Byte
-            If Not m_objCommincationMessageAssembly.ReadMessage(byteArrayCount, CByte(m_intControllerNumber), COMMANDS_LIST, CUShort(2), CUShort(0), CByte(0)) Then Exit Sub
-            Dim intCount As Integer = byteArrayCount(1) Or (CInt(byteArrayCount(2)) << 8)
-            If intCount = 0 Then Exit Sub
-            Dim byteArrayList(intCount * RECORD_BYTES) As Byte
-            If Not m_objCommincationMessageAssembly.ReadMessage(byteArrayList, CByte(m_intControllerNumber), COMMANDS_LIST, CUShort(intCount * RECORD_BYTES), CUShort(2), CByte(0)) Then Exit Sub
+            Dim byteArrayList() As Byte = Nothing
+            Dim intCount As Integer
+            If IsOffline Then
+                ' The list kept with the house's tables when it was read online.
+                If Not m_objTablesConfigurator.OfflineManager.ReadData(byteArrayList, CByte(m_intControllerNumber), COMMANDS_LIST, CUShort(0), TableVersion.Ver_0, "0") Then Exit Sub
+                intCount = (byteArrayList.Length - 1) \ RECORD_BYTES
+            Else
+                Dim byteArrayCount(2) As Byte
+                If Not m_objCommincationMessageAssembly.ReadMessage(byteArrayCount, CByte(m_intControllerNumber), COMMANDS_LIST, CUShort(2), CUShort(0), CByte(0)) Then Exit Sub
+                intCount = byteArrayCount(1) Or (CInt(byteArrayCount(2)) << 8)
+                If intCount = 0 Then Exit Sub
+                ReDim byteArrayList(intCount * RECORD_BYTES)
+                If Not m_objCommincationMessageAssembly.ReadMessage(byteArrayList, CByte(m_intControllerNumber), COMMANDS_LIST, CUShort(intCount * RECORD_BYTES), CUShort(2), CByte(0)) Then Exit Sub
+                KeepBufferForOffline("Commands List", COMMANDS_LIST, TableVersion.Ver_0, byteArrayList, "0")
+            End If
             For i As Integer = 1 To intCount * RECORD_BYTES Step RECORD_BYTES
                 m_dicCommandSizes(CShort(byteArrayList(i) Or (CInt(byteArrayList(i + 1)) << 8))) =
                     New KeyValuePair(Of Integer, Integer)(byteArrayList(i + 2), byteArrayList(i + 3) Or (CInt(byteArrayList(i + 4)) << 8))

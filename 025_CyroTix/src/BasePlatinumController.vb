@@ -140,8 +140,12 @@ Public Class BasePlatinumController
         MyBase.SetPingData(ControllerNumber, Type, ProtocolVersion, IsBigEndian)
         ' The answer lands after the header byte.
         Dim byteArrayVersion(1) As Byte
-        If m_objCommincationMessageAssembly IsNot Nothing AndAlso m_objCommincationMessageAssembly.ReadMessage(byteArrayVersion, CByte(ControllerNumber), CByte(1), CUShort(1), CUShort(0), CByte(0)) Then
+        ' Offline, the answer kept with the house's tables.
+        If IsOffline Then
+            If m_objTablesConfigurator.OfflineManager.ReadData(byteArrayVersion, CByte(ControllerNumber), CByte(1), CUShort(1), TableVersion.Ver_0, "0") Then m_intControllerMemoryVersion = byteArrayVersion(1)
+        ElseIf m_objCommincationMessageAssembly IsNot Nothing AndAlso m_objCommincationMessageAssembly.ReadMessage(byteArrayVersion, CByte(ControllerNumber), CByte(1), CUShort(1), CUShort(0), CByte(0)) Then
             m_intControllerMemoryVersion = byteArrayVersion(1)
+            KeepBufferForOffline("Version", CByte(1), TableVersion.Ver_0, byteArrayVersion, "0")
         End If
     End Sub
 

@@ -550,6 +550,7 @@ Partial Public Class cControl_PlatinumPro
             boolReadOperationSucceed = Signature.ReadData(m_intControllerNumber, 0)
             Signature.CopyData(DataDirection.FromArrayToFields)
             If boolReadOperationSucceed = True Then
+                KeepTableForOffline(Signature)
                 ' True stores the current signatures as the baseline; False compares against that
                 ' baseline.
                 If CachToRead = True Then

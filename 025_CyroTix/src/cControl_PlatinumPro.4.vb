@@ -116,6 +116,7 @@ Partial Public Class cControl_PlatinumPro
                 m_boolLoadConfigProcessSucceded = SystemConfig.ReadData(m_intControllerNumber)
 
                 If m_boolLoadConfigProcessSucceded Then
+                    KeepTableForOffline(SystemConfig)
                     SystemConfig.CopyData()
                 End If
             Else
@@ -197,6 +198,7 @@ Partial Public Class cControl_PlatinumPro
                 m_boolLoadConfigProcessSucceded = objGrouDef.ReadData(m_intControllerNumber)
 
                 If m_boolLoadConfigProcessSucceded Then
+                    KeepTableForOffline(objGrouDef)
                     objGrouDef.CopyData()
                 End If
             Else
@@ -245,6 +247,7 @@ Partial Public Class cControl_PlatinumPro
                 m_boolLoadConfigProcessSucceded = objGrouDef.ReadData(m_intControllerNumber)
 
                 If m_boolLoadConfigProcessSucceded Then
+                    KeepTableForOffline(objGrouDef)
                     objGrouDef.CopyData()
                 End If
             Else
@@ -353,6 +356,7 @@ Partial Public Class cControl_PlatinumPro
                 boolLoadDeviceSucceded = DeviceMap.ReadData(m_intControllerNumber)
 
                 If boolLoadDeviceSucceded Then
+                    KeepTableForOffline(DeviceMap)
                     DeviceMap.CopyData()
                     m_boolLoadConfigProcessSucceded = True
                 End If
@@ -412,6 +416,7 @@ Partial Public Class cControl_PlatinumPro
                 m_boolLoadConfigProcessSucceded = SensorsMap.ReadData(m_intControllerNumber)
 
                 If m_boolLoadConfigProcessSucceded Then
+                    KeepTableForOffline(SensorsMap)
                     SensorsMap.CopyData()
                 End If
             Else

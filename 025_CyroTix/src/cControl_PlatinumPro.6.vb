@@ -55,6 +55,7 @@ Partial Public Class cControl_PlatinumPro
             ' Data is copied to memory only after a successful read. A failed read leaves the
             ' previous values in memory.
             If m_boolLoadConfigProcessSucceded Then
+                KeepTableForOffline(ProgramConfigTable)
                 'Copy Program config data
                 ProgramConfigTable.CopyData(DataDirection.FromTableToMemory)
             End If
@@ -86,6 +87,7 @@ Partial Public Class cControl_PlatinumPro
         objTable.InitializeTable(m_objTablesConfigurator)
         GetCommandSize(objTable)
         If objTable.ReadData(m_intControllerNumber) Then
+            KeepTableForOffline(objTable)
             objTable.CopyData(DataDirection.FromTableToMemory)
             m_objControllerDate.Year = objTable.yy
             m_objControllerDate.Month = objTable.MM
@@ -113,6 +115,7 @@ Partial Public Class cControl_PlatinumPro
         If GetCommandSize(objTableFanPercent) Then
             boolRes = objTableFanPercent.ReadData(m_intControllerNumber)
             If boolRes Then
+                KeepTableForOffline(objTableFanPercent)
                 objTableFanPercent.CopyData(DataDirection.FromTableToMemory)
                 m_objProgramConfigData.FansCapacity = objTableFanPercent.CapacityData
             End If
@@ -128,6 +131,7 @@ Partial Public Class cControl_PlatinumPro
         GetCommandSize(objTable)
         ' On a failed read SideVentSelection keeps its previous value.
         If objTable.ReadData(m_intControllerNumber) Then
+            KeepTableForOffline(objTable)
             objTable.CopyData(DataDirection.FromTableToMemory)
             m_objProgramConfigData.SideVentSelection = objTable.SideVent
         End If
@@ -155,6 +159,7 @@ Partial Public Class cControl_PlatinumPro
                 ReadCachTable(True)
             End If
             If objControllerSignature.ReadData(m_intControllerNumber) Then
+                KeepTableForOffline(objControllerSignature)
                 objControllerSignature.CopyData(DataDirection.FromTableToMemory)
                 ' The curve check runs before the cooling and configuration check, so it can only
                 ' raise the reload flag. The later check sets True and never clears it. If neither

@@ -364,6 +364,7 @@ Partial Public Class cControl_PlatinumPro
         ' The main screen table takes the preferences and its size, and is read block by block.
         InitMainScreenTableData()
         GetCommandSize(m_objMain_Screen)
+        m_objTablesConfigurator.TableName = "MAIN SCREEN"
         m_objMain_Screen.InitializeTable(m_objTablesConfigurator)
         GetCommandSize(m_objMain_Screen)
         m_listObjDataBlocksAttribute.Clear()
@@ -542,6 +543,7 @@ Partial Public Class cControl_PlatinumPro
             DalnoMex.Utilities.WriteLoggerFile("PlatinumPro", "ReadMainScreenTable", 0, 0, "START call to CopyData", 0, modGlobals.config_set.DebugSet.LogMainScreenThread)
 
             m_objMain_Screen.CopyData(DalnoMex.DataDirection.DataFromCController)
+            KeepTableForOffline(m_objMain_Screen)
 
             DalnoMex.Utilities.WriteLoggerFile("PlatinumPro", "ReadMainScreenTable", 0, 0, "END", 0, modGlobals.config_set.DebugSet.LogMainScreenThread)
             Return True

@@ -373,6 +373,19 @@ Public Class cController
     Public Sub KeepTableForOffline(ByVal Table As Object)
         If IsOffline OrElse Table Is Nothing Then Exit Sub
         Try
+            KeepBufferForOffline(CStr(Table.TableName), CByte(Table.TableCmd), CType(Table.Table_Version, TableVersion), Utilities.HexToBytes(Table.ConvertTableBufferToHexString), CStr(Table.ScaleMode))
+        Catch ex As Exception
+            Utilities.WriteErrorToFile("cController", "KeepTableForOffline", CByte(m_intControllerNumber), , ex.ToString)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Keeps a buffer read from the controller under its command in the house's offline template
+    ''' (a table's, or one read with no table, such as the Platinum commands list).
+    ''' </summary>
+    Protected Sub KeepBufferForOffline(ByVal Name As String, ByVal Command As Byte, ByVal Version As TableVersion, ByVal Buffer() As Byte, ByVal ScaleMode As String)
+        If IsOffline Then Exit Sub
+        Try
             If m_objOfflineSaving Is Nothing Then
                 IO.Directory.CreateDirectory(modConsts.OfflineFolder)
                 Dim objInfo As New ControllerInfoForDemo
@@ -383,9 +396,9 @@ Public Class cController
                 m_objOfflineSaving = New clsOfflineManager
                 m_objOfflineSaving.AddController(objInfo)
             End If
-            m_objOfflineSaving.AddTable(CStr(Table.TableName), CByte(Table.TableCmd), CType(Table.Table_Version, TableVersion), Utilities.HexToBytes(Table.ConvertTableBufferToHexString), CStr(Table.ScaleMode))
+            m_objOfflineSaving.AddTable(Name, Command, Version, Buffer, ScaleMode)
         Catch ex As Exception
-            Utilities.WriteErrorToFile("cController", "KeepTableForOffline", CByte(m_intControllerNumber), , ex.ToString)
+            Utilities.WriteErrorToFile("cController", "KeepBufferForOffline", CByte(m_intControllerNumber), , ex.ToString)
         End Try
     End Sub
 

@@ -146,10 +146,13 @@ Partial Class frmMain
         End Try
         objOffline.SetWorkingTemplate()
         Dim objController As cController = modScan.CreateController(objDevice.DeviceType, Nothing)
-        objController.SetPingData(1, objDevice.DeviceType, objDevice.ProtocolVersion, objDevice.IsBigEndian)
         objController.SetOffline(objOffline)
+        objController.SetPingData(1, objDevice.DeviceType, objDevice.ProtocolVersion, objDevice.IsBigEndian)
         mySite.AddController(objController)
+        ' The house loads as the scan loads it, from the buffers kept.
         objController.StartConfigurationLoadProcess()
+        objController.GetControllerSignature(False, True)
+        If TypeOf objController Is BasePlatinumController Then CType(objController, BasePlatinumController).LoadConfiguration()
         HouseFound(objController)
         lstHouses.SelectedIndex = 0
         tmrMainScreen.Start()

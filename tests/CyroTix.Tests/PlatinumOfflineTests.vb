@@ -1,0 +1,42 @@
+Imports CyroTix
+
+''' <summary>
+''' A Platinum house opened offline: the tables read online are kept under their own names and
+''' open again with their values, with no controller.
+''' </summary>
+Public Class PlatinumOfflineTests
+
+    <Fact>
+    Public Sub APlatinumTableReadOnlineOpensOfflineWithItsValues()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            Dim strFolder As String = Path.Combine(Path.GetTempPath(), "PlatinumOffline" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
+            Directory.CreateDirectory(strFolder)
+            DalnoMex.modConsts.OfflineFolder = strFolder
+            Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(39, 0, "29 " & PlatinumHouseTests.CURVE))
+            ' Choosing the house lists its collect tables, which leaves "History View" in its preferences.
+            objMain.lstHouses.SelectedIndex = 0
+            ' The main screen comes in protocol blocks, one per call (the first was read on choosing the house).
+            Dim ReadMainScreen As Func(Of DalnoMex.MainScreenTableReadProcessStates) = Function() mySite.current_node.Value.ReadAndDisplayMainScreenData()
+            ReadMainScreen()
+            Dim OpenCurve As Action = Sub() objMain.mnuController.Items.Cast(Of Windows.Forms.ToolStripMenuItem).Single(Function(m) m.Text = "CONTROL").DropDownItems.Cast(Of Windows.Forms.ToolStripMenuItem).Single(Function(m) m.Text = "Temperature Curve").PerformClick()
+            OpenCurve()
+            Assert.Contains("TableName=""Temperature Curve"" TableCommand=""29""", File.ReadAllText(strFolder & "PLATINUM_PLUS_Template.xml"))
+            ' Only the controller types a controller reports (one byte) get a template.
+            Assert.False(File.Exists(strFolder & "PRO_B_Template.xml"))
+
+            objMain.btnOffline.PerformClick()
+            Dim objHouse As cController = mySite.current_node.Value
+            Assert.True(objHouse.IsOffline)
+            Assert.Equal(DalnoMex.MainScreenTableReadProcessStates.DataDisplayed, ReadMainScreen())
+            Assert.Equal("21", CStr(objHouse.MainScreenParametersManager.GetItemValueByKey(DalnoMex.MainScreenParametersKeys.Growth_Day)))
+            OpenCurve()
+            Assert.Equal("25.0", CStr(objMain.dgvTable.Rows(0).Cells(1).Value))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+End Class
