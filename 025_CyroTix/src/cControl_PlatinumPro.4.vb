@@ -117,6 +117,7 @@ Partial Public Class cControl_PlatinumPro
                 m_boolLoadConfigProcessSucceded = SystemConfig.ReadData(m_intControllerNumber)
 
                 If m_boolLoadConfigProcessSucceded Then
+                    KeepTableForOffline(SystemConfig)
                     SystemConfig.CopyData()
                 End If
             Else
@@ -198,6 +199,7 @@ Partial Public Class cControl_PlatinumPro
                 m_boolLoadConfigProcessSucceded = objGrouDef.ReadData(m_intControllerNumber)
 
                 If m_boolLoadConfigProcessSucceded Then
+                    KeepTableForOffline(objGrouDef)
                     objGrouDef.CopyData()
                 End If
             Else
@@ -246,6 +248,7 @@ Partial Public Class cControl_PlatinumPro
                 m_boolLoadConfigProcessSucceded = objGrouDef.ReadData(m_intControllerNumber)
 
                 If m_boolLoadConfigProcessSucceded Then
+                    KeepTableForOffline(objGrouDef)
                     objGrouDef.CopyData()
                 End If
             Else
@@ -354,6 +357,7 @@ Partial Public Class cControl_PlatinumPro
                 boolLoadDeviceSucceded = DeviceMap.ReadData(m_intControllerNumber)
 
                 If boolLoadDeviceSucceded Then
+                    KeepTableForOffline(DeviceMap)
                     DeviceMap.CopyData()
                     m_boolLoadConfigProcessSucceded = True
                 End If
@@ -413,6 +417,7 @@ Partial Public Class cControl_PlatinumPro
                 m_boolLoadConfigProcessSucceded = SensorsMap.ReadData(m_intControllerNumber)
 
                 If m_boolLoadConfigProcessSucceded Then
+                    KeepTableForOffline(SensorsMap)
                     SensorsMap.CopyData()
                 End If
             Else
