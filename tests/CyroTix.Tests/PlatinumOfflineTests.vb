@@ -33,6 +33,8 @@ Public Class PlatinumOfflineTests
             Assert.Equal("21", CStr(objHouse.MainScreenParametersManager.GetItemValueByKey(DalnoMex.MainScreenParametersKeys.Growth_Day)))
             OpenCurve()
             Assert.Equal("25.0", CStr(objMain.dgvTable.Rows(0).Cells(1).Value))
+            objMain.btnSet.PerformClick()
+            Assert.Equal(Language("COMMON_Offline_Not_Sent"), objMain.lblMessage.Text)
         Finally
             modScan.Disconnect()
             objMain.Close()
