@@ -300,6 +300,30 @@ Public Class BasePlatinumController
     Protected Overridable Sub CreateRequestedHotKey(ByVal hot_key As Byte, ByRef HotKeyTable As cTable)
     End Sub
 
+    ''' <summary>
+    ''' A hot key of the main window's hot keys panel: its table becomes the table on show, read
+    ''' from the controller as a menu table is. False when the hot key made no table (it showed its
+    ''' message instead). A table that fails to read is logged and none is on show, as with a menu table.
+    ''' </summary>
+    Public Function SetReferenceToRequestedHotKey(ByVal HotKey As MachineStatus.Controller_Hot_Key) As Boolean
+        Dim objHotKeyTable As cTable = Nothing
+        CreateRequestedHotKey(HotKey, objHotKeyTable)
+        If objHotKeyTable Is Nothing Then Return False
+        If modGlobals.TableObj IsNot Nothing Then
+            modGlobals.TableObj.Remove_Handler()
+            Utilities.DisposeObject(modGlobals.TableObj)
+        End If
+        modGlobals.TableObj = objHotKeyTable
+        Try
+            PrepareToShowTable()
+            StartReadTableProcess()
+        Catch ex As Exception
+            Utilities.WriteErrorToFile("BasePlatinumController", "SetReferenceToRequestedHotKey", m_intControllerNumber, 0, ex.ToString)
+            modGlobals.TableObj = Nothing
+        End Try
+        Return True
+    End Function
+
     Protected Overridable Function EnableDisableTablesSetpointBtn(Optional ByVal SetPointTableName As String = "") As Boolean
         Return m_listStrTablesWithSetPoint.Contains(SetPointTableName)
     End Function

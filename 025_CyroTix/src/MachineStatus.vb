@@ -20,7 +20,7 @@ Public Class MachineStatus
         Egg_Room = PlatinumControllersHotKeys.EggRoomPro
         Egg_Counters = PlatinumControllersHotKeys.EggCounter
         WaterMeter = PlatinumControllersHotKeys.WaterMeter
-        ChickenChaseHotKey = PlatinumControllersHotKeys.WaterMeter + 1
+        ChickenChaseHotKey = PlatinumControllersHotKeys.Natural
         ''' <summary>
         ''' No hot key pressed (also what CreateRequestedHotKey leaves once a key is handled).
         ''' </summary>

@@ -41,6 +41,7 @@ Partial Class frmMain
         Me.btnSaveSettingFile = New System.Windows.Forms.Button()
         Me.btnLoadSettingFile = New System.Windows.Forms.Button()
         Me.btnOffline = New System.Windows.Forms.Button()
+        Me.HotKeysPanel = New System.Windows.Forms.FlowLayoutPanel()
         CType(Me.dgvMainScreen, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.dgvTable, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
@@ -153,10 +154,12 @@ Partial Class frmMain
         '
         'mnuController
         '
+        Me.mnuController.AutoSize = False
         Me.mnuController.Dock = System.Windows.Forms.DockStyle.None
-        Me.mnuController.Location = New System.Drawing.Point(590, 45)
+        Me.mnuController.LayoutStyle = System.Windows.Forms.ToolStripLayoutStyle.Flow
+        Me.mnuController.Location = New System.Drawing.Point(590, 11)
         Me.mnuController.Name = "mnuController"
-        Me.mnuController.Size = New System.Drawing.Size(400, 24)
+        Me.mnuController.Size = New System.Drawing.Size(400, 58)
         Me.mnuController.TabIndex = 10
         '
         'lblTable
@@ -222,11 +225,19 @@ Partial Class frmMain
         Me.btnOffline.TabIndex = 15
         Me.btnOffline.Text = "Open offline"
         '
+        'HotKeysPanel
+        '
+        Me.HotKeysPanel.AutoScroll = True
+        Me.HotKeysPanel.Location = New System.Drawing.Point(12, 450)
+        Me.HotKeysPanel.Name = "HotKeysPanel"
+        Me.HotKeysPanel.Size = New System.Drawing.Size(978, 62)
+        Me.HotKeysPanel.TabIndex = 16
+        '
         'frmMain
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 15.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(1002, 454)
+        Me.ClientSize = New System.Drawing.Size(1002, 520)
         Me.Controls.Add(Me.lblConnectionType)
         Me.Controls.Add(Me.cmbConnectionType)
         Me.Controls.Add(Me.btnSelectFarm)
@@ -247,6 +258,7 @@ Partial Class frmMain
         Me.Controls.Add(Me.btnSaveSettingFile)
         Me.Controls.Add(Me.btnLoadSettingFile)
         Me.Controls.Add(Me.btnOffline)
+        Me.Controls.Add(Me.HotKeysPanel)
         Me.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Name = "frmMain"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
@@ -280,5 +292,6 @@ Partial Class frmMain
     Friend WithEvents btnSaveSettingFile As System.Windows.Forms.Button
     Friend WithEvents btnLoadSettingFile As System.Windows.Forms.Button
     Friend WithEvents btnOffline As System.Windows.Forms.Button
+    Friend WithEvents HotKeysPanel As System.Windows.Forms.FlowLayoutPanel
 
 End Class

@@ -112,6 +112,7 @@ Public Class frmMain
         btnLoadSettings.Enabled = tables IsNot Nothing AndAlso tables.Length > 0
         ShowHouseJobs(objNode.Value, tables)
         ShowControllerMenu(objNode.Value)
+        ShowHotKeys(objNode.Value)
         PollMainScreen()
     End Sub
 
@@ -152,6 +153,28 @@ Public Class frmMain
         mySite.current_node.Value.SetReferenceToRequestedControllerTable(MenuName, TableKey, TableName, listGridEvents)
         ShowTable(TableName)
         mySite.current_node.Value.KeepTableForOffline(TableObj)
+    End Sub
+
+    ''' <summary>
+    ''' The hot keys panel of a Platinum house: one entry per hot key (MachineStatus.Controller_Hot_Key),
+    ''' each opening its table as a menu entry does; a hot key the house can't show gives its message.
+    ''' </summary>
+    Private Sub ShowHotKeys(ByVal Controller As cController)
+        HotKeysPanel.Controls.Clear()
+        If Not TypeOf Controller Is BasePlatinumController Then Exit Sub
+        For Each enumHotKey As MachineStatus.Controller_Hot_Key In [Enum].GetValues(GetType(MachineStatus.Controller_Hot_Key))
+            If enumHotKey = MachineStatus.Controller_Hot_Key.None Then Continue For
+            Dim enumKey As MachineStatus.Controller_Hot_Key = enumHotKey
+            Dim strName As String = Language("COMMON_HotKey" & CInt(enumKey))
+            Dim btnHotKey As New Button With {.Name = "HotKey" & CInt(enumKey), .Text = strName, .AutoSize = True}
+            AddHandler btnHotKey.Click, Sub() OpenHotKey(enumKey, strName)
+            HotKeysPanel.Controls.Add(btnHotKey)
+        Next
+    End Sub
+
+    Public Sub OpenHotKey(ByVal HotKey As MachineStatus.Controller_Hot_Key, ByVal HotKeyName As String)
+        If mySite.current_node Is Nothing Then Exit Sub
+        If CType(mySite.current_node.Value, BasePlatinumController).SetReferenceToRequestedHotKey(HotKey) Then ShowTable(HotKeyName)
     End Sub
 
     Private m_objTableGrid As datagridTable
