@@ -1,0 +1,95 @@
+Imports CyroTix
+Imports System.Windows.Forms
+
+''' <summary>
+''' The main window of a Platinum house: its menu bar at the window's default size, and its hot keys
+''' panel, whose entries open the hot key tables or show the hot key's message.
+''' </summary>
+Public Class PlatinumHotKeysTests
+
+    ''' <summary>
+    ''' The commands list with hot keys Temperature and humidity (80) and Temperature curve (82) added, 26 bytes each.
+    ''' </summary>
+    Private Shared ReadOnly COMMANDS As String = "250 1000" & PlatinumHouseTests.COMMANDS.Substring(4) & "5000011A00" & "5200011A00"
+    ''' <summary>
+    ''' Temperature and humidity: average 23.5, outside 12.0; Temperature curve: target 25.0 ... high alarm 32.0.
+    ''' </summary>
+    Private Const TEMPERATURE_AND_HUMIDITY As String = "80 2E09B0041027102710272E09000000000000DC0564199CFF401F0000"
+    Private Const CURVE As String = "82 C409D007800CDC05FC08102701053C00F000000064009209 2E09"
+
+    Private Shared Sub ClickHotKey(ByVal Main As frmMain, ByVal HotKey As MachineStatus.Controller_Hot_Key)
+        CType(Main.HotKeysPanel.Controls("HotKey" & CInt(HotKey)), Button).PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub EveryMenuOfTheHouseShowsWholeInTheWindowAtItsDefaultSize()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(41, 0))
+            objMain.lstHouses.SelectedIndex = 0
+            Dim listMenus As List(Of ToolStripItem) = objMain.mnuController.Items.Cast(Of ToolStripItem).ToList
+            Assert.Contains("INSTALLATION", listMenus.Select(Function(m) m.Text))
+            For Each objMenu As ToolStripItem In listMenus
+                Assert.True(objMenu.Bounds.Bottom <= objMain.mnuController.Height AndAlso objMain.mnuController.Left + objMenu.Bounds.Right <= objMain.ClientSize.Width, objMenu.Text)
+            Next
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheHotKeysOpenTheirTablesWithTheControllersValues()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(42, 0, COMMANDS, TEMPERATURE_AND_HUMIDITY, CURVE))
+            objMain.lstHouses.SelectedIndex = 0
+            ' One entry per hot key.
+            Assert.Equal([Enum].GetValues(GetType(MachineStatus.Controller_Hot_Key)).Length - 1, objMain.HotKeysPanel.Controls.Count)
+            ClickHotKey(objMain, MachineStatus.Controller_Hot_Key.Temperature_And_humidity_Key)
+            Assert.Equal("Temperature and humidity", objMain.lblTable.Text)
+            Assert.Equal({"Average temperature", "23.5", "12.0"}, {CStr(objMain.dgvTable.Rows(0).Cells(0).Value), CStr(objMain.dgvTable.Rows(0).Cells(1).Value), CStr(objMain.dgvTable.Rows(1).Cells(1).Value)})
+            ClickHotKey(objMain, MachineStatus.Controller_Hot_Key.Temperature_Curve_Key)
+            Assert.Equal({"Target temperature", "25.0", "32.0"}, {CStr(objMain.dgvTable.Rows(0).Cells(0).Value), CStr(objMain.dgvTable.Rows(0).Cells(1).Value), CStr(objMain.dgvTable.Rows(4).Cells(1).Value)})
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AHotKeyTheHouseCantShowGivesItsMessageAndLeavesTheTableOnShow()
+        Dim objMain As New frmMain
+        Dim listMessages As New List(Of String)
+        ' The message is a modal box: keep its text and close it as soon as it shows.
+        Dim objTimer As New Timer With {.Interval = 200}
+        AddHandler objTimer.Tick, Sub()
+                                      For Each objForm As Form In Application.OpenForms.Cast(Of Form).ToList
+                                          If objForm.GetType.Name.Contains("MessageBox") Then
+                                              listMessages.Add(CStr(objForm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(objForm)))
+                                              objForm.Close()
+                                          End If
+                                      Next
+                                  End Sub
+        Try
+            objMain.Show()
+            Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(43, 0, COMMANDS, TEMPERATURE_AND_HUMIDITY))
+            objMain.lstHouses.SelectedIndex = 0
+            ClickHotKey(objMain, MachineStatus.Controller_Hot_Key.Temperature_And_humidity_Key)
+            objTimer.Start()
+            ' The house has no analog card.
+            ClickHotKey(objMain, MachineStatus.Controller_Hot_Key.Analog_Output_Key)
+            objTimer.Stop()
+            Assert.Equal({"The Analog output card is not installed"}, listMessages)
+            Assert.Equal("Temperature and humidity", objMain.lblTable.Text)
+            Assert.Equal("23.5", CStr(objMain.dgvTable.Rows(0).Cells(1).Value))
+        Finally
+            objTimer.Dispose()
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+End Class
