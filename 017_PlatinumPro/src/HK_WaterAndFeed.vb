@@ -28,7 +28,7 @@ Public Class HK_WaterAndFeed
             ReDim FeedQty(TotalFeeds - 1)
         End Sub
     End Structure
-    Protected m_listStrStatusDisplay As List(Of String)
+    Protected m_listStrStatusDisplay As New List(Of String)
 
 #End Region
 

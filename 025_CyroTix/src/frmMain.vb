@@ -174,7 +174,15 @@ Public Class frmMain
 
     Public Sub OpenHotKey(ByVal HotKey As MachineStatus.Controller_Hot_Key, ByVal HotKeyName As String)
         If mySite.current_node Is Nothing Then Exit Sub
-        If CType(mySite.current_node.Value, BasePlatinumController).SetReferenceToRequestedHotKey(HotKey) Then ShowTable(HotKeyName)
+        If Not CType(mySite.current_node.Value, BasePlatinumController).SetReferenceToRequestedHotKey(HotKey) Then Exit Sub
+        ' A hot key table the controller didn't give is logged and none is on show.
+        Try
+            ShowTable(HotKeyName)
+        Catch ex As Exception
+            Utilities.WriteErrorToFile("frmMain", "OpenHotKey", CByte(mySite.current_node.Value.ControlNumber), , ex.ToString)
+            TableObj = Nothing
+            ShowTable("")
+        End Try
     End Sub
 
     Private m_objTableGrid As datagridTable
