@@ -303,7 +303,7 @@ Public Class BasePlatinumController
     ''' <summary>
     ''' A hot key of the main window's hot keys panel: its table becomes the table on show, read
     ''' from the controller as a menu table is. False when the hot key made no table (it showed its
-    ''' message instead). A table that fails to read is logged and none is on show, as with a menu table.
+    ''' message instead). A table that fails to read is logged and none is on show.
     ''' </summary>
     Public Function SetReferenceToRequestedHotKey(ByVal HotKey As MachineStatus.Controller_Hot_Key) As Boolean
         Dim objHotKeyTable As cTable = Nothing

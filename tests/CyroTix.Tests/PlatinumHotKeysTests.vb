@@ -26,7 +26,7 @@ Public Class PlatinumHotKeysTests
         Dim objMain As New frmMain
         Try
             objMain.Show()
-            Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(41, 0))
+            Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(46, 0))
             objMain.lstHouses.SelectedIndex = 0
             Dim listMenus As List(Of ToolStripItem) = objMain.mnuController.Items.Cast(Of ToolStripItem).ToList
             Assert.Contains("INSTALLATION", listMenus.Select(Function(m) m.Text))
@@ -44,7 +44,7 @@ Public Class PlatinumHotKeysTests
         Dim objMain As New frmMain
         Try
             objMain.Show()
-            Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(42, 0, COMMANDS, TEMPERATURE_AND_HUMIDITY, CURVE))
+            Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(47, 0, COMMANDS, TEMPERATURE_AND_HUMIDITY, CURVE))
             objMain.lstHouses.SelectedIndex = 0
             ' One entry per hot key.
             Assert.Equal([Enum].GetValues(GetType(MachineStatus.Controller_Hot_Key)).Length - 1, objMain.HotKeysPanel.Controls.Count)
@@ -75,7 +75,7 @@ Public Class PlatinumHotKeysTests
                                   End Sub
         Try
             objMain.Show()
-            Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(43, 0, COMMANDS, TEMPERATURE_AND_HUMIDITY))
+            Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(48, 0, COMMANDS, TEMPERATURE_AND_HUMIDITY))
             objMain.lstHouses.SelectedIndex = 0
             ClickHotKey(objMain, MachineStatus.Controller_Hot_Key.Temperature_And_humidity_Key)
             objTimer.Start()
