@@ -123,22 +123,22 @@ Public Class PlatinumProAlarmTests
         PlatinumHouseTests.MemoryVersion = 15
         Try
             ' The reminder (265): previous 23.0, current 25.0, day 21.
-            Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(42, 0, "250 0F00" & PlatinumHouseTests.COMMANDS.Substring(4) & "0901010A00", "265 0000B8410000C8411500"))
+            Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(62, 0, "250 0F00" & PlatinumHouseTests.COMMANDS.Substring(4) & "0901010A00", "265 0000B8410000C8411500"))
             ShowMainScreen()
             Assert.Empty(System.Windows.Forms.Application.OpenForms.OfType(Of CyroTix.frmTempReminder))
 
             ' The dashboard's temperature reminder flag (its last byte but one) changes.
-            ChangeController("bytes 42 121 298 01")
+            ChangeController("bytes 62 121 298 01")
             ShowMainScreen()
             Dim frmReminder As CyroTix.frmTempReminder = System.Windows.Forms.Application.OpenForms.OfType(Of CyroTix.frmTempReminder).Single
             Assert.Contains(" 25 (", frmReminder.lblMessage.Text)
 
             ' Answered, the reminder goes back to the controller on the next read.
-            ChangeController("table 42 265 00000000000000000000")
+            ChangeController("table 62 265 00000000000000000000")
             frmReminder.btnOK.PerformClick()
             ShowMainScreen()
             Dim byteArrayReminder(10) As Byte
-            Assert.True(CyroTix.modScan.CommunicationManagerObj.MessageAssembly.ReadMessage(byteArrayReminder, 42, 265, 10, 0, 0))
+            Assert.True(CyroTix.modScan.CommunicationManagerObj.MessageAssembly.ReadMessage(byteArrayReminder, 62, 265, 10, 0, 0))
             Assert.Equal(25.0F, BitConverter.ToSingle(byteArrayReminder, 5))
             Assert.Equal(21, BitConverter.ToInt16(byteArrayReminder, 9))
             frmReminder.Close()
