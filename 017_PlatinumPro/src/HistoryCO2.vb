@@ -8,6 +8,7 @@ Public Class HistoryCO2
         MyBase.New()
         m_intTableCommandID = 139
         m_strColumnsKey = "PP_His_CO2"
+        m_strTableName = "CO2"
     End Sub
 
 End Class

@@ -8,6 +8,7 @@ Public Class HistoryHumidity
         MyBase.New()
         m_intTableCommandID = 84
         m_strColumnsKey = "PP_His_Humidity"
+        m_strTableName = "Humidity"
     End Sub
 
 End Class

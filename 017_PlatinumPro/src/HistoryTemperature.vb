@@ -8,6 +8,7 @@ Public Class HistoryTemperature
         MyBase.New()
         m_intTableCommandID = 83
         m_strColumnsKey = "PP_His_Temperature"
+        m_strTableName = "Temperature"
     End Sub
 
 End Class

@@ -160,17 +160,18 @@ Public Class HistoryWater : Inherits cPlatinumProHistoryTable
 
             Select Case Table_Version
                 Case 1, 2
-                    ' For these memory versions, grid columns 1 to 10 take header keys 0 to 9, and
-                    ' columns 11 to 14 take keys 42 to 45.
+                    ' For these memory versions, the grid columns before the last four (10 with four
+                    ' water meters) take header keys 0 on, and the last four take keys 42 to 45.
                     If MemoryVersion >= 1 And MemoryVersion <= 13 Then
-                        For i = 1 To 10
+                        Dim intColumns As Integer = dg_display.TheDataGrid.Columns.Count
+                        For i = 1 To intColumns - 5
                             dg_display.ColumnAlignment(i) = DataGridViewContentAlignment.MiddleCenter
                             dg_display.TheDataGrid.Columns(i).HeaderText = Language("WaterHistoryColumnHeader_" & i - 1)
                         Next
 
-                        For i = 11 To 14
+                        For i = intColumns - 4 To intColumns - 1
                             dg_display.ColumnAlignment(i) = DataGridViewContentAlignment.MiddleCenter
-                            dg_display.TheDataGrid.Columns(i).HeaderText = Language("WaterHistoryColumnHeader_" & i + 31)
+                            dg_display.TheDataGrid.Columns(i).HeaderText = Language("WaterHistoryColumnHeader_" & i + 46 - intColumns)
                         Next
                     Else
                         For i = 1 To m_strListDBTableColumnsNames.Count - 2

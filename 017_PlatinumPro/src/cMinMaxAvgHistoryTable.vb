@@ -20,6 +20,7 @@ Public Class cMinMaxAvgHistoryTable
         select_last_row = True
         struct_size = RECORD_SIZE
         m_intRecordSize = RECORD_SIZE
+        m_strListDBTableColumnsNames.AddRange({"Min", "Avg", "Max"})
     End Sub
 
     Public ReadOnly Property DayRecord(ByVal index As Integer) As MinMaxAvg_Struct
@@ -28,15 +29,47 @@ Public Class cMinMaxAvgHistoryTable
         End Get
     End Property
 
+    ''' <summary>
+    ''' The history read process fills the table of days (GrowthDay, RecordIndex, Min, Avg, Max).
+    ''' </summary>
+    Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
+        MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
+        CreateHistoryDBTable()
+    End Sub
+
+    ''' <summary>
+    ''' The history read process asks for the records past the last one read, block by block, as a
+    ''' window of the controller's table of days; the last block ends it.
+    ''' </summary>
+    Public Overrides Function ReadData(ByVal Primery As Byte, ByVal Secondery As Byte, ByVal offset As UInt16) As Boolean
+        If AllRecordsReceived() Then
+            m_boolReadingInProcess = False
+            Return True
+        End If
+        _Offset = CInt(m_intCurrentPCIndex)
+        _BytesToRead = m_intNofRecordsInBlockSizeInBytes
+        Return MyBase.ReadData(Primery, Secondery, offset)
+    End Function
+
+    ''' <summary>
+    ''' The records of a block follow the last one read; each is queued with its index for the table.
+    ''' </summary>
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
         Dim index As Integer = 1
-        For intByte As Integer = 1 To BytesToRead Step RECORD_SIZE
+        For intRecord As Integer = 1 To m_intNofRecordsInBlock
             Dim objRecord As New MinMaxAvg_Struct
             ElementConverterA(conv_buf, objRecord.Min, data_direction, index)
             ElementConverterA(conv_buf, objRecord.Avg, data_direction, index)
             ElementConverterA(conv_buf, objRecord.Max, data_direction, index)
             _historyData.Add(objRecord)
+            m_intCurrentPCIndex += 1
+            m_objRecordsQueue.Enqueue(New KeyValuePair(Of Long, MinMaxAvg_Struct)(m_intCurrentPCIndex, objRecord))
         Next
+    End Sub
+
+    Protected Overrides Sub AddReceivedRecordToDB()
+        Dim objRecord As KeyValuePair(Of Long, MinMaxAvg_Struct) = m_objRecordsQueue.Dequeue()
+        m_dtObjTableDB.Rows.Add(_firstDayToDisplay + objRecord.Key - 1, objRecord.Key, objRecord.Value.Min, objRecord.Value.Avg, objRecord.Value.Max)
     End Sub
 
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean
@@ -48,20 +81,5 @@ Public Class cMinMaxAvgHistoryTable
         dg_display.TheDataGrid.Columns(0).Frozen = True
         Return True
     End Function
-
-    Public Overrides Sub SetRowsAndColsNum()
-        m_intTableTotalRows = _historyData.Count
-        m_intTableTotalColumns = 4
-    End Sub
-
-    Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
-        For i As Integer = 0 To _historyData.Count - 1
-            Dim objRecord As MinMaxAvg_Struct = _historyData.Item(i)
-            dg_table.AddData(_firstDayToDisplay + i, i, 0)
-            dg_table.AddData(objRecord.Min, i, 1)
-            dg_table.AddData(objRecord.Avg, i, 2)
-            dg_table.AddData(objRecord.Max, i, 3)
-        Next
-    End Sub
 
 End Class

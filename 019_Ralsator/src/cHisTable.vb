@@ -117,8 +117,6 @@ Public MustInherit Class cHisTable
     Overridable Function GetTableStructure() As String()
         'virtual function
     End Function
-    Public Overridable Sub CreateHistoryDBTable()
-    End Sub
 
     Public Overrides Sub ReadFromDB()
         MyBase.ReadFromDB()

@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Public class cPlatinumHistory
-    inherits SolnoLio.cPlatinumTable
+    inherits SolnoLio.cHistoryTable
 
     protected _lastDaySavedInDataBase as integer
     protected _DeviceDBSize as integer = 80
@@ -79,5 +79,15 @@ Public class cPlatinumHistory
                                         vbTab & "Me._bytesToRead = " & _BytesToRead, 0, True, True, "", False, False)
         return VarToSubtract
     End Function
+
+    ''' <summary>
+    ''' A history table of this family names its columns and adds its queued records itself where it
+    ''' reads them through the history read process.
+    ''' </summary>
+    Protected Overrides Sub SetLanguageColumns()
+    End Sub
+
+    Protected Overrides Sub AddReceivedRecordToDB()
+    End Sub
 
 End class    

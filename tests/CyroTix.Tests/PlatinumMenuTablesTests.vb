@@ -1,0 +1,52 @@
+Imports CyroTix
+
+''' <summary>
+''' The Platinum house of stubs/Controller/PlatinumHouse.txt opened from the main window's menus:
+''' each table reads the stand-in's values, and what the house sends changes the stand-in.
+''' </summary>
+Public Class PlatinumMenuTablesTests
+
+    ''' <summary>
+    ''' Scans house Number on a stand-in holding the tables of the house file (its password left out).
+    ''' </summary>
+    Private Shared Sub ScanHouseFile(ByVal Number As Integer)
+        Dim strFolder As String = AppDomain.CurrentDomain.BaseDirectory
+        Do Until File.Exists(Path.Combine(strFolder, "stubs", "Controller", "PlatinumHouse.txt"))
+            strFolder = Path.GetDirectoryName(strFolder.TrimEnd(Path.DirectorySeparatorChar))
+        Loop
+        Dim listTables As List(Of String) = File.ReadAllLines(Path.Combine(strFolder, "stubs", "Controller", "PlatinumHouse.txt")).
+            Where(Function(l) l.StartsWith("table 4 ") AndAlso Not l.StartsWith("table 4 18 ")).Select(Function(l) l.Substring(8)).ToList
+        Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(Number, 0, listTables.ToArray))
+        DalnoMex.modConsts.HistoryFolder = DalnoMex.modConsts.SettingFolder & "History" & Path.DirectorySeparatorChar
+    End Sub
+
+    Private Shared Sub OpenMenu(ByVal Main As frmMain, ByVal MenuName As String, ByVal TableName As String)
+        Main.mnuController.Items.Cast(Of System.Windows.Forms.ToolStripMenuItem).Single(Function(m) m.Text = MenuName).DropDownItems.Cast(Of System.Windows.Forms.ToolStripMenuItem).Single(Function(m) m.Text = TableName).PerformClick()
+    End Sub
+
+    Private Shared Function Row(ByVal Main As frmMain, ByVal Index As Integer) As String
+        Return String.Join("|", Main.dgvTable.Rows(Index).Cells.Cast(Of System.Windows.Forms.DataGridViewCell).Select(Function(c) Convert.ToString(c.Value)))
+    End Function
+
+    <Fact>
+    Public Sub ATemperatureHistoryOfTheDaysTableReadsItsRecordsAndItsChartDrawsThem()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            ScanHouseFile(41)
+            objMain.lstHouses.SelectedIndex = 0
+            OpenMenu(objMain, "HISTORY", "Temperature")
+            ' Day 2: minimum 21, average 23, maximum 26.
+            Assert.Equal("1|21|23|26", Row(objMain, 1))
+            Assert.Equal("Maximum temperature", objMain.dgvTable.Columns(3).HeaderText)
+            objMain.btnGraph.PerformClick()
+            Dim objChart As Dundas.Charting.WinControl.Chart = System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).SelectMany(Function(f) f.Controls.Cast(Of System.Windows.Forms.Control)).OfType(Of Dundas.Charting.WinControl.Chart).Single
+            Assert.Contains("25,26", objChart.Series.Cast(Of Dundas.Charting.WinControl.Series).Select(Function(series) String.Join(",", series.Points.Select(Function(p) p.YValues(0)))))
+            objChart.FindForm.Close()
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+End Class
