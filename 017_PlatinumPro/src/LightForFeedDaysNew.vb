@@ -8,6 +8,11 @@ Public Class LightForFeedDaysNew
     Dim m_IntDimmerValue As Byte
     Dim m_intTotalDimmers As Short
     Dim m_intTotalLight As Short
+
+    Public Sub New()
+        m_intTableCommandID = 207
+    End Sub
+
     Public Overrides Sub InitializeTable(TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
         'Sets the data to the table (common data for all tables)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
@@ -28,6 +33,11 @@ Public Class LightForFeedDaysNew
             m_strTableCaption = Language.Item("PP_Light_FeedDays")
         End If
         m_intTableTotalRows = 50
+        ' The lights and their dimmers follow the day and time columns.
+        m_listStrTableDevicesGroup.AddRange({"Light", "LightDimmer"})
+        m_listenumTableDevicesGroup.AddRange({COLUMN_TYPE.LIGHT, COLUMN_TYPE.LIGHT_DIMMER})
+        m_listenumTableGroupsTypeOfIO.AddRange({DalnoMex.TypeOfIO.Output, DalnoMex.TypeOfIO.Output})
+        m_listenumTableGroupsCardsKind.AddRange({DalnoMex.CARD_KIND.RELAY, DalnoMex.CARD_KIND.Light_Dimmer8})
         CreateColumnsTemplates()
     End Sub
 End Class

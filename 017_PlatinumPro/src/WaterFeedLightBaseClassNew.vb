@@ -15,11 +15,11 @@ Public Class WaterFeedLightBaseClassNew
 
     Protected m_intEndTimeColumn As Byte
 
-    Protected m_listRowsData As Dictionary(Of Int16, RowLayout)
+    Protected m_listRowsData As New Dictionary(Of Int16, RowLayout)
     Protected m_listStruct_DeviceData As Dictionary(Of Int16, RowLayout)
 
     Protected m_structRowLayout As RowLayout
-    Protected m_strDayTimeColumnsHeaders As List(Of String)
+    Protected m_strDayTimeColumnsHeaders As New List(Of String)
 
     Protected m_enumDeviceByColumn As SortedList(Of Int16, UInt32)
 
@@ -30,17 +30,20 @@ Public Class WaterFeedLightBaseClassNew
     Protected m_listGroupConnectedDevices As List(Of Int16)
 
     Protected m_structColumnTemplate As ColumnTemplate
-    Protected m_listColumnTemplate As Dictionary(Of Int16, ColumnTemplate)
+    Protected m_listColumnTemplate As New Dictionary(Of Int16, ColumnTemplate)
 
-    Protected m_listStrTableDevicesGroup As List(Of String)
-    Protected m_listenumTableDevicesGroup As List(Of COLUMN_TYPE)
-    Protected m_listenumTableGroupsTypeOfIO As List(Of DalnoMex.TypeOfIO)
-    Protected m_listenumTableGroupsCardsKind As List(Of DalnoMex.CARD_KIND)
+    ' The day and time groups come first (CreateColumnsTemplates); a table adds its device groups after them.
+    Protected m_listStrTableDevicesGroup As New List(Of String) From {"DAY", "FROM_TIME"}
+    Protected m_listenumTableDevicesGroup As New List(Of COLUMN_TYPE) From {COLUMN_TYPE.DAY, COLUMN_TYPE.FROM_TIME}
+    Protected m_listenumTableGroupsTypeOfIO As New List(Of DalnoMex.TypeOfIO) From {TypeOfIO.Group_EnumType, TypeOfIO.Group_EnumType}
+    Protected m_listenumTableGroupsCardsKind As New List(Of DalnoMex.CARD_KIND) From {CARD_KIND.Card, CARD_KIND.Card}
 
     Protected m_intIndex As Int16
     Protected m_listDevicesValues As Object
 
-    Private m_listStrColumnsForamt As Dictionary(Of COLUMN_TYPE, String)
+    ' On/off devices show a check box, silos a weight, dimmers a percentage.
+    Private m_listStrColumnsForamt As New Dictionary(Of COLUMN_TYPE, String) From {{COLUMN_TYPE.DAY, "{0:0}"}, {COLUMN_TYPE.FROM_TIME, ""}, {COLUMN_TYPE.TO_TIME, ""},
+        {COLUMN_TYPE.WATER, "CheckBox"}, {COLUMN_TYPE.FEED, "CheckBox"}, {COLUMN_TYPE.AUGER, "CheckBox"}, {COLUMN_TYPE.LIGHT, "CheckBox"}, {COLUMN_TYPE.SILO, "{0:0.0}"}, {COLUMN_TYPE.LIGHT_DIMMER, "{0:0}"}}
 
     Protected m_intTotalConectedDevices As Int16
 

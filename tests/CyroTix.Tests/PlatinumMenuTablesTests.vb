@@ -49,4 +49,20 @@ Public Class PlatinumMenuTablesTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TheLightTableOpensWithTheControllersDays()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            ScanHouseFile(42)
+            objMain.lstHouses.SelectedIndex = 0
+            OpenMenu(objMain, "DEVICE", "Light")
+            Assert.Equal("10|18:00", Row(objMain, 1))
+            Assert.Equal("From", objMain.dgvTable.Columns(1).HeaderText)
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
 End Class
