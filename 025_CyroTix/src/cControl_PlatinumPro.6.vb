@@ -294,8 +294,9 @@ Partial Public Class cControl_PlatinumPro
 
     End Sub
     Private Sub SetTableInstallSetting()
-        ' AlarmLangCollection and TableCaption are reset to Nothing on every call.
-        m_objTablesConfigurator.AlarmLangCollection = Nothing
+        ' The alarm texts (Alarm.csv) go to the tables that name alarms, the alarm history among them;
+        ' TableCaption is reset to Nothing on every call.
+        m_objTablesConfigurator.AlarmLangCollection = Language_Alarm
         'Supported To differentiate Between Platinum No Speed to Platinum Speed
         m_objTablesConfigurator.PlatinumVersion301AndUp = True
 

@@ -7,16 +7,19 @@ Imports CyroTix
 Public Class PlatinumMenuTablesTests
 
     ''' <summary>
-    ''' Scans house Number on a stand-in holding the tables of the house file (its password left out).
+    ''' Scans house Number on a stand-in holding the tables and history of the house file (its password left out).
     ''' </summary>
     Private Shared Sub ScanHouseFile(ByVal Number As Integer)
         Dim strFolder As String = AppDomain.CurrentDomain.BaseDirectory
         Do Until File.Exists(Path.Combine(strFolder, "stubs", "Controller", "PlatinumHouse.txt"))
             strFolder = Path.GetDirectoryName(strFolder.TrimEnd(Path.DirectorySeparatorChar))
         Loop
-        Dim listTables As List(Of String) = File.ReadAllLines(Path.Combine(strFolder, "stubs", "Controller", "PlatinumHouse.txt")).
-            Where(Function(l) l.StartsWith("table 4 ") AndAlso Not l.StartsWith("table 4 18 ")).Select(Function(l) l.Substring(8)).ToList
+        Dim arrLines() As String = File.ReadAllLines(Path.Combine(strFolder, "stubs", "Controller", "PlatinumHouse.txt"))
+        Dim listTables As List(Of String) = arrLines.Where(Function(l) l.StartsWith("table 4 ") AndAlso Not l.StartsWith("table 4 18 ")).Select(Function(l) l.Substring(8)).ToList
         Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(Number, 0, listTables.ToArray))
+        Dim strHistory As String = Path.GetTempFileName()
+        File.WriteAllLines(strHistory, arrLines.Where(Function(l) l.StartsWith("history 4 ")).Select(Function(l) "history " & Number & l.Substring(9)))
+        Controller.Program.LoadSettings(strHistory)
         DalnoMex.modConsts.HistoryFolder = DalnoMex.modConsts.SettingFolder & "History" & Path.DirectorySeparatorChar
     End Sub
 
@@ -59,6 +62,22 @@ Public Class PlatinumMenuTablesTests
             OpenMenu(objMain, "DEVICE", "Light")
             Assert.Equal("10|18:00", Row(objMain, 1))
             Assert.Equal("From", objMain.dgvTable.Columns(1).HeaderText)
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheAlarmsHistoryShowsTheControllersAlarmWithItsText()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            ScanHouseFile(43)
+            objMain.lstHouses.SelectedIndex = 0
+            OpenMenu(objMain, "HISTORY", "Alarms")
+            Assert.Equal("1|Low temperature |1|14\12\2026 8:30:0", Row(objMain, 0))
+            Assert.Equal("Message", objMain.dgvTable.Columns(1).HeaderText)
         Finally
             modScan.Disconnect()
             objMain.Close()
