@@ -641,7 +641,7 @@ Partial Public Class cControl_PlatinumPro
 
         Public DevicesGroupsManager As Global.DevicesGroupsManager.cDevicesGroupsManager
         Public Configurator As ControllerConfiguration.clsControllerConfiguratorManager
-        Public FeedInventory As New List(Of Single)
+        Public FeedInventory As Single() = {}
         Public NofAnalogInputCards As Object
 
         Public PlatinumVersion301AndUp As Object

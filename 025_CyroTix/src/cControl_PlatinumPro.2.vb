@@ -224,10 +224,10 @@ Partial Public Class cControl_PlatinumPro
         End If
 
         ' The inventory is seeded with one zero per feeder only when it is empty, so the indexed
-        ' writes below start from a list of that length.
-        If m_objTablesConfigurator.FeedInventory.Count = 0 Then
+        ' writes below start from an array of that length.
+        If m_objTablesConfigurator.FeedInventory.Length = 0 Then
             For i As Byte = 1 To _bytNumOfFeederPerCont
-                m_objTablesConfigurator.FeedInventory.add(0)
+                ReDim Preserve m_objTablesConfigurator.FeedInventory(m_objTablesConfigurator.FeedInventory.Length)
             Next
         End If
 

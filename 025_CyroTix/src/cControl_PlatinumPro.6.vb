@@ -268,7 +268,7 @@ Partial Public Class cControl_PlatinumPro
 
         m_objTablesConfigurator.CurrentUserPassword = PasswordLevel
 
-        m_objTablesConfigurator.GrowthDay = m_intGrowthDay
+        m_objTablesConfigurator.GrowthDay = CShort(m_intGrowthDay)
 
         m_objTablesConfigurator.LangCollection = m_objLanguageControl
 

@@ -84,4 +84,21 @@ Public Class PlatinumMenuTablesTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ATableTakesTheHousesPreferencesAsTheyWereSet()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            ScanHouseFile(44)
+            objMain.lstHouses.SelectedIndex = 0
+            objMain.PollMainScreen()
+            OpenMenu(objMain, "DEVICE", "Light")
+            ' The growth day and the silo inventory reach the table under the types it reads them in.
+            Assert.DoesNotContain("SetPreferencesValues", File.ReadAllText(Path.Combine(DalnoMex.modConsts.LogsFolder, "DalnoMex.Log")))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
 End Class
