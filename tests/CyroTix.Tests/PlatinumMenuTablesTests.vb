@@ -1,0 +1,104 @@
+Imports CyroTix
+
+''' <summary>
+''' The Platinum house of stubs/Controller/PlatinumHouse.txt opened from the main window's menus:
+''' each table reads the stand-in's values, and what the house sends changes the stand-in.
+''' </summary>
+Public Class PlatinumMenuTablesTests
+
+    ''' <summary>
+    ''' Scans house Number on a stand-in holding the tables and history of the house file (its password left out).
+    ''' </summary>
+    Private Shared Sub ScanHouseFile(ByVal Number As Integer)
+        Dim strFolder As String = AppDomain.CurrentDomain.BaseDirectory
+        Do Until File.Exists(Path.Combine(strFolder, "stubs", "Controller", "PlatinumHouse.txt"))
+            strFolder = Path.GetDirectoryName(strFolder.TrimEnd(Path.DirectorySeparatorChar))
+        Loop
+        Dim arrLines() As String = File.ReadAllLines(Path.Combine(strFolder, "stubs", "Controller", "PlatinumHouse.txt"))
+        Dim listTables As List(Of String) = arrLines.Where(Function(l) l.StartsWith("table 4 ") AndAlso Not l.StartsWith("table 4 18 ")).Select(Function(l) l.Substring(8)).ToList
+        Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(Number, 0, listTables.ToArray))
+        Dim strHistory As String = Path.GetTempFileName()
+        File.WriteAllLines(strHistory, arrLines.Where(Function(l) l.StartsWith("history 4 ")).Select(Function(l) "history " & Number & l.Substring(9)))
+        Controller.Program.LoadSettings(strHistory)
+        DalnoMex.modConsts.HistoryFolder = DalnoMex.modConsts.SettingFolder & "History" & Path.DirectorySeparatorChar
+    End Sub
+
+    Private Shared Sub OpenMenu(ByVal Main As frmMain, ByVal MenuName As String, ByVal TableName As String)
+        Main.mnuController.Items.Cast(Of System.Windows.Forms.ToolStripMenuItem).Single(Function(m) m.Text = MenuName).DropDownItems.Cast(Of System.Windows.Forms.ToolStripMenuItem).Single(Function(m) m.Text = TableName).PerformClick()
+    End Sub
+
+    Private Shared Function Row(ByVal Main As frmMain, ByVal Index As Integer) As String
+        Return String.Join("|", Main.dgvTable.Rows(Index).Cells.Cast(Of System.Windows.Forms.DataGridViewCell).Select(Function(c) Convert.ToString(c.Value)))
+    End Function
+
+    <Fact>
+    Public Sub ATemperatureHistoryOfTheDaysTableReadsItsRecordsAndItsChartDrawsThem()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            ScanHouseFile(41)
+            objMain.lstHouses.SelectedIndex = 0
+            OpenMenu(objMain, "HISTORY", "Temperature")
+            ' Day 2: minimum 21, average 23, maximum 26.
+            Assert.Equal("1|21|23|26", Row(objMain, 1))
+            Assert.Equal("Maximum temperature", objMain.dgvTable.Columns(3).HeaderText)
+            objMain.btnGraph.PerformClick()
+            Dim objChart As Dundas.Charting.WinControl.Chart = System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).SelectMany(Function(f) f.Controls.Cast(Of System.Windows.Forms.Control)).OfType(Of Dundas.Charting.WinControl.Chart).Single
+            Assert.Contains("25,26", objChart.Series.Cast(Of Dundas.Charting.WinControl.Series).Select(Function(series) String.Join(",", series.Points.Select(Function(p) p.YValues(0)))))
+            objChart.FindForm.Close()
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheLightTableOpensWithTheControllersDays()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            ScanHouseFile(42)
+            objMain.lstHouses.SelectedIndex = 0
+            OpenMenu(objMain, "DEVICE", "Light")
+            Assert.Equal("10|18:00", Row(objMain, 1))
+            Assert.Equal("From", objMain.dgvTable.Columns(1).HeaderText)
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheAlarmsHistoryShowsTheControllersAlarmWithItsText()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            ScanHouseFile(43)
+            objMain.lstHouses.SelectedIndex = 0
+            OpenMenu(objMain, "HISTORY", "Alarms")
+            Assert.Equal("1|Low temperature |1|14\12\2026 8:30:0", Row(objMain, 0))
+            Assert.Equal("Message", objMain.dgvTable.Columns(1).HeaderText)
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ATableTakesTheHousesPreferencesAsTheyWereSet()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            ScanHouseFile(44)
+            objMain.lstHouses.SelectedIndex = 0
+            objMain.PollMainScreen()
+            OpenMenu(objMain, "DEVICE", "Light")
+            ' The growth day and the silo inventory reach the table under the types it reads them in.
+            Assert.DoesNotContain("SetPreferencesValues", File.ReadAllText(Path.Combine(DalnoMex.modConsts.LogsFolder, "DalnoMex.Log")))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+End Class
