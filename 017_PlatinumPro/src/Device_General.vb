@@ -36,6 +36,7 @@ Public Class Time
     'Overriding
     Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
+        SetDateFormat()
         ' WeekOfFlock is taken from the related objects only when not in time-only mode. The match
         ' is by type name, and the last match wins.
         If Me.m_boolUpdateTimeOnly = False Then

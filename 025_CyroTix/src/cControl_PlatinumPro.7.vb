@@ -218,7 +218,12 @@ Partial Public Class cControl_PlatinumPro
 
             Case "Time And Date"
                 RequestedTableKey = ""
-                _TableRelatedObjectList.Add(New PlatinumPro.WeekOfFlock())
+                ' The date the clock table shows and sends with the time is read with it.
+                Dim objWeekOfFlock As New PlatinumPro.WeekOfFlock()
+                objWeekOfFlock.InitializeTable(m_objTablesConfigurator)
+                GetCommandSize(objWeekOfFlock)
+                If objWeekOfFlock.ReadData(CByte(m_intControllerNumber), 0) Then objWeekOfFlock.CopyData(DataDirection.DeviceToView)
+                _TableRelatedObjectList.Add(objWeekOfFlock)
 
             Case "Alarm Setting"
                 RequestedTableKey = ""

@@ -101,4 +101,38 @@ Public Class PlatinumMenuTablesTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TheHumidityTreatmentShowsTheControllersDays()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            ScanHouseFile(45)
+            objMain.lstHouses.SelectedIndex = 0
+            OpenMenu(objMain, "CONTROL", "Humidity Treatment")
+            Assert.Equal("7|65|15|5", Row(objMain, 1))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheClockShowsTheControllersDateAndSetChangesItsTime()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            ScanHouseFile(46)
+            objMain.lstHouses.SelectedIndex = 0
+            OpenMenu(objMain, "MANAGEMENT", "Time And Date")
+            Assert.Equal("Date|14-Dec-2026", Row(objMain, 1))
+            objMain.dgvTable.Rows(0).Cells(1).Value = "09:15"
+            objMain.btnSet.PerformClick()
+            OpenMenu(objMain, "MANAGEMENT", "Time And Date")
+            Assert.Equal("Current time|09:15", Row(objMain, 0))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
 End Class
