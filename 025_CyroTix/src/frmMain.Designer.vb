@@ -154,9 +154,11 @@ Partial Class frmMain
         'mnuController
         '
         Me.mnuController.Dock = System.Windows.Forms.DockStyle.None
-        Me.mnuController.Location = New System.Drawing.Point(590, 45)
+        Me.mnuController.AutoSize = False
+        Me.mnuController.LayoutStyle = System.Windows.Forms.ToolStripLayoutStyle.Flow
+        Me.mnuController.Location = New System.Drawing.Point(484, 30)
         Me.mnuController.Name = "mnuController"
-        Me.mnuController.Size = New System.Drawing.Size(400, 24)
+        Me.mnuController.Size = New System.Drawing.Size(506, 50)
         Me.mnuController.TabIndex = 10
         '
         'lblTable

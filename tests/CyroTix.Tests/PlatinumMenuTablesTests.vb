@@ -135,4 +135,20 @@ Public Class PlatinumMenuTablesTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub EveryMenuOfTheHouseShowsInTheMainWindowAtItsDefaultSize()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            ScanHouseFile(47)
+            objMain.lstHouses.SelectedIndex = 0
+            objMain.mnuController.PerformLayout()
+            Assert.Equal(8, objMain.mnuController.Items.Count)
+            Assert.All(objMain.mnuController.Items.Cast(Of System.Windows.Forms.ToolStripItem), Sub(m) Assert.True(objMain.mnuController.ClientRectangle.Contains(m.Bounds), m.Text))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
 End Class
