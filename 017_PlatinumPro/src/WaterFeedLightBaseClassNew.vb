@@ -418,6 +418,17 @@ Public Class WaterFeedLightBaseClassNew
     End Sub
 
     ''' <summary>
+    ''' The grid's values go back into the rows CopyDataForTransmit sends, cell by cell.
+    ''' </summary>
+    Public Overrides Sub UpdateStruct(ByRef dg_table As DalnoMex.datagridTable, ByRef dg_display As DalnoMex.datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
+        For intRow As Integer = 0 To m_listRowsData.Count - 1
+            For intColumn As Integer = 0 To m_intTableTotalColumns - 1
+                m_listRowsData(CShort(intRow)).UpdateColumnValue(CShort(intColumn), dg_table.Item(intRow, intColumn, -1))
+            Next
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Cells are read by column number 0..Count-1, so each row's keys must run from 0 with no
     ''' gaps. A missing row or cell key throws, and the Try drops the rest of that row.
     ''' </summary>

@@ -53,7 +53,7 @@ Public Class PlatinumMenuTablesTests
     End Sub
 
     <Fact>
-    Public Sub TheLightTableOpensWithTheControllersDays()
+    Public Sub TheLightTableShowsItsDaysAndSetChangesTheController()
         Dim objMain As New frmMain
         Try
             objMain.Show()
@@ -62,6 +62,10 @@ Public Class PlatinumMenuTablesTests
             OpenMenu(objMain, "DEVICE", "Light")
             Assert.Equal("10|18:00", Row(objMain, 1))
             Assert.Equal("From", objMain.dgvTable.Columns(1).HeaderText)
+            objMain.dgvTable.Rows(1).Cells(0).Value = "12"
+            objMain.btnSet.PerformClick()
+            OpenMenu(objMain, "DEVICE", "Light")
+            Assert.Equal("12|18:00", Row(objMain, 1))
         Finally
             modScan.Disconnect()
             objMain.Close()
