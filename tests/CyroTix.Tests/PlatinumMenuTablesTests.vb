@@ -53,7 +53,7 @@ Public Class PlatinumMenuTablesTests
     End Sub
 
     <Fact>
-    Public Sub TheLightTableOpensWithTheControllersDays()
+    Public Sub TheLightTableShowsItsDaysAndSetChangesTheController()
         Dim objMain As New frmMain
         Try
             objMain.Show()
@@ -62,6 +62,10 @@ Public Class PlatinumMenuTablesTests
             OpenMenu(objMain, "DEVICE", "Light")
             Assert.Equal("10|18:00", Row(objMain, 1))
             Assert.Equal("From", objMain.dgvTable.Columns(1).HeaderText)
+            objMain.dgvTable.Rows(1).Cells(0).Value = "12"
+            objMain.btnSet.PerformClick()
+            OpenMenu(objMain, "DEVICE", "Light")
+            Assert.Equal("12|18:00", Row(objMain, 1))
         Finally
             modScan.Disconnect()
             objMain.Close()
@@ -95,6 +99,56 @@ Public Class PlatinumMenuTablesTests
             OpenMenu(objMain, "DEVICE", "Light")
             ' The growth day and the silo inventory reach the table under the types it reads them in.
             Assert.DoesNotContain("SetPreferencesValues", File.ReadAllText(Path.Combine(DalnoMex.modConsts.LogsFolder, "DalnoMex.Log")))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheHumidityTreatmentShowsTheControllersDays()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            ScanHouseFile(45)
+            objMain.lstHouses.SelectedIndex = 0
+            OpenMenu(objMain, "CONTROL", "Humidity Treatment")
+            Assert.Equal("7|65|15|5", Row(objMain, 1))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheClockShowsTheControllersDateAndSetChangesItsTime()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            ScanHouseFile(46)
+            objMain.lstHouses.SelectedIndex = 0
+            OpenMenu(objMain, "MANAGEMENT", "Time And Date")
+            Assert.Equal("Date|14-Dec-2026", Row(objMain, 1))
+            objMain.dgvTable.Rows(0).Cells(1).Value = "09:15"
+            objMain.btnSet.PerformClick()
+            OpenMenu(objMain, "MANAGEMENT", "Time And Date")
+            Assert.Equal("Current time|09:15", Row(objMain, 0))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EveryMenuOfTheHouseShowsInTheMainWindowAtItsDefaultSize()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            ScanHouseFile(47)
+            objMain.lstHouses.SelectedIndex = 0
+            objMain.mnuController.PerformLayout()
+            Assert.Equal(8, objMain.mnuController.Items.Count)
+            Assert.All(objMain.mnuController.Items.Cast(Of System.Windows.Forms.ToolStripItem), Sub(m) Assert.True(objMain.mnuController.ClientRectangle.Contains(m.Bounds), m.Text))
         Finally
             modScan.Disconnect()
             objMain.Close()
