@@ -42,6 +42,7 @@ Partial Class frmMain
         Me.btnLoadSettingFile = New System.Windows.Forms.Button()
         Me.btnOffline = New System.Windows.Forms.Button()
         Me.HotKeysPanel = New System.Windows.Forms.FlowLayoutPanel()
+        Me.MonthCalendar1 = New System.Windows.Forms.MonthCalendar()
         CType(Me.dgvMainScreen, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.dgvTable, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
@@ -178,6 +179,12 @@ Partial Class frmMain
         Me.dgvTable.Size = New System.Drawing.Size(400, 280)
         Me.dgvTable.TabIndex = 11
         '
+        'MonthCalendar1
+        '
+        Me.MonthCalendar1.MaxSelectionCount = 1
+        Me.MonthCalendar1.Name = "MonthCalendar1"
+        Me.MonthCalendar1.Visible = False
+        '
         'ImgListRelay
         '
         Me.ImgListRelay.ImageSize = New System.Drawing.Size(16, 16)
@@ -259,6 +266,7 @@ Partial Class frmMain
         Me.Controls.Add(Me.btnLoadSettingFile)
         Me.Controls.Add(Me.btnOffline)
         Me.Controls.Add(Me.HotKeysPanel)
+        Me.Controls.Add(Me.MonthCalendar1)
         Me.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Name = "frmMain"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
@@ -293,5 +301,6 @@ Partial Class frmMain
     Friend WithEvents btnLoadSettingFile As System.Windows.Forms.Button
     Friend WithEvents btnOffline As System.Windows.Forms.Button
     Friend WithEvents HotKeysPanel As System.Windows.Forms.FlowLayoutPanel
+    Friend WithEvents MonthCalendar1 As System.Windows.Forms.MonthCalendar
 
 End Class

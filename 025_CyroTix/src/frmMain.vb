@@ -282,6 +282,15 @@ Public Class frmMain
         TableObj.LoadChart(m_objTableGrid, mySite.current_node.Value.HistoryFolder, lblTable.Text & " - " & Language("COMMON_house") & ":" & mySite.current_node.Value.ControlNumber)
     End Sub
 
+    ''' <summary>
+    ''' The calendar a table lays over its date cell (it finds MonthCalendar1 by name): the date
+    ''' chosen goes into that cell, in the table's date format.
+    ''' </summary>
+    Private Sub MonthCalendar1_DateSelected(ByVal sender As Object, ByVal e As DateRangeEventArgs) Handles MonthCalendar1.DateSelected
+        MonthCalendar1.Visible = False
+        dgvTable.CurrentCell.Value = String.Format(TableObj.DateFormat, e.Start)
+    End Sub
+
     Private Sub btnLoadSettings_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnLoadSettings.Click
         ' The form shows the house's choice of tables, which must be there first.
         HouseSaveLoadSet(mySite.current_node.Value)
