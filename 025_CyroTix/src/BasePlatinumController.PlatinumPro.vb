@@ -142,6 +142,28 @@ Partial Public Class BasePlatinumController
         StartReadTableProcess()
     End Sub
 
+    ''' <summary>
+    ''' A hot key of the main window's hot keys panel: its table (CreateRequestedHotKey) becomes the
+    ''' table on show and is read as a menu table is; a key whose table the house lacks leaves none.
+    ''' </summary>
+    Public Sub SetReferenceToHotKeyTable(ByVal HotKey As MachineStatus.Controller_Hot_Key, ByVal TableName As String)
+        Dim objTable As cTable = Nothing
+        CreateRequestedHotKey(HotKey, objTable)
+        modGlobals.TableObj = objTable
+        If objTable Is Nothing Then Exit Sub
+        Try
+            InitializeRequestedTableObject(objTable, TableName)
+            GetCommandSize(objTable)
+            MyBase.PrepareToShowTable()
+            StartReadTableProcess()
+        Catch ex As Exception
+            ' Logged as a menu table's error is (SetReferenceToRequestedControllerTable); the table
+            ' that could not be read is not shown.
+            WriteErrorToFile("BasePlatinumController", "SetReferenceToHotKeyTable", m_intControllerNumber, 0, ex.ToString)
+            modGlobals.TableObj = Nothing
+        End Try
+    End Sub
+
     Protected Sub SaveHistoryDB(ByVal HistoryTable As System.Data.DataTable)
         If m_objHistoryDBManager IsNot Nothing Then m_objHistoryDBManager.SaveHistoryDB(HistoryTable)
     End Sub

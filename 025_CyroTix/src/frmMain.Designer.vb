@@ -35,6 +35,7 @@ Partial Class frmMain
         Me.ImgListLight = New System.Windows.Forms.ImageList(Me.components)
         Me.tmrMainScreen = New System.Windows.Forms.Timer(Me.components)
         Me.mnuController = New System.Windows.Forms.MenuStrip()
+        Me.pnlHotKeys = New System.Windows.Forms.FlowLayoutPanel()
         Me.lblTable = New System.Windows.Forms.Label()
         Me.dgvTable = New System.Windows.Forms.DataGridView()
         Me.btnCollect = New System.Windows.Forms.Button()
@@ -224,11 +225,18 @@ Partial Class frmMain
         Me.btnOffline.TabIndex = 15
         Me.btnOffline.Text = "Open offline"
         '
+        'pnlHotKeys
+        '
+        Me.pnlHotKeys.Location = New System.Drawing.Point(12, 450)
+        Me.pnlHotKeys.Name = "pnlHotKeys"
+        Me.pnlHotKeys.Size = New System.Drawing.Size(978, 64)
+        Me.pnlHotKeys.TabIndex = 16
+        '
         'frmMain
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 15.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(1002, 454)
+        Me.ClientSize = New System.Drawing.Size(1002, 520)
         Me.Controls.Add(Me.lblConnectionType)
         Me.Controls.Add(Me.cmbConnectionType)
         Me.Controls.Add(Me.btnSelectFarm)
@@ -249,6 +257,7 @@ Partial Class frmMain
         Me.Controls.Add(Me.btnSaveSettingFile)
         Me.Controls.Add(Me.btnLoadSettingFile)
         Me.Controls.Add(Me.btnOffline)
+        Me.Controls.Add(Me.pnlHotKeys)
         Me.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Name = "frmMain"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
@@ -282,5 +291,6 @@ Partial Class frmMain
     Friend WithEvents btnSaveSettingFile As System.Windows.Forms.Button
     Friend WithEvents btnLoadSettingFile As System.Windows.Forms.Button
     Friend WithEvents btnOffline As System.Windows.Forms.Button
+    Friend WithEvents pnlHotKeys As System.Windows.Forms.FlowLayoutPanel
 
 End Class

@@ -109,6 +109,7 @@ Public Class frmMain
         btnLoadSettings.Enabled = tables IsNot Nothing AndAlso tables.Length > 0
         ShowHouseJobs(objNode.Value, tables)
         ShowControllerMenu(objNode.Value)
+        ShowHotKeys(objNode.Value)
         PollMainScreen()
     End Sub
 
@@ -149,6 +150,38 @@ Public Class frmMain
         mySite.current_node.Value.SetReferenceToRequestedControllerTable(MenuName, TableKey, TableName, listGridEvents)
         ShowTable(TableName)
         mySite.current_node.Value.KeepTableForOffline(TableObj)
+    End Sub
+
+    ''' <summary>
+    ''' The hot keys panel of a Platinum house: one button per hot key, each opening its table in the
+    ''' table view as the menu does (or the house's message where it has no such table).
+    ''' </summary>
+    Private Sub ShowHotKeys(ByVal Controller As cController)
+        pnlHotKeys.Controls.Clear()
+        If Not TypeOf Controller Is BasePlatinumController Then Exit Sub
+        For Each enumKey As MachineStatus.Controller_Hot_Key In [Enum].GetValues(GetType(MachineStatus.Controller_Hot_Key))
+            If enumKey = MachineStatus.Controller_Hot_Key.None Then Continue For
+            Dim strName As String = Language("HotKey_" & enumKey.ToString)
+            Dim btnKey As New Button With {.Text = strName, .AutoSize = True, .Name = enumKey.ToString}
+            AddHandler btnKey.Click, Sub() OpenHotKey(enumKey, strName)
+            pnlHotKeys.Controls.Add(btnKey)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' A hot key's table on show; one the window cannot lay out is logged, as the house logs its
+    ''' tables' errors, and the table view is left empty.
+    ''' </summary>
+    Public Sub OpenHotKey(ByVal HotKey As MachineStatus.Controller_Hot_Key, ByVal TableName As String)
+        If mySite.current_node Is Nothing Then Exit Sub
+        Try
+            CType(mySite.current_node.Value, BasePlatinumController).SetReferenceToHotKeyTable(HotKey, TableName)
+            ShowTable(TableName)
+        Catch ex As Exception
+            Utilities.WriteErrorToFile("frmMain", "OpenHotKey", CByte(mySite.current_node.Value.ControlNumber), , ex.ToString)
+            TableObj = Nothing
+            ShowTable(TableName)
+        End Try
     End Sub
 
     Private m_objTableGrid As datagridTable

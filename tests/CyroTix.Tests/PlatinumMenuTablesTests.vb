@@ -155,4 +155,24 @@ Public Class PlatinumMenuTablesTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TheHotKeysPanelOpensAHotKeysTableInTheTableView()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            ScanHouseFile(48)
+            objMain.lstHouses.SelectedIndex = 0
+            Assert.Equal(16, objMain.pnlHotKeys.Controls.Count)
+            CType(objMain.pnlHotKeys.Controls(MachineStatus.Controller_Hot_Key.Temperature_Curve_Key.ToString), System.Windows.Forms.Button).PerformClick()
+            Assert.Equal("PlatinumPro.HK_Curve", TableObj.GetType.FullName)
+            Assert.Equal("Temperature curve", objMain.lblTable.Text)
+            Assert.Equal(10, objMain.dgvTable.Rows.Count)
+            CType(objMain.pnlHotKeys.Controls(MachineStatus.Controller_Hot_Key.Temperature_And_humidity_Key.ToString), System.Windows.Forms.Button).PerformClick()
+            Assert.Equal("PlatinumPro.HK_TempAndHumidity", TableObj.GetType.FullName)
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
 End Class
