@@ -28,7 +28,7 @@ Public Class StirFanProgram
 
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
 
-        Me.m_intTotalStirFans = CType(Me.m_objDevicesGroupsManager.MaxDevicesInGroup("STIR_FAN", TypeOfIO.Output), Byte)
+        Me.m_intTotalStirFans = CType(Me.m_objDevicesGroupsManager.MaxDevicesInGroup("StirFan", TypeOfIO.Output), Byte)
 
     End Sub
 
@@ -98,9 +98,9 @@ Public Class StirFanProgram
 
     Public Overrides Sub SetRowsAndColsNum()
 
-        ' The 15 rows are read from m_listIntStirFanProgram, so it must hold at least 15 bytes.
+        ' One row per stir fan, as m_listIntStirFanProgram holds them.
         Me.m_intTableTotalColumns = 6
-        Me.m_intTableTotalRows = 15
+        Me.m_intTableTotalRows = Me.m_intTotalStirFans
 
     End Sub
 

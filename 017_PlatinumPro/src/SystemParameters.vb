@@ -71,8 +71,8 @@ Partial Public Class SystemParameters
     Private m_listFans As Dictionary(Of Integer, String)
     Private m_listTunnelFan As Dictionary(Of Integer, String)
     Private m_listWOD As Dictionary(Of Integer, String)
-    Private m_strListTempChoice As List(Of String)
-    Private m_strListSTDStir As List(Of String)
+    Private m_strListTempChoice As New List(Of String)
+    Private m_strListSTDStir As New List(Of String)
 
     Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As System.Collections.Generic.List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
