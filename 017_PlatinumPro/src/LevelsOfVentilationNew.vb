@@ -250,6 +250,7 @@ Public Class LevelsOfVentilationNew
         ' use it as the level count.
         MAX_LEVEL_NEW = 30
 
+        m_structVentPanelProperties = New VentPanelProperties(0)
         m_structVentPanelProperties.ShowCycleHelpers.AddRange(New Boolean() {True, True, True, True})
         m_structVentPanelProperties.ShowCapacityHelper = True
         m_strUpperInfoLabelText = Language("PP_VentLevels_Msg")
