@@ -68,9 +68,9 @@ Partial Public Class SystemParameters
     Protected m_objSysCycleHeater As Sys_CycleHeaters
     Protected m_objSysCurtainCalibration As Sys_CurtainCalibration
     Protected m_objSysWaterOnDemand As Sys_WaterOnDemand
-    Private m_listFans As Dictionary(Of Integer, String)
-    Private m_listTunnelFan As Dictionary(Of Integer, String)
-    Private m_listWOD As Dictionary(Of Integer, String)
+    Private m_listFans As New Dictionary(Of Integer, String)
+    Private m_listTunnelFan As New Dictionary(Of Integer, String)
+    Private m_listWOD As New Dictionary(Of Integer, String)
     Private m_strListTempChoice As New List(Of String)
     Private m_strListSTDStir As New List(Of String)
 
