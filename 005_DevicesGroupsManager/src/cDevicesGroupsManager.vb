@@ -944,7 +944,7 @@ Public Class cDevicesGroupsManager
         End Try
     End Function
     ''' <summary>
-    ''' Returns Nothing on failure, where the other list getters return an empty list.
+    ''' Returns an empty list on failure (a group the house does not define), as the other list getters do.
     ''' </summary>
     Public Function GroupDevicesIDs(GroupName As String, TypeOfIO As TypeOfIO, Optional ConnectedDeviceOnly As Boolean = True) As List(Of Integer)
         Try
@@ -955,7 +955,7 @@ Public Class cDevicesGroupsManager
                 Return m_objWorkingList(GroupName).GroupDevicesIDs
             End If
         Catch ex As Exception
-            Return Nothing
+            Return New List(Of Integer)
         End Try
     End Function
 

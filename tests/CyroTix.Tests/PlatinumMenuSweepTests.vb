@@ -64,4 +64,20 @@ Public Class PlatinumMenuSweepTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TheWaterOnDemandShowsTheControllersDaysThoughTheHouseDefinesNoValveGroup()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            ScanHouseFile(82)
+            objMain.lstHouses.SelectedIndex = 0
+            OpenMenu(objMain, "DEVICE", "Water On Demand")
+            Assert.Equal(50, objMain.dgvTable.Rows.Count)
+            Assert.Equal("1|06:00", String.Join("|", Enumerable.Range(0, 2).Select(Function(c) Convert.ToString(objMain.dgvTable.Rows(0).Cells(c).FormattedValue))))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
 End Class
