@@ -80,4 +80,25 @@ Public Class PlatinumMenuSweepTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TheFoggersAndTheNaturalProgramShowTheControllersValues()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            ScanHouseFile(83)
+            objMain.lstHouses.SelectedIndex = 0
+            OpenMenu(objMain, "DEVICE", "Foggers")
+            Assert.Equal("1|06:00|18:00|70|10|50", Row(objMain, 0))
+            OpenMenu(objMain, "DEVICE", "Natural Program")
+            Assert.StartsWith("To Day|40|", Row(objMain, 2))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    Private Shared Function Row(ByVal Main As frmMain, ByVal Index As Integer) As String
+        Return String.Join("|", Main.dgvTable.Rows(Index).Cells.Cast(Of System.Windows.Forms.DataGridViewCell).Select(Function(c) Convert.ToString(c.FormattedValue)))
+    End Function
+
 End Class
