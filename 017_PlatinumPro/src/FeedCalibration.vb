@@ -29,6 +29,7 @@ Public Class FeedCalibration
         ' and the array is empty.
         ReDim m_structFeedCalibration(NumOfSilos - 1)
 
+        m_structVentPanelProperties = New VentPanelProperties(0)
         SetVentPanelProperties()
 
         ' The vent panel properties are filled first and then disposed on Compact, which shows no

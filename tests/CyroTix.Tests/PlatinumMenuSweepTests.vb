@@ -97,6 +97,21 @@ Public Class PlatinumMenuSweepTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TheFeedCalibrationMakesItsPanelWithoutAnError()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            ScanHouseFile(84)
+            objMain.lstHouses.SelectedIndex = 0
+            OpenMenu(objMain, "SERVICE", "Feed Calibration")
+            Assert.DoesNotContain(File.ReadAllLines(Path.Combine(DalnoMex.modConsts.LogsFolder, "DalnoMex.Log")), Function(l) l.StartsWith("[ERROR MSG:]") AndAlso l.Contains("SetReferenceToRequestedControllerTable"))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
     Private Shared Function Row(ByVal Main As frmMain, ByVal Index As Integer) As String
         Return String.Join("|", Main.dgvTable.Rows(Index).Cells.Cast(Of System.Windows.Forms.DataGridViewCell).Select(Function(c) Convert.ToString(c.FormattedValue)))
     End Function
