@@ -112,6 +112,23 @@ Public Class PlatinumMenuSweepTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TheBirdInventoryShowsTheControllersBirds()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            ScanHouseFile(85)
+            objMain.lstHouses.SelectedIndex = 0
+            OpenMenu(objMain, "MANAGEMENT", "Bird Inventory")
+            ' Initial birds, and those left after the dead, culled and moved.
+            Assert.EndsWith("|10000|9000|19000", Row(objMain, 3))
+            Assert.EndsWith("|9994|8995|18989", Row(objMain, 8))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
     Private Shared Function Row(ByVal Main As frmMain, ByVal Index As Integer) As String
         Return String.Join("|", Main.dgvTable.Rows(Index).Cells.Cast(Of System.Windows.Forms.DataGridViewCell).Select(Function(c) Convert.ToString(c.FormattedValue)))
     End Function
