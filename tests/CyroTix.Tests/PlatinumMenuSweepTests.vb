@@ -98,13 +98,15 @@ Public Class PlatinumMenuSweepTests
     End Sub
 
     <Fact>
-    Public Sub TheFeedCalibrationMakesItsPanelWithoutAnError()
+    Public Sub TheFeedCalibrationAndTheFeedersAndDrinkersOpenWithoutAnError()
         Dim objMain As New frmMain
         Try
             objMain.Show()
             ScanHouseFile(84)
             objMain.lstHouses.SelectedIndex = 0
             OpenMenu(objMain, "SERVICE", "Feed Calibration")
+            OpenMenu(objMain, "SERVICE", "Feeders And Drinkers")
+            Assert.Equal("7", Row(objMain, 1))
             Assert.DoesNotContain(File.ReadAllLines(Path.Combine(DalnoMex.modConsts.LogsFolder, "DalnoMex.Log")), Function(l) l.StartsWith("[ERROR MSG:]") AndAlso l.Contains("SetReferenceToRequestedControllerTable"))
         Finally
             modScan.Disconnect()
