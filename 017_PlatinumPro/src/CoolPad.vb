@@ -10,6 +10,8 @@ Public Class CoolPad
 
     Public Sub New()
         MyBase.New()
+        ' No file fixes the cool pad's command: 110 is a choice (README).
+        m_intTableCommandID = 110
         _ShowColumnsHeader = True
         enable_send_to = True
         m_intRecordSize = 16

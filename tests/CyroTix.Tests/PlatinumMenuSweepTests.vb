@@ -81,7 +81,7 @@ Public Class PlatinumMenuSweepTests
     End Sub
 
     <Fact>
-    Public Sub TheFoggersAndTheNaturalProgramShowTheControllersValues()
+    Public Sub TheFoggersTheNaturalProgramAndTheCoolPadShowTheControllersValues()
         Dim objMain As New frmMain
         Try
             objMain.Show()
@@ -91,6 +91,9 @@ Public Class PlatinumMenuSweepTests
             Assert.Equal("1|06:00|18:00|70|10|50", Row(objMain, 0))
             OpenMenu(objMain, "DEVICE", "Natural Program")
             Assert.StartsWith("To Day|40|", Row(objMain, 2))
+            OpenMenu(objMain, "DEVICE", "Cool Pad")
+            Assert.StartsWith("1|", Row(objMain, 0))
+            Assert.Contains("|70|", Row(objMain, 0))
         Finally
             modScan.Disconnect()
             objMain.Close()
