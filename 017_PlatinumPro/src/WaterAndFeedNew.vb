@@ -8,6 +8,11 @@ Partial Public Class WaterAndFeedNew
     Private m_IntFeedTarget As Single
     Private m_intTotalSilo, m_intTotalAuger, m_intTotalFeeder, m_intTotalWater As Short
 
+    Public Sub New()
+        ' The Water And Feed command of the older memory versions (019's WaterAndFeed).
+        m_intTableCommandID = 39
+    End Sub
+
 
     ''' <summary>
     ''' Sizes one schedule record from the connected device counts, then inserts the extra columns

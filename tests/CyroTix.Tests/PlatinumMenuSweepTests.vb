@@ -65,7 +65,7 @@ Public Class PlatinumMenuSweepTests
     End Sub
 
     <Fact>
-    Public Sub TheWaterOnDemandShowsTheControllersDaysThoughTheHouseDefinesNoValveGroup()
+    Public Sub TheWaterOnDemandAndTheWaterAndFeedShowTheControllersDays()
         Dim objMain As New frmMain
         Try
             objMain.Show()
@@ -74,6 +74,8 @@ Public Class PlatinumMenuSweepTests
             OpenMenu(objMain, "DEVICE", "Water On Demand")
             Assert.Equal(50, objMain.dgvTable.Rows.Count)
             Assert.Equal("1|06:00", String.Join("|", Enumerable.Range(0, 2).Select(Function(c) Convert.ToString(objMain.dgvTable.Rows(0).Cells(c).FormattedValue))))
+            OpenMenu(objMain, "DEVICE", "Water And Feed")
+            Assert.StartsWith("1|06:00", Row(objMain, 0))
         Finally
             modScan.Disconnect()
             objMain.Close()
