@@ -57,6 +57,7 @@ Public Class PlatinumMenuSweepTests
             objMain.lstHouses.SelectedIndex = 0
             OpenMenu(objMain, "DEVICE", "Levels Of Ventilation")
             Assert.Equal(30, objMain.dgvTable.Rows.Count)
+            Assert.Equal("Difference", objMain.dgvTable.Columns(1).HeaderText)
             Assert.Equal("1|0.5|60|240", String.Join("|", Enumerable.Range(0, 4).Select(Function(c) Convert.ToString(objMain.dgvTable.Rows(0).Cells(c).FormattedValue))))
         Finally
             modScan.Disconnect()
