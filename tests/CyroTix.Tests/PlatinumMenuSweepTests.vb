@@ -57,6 +57,7 @@ Public Class PlatinumMenuSweepTests
             objMain.lstHouses.SelectedIndex = 0
             OpenMenu(objMain, "DEVICE", "Levels Of Ventilation")
             Assert.Equal(30, objMain.dgvTable.Rows.Count)
+            Assert.Equal("Difference", objMain.dgvTable.Columns(1).HeaderText)
             Assert.Equal("1|0.5|60|240", String.Join("|", Enumerable.Range(0, 4).Select(Function(c) Convert.ToString(objMain.dgvTable.Rows(0).Cells(c).FormattedValue))))
         Finally
             modScan.Disconnect()
@@ -65,7 +66,7 @@ Public Class PlatinumMenuSweepTests
     End Sub
 
     <Fact>
-    Public Sub TheWaterOnDemandShowsTheControllersDaysThoughTheHouseDefinesNoValveGroup()
+    Public Sub TheWaterOnDemandAndTheWaterAndFeedShowTheControllersDays()
         Dim objMain As New frmMain
         Try
             objMain.Show()
@@ -74,6 +75,8 @@ Public Class PlatinumMenuSweepTests
             OpenMenu(objMain, "DEVICE", "Water On Demand")
             Assert.Equal(50, objMain.dgvTable.Rows.Count)
             Assert.Equal("1|06:00", String.Join("|", Enumerable.Range(0, 2).Select(Function(c) Convert.ToString(objMain.dgvTable.Rows(0).Cells(c).FormattedValue))))
+            OpenMenu(objMain, "DEVICE", "Water And Feed")
+            Assert.StartsWith("1|06:00", Row(objMain, 0))
         Finally
             modScan.Disconnect()
             objMain.Close()
@@ -81,7 +84,7 @@ Public Class PlatinumMenuSweepTests
     End Sub
 
     <Fact>
-    Public Sub TheFoggersAndTheNaturalProgramShowTheControllersValues()
+    Public Sub TheFoggersTheNaturalProgramAndTheCoolPadShowTheControllersValues()
         Dim objMain As New frmMain
         Try
             objMain.Show()
@@ -91,6 +94,43 @@ Public Class PlatinumMenuSweepTests
             Assert.Equal("1|06:00|18:00|70|10|50", Row(objMain, 0))
             OpenMenu(objMain, "DEVICE", "Natural Program")
             Assert.StartsWith("To Day|40|", Row(objMain, 2))
+            OpenMenu(objMain, "DEVICE", "Cool Pad")
+            Assert.StartsWith("1|", Row(objMain, 0))
+            Assert.Contains("|70|", Row(objMain, 0))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheFeedCalibrationAndTheFeedersAndDrinkersOpenWithoutAnError()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            ScanHouseFile(84)
+            objMain.lstHouses.SelectedIndex = 0
+            OpenMenu(objMain, "SERVICE", "Feed Calibration")
+            OpenMenu(objMain, "SERVICE", "Feeders And Drinkers")
+            Assert.Equal("7", Row(objMain, 1))
+            Assert.DoesNotContain(File.ReadAllLines(Path.Combine(DalnoMex.modConsts.LogsFolder, "DalnoMex.Log")), Function(l) l.StartsWith("[ERROR MSG:]") AndAlso l.Contains("SetReferenceToRequestedControllerTable"))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheBirdInventoryShowsTheControllersBirds()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            ScanHouseFile(85)
+            objMain.lstHouses.SelectedIndex = 0
+            OpenMenu(objMain, "MANAGEMENT", "Bird Inventory")
+            ' Initial birds, and those left after the dead, culled and moved.
+            Assert.EndsWith("|10000|9000|19000", Row(objMain, 3))
+            Assert.EndsWith("|9994|8995|18989", Row(objMain, 8))
         Finally
             modScan.Disconnect()
             objMain.Close()
