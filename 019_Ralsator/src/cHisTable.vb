@@ -88,6 +88,8 @@ Public MustInherit Class cHisTable
 
     Public Overrides Function ReadData(ByVal Primery As Byte, ByVal Secondery As Byte, ByVal offset As UInt16) As Boolean
         Dim ReadDataReturnStatus As Boolean = False
+        ' A history read takes the whole table in its first request; the next one finds it done.
+        If m_boolReadingInProcess AndAlso conv_buf IsNot Nothing Then m_boolReadingInProcess = False : Return True
 #If DEBUG Then
         ' Counts controller reads in debug builds only.
         _readFromController = _readFromController + 1

@@ -64,7 +64,11 @@ Partial Public Class cControl_PlatinumPro
                         End If
                     End If
                 Case Else
-
+                    If CStr(ListCollectTables(RunIndex).TableName) = "Feed" Then _TableRelatedObjectList = New List(Of Object)({New Ralsator.Time})
+                    InitiateRelatedTable()
+                    m_objTablesConfigurator.TableName = CStr(ListCollectTables(RunIndex).TableName)
+                    ListCollectTables(RunIndex).InitializeTable(m_objTablesConfigurator, _TableRelatedObjectList)
+                    GetCommandSize(ListCollectTables(RunIndex))
             End Select
         Next
     End Sub

@@ -215,4 +215,47 @@ Public Class CollectTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' A Platinum house (memory version 11) whose controller holds two days of Temperature history
+    ''' (command 83, counted by 248) and names Feed (85) in its commands list; the house's collect list.
+    ''' </summary>
+    Private Shared Function PlatinumCollectList(ByVal Number As Integer) As List(Of Object)
+        Dim strCommands As String = "1200" & PlatinumHouseTests.COMMANDS.Substring(4) & "F800010C00" & "5300010C00" & "5500030C00" & "7E00011A00"
+        Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(Number, 0, "250 " & strCommands, "248 000000000000000002000000",
+                                                             "83 0000A0410000B4410000C8410000A8410000B8410000D041", "85 000020410000A0400000000000002841000080400000A040"))
+        DalnoMex.modConsts.HistoryFolder = DalnoMex.modConsts.SettingFolder & "History" & Path.DirectorySeparatorChar
+        Return modGlobals.mySite.current_node.Value.GetCollectHistoryTablesList()
+    End Function
+
+    <Fact>
+    Public Sub PlatinumCollectReadsTheTemperatureHistoryOfTheController()
+        Dim objMain As New CyroTix.frmMain
+        Try
+            Dim objTemperature As Object = PlatinumCollectList(95).Single(Function(t) CStr(t.TableName) = "Temperature")
+            Assert.True(modGlobals.mySite.current_node.Value.ReadHistoryTable(objTemperature))
+            Assert.Equal(2, CType(objTemperature.TableDB, Data.DataTable).Rows.Count)
+        Finally
+            modScan.Disconnect()
+            objMain.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PlatinumCollectOfTheFeedHistoryEndsAfterItsRead()
+        Dim objMain As New CyroTix.frmMain
+        Try
+            Dim objFeed As Object = PlatinumCollectList(96).Single(Function(t) CStr(t.TableName) = "Feed")
+            Dim objRead = Threading.Tasks.Task.Run(Sub()
+                                       Try
+                                           modGlobals.mySite.current_node.Value.ReadHistoryTable(objFeed)
+                                       Catch ex As Exception
+                                       End Try
+                                   End Sub)
+            Assert.True(objRead.Wait(20000))
+        Finally
+            modScan.Disconnect()
+            objMain.Dispose()
+        End Try
+    End Sub
+
 End Class
