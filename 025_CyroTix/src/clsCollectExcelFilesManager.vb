@@ -61,6 +61,8 @@ Public Class clsCollectExcelFilesManager
             Dim strTableName As String = CStr(objTable.TableName)
             If HouseSet.SelectedTables.Exists(Function(t) t.SelectedForCollect AndAlso t.TableName = strTableName) Then
                 If Not Controller.ReadHistoryTable(objTable) Then WriteErrorToFile("clsCollectExcelFilesManager", "CollectHouse", CByte(Controller.ControlNumber), , "Failed to read " & strTableName)
+                ' A table that keeps its records in no data table (Feed, Mortality, History View) has none to save.
+                If objTable.TableDB Is Nothing Then Continue For
                 Dim dtRecords As DataTable = CType(objTable.TableDB, DataTable).Copy
                 dtRecords.TableName = strTableName
                 dsCollect.Tables.Add(dtRecords)

@@ -66,9 +66,11 @@ Public Class clsHistoryDBManager
     End Sub
 
     ''' <summary>
-    ''' A history table's records, as its read leaves them, replace those saved for it.
+    ''' A history table's records, as its read leaves them, replace those saved for it (a table that
+    ''' keeps its records in no data table has none).
     ''' </summary>
     Public Sub SaveHistoryDB(ByVal Table As DataTable)
+        If Table Is Nothing Then Exit Sub
         SyncLock m_objLock
             Dim objDB As cVelvonoDB = OpenDB()
             If objDB.FindTable(Table.TableName) Then objDB.DeleteTable(Table.TableName)

@@ -228,15 +228,23 @@ Public Class CollectTests
     End Function
 
     <Fact>
-    Public Sub PlatinumCollectReadsTheTemperatureHistoryOfTheController()
+    Public Sub PlatinumCollectWritesTheTemperatureHistoryOfTheControllerIntoTheExcelFile()
         Dim objMain As New CyroTix.frmMain
         Try
-            Dim objTemperature As Object = PlatinumCollectList(95).Single(Function(t) CStr(t.TableName) = "Temperature")
-            Assert.True(modGlobals.mySite.current_node.Value.ReadHistoryTable(objTemperature))
-            Assert.Equal(2, CType(objTemperature.TableDB, Data.DataTable).Rows.Count)
+            objMain.Show()
+            PlatinumCollectList(95)
+            objMain.lstHouses.SelectedIndex = 0
+            objMain.btnCollect.PerformClick()
+            Dim dtEnd As Date = Now.AddSeconds(30)
+            Do Until objMain.lblMessage.Text.StartsWith(Language("COMMON_Collect_Saved")) OrElse Now > dtEnd
+                Windows.Forms.Application.DoEvents()
+                Threading.Thread.Sleep(50)
+            Loop
+            Dim strFile As String = Path.Combine(modGlobals.mySite.current_node.Value.HistoryFolder, "EXCEL_Files", "House95.xlsx")
+            Assert.Equal(3, New SpreadsheetLight.SLDocument(strFile, "Temperature").GetWorksheetStatistics.NumberOfRows)
         Finally
             modScan.Disconnect()
-            objMain.Dispose()
+            objMain.Close()
         End Try
     End Sub
 
