@@ -193,6 +193,8 @@ Public Class frmMain
     ''' </summary>
     Private Sub ShowTable(ByVal TableName As String)
         dgvTable.DataSource = Nothing
+        ' Columns a table added to the grid itself (the levels' fan columns) go with it.
+        dgvTable.Columns.Clear()
         btnSet.Enabled = TableObj IsNot Nothing AndAlso Not TypeOf TableObj Is SolnoLio.cHistoryTable
         btnGraph.Enabled = TableObj IsNot Nothing AndAlso TableObj.EnableDisableGraph
         lblTable.Text = If(TableObj Is Nothing, "", TableName)

@@ -59,6 +59,9 @@ Public Class PlatinumMenuSweepTests
             Assert.Equal(30, objMain.dgvTable.Rows.Count)
             Assert.Equal("Difference", objMain.dgvTable.Columns(1).HeaderText)
             Assert.Equal("1|0.5|60|240", String.Join("|", Enumerable.Range(0, 4).Select(Function(c) Convert.ToString(objMain.dgvTable.Rows(0).Cells(c).FormattedValue))))
+            ' The fan columns it added to the grid leave with it.
+            OpenMenu(objMain, "DEVICE", "Cool Pad")
+            Assert.Equal(7, objMain.dgvTable.Columns.Count)
         Finally
             modScan.Disconnect()
             objMain.Close()
