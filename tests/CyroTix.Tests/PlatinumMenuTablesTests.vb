@@ -36,7 +36,7 @@ Public Class PlatinumMenuTablesTests
         Dim objMain As New frmMain
         Try
             objMain.Show()
-            ScanHouseFile(41)
+            ScanHouseFile(101)
             objMain.lstHouses.SelectedIndex = 0
             OpenMenu(objMain, "HISTORY", "Temperature")
             ' Day 2: minimum 21, average 23, maximum 26.
@@ -57,7 +57,7 @@ Public Class PlatinumMenuTablesTests
         Dim objMain As New frmMain
         Try
             objMain.Show()
-            ScanHouseFile(42)
+            ScanHouseFile(102)
             objMain.lstHouses.SelectedIndex = 0
             OpenMenu(objMain, "DEVICE", "Light")
             Assert.Equal("10|18:00", Row(objMain, 1))
@@ -77,7 +77,7 @@ Public Class PlatinumMenuTablesTests
         Dim objMain As New frmMain
         Try
             objMain.Show()
-            ScanHouseFile(43)
+            ScanHouseFile(103)
             objMain.lstHouses.SelectedIndex = 0
             OpenMenu(objMain, "HISTORY", "Alarms")
             Assert.Equal("1|Low temperature |1|14\12\2026 8:30:0", Row(objMain, 0))
@@ -93,7 +93,7 @@ Public Class PlatinumMenuTablesTests
         Dim objMain As New frmMain
         Try
             objMain.Show()
-            ScanHouseFile(44)
+            ScanHouseFile(104)
             objMain.lstHouses.SelectedIndex = 0
             objMain.PollMainScreen()
             OpenMenu(objMain, "DEVICE", "Light")
@@ -110,7 +110,7 @@ Public Class PlatinumMenuTablesTests
         Dim objMain As New frmMain
         Try
             objMain.Show()
-            ScanHouseFile(45)
+            ScanHouseFile(105)
             objMain.lstHouses.SelectedIndex = 0
             OpenMenu(objMain, "CONTROL", "Humidity Treatment")
             Assert.Equal("7|65|15|5", Row(objMain, 1))
@@ -125,7 +125,7 @@ Public Class PlatinumMenuTablesTests
         Dim objMain As New frmMain
         Try
             objMain.Show()
-            ScanHouseFile(46)
+            ScanHouseFile(106)
             objMain.lstHouses.SelectedIndex = 0
             OpenMenu(objMain, "MANAGEMENT", "Time And Date")
             Assert.Equal("Date|14-Dec-2026", Row(objMain, 1))
@@ -144,7 +144,7 @@ Public Class PlatinumMenuTablesTests
         Dim objMain As New frmMain
         Try
             objMain.Show()
-            ScanHouseFile(47)
+            ScanHouseFile(107)
             objMain.lstHouses.SelectedIndex = 0
             objMain.mnuController.PerformLayout()
             Assert.Equal(8, objMain.mnuController.Items.Count)
