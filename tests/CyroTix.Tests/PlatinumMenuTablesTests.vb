@@ -7,15 +7,23 @@ Imports CyroTix
 Public Class PlatinumMenuTablesTests
 
     ''' <summary>
-    ''' Scans house Number on a stand-in holding the tables and history of the house file (its password left out).
+    ''' Scans house Number on a stand-in holding the tables and history of the house file (its password
+    ''' left out), its commands list with the file's byte changes laid over it.
     ''' </summary>
-    Private Shared Sub ScanHouseFile(ByVal Number As Integer)
+    Friend Shared Sub ScanHouseFile(ByVal Number As Integer)
         Dim strFolder As String = AppDomain.CurrentDomain.BaseDirectory
         Do Until File.Exists(Path.Combine(strFolder, "stubs", "Controller", "PlatinumHouse.txt"))
             strFolder = Path.GetDirectoryName(strFolder.TrimEnd(Path.DirectorySeparatorChar))
         Loop
         Dim arrLines() As String = File.ReadAllLines(Path.Combine(strFolder, "stubs", "Controller", "PlatinumHouse.txt"))
         Dim listTables As List(Of String) = arrLines.Where(Function(l) l.StartsWith("table 4 ") AndAlso Not l.StartsWith("table 4 18 ")).Select(Function(l) l.Substring(8)).ToList
+        Dim strCommands As String = listTables.Last(Function(t) t.StartsWith("250 ")).Substring(4)
+        For Each strBytes As String In arrLines.Where(Function(l) l.StartsWith("bytes 4 250 "))
+            Dim arrFields() As String = strBytes.Split(" "c)
+            Dim intOffset As Integer = CInt(arrFields(3)) * 2
+            strCommands = strCommands.PadRight(intOffset + arrFields(4).Length, "0"c).Remove(intOffset, arrFields(4).Length).Insert(intOffset, arrFields(4))
+        Next
+        listTables.Add("250 " & strCommands)
         Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(Number, 0, listTables.ToArray))
         Dim strHistory As String = Path.GetTempFileName()
         File.WriteAllLines(strHistory, arrLines.Where(Function(l) l.StartsWith("history 4 ")).Select(Function(l) "history " & Number & l.Substring(9)))
@@ -23,7 +31,7 @@ Public Class PlatinumMenuTablesTests
         DalnoMex.modConsts.HistoryFolder = DalnoMex.modConsts.SettingFolder & "History" & Path.DirectorySeparatorChar
     End Sub
 
-    Private Shared Sub OpenMenu(ByVal Main As frmMain, ByVal MenuName As String, ByVal TableName As String)
+    Friend Shared Sub OpenMenu(ByVal Main As frmMain, ByVal MenuName As String, ByVal TableName As String)
         Main.mnuController.Items.Cast(Of System.Windows.Forms.ToolStripMenuItem).Single(Function(m) m.Text = MenuName).DropDownItems.Cast(Of System.Windows.Forms.ToolStripMenuItem).Single(Function(m) m.Text = TableName).PerformClick()
     End Sub
 
