@@ -92,6 +92,8 @@ Public Module Program
                 m_dicControllers(CByte(fields(1))).LoadTable(CInt(strCommand(0)), HexToBytes(fields.Skip(3)), If(strCommand.Length > 1, CInt(strCommand(1)), -1))
             Case "bytes"
                 m_dicControllers(CByte(fields(1))).LoadBytes(CInt(fields(2)), CInt(fields(3)), HexToBytes(fields.Skip(4)))
+            Case "command"
+                m_dicControllers(CByte(fields(1))).AddCommand(CInt(fields(2)), CByte(fields(3)), CInt(fields(4)))
             Case "history"
                 m_dicControllers(CByte(fields(1))).LoadHistory(CInt(fields(2)), CInt(fields(3)), HexToBytes(fields.Skip(4)))
         End Select

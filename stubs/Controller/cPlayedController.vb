@@ -32,6 +32,22 @@ Public Class cPlayedController
         End SyncLock
     End Sub
 
+    ''' <summary>
+    ''' Adds an entry (command, table version, size) to the commands list (command 250) and counts it.
+    ''' </summary>
+    Public Sub AddCommand(ByVal Command As Integer, ByVal Version As Byte, ByVal Size As Integer)
+        SyncLock Me
+            Dim byteArrayList() As Byte = Table(250, 2)
+            Dim intCount As Integer = If(BigEndian, byteArrayList(0) * 256 + byteArrayList(1), byteArrayList(1) * 256 + byteArrayList(0))
+            Dim byteArrayEntry() As Byte = {CByte(intCount + 1 And 255), CByte((intCount + 1) >> 8), CByte(Command And 255), CByte(Command >> 8), Version, CByte(Size And 255), CByte(Size >> 8)}
+            If BigEndian Then
+                Array.Reverse(byteArrayEntry, 0, 2) : Array.Reverse(byteArrayEntry, 2, 2) : Array.Reverse(byteArrayEntry, 5, 2)
+            End If
+            Array.Copy(byteArrayEntry, 0, Table(250, 2), 0, 2)
+            Array.Copy(byteArrayEntry, 2, Table(250, 7 + intCount * 5), 2 + intCount * 5, 5)
+        End SyncLock
+    End Sub
+
     Public Sub LoadHistory(ByVal Command As Integer, ByVal RecordSize As Integer, ByVal Records() As Byte)
         m_dicRecordSize(Command) = RecordSize
         m_dicHistory(Command) = Records

@@ -23,6 +23,11 @@ Public Class PlatinumMenuTablesTests
             Dim intOffset As Integer = CInt(arrFields(3)) * 2
             strCommands = strCommands.PadRight(intOffset + arrFields(4).Length, "0"c).Remove(intOffset, arrFields(4).Length).Insert(intOffset, arrFields(4))
         Next
+        For Each strEntry As String() In arrLines.Where(Function(l) l.StartsWith("command 4 ")).Select(Function(l) l.Split(" "c))
+            Dim intCount As Integer = Convert.ToInt32(strCommands.Substring(2, 2) & strCommands.Substring(0, 2), 16) + 1
+            strCommands = (intCount And 255).ToString("X2") & (intCount >> 8).ToString("X2") & strCommands.Substring(4, (intCount - 1) * 10) &
+                (CInt(strEntry(2)) And 255).ToString("X2") & (CInt(strEntry(2)) >> 8).ToString("X2") & CInt(strEntry(3)).ToString("X2") & (CInt(strEntry(4)) And 255).ToString("X2") & (CInt(strEntry(4)) >> 8).ToString("X2")
+        Next
         listTables.Add("250 " & strCommands)
         Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(Number, 0, listTables.ToArray))
         Dim strHistory As String = Path.GetTempFileName()
