@@ -17,6 +17,11 @@ Public Class ScaleCalibration
     Dim PRO_Controllers As Boolean
     Dim AddOffset As Boolean
 
+    Public Sub New()
+        m_intTableCommandID = 17
+        m_listStructScaleCalibrationData = New List(Of structScaleCalibration)
+    End Sub
+
     Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
         ' The per-card loop below accumulates with +=, so the size and channel count are zeroed
