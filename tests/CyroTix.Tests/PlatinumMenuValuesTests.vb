@@ -1,0 +1,80 @@
+Imports CyroTix
+
+''' <summary>
+''' Menu items of the Platinum house of stubs/Controller/PlatinumHouse.txt that showed a gray panel,
+''' an empty grid or zeros: each now shows the house file's values.
+''' </summary>
+Public Class PlatinumMenuValuesTests
+
+    ''' <summary>
+    ''' The lines the program logged since it had logged Count lines.
+    ''' </summary>
+    Private Shared Function LoggedSince(ByVal Count As Integer) As String()
+        Dim strLog As String = Path.Combine(DalnoMex.modConsts.LogsFolder, "DalnoMex.Log")
+        Return If(File.Exists(strLog), File.ReadAllLines(strLog).Skip(Count).ToArray, New String() {})
+    End Function
+
+    Private Shared Function Row(ByVal Main As frmMain, ByVal Index As Integer) As String
+        Return String.Join("|", Main.dgvTable.Rows(Index).Cells.Cast(Of System.Windows.Forms.DataGridViewCell).Select(Function(c) Convert.ToString(c.FormattedValue)))
+    End Function
+
+    <Fact>
+    Public Sub EachTableOfTheHouseShowsItsValuesWithNoErrorAndNoMissingKey()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(140)
+            objMain.lstHouses.SelectedIndex = 0
+            ' Menu, item, a row and how it starts.
+            For Each arrItem As String() In {({"DEVICE", "Extra Systems", "0", "Start Time|06:00|00:00"}), ({"DEVICE", "Variable Speed Fan Levels", "29", "30"}),
+                                             ({"MANAGEMENT", "Alarm Setting", "1", "Tilt Off|2.5"}), ({"SCALE", "Scale Layout", "2", "3|Feed Bin 1"}),
+                                             ({"SCALE", "Scale Test", "1", "A2D|1234|2345"}), ({"INSTALLATION", "Setup", "1", "Temperature Unit|Celsius"}),
+                                             ({"INSTALLATION", "Analog Sensors", "0", "1|None"})}
+                Dim intLogged As Integer = LoggedSince(0).Length
+                PlatinumMenuTablesTests.OpenMenu(objMain, arrItem(0), arrItem(1))
+                Assert.StartsWith(arrItem(3), Row(objMain, CInt(arrItem(2))))
+                Assert.DoesNotContain(LoggedSince(intLogged), Function(l) l.StartsWith("[ERROR MSG:]"))
+            Next
+            Assert.Equal("In", objMain.dgvTable.Columns(0).HeaderText)
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheAmmoniaTreatmentShowsEachDayFromItsOwnRecord()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(141)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "CONTROL", "Ammonia Treatment")
+            Assert.Equal("1|25|15|10|5", Row(objMain, 0))
+            Assert.Equal("20|30|20|20|10", Row(objMain, 1))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheScaleCalibrationReadsItsCommandAndShowsEachChannel()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(142)
+            objMain.lstHouses.SelectedIndex = 0
+            Dim intLogged As Integer = LoggedSince(0).Length
+            PlatinumMenuTablesTests.OpenMenu(objMain, "SCALE", "Scale Calibration")
+            ' Eight analog input channels; the factor 1.5 (lb) shows in kg.
+            Assert.Equal(8, objMain.dgvTable.Rows.Count)
+            Assert.EndsWith("|0.681|100", Row(objMain, 7))
+            Assert.DoesNotContain(LoggedSince(intLogged), Function(l) l.StartsWith("[ERROR MSG:]"))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+End Class
