@@ -27,6 +27,7 @@ Public Class AmmoniaTreatmentPre
 
     Public Sub New()
         m_intTableCommandID = 225
+        _ShowColumnsHeader = True
         enable_send_to = True
     End Sub
 

@@ -28,7 +28,7 @@ Public Class AmmoniaTreatmentSTD
     ''' </summary>
     Public Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)
 
-        Dim element_length As Integer = 1
+        Const element_length As Integer = 1
         For counter As Integer = 0 To ARRAY_SIZE - 1
             ElementConverterA(conv_buf, m_objStruct(counter).Day, data_direction, element_length)
             ElementConverterA(conv_buf, m_objStruct(counter).StartVal, data_direction, element_length)

@@ -19,6 +19,7 @@ Public Class ScaleCalibration
 
     Public Sub New()
         m_intTableCommandID = 17
+        _ShowColumnsHeader = True
         m_listStructScaleCalibrationData = New List(Of structScaleCalibration)
     End Sub
 

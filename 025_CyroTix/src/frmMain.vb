@@ -215,6 +215,10 @@ Public Class frmMain
         ' A table shown read-only (a curve, a history) leaves the grid so; the next one decides anew.
         dgvTable.ReadOnly = False
         TableObj.PrepareGridForDisplay(m_objTableDisplay)
+        ' A table that shows fewer columns than it holds (lookup keys, row numbers) keeps the rest hidden.
+        For Each objColumn As DataGridViewColumn In dgvTable.Columns
+            objColumn.Visible = TableObj.ColumnsToDisplay <= 0 OrElse objColumn.Index < TableObj.ColumnsToDisplay
+        Next
     End Sub
 
     Private Sub tmrMainScreen_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrMainScreen.Tick

@@ -52,6 +52,25 @@ Public Class PlatinumMenuValuesTests
             PlatinumMenuTablesTests.OpenMenu(objMain, "CONTROL", "Ammonia Treatment")
             Assert.Equal("1|25|15|10|5", Row(objMain, 0))
             Assert.Equal("20|30|20|20|10", Row(objMain, 1))
+            Assert.True(objMain.dgvTable.ColumnHeadersVisible)
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheAlarmSettingShowsOnlyItsNameAndValueColumns()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(143)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "MANAGEMENT", "Alarm Setting")
+            Assert.Equal({0, 1}, objMain.dgvTable.Columns.Cast(Of System.Windows.Forms.DataGridViewColumn).Where(Function(c) c.Visible).Select(Function(c) c.Index))
+            ' The next table shows all its columns again.
+            PlatinumMenuTablesTests.OpenMenu(objMain, "DEVICE", "Extra Systems")
+            Assert.All(objMain.dgvTable.Columns.Cast(Of System.Windows.Forms.DataGridViewColumn), Sub(c) Assert.True(c.Visible))
         Finally
             modScan.Disconnect()
             objMain.Close()
@@ -70,6 +89,7 @@ Public Class PlatinumMenuValuesTests
             ' Eight analog input channels; the factor 1.5 (lb) shows in kg.
             Assert.Equal(8, objMain.dgvTable.Rows.Count)
             Assert.EndsWith("|0.681|100", Row(objMain, 7))
+            Assert.True(objMain.dgvTable.ColumnHeadersVisible)
             Assert.DoesNotContain(LoggedSince(intLogged), Function(l) l.StartsWith("[ERROR MSG:]"))
         Finally
             modScan.Disconnect()
