@@ -573,9 +573,9 @@ Public Class clsControllerMenu
     ''' </summary>
     Private Sub SetControllerActiveOperationMode(ByVal ControllerType As DalnoMex.ControllerType, ByVal ControllerMode As String)
         Select Case ControllerType
-            Case DalnoMex.ControllerType.BRiZA, DalnoMex.ControllerType.eBRiZA, DalnoMex.ControllerType.BROEEprom
+            Case DalnoMex.ControllerType.BRiZA, DalnoMex.ControllerType.eBRiZA, DalnoMex.ControllerType.BROEEprom, DalnoMex.ControllerType.RSC2B
                 m_enumControllerOperationMode = ControllerOperationMode.BRO
-            Case DalnoMex.ControllerType.BREE, DalnoMex.ControllerType.eBREE
+            Case DalnoMex.ControllerType.BREE, DalnoMex.ControllerType.eBREE, DalnoMex.ControllerType.RSC2BRE
                 m_enumControllerOperationMode = ControllerOperationMode.BREE
             Case DalnoMex.ControllerType.BROEEpromC, DalnoMex.ControllerType.BREEC
                 ' The callers pass the vent mode's name.

@@ -122,6 +122,9 @@ Public Class frmMain
     ''' </summary>
     Private Sub ShowControllerMenu(ByVal Controller As cController)
         mnuController.Items.Clear()
+        ' The grid scrolls back to its first cell before its columns go: Mono's grid keeps the first column it
+        ' shows when they go, and would paint the columns before it in an empty grid.
+        If dgvTable.RowCount > 0 AndAlso dgvTable.ColumnCount > 0 Then dgvTable.CurrentCell = dgvTable(0, 0)
         dgvTable.DataSource = Nothing
         lblTable.Text = ""
         btnSet.Enabled = False

@@ -7,7 +7,7 @@ Imports CyroTix
 ''' </summary>
 Public Class RSC2HouseTests
 
-    Private Shared Sub AddToStandIn(ParamArray Lines() As String)
+    Friend Shared Sub AddToStandIn(ParamArray Lines() As String)
         Dim strSettings As String = Path.GetTempFileName()
         File.WriteAllLines(strSettings, Lines)
         Controller.Program.LoadSettings(strSettings)
@@ -16,7 +16,7 @@ Public Class RSC2HouseTests
     ''' <summary>
     ''' A breeder beside the broiler the house tests play: its scales follow curves 2 and 3.
     ''' </summary>
-    Private Shared Function ScanBreeder(ByVal Number As Integer, ParamArray Tables() As String) As cController
+    Friend Shared Function ScanBreeder(ByVal Number As Integer, ParamArray Tables() As String) As cController
         Assert.Equal(1, CyroTixHouseTests.ScanRSC2House(Number - 1))
         Dim strMainScreen As String = CyroTixHouseTests.MAIN_SCREEN.Substring(0, CyroTixHouseTests.MAIN_SCREEN.Length - 6) & "000203"
         AddToStandIn({String.Format("controller {0} 11 1 1 little", Number), String.Format("table {0} 20 0B00", Number), String.Format("table {0} 10 {1}", Number, strMainScreen)}.Concat(Tables.Select(Function(t) String.Format("table {0} {1}", Number, t))).ToArray)
