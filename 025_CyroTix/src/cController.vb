@@ -281,6 +281,10 @@ Public Class cController
         If modGlobals.TableObj Is Nothing Then Exit Sub
         If modGlobals.TableObj.ReadData(CByte(m_intControllerNumber), 0) Then
             modGlobals.TableObj.CopyData(DataDirection.DeviceToView)
+        ElseIf IsOffline Then
+            ' A table the house's offline template does not hold has no values: none is on show.
+            modGlobals.TableObj = Nothing
+            If modGlobals.g_frmMainForm IsNot Nothing Then modGlobals.g_frmMainForm.DisplayUserMessage(modGlobals.Language("COMMON_Offline_No_Table"), m_intControllerNumber, True, False, True)
         End If
     End Sub
 

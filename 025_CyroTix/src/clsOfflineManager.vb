@@ -146,19 +146,17 @@ Public Class clsOfflineManager
             strControllerDetailsAsKey &= m_objControllerInfo.ControllerData.ControllerVersionMajor & "_"
             strControllerDetailsAsKey &= m_objControllerInfo.ControllerData.ControllerVersionMinor & "_"
             strControllerDetailsAsKey &= m_objControllerInfo.ControllerData.ControllerVersionRevision.ToString
-            ' Attributes are written only for a new element; a matched element keeps its stored
-            ' ID, house number and revision even if these differ now.
-            If Not m_objControllerNodeElement.HasAttributes Then
-                m_objControllerNodeElement.SetAttributeValue("ID", strControllerDetailsAsKey)
-                m_objControllerNodeElement.SetAttributeValue("Type", m_objControllerInfo.ControllerData.ControllerType)
-                m_objControllerNodeElement.SetAttributeValue("IsBigEndian", m_objControllerInfo.IsBigEndian)
-                m_objControllerNodeElement.SetAttributeValue("ProtocolVersion", m_objControllerInfo.ProtocolVersion)
-                m_objControllerNodeElement.SetAttributeValue("HouseNumber", m_objControllerInfo.ControllerData.ControllerID)
-                m_objControllerNodeElement.SetAttributeValue("MajorVersion", m_objControllerInfo.ControllerData.ControllerVersionMajor)
-                m_objControllerNodeElement.SetAttributeValue("MinorVersion", m_objControllerInfo.ControllerData.ControllerVersionMinor)
-                m_objControllerNodeElement.SetAttributeValue("RevisionVersion", m_objControllerInfo.ControllerData.ControllerVersionRevision)
-                m_objControllerNodeElement.SetAttributeValue("ControllerVentMode", m_objControllerInfo.VentMode)
-            End If
+            ' A matched element is replaced (its tables were removed): it takes this controller's ID,
+            ' house number and revision.
+            m_objControllerNodeElement.SetAttributeValue("ID", strControllerDetailsAsKey)
+            m_objControllerNodeElement.SetAttributeValue("Type", m_objControllerInfo.ControllerData.ControllerType)
+            m_objControllerNodeElement.SetAttributeValue("IsBigEndian", m_objControllerInfo.IsBigEndian)
+            m_objControllerNodeElement.SetAttributeValue("ProtocolVersion", m_objControllerInfo.ProtocolVersion)
+            m_objControllerNodeElement.SetAttributeValue("HouseNumber", m_objControllerInfo.ControllerData.ControllerID)
+            m_objControllerNodeElement.SetAttributeValue("MajorVersion", m_objControllerInfo.ControllerData.ControllerVersionMajor)
+            m_objControllerNodeElement.SetAttributeValue("MinorVersion", m_objControllerInfo.ControllerData.ControllerVersionMinor)
+            m_objControllerNodeElement.SetAttributeValue("RevisionVersion", m_objControllerInfo.ControllerData.ControllerVersionRevision)
+            m_objControllerNodeElement.SetAttributeValue("ControllerVentMode", m_objControllerInfo.VentMode)
             AddElementToTemplate(m_objTemplateElement, m_objControllerNodeElement, True)
 
             m_objControllerNodeElement = Nothing
@@ -407,6 +405,14 @@ Public Class clsOfflineManager
         End Try
         Return ReturnedList
     End Function
+    ''' <summary>
+    ''' The house number saved with the controller OfflinePing found.
+    ''' </summary>
+    Public ReadOnly Property HouseNumber() As Integer
+        Get
+            Return CInt(m_objControllerNodeElement.Attribute("HouseNumber"))
+        End Get
+    End Property
     Public Sub OfflinePing(ByVal DeviceID As Integer, ByRef DeviceInfo As DeviceProtocolPreferences)
 
         FindControllerInActiveTemplate(DeviceID)

@@ -127,8 +127,8 @@ Partial Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Opens the house saved last for offline use (its template of saved table buffers): its
-    ''' controller reads every table from those buffers, with no farm connected.
+    ''' Opens the house saved last for offline use (its template of saved table buffers) under its own
+    ''' number: its controller reads every table from those buffers, with no farm connected.
     ''' </summary>
     Private Sub btnOffline_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOffline.Click
         tmrMainScreen.Stop()
@@ -138,8 +138,10 @@ Partial Class frmMain
         IO.Directory.CreateDirectory(modConsts.OfflineFolder)
         Dim objOffline As New clsOfflineManager
         Dim objDevice As New DeviceProtocolPreferences
+        Dim intHouse As Integer
         Try
             objOffline.OfflinePing(1, objDevice)
+            intHouse = objOffline.HouseNumber
         Catch ex As Exception
             DisplayUserMessage(Language("COMMON_Offline_No_House"), 0, True, True, True)
             Exit Sub
@@ -147,7 +149,7 @@ Partial Class frmMain
         objOffline.SetWorkingTemplate()
         Dim objController As cController = modScan.CreateController(objDevice.DeviceType, Nothing)
         objController.SetOffline(objOffline)
-        objController.SetPingData(1, objDevice.DeviceType, objDevice.ProtocolVersion, objDevice.IsBigEndian)
+        objController.SetPingData(intHouse, objDevice.DeviceType, objDevice.ProtocolVersion, objDevice.IsBigEndian)
         mySite.AddController(objController)
         ' The house loads as the scan loads it, from the buffers kept.
         objController.StartConfigurationLoadProcess()

@@ -49,4 +49,47 @@ Public Class RSC2MenusAndOfflineTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub AHouseOpenedOfflineComesUnderItsOwnNumberWithItsOwnValues()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            DalnoMex.modConsts.OfflineFolder = Path.Combine(Path.GetTempPath(), "RSC2Offline" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
+            ' Two broilers of one type and version, growth days 21 and 22: the second is kept last.
+            For Each intHouse As Integer In {164, 165}
+                CyroTixHouseTests.ScanRSC2House(intHouse, String.Format("21 {0:X2}00", intHouse - 143))
+                objMain.lstHouses.SelectedIndex = 0
+                PlatinumMenuTablesTests.OpenMenu(objMain, "CONTROL", "Flock")
+                modScan.Disconnect()
+            Next
+            objMain.btnOffline.PerformClick()
+            Assert.Equal(Language("COMMON_house") & " 165", CStr(objMain.lstHouses.Items(0)))
+            PlatinumMenuTablesTests.OpenMenu(objMain, "CONTROL", "Flock")
+            Assert.Equal("22", CStr(objMain.dgvTable.Rows(0).Cells(1).Value))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub APlatinumTableNotKeptForOfflineLeavesTheProgramRunning()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            DalnoMex.modConsts.OfflineFolder = Path.Combine(Path.GetTempPath(), "RSC2Offline" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
+            PlatinumMenuTablesTests.ScanHouseFile(166)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "CONTROL", "Humidity Treatment")
+            objMain.btnOffline.PerformClick()
+            Assert.Equal(Language("COMMON_house") & " 166", CStr(objMain.lstHouses.Items(0)))
+            PlatinumMenuTablesTests.OpenMenu(objMain, "CONTROL", "Temperature Curve")
+            Assert.Equal(Language("COMMON_Offline_No_Table"), objMain.lblMessage.Text)
+            Assert.Equal(0, objMain.dgvTable.Columns.Count)
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
 End Class
