@@ -2,7 +2,8 @@ Imports CyroTix
 
 ''' <summary>
 ''' RSC2 houses offer the menu items of their own type; a scrolled history grid stays drawable when
-''' another house is chosen; a house opened offline comes under its own number with its own values.
+''' another house is chosen; a house opened offline comes under its own number with its own values,
+''' and a table its template does not hold shows none.
 ''' </summary>
 Public Class RSC2MenusAndOfflineTests
 
@@ -37,9 +38,11 @@ Public Class RSC2MenusAndOfflineTests
             RSC2HouseTests.AddToStandIn("table 162 24 0200", "history 162 25 14 010013009E072800780064000855 0200140002082900780064000856")
             objMain.lstHouses.SelectedIndex = 0
             PlatinumMenuTablesTests.OpenMenu(objMain, "HISTORY", "History")
+            ' A narrow grid scrolled to its last column, as two clicks on its scroll bar leave it.
             objMain.dgvTable.Width = 120
             objMain.dgvTable.CurrentCell = objMain.dgvTable.Rows(0).Cells(objMain.dgvTable.Columns.Count - 1)
             objMain.lstHouses.SelectedIndex = 1
+            ' The empty grid paints as the window would.
             Using bmp As New Drawing.Bitmap(objMain.dgvTable.Width, objMain.dgvTable.Height)
                 objMain.dgvTable.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, bmp.Width, bmp.Height))
             End Using
