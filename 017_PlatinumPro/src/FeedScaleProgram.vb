@@ -33,6 +33,8 @@ Public Class FeedScaleProgram
         _ShowColumnsHeader = True
         enable_send_to = True
         FeedScaleStruct.Initialize()
+        ' The record size is the size of one row structure.
+        m_intRecordSize = Len(FeedScaleStruct(0))
     End Sub
 
 

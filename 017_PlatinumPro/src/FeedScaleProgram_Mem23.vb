@@ -53,6 +53,8 @@ Public Class FeedScaleProgram_Mem23
         _ShowColumnsHeader = True
         enable_send_to = True
         FeedScaleStruct.Initialize()
+        ' The record size is the size of one row structure.
+        m_intRecordSize = Len(FeedScaleStruct(0))
         m_objDtForDownGrid = New DataTable
     End Sub
 #End Region

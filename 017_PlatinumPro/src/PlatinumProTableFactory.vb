@@ -390,7 +390,7 @@ Public Class PlatinumProTableFactory
 
             Case Else
 
-                m_objTable = New CO2Treatment()
+                m_objTable = New Belrirel.CO2Treatment()
 
 
         End Select
@@ -939,7 +939,7 @@ Public Class PlatinumProTableFactory
     End Sub
 
     Private Sub StaticPressure()
-        m_objTable = New PressureTest()
+        m_objTable = New Ralsator.PressureTest()
     End Sub
 
     Private Sub CommunicationTest()

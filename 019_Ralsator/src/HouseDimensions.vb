@@ -2,8 +2,7 @@
 ''' <summary>
 ''' House dimensions (installation), in the order of DalnoMex.HouseDimention: center height,
 ''' second height, base length and total area. LevelsOfVentilation takes it as a related table
-''' and divides the air capacity by GetArea for the chill range. The command ID is not named in
-''' the code; the table preferences set it.
+''' and divides the air capacity by GetArea for the chill range.
 ''' </summary>
 Public Class HouseDimensions
     Inherits cPlatinumTable
@@ -11,6 +10,8 @@ Public Class HouseDimensions
     Private m_sngDimensions(HouseDimention.TotalArea) As Single
 
     Public Sub New()
+        ' No file fixes the house dimensions' command: 120 is a choice (README).
+        m_intTableCommandID = 120
         _ShowColumnsHeader = False
     End Sub
 

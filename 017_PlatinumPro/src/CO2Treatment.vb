@@ -1,7 +1,0 @@
-''' <summary>
-''' CO2 treatment (precision models). No file of the repository gives its buffer layout, so the table keeps
-''' the empty grid of cPlatinumTable.
-''' </summary>
-Public Class CO2Treatment
-    Inherits cPlatinumProTable
-End Class
