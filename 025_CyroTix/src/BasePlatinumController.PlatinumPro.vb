@@ -134,6 +134,8 @@ Partial Public Class BasePlatinumController
     ''' </summary>
     Protected Overrides Sub PrepareToShowTable()
         If modGlobals.TableObj IsNot Nothing Then
+            ' The table's caption is the menu item's name, as the tables that show their caption read it.
+            m_objTablesConfigurator.TableCaption = m_strRequestedTableMultiLanguageName
             modGlobals.TableObj.InitializeTable(m_objTablesConfigurator, _TableRelatedObjectList)
             GetCommandSize(modGlobals.TableObj)
         End If

@@ -40,7 +40,7 @@ Public Class PlatinumJoinedTablesTests
     Public Sub TheStaticPressureTestShowsTheControllersPressure()
         Dim objMain As New frmMain
         Try
-            Assert.EndsWith("|35", OpenRow(objMain, 122, "TEST", "Static Pressure", 0))
+            Assert.Equal("Pressure|35", OpenRow(objMain, 122, "TEST", "Static Pressure", 0))
         Finally
             modScan.Disconnect()
             objMain.Close()
@@ -52,6 +52,9 @@ Public Class PlatinumJoinedTablesTests
         Dim objMain As New frmMain
         Try
             Assert.Equal("14|2500|2000|60|90", OpenRow(objMain, 123, "CONTROL", "CO2 Treatment", 1))
+            ' The table shows its caption and column names.
+            Assert.Equal("CO2 Treatment", objMain.lblTable.Text)
+            Assert.Equal("Start Value", objMain.dgvTable.Columns(1).HeaderText)
             objMain.dgvTable.Rows(1).Cells(3).Value = "30"
             objMain.btnSet.PerformClick()
             PlatinumMenuTablesTests.OpenMenu(objMain, "CONTROL", "CO2 Treatment")
