@@ -8,8 +8,8 @@ Public Enum CommandDictionary As Short
 End Enum
 
 ''' <summary>
-''' Command ID of the CO2 treatment table (Menu_1_10P). The number is not in the code: 46 is the
-''' free slot of the Menu_1/Menu_2 run (30 to 50); the table preferences may set another.
+''' Command ID of the CO2 treatment table (Menu_1_10P). The number is not in the code: 46 is a
+''' choice (README), free among the Platinum Pro (017) tables' commands; 020's NaturalCurtains reads 46 too.
 ''' </summary>
 Public Enum CmdTable As Short
     CO2Treatment = 46
