@@ -46,6 +46,8 @@ Public Class TempDefinitionBase
         ' Each record is the UInt32 DeviceId (4 bytes) plus one byte per temperature sensor slot,
         ' so 6 sensor slots give 4 + 6 = 10 bytes.
         m_intRecordSize = Len(m_structTempDefinition.DeviceId) + m_objDevicesGroupsManager.MaxDevicesInGroup("Temperature", TypeOfIO.EIO)
+        ' One row per record the controller's table size holds.
+        m_intTableTotalRows = TableSize \ m_intRecordSize
 
     End Sub
 

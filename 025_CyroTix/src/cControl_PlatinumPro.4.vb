@@ -159,6 +159,9 @@ Partial Public Class cControl_PlatinumPro
         ' otherwise the previous one is kept.
         If m_boolLoadConfigProcessSucceded Then
             m_objDevicesGroupsDefinition = objDevicesGroupDef
+            ' The groups take their names from the language file and go to the devices groups manager.
+            SetLanguageForDevices()
+            m_objDevicesGroupsManager.LoadDevicesGroupsDefinition(m_objDevicesGroupsDefinition, m_listObjDevicesMultiLanguageNames)
         End If
 
         m_objTablesConfigurator.Configurator = m_objConfigurator
