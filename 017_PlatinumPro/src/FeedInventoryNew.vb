@@ -67,6 +67,7 @@ Public Class FeedInventoryNew
     Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
         Dim ctr As Integer
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
+        SetDateFormat()
         ' From memory version 22 the controller holds eight silos per record, however many are
         ' displayed. Older versions size records by the largest Silo device group.
         If m_intMemoryVersion >= 22 Then
