@@ -14,9 +14,9 @@ Public Class PlatinumMenuSweepTests
             PlatinumMenuTablesTests.ScanHouseFile(80)
             objMain.lstHouses.SelectedIndex = 0
             PlatinumMenuTablesTests.OpenMenu(objMain, "DEVICE", "Stir Fan Program")
-            ' The house connects no stir fan.
+            ' The house's stir fan group holds 2 stir fans.
             Assert.Equal("Stir Fan Program", objMain.lblTable.Text)
-            Assert.Equal(0, objMain.dgvTable.Rows.Count)
+            Assert.Equal(2, objMain.dgvTable.Rows.Count)
         Finally
             modScan.Disconnect()
             objMain.Close()

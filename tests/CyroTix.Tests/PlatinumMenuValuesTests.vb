@@ -43,6 +43,30 @@ Public Class PlatinumMenuValuesTests
     End Sub
 
     <Fact>
+    Public Sub TheTablesSizedByTheHousesDeviceGroupsShowTheirRecords()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(170)
+            objMain.lstHouses.SelectedIndex = 0
+            Dim intLogged As Integer = LoggedSince(0).Length
+            ' One row per stir fan of the group, per device the controller lists, per day of feed.
+            PlatinumMenuTablesTests.OpenMenu(objMain, "DEVICE", "Stir Fan Program")
+            Assert.StartsWith("2|False|True|False|False|False", Row(objMain, 1))
+            PlatinumMenuTablesTests.OpenMenu(objMain, "INSTALLATION", "Temp Definition")
+            Assert.Equal(3, objMain.dgvTable.Rows.Count)
+            Assert.StartsWith("Heat 1|True|True|False|False", Row(objMain, 0))
+            Assert.Equal("Sensor 4", objMain.dgvTable.Columns(4).HeaderText)
+            PlatinumMenuTablesTests.OpenMenu(objMain, "MANAGEMENT", "Feed Inventory")
+            Assert.Equal("1|14-Dec-2026|1000|2000|500|0", Row(objMain, 0))
+            Assert.DoesNotContain(LoggedSince(intLogged), Function(l) l.StartsWith("[ERROR MSG:]"))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TheAmmoniaTreatmentShowsEachDayFromItsOwnRecord()
         Dim objMain As New frmMain
         Try
