@@ -670,8 +670,12 @@ Public Class cDevicesGroupsManager
         End If
         Return RetVal
     End Function
+    ''' <summary>
+    ''' Empty for a group the house does not define, as MaxDevicesInGroup gives it no devices.
+    ''' </summary>
     Public Function GroupNameForDisplay(GroupKeyName As String, TypeOfIO As TypeOfIO) As String
         SetWorkingList(TypeOfIO)
+        If Not m_objWorkingList.ContainsGroup(GroupKeyName) Then Return ""
         Dim RetVal = m_objWorkingList(GroupKeyName)(m_enumSelectedLanguageForDisplay)
         If RetVal = "" Then
             RetVal = m_objWorkingList(GroupKeyName)(1) 'English name

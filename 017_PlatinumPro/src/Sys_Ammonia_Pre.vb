@@ -9,11 +9,12 @@ Public Class Sys_Ammonia_Pre
 
     Private m_structAmmonia As Ammonia_PreTreatment
     Private FanId As DeviceID
-    Private m_strComboList As List(Of String)
-    Private m_intComboList As List(Of Integer)
+    Private m_strComboList As New List(Of String)
+    Private m_intComboList As New List(Of Integer)
     Private m_strSelectedDevice As String
 
     Public Sub New()
+        m_intTableCommandID = 149
     End Sub
 
     ''' <summary>The Platinum controller class (025) names the memory version on creation.</summary>
@@ -92,8 +93,7 @@ Public Class Sys_Ammonia_Pre
 
         m_structAmmonia = New Ammonia_PreTreatment
 
-        ' This class never creates these lists; StrComboList and IntComboList must be set before
-        ' this runs, or Clear fails on Nothing.
+        ' Cleared first, so that initializing again does not add the entries twice.
         m_strComboList.Clear()
         m_intComboList.Clear()
 

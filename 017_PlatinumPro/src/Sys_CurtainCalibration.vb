@@ -14,6 +14,7 @@ Public Class Sys_CurtainCalibration
 
     Public Sub New()
         MyBase.New()
+        m_intTableCommandID = 148
         m_intTotalTableDataSize = 12
     End Sub
 

@@ -7,6 +7,10 @@ Public Class Sys_NewFeedInventory
 
     Private m_sngArrayQuantity(4) As Single
 
+    Public Sub New()
+        m_intTableCommandID = 146
+    End Sub
+
     Default Public Property Item(ByVal index As Integer) As Single
         Get
             Return m_sngArrayQuantity(index)

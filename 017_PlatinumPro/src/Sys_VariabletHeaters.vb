@@ -14,6 +14,7 @@ Public Class Sys_VariabletHeaters
 
     Public Sub New()
         MyBase.New()
+        m_intTableCommandID = 109
         m_intTotalTableDataSize = 20
     End Sub
 

@@ -41,6 +41,7 @@ Public Class Sys_VentAndCurtainLevels
 
     Public Sub New()
         MyBase.New()
+        m_intTableCommandID = 141
         m_objSys_VentAndCurtainLevels = Me
     End Sub
 
@@ -199,6 +200,7 @@ Public Class Sys_VentAndCurtainLevelsTableVer7
 
     Public Sub New()
         MyBase.New()
+        m_intTableCommandID = 142
         m_objSys_VentAndCurtainLevelsTableVer7 = Me
     End Sub
 

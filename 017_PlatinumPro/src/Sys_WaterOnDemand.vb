@@ -9,6 +9,7 @@ Public Class Sys_WaterOnDemand
 
     Public Sub New()
         MyBase.New()
+        m_intTableCommandID = 147
         m_intTotalTableDataSize = 8
     End Sub
 

@@ -264,6 +264,17 @@ Partial Public Class SystemParameters
         End If
     End Sub
 
+    ''' <summary>
+    ''' With no command of its own no read happens here: the values come from the related tables'
+    ''' structures.
+    ''' </summary>
+    Public Overrides Function ReadData(ByVal Primery As Byte, ByVal Secondery As Byte, ByVal offset As UShort) As Boolean
+        If m_intTableCommandID <> 0 Then Return MyBase.ReadData(Primery, Secondery, offset)
+        m_intControllerID = Primery
+        curr_secondery = Secondery
+        Return True
+    End Function
+
     Public Overrides Function TransmitData(ByVal Primery As Byte, ByVal offset As UInt16) As Boolean
         m_boolUpdateSilo = False
         ' Every related object must be a cTable. The cast happens outside the Try, so a non-table

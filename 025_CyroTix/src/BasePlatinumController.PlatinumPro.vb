@@ -109,7 +109,7 @@ Partial Public Class BasePlatinumController
                 intCount = byteArrayCount(1) Or (CInt(byteArrayCount(2)) << 8)
                 If intCount = 0 Then Exit Sub
                 ReDim byteArrayList(intCount * RECORD_BYTES)
-                If Not m_objCommincationMessageAssembly.ReadMessage(byteArrayList, CByte(m_intControllerNumber), COMMANDS_LIST, CUShort(intCount * RECORD_BYTES), CUShort(2), CByte(0)) Then Exit Sub
+                If Not m_objCommincationMessageAssembly.ReadMessage(byteArrayList, CByte(m_intControllerNumber), COMMANDS_LIST, CUShort(intCount * RECORD_BYTES), CUShort(2), CByte(0), RECORD_BYTES) Then Exit Sub
                 KeepBufferForOffline("Commands List", COMMANDS_LIST, TableVersion.Ver_0, byteArrayList, "0")
             End If
             For i As Integer = 1 To intCount * RECORD_BYTES Step RECORD_BYTES
@@ -129,15 +129,33 @@ Partial Public Class BasePlatinumController
     End Sub
 
     ''' <summary>
-    ''' A table from the factory takes the preferences, its related tables and the size the
-    ''' controller gives it before it is read and shown.
+    ''' A table from the factory takes the preferences, its related tables (each set up first with
+    ''' the version and size the controller gives its command) and the size the controller gives it
+    ''' before it is read and shown.
     ''' </summary>
     Protected Overrides Sub PrepareToShowTable()
         If modGlobals.TableObj IsNot Nothing Then
+            Dim strName As String = m_objTablesConfigurator.TableName, strCaption As String = m_objTablesConfigurator.TableCaption
+            If _TableRelatedObjectList IsNot Nothing Then _TableRelatedObjectList.ForEach(Sub(objTable) GetCommandSize(objTable))
+            InitiateRelatedTable()
+            If _TableRelatedObjectList IsNot Nothing Then _TableRelatedObjectList.ForEach(Sub(objTable) GetCommandSize(objTable))
+            m_objTablesConfigurator.TableName = strName
+            m_objTablesConfigurator.TableCaption = strCaption
             modGlobals.TableObj.InitializeTable(m_objTablesConfigurator, _TableRelatedObjectList)
             GetCommandSize(modGlobals.TableObj)
         End If
         MyBase.PrepareToShowTable()
+    End Sub
+
+    ''' <summary>
+    ''' The table reads its own command, then its related tables, before it takes their values.
+    ''' </summary>
+    Protected Overrides Sub StartReadTableProcess()
+        If modGlobals.TableObj Is Nothing Then Exit Sub
+        If modGlobals.TableObj.ReadData(CByte(m_intControllerNumber), 0) Then
+            If modGlobals.TableObj.RelatedObjects IsNot Nothing Then modGlobals.TableObj.ReadRelatedTables()
+            modGlobals.TableObj.CopyData(DataDirection.DeviceToView)
+        End If
     End Sub
 
     ''' <summary>

@@ -383,7 +383,7 @@ Public Class cController
     ''' the house opens offline with these values.
     ''' </summary>
     Public Sub KeepTableForOffline(ByVal Table As Object)
-        If IsOffline OrElse Table Is Nothing Then Exit Sub
+        If IsOffline OrElse Table Is Nothing OrElse Table.TableCmd = 0 Then Exit Sub
         Try
             KeepBufferForOffline(CStr(Table.TableName), CByte(Table.TableCmd), CType(Table.Table_Version, TableVersion), Utilities.HexToBytes(Table.ConvertTableBufferToHexString), CStr(Table.ScaleMode))
         Catch ex As Exception
