@@ -45,6 +45,13 @@ Public Class Sys_VentAndCurtainLevels
         m_objSys_VentAndCurtainLevels = Me
     End Sub
 
+    ''' <summary>
+    ''' Sends its own command, where SystemParameters sends its related tables (this one among them).
+    ''' </summary>
+    Public Overrides Function TransmitData(ByVal Primery As Byte, ByVal offset As UShort) As Boolean
+        Return TransmitData(Primery, CByte(0), offset)
+    End Function
+
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
         Dim index As Integer = 1
         If conv_buf Is Nothing Then ReDim conv_buf(m_intTotalTableDataSize)

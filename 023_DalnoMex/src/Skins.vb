@@ -31,7 +31,7 @@ Public Enum VentMode As Byte
     Old = STANDARD
     [NEW] = PRECISION
     VentModeStaticPressure = PRECISION
-    Heater_off = STANDARD
+    Heater_off = PRECISION
     PositiveOnly = STANDARD
     ' Names of the Platinum Pro tables (017).
     Winter = 13
