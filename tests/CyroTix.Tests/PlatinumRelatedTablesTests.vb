@@ -28,6 +28,8 @@ Public Class PlatinumRelatedTablesTests
             Assert.Equal("5", Value(objMain, "Humidity Hyst"))
             Assert.Equal("10", Value(objMain, "Max levels"))
             Assert.Equal("None", Value(objMain, "Device Id"))
+            ' A related table of the same class reads its own command (141).
+            Assert.Equal("30", Value(objMain, "Inlet 2 Day"))
             ' The alarm setting has rows in the version its command has in the commands list (2).
             Assert.Equal("No", Value(objMain, "Advanced"))
             Assert.Empty(LoggedErrors())
