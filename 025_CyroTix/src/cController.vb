@@ -380,7 +380,7 @@ Public Class cController
 
     ''' <summary>
     ''' Keeps the buffer of a table read from the controller in the house's offline template, so
-    ''' the house opens offline with these values.
+    ''' the house opens offline with these values; a table with no command of its own has none.
     ''' </summary>
     Public Sub KeepTableForOffline(ByVal Table As Object)
         If IsOffline OrElse Table Is Nothing OrElse Table.TableCmd = 0 Then Exit Sub
