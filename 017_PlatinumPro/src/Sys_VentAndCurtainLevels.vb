@@ -41,8 +41,16 @@ Public Class Sys_VentAndCurtainLevels
 
     Public Sub New()
         MyBase.New()
+        m_intTableCommandID = 141
         m_objSys_VentAndCurtainLevels = Me
     End Sub
+
+    ''' <summary>
+    ''' Sends its own command, where SystemParameters sends its related tables (this one among them).
+    ''' </summary>
+    Public Overrides Function TransmitData(ByVal Primery As Byte, ByVal offset As UShort) As Boolean
+        Return TransmitData(Primery, CByte(0), offset)
+    End Function
 
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
         Dim index As Integer = 1
@@ -199,6 +207,7 @@ Public Class Sys_VentAndCurtainLevelsTableVer7
 
     Public Sub New()
         MyBase.New()
+        m_intTableCommandID = 142
         m_objSys_VentAndCurtainLevelsTableVer7 = Me
     End Sub
 

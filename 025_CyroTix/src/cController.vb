@@ -384,10 +384,10 @@ Public Class cController
 
     ''' <summary>
     ''' Keeps the buffer of a table read from the controller in the house's offline template, so
-    ''' the house opens offline with these values.
+    ''' the house opens offline with these values; a table with no command of its own has none.
     ''' </summary>
     Public Sub KeepTableForOffline(ByVal Table As Object)
-        If IsOffline OrElse Table Is Nothing Then Exit Sub
+        If IsOffline OrElse Table Is Nothing OrElse Table.TableCmd = 0 Then Exit Sub
         Try
             KeepBufferForOffline(CStr(Table.TableName), CByte(Table.TableCmd), CType(Table.Table_Version, TableVersion), Utilities.HexToBytes(Table.ConvertTableBufferToHexString), CStr(Table.ScaleMode))
         Catch ex As Exception
