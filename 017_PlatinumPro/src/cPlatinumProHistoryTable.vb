@@ -279,6 +279,15 @@ Public Class cPlatinumProHistoryTable : Inherits cHistoryTable
 
 #Region "Class Methods"
     ''' <summary>
+    ''' The table version and size the controller gives this command are known before a derived
+    ''' table lays out its columns and records by version, as cPlatinumProTable's are.
+    ''' </summary>
+    Public Overrides Sub InitializeTable(TablePreferncesSet As Object, Optional RelatedObjects As List(Of Object) = Nothing)
+        MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
+        GetCommandSize()
+    End Sub
+
+    ''' <summary>
     ''' This override is empty, so the base implementation does not run for received history
     ''' records of this table.
     ''' </summary>

@@ -203,8 +203,9 @@ Public Class frmMain
         m_objTableGrid = New datagridTable
         m_objTableGrid.Initialize(dtTable)
         TableObj.SetRowsAndColsNum()
-        ' A history table brings its own columns and records (ConvertDataFromStructureToDataTable).
-        If Not TypeOf TableObj Is SolnoLio.cHistoryTable Then TableObj.AddRowsAndColumnsToDatatable(m_objTableGrid)
+        ' A history table with a table of records brings its own columns and records
+        ' (ConvertDataFromStructureToDataTable); one without (Mortality) fills the grid's cells.
+        If Not TypeOf TableObj Is SolnoLio.cHistoryTable OrElse CType(TableObj, SolnoLio.cHistoryTable).TableDB Is Nothing Then TableObj.AddRowsAndColumnsToDatatable(m_objTableGrid)
         TableObj.ConvertDataFromStructureToDataTable(m_objTableGrid)
         dgvTable.DataSource = dtTable
         dgvTable.ColumnHeadersVisible = TableObj.ShowColumnsHeader
