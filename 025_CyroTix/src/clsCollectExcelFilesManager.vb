@@ -61,9 +61,20 @@ Public Class clsCollectExcelFilesManager
             Dim strTableName As String = CStr(objTable.TableName)
             If HouseSet.SelectedTables.Exists(Function(t) t.SelectedForCollect AndAlso t.TableName = strTableName) Then
                 If Not Controller.ReadHistoryTable(objTable) Then WriteErrorToFile("clsCollectExcelFilesManager", "CollectHouse", CByte(Controller.ControlNumber), , "Failed to read " & strTableName)
-                ' A table that keeps its records in no data table (Feed, Mortality, History View) has none to save.
-                If objTable.TableDB Is Nothing Then Continue For
-                Dim dtRecords As DataTable = CType(objTable.TableDB, DataTable).Copy
+                ' A table that keeps its records in no data table (Feed, Mortality, History View) has none to
+                ' save, but a day table (Mortality) gives them as it shows them.
+                If objTable.TableDB Is Nothing AndAlso Not TypeOf objTable Is Ralsator.cHisTable Then Continue For
+                Dim dtRecords As DataTable
+                If objTable.TableDB Is Nothing Then
+                    dtRecords = New DataTable
+                    Dim objGrid As New datagridTable
+                    objGrid.Initialize(dtRecords)
+                    objTable.SetRowsAndColsNum()
+                    objTable.AddRowsAndColumnsToDatatable(objGrid)
+                    objTable.ConvertDataFromStructureToDataTable(objGrid)
+                Else
+                    dtRecords = CType(objTable.TableDB, DataTable).Copy
+                End If
                 dtRecords.TableName = strTableName
                 dsCollect.Tables.Add(dtRecords)
             End If

@@ -97,8 +97,9 @@ Public Class PlatinumHistoryAndServiceTests
                 System.Windows.Forms.Application.DoEvents()
                 Threading.Thread.Sleep(50)
             Loop
+            Assert.StartsWith(Language("COMMON_Collect_Saved"), objMain.lblMessage.Text)
             Dim strFile As String = Path.Combine(modGlobals.mySite.current_node.Value.HistoryFolder, "EXCEL_Files", "House153.xlsx")
-            For Each strSheet As String In {"CO2", "Heaters", "Radiant Heaters", "Scale History", "Power Consumption"}
+            For Each strSheet As String In {"CO2", "Mortality", "Heaters", "Radiant Heaters", "Scale History", "Power Consumption"}
                 Assert.Equal(3, New SpreadsheetLight.SLDocument(strFile, strSheet).GetWorksheetStatistics.NumberOfRows)
             Next
             Assert.Equal(2, New SpreadsheetLight.SLDocument(strFile, "Table Of Events").GetWorksheetStatistics.NumberOfRows)
