@@ -21,7 +21,7 @@ Public Class PlatinumHistoryAndServiceTests
     End Function
 
     <Fact>
-    Public Sub EveryHistoryAndTestItemShowsTheHousesValuesAndEachGraphDrawsThem()
+    Public Sub EveryHistoryTestAndServiceItemShowsTheHousesValuesAndEachGraphDrawsThem()
         Dim objMain As New frmMain
         Try
             objMain.Show()
@@ -44,6 +44,13 @@ Public Class PlatinumHistoryAndServiceTests
                     If Not objItem.Key.Contains("Heaters") Then Assert.NotEmpty(objChart.Series(0).Points)
                 End If
             Next
+            ' The SERVICE tables of command 48 with no layout of their own open empty; the water calibration shows it.
+            For Each strItem As String In {"CO2 Calibration", "Static Pressure Calibration", "Light Sensor Calibration", "Potentiometer Calibration", "Relay Current Calibration", "Save Settings", "Load Settings"}
+                PlatinumMenuTablesTests.OpenMenu(objMain, "SERVICE", strItem)
+                Assert.Equal(strItem, objMain.lblTable.Text)
+            Next
+            PlatinumMenuTablesTests.OpenMenu(objMain, "SERVICE", "Water Calibration")
+            Assert.EndsWith("|0.500", Row(objMain, 0))
             Assert.Empty(LoggedFaults(150).Skip(intFaults))
         Finally
             modScan.Disconnect()
