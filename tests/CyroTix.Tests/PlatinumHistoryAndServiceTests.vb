@@ -106,9 +106,12 @@ Public Class PlatinumHistoryAndServiceTests
             Loop
             Assert.StartsWith(Language("COMMON_Collect_Saved"), objMain.lblMessage.Text)
             Dim strFile As String = Path.Combine(modGlobals.mySite.current_node.Value.HistoryFolder, "EXCEL_Files", "House153.xlsx")
+            Dim listSheets As List(Of String) = New SpreadsheetLight.SLDocument(strFile).GetSheetNames
             For Each strSheet As String In {"CO2", "Mortality", "Heaters", "Radiant Heaters", "Scale History", "Power Consumption"}
+                Assert.Contains(strSheet, listSheets)
                 Assert.Equal(3, New SpreadsheetLight.SLDocument(strFile, strSheet).GetWorksheetStatistics.NumberOfRows)
             Next
+            Assert.Contains("Table Of Events", listSheets)
             Assert.Equal(2, New SpreadsheetLight.SLDocument(strFile, "Table Of Events").GetWorksheetStatistics.NumberOfRows)
         Finally
             modScan.Disconnect()
