@@ -16,7 +16,7 @@ Public Class PlatinumHistoryAndServiceTests
     ''' <summary>
     ''' The log lines of house Number, and the language keys looked up and missing.
     ''' </summary>
-    Private Shared Function LoggedFaults(ByVal Number As Integer) As String()
+    Friend Shared Function LoggedFaults(ByVal Number As Integer) As String()
         Return Directory.GetFiles(DalnoMex.modConsts.LogsFolder).SelectMany(Function(f) File.ReadAllLines(f)).Where(Function(l) l.Contains("Searched Key:") OrElse (l.StartsWith("[ERROR") AndAlso l.Contains("[House: " & Number & "]"))).ToArray
     End Function
 

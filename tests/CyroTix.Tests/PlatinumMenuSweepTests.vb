@@ -122,4 +122,42 @@ Public Class PlatinumMenuSweepTests
         Return String.Join("|", Main.dgvTable.Rows(Index).Cells.Cast(Of System.Windows.Forms.DataGridViewCell).Select(Function(c) Convert.ToString(c.FormattedValue)))
     End Function
 
+    <Fact>
+    Public Sub EveryMenuItemOfTheHouseShowsItsValuesOrItsMessage()
+        ' No file of the repository gives these a layout, or a table for this model.
+        Dim setEmpty As New HashSet(Of String) From {"TEST|Alarm", "TEST|Analog Output", "TEST|Communication", "TEST|Version"}
+        Dim listMessages As New List(Of String)
+        Dim objMain As New frmMain
+        Dim objTimer As New System.Windows.Forms.Timer With {.Interval = 200}
+        AddHandler objTimer.Tick, Sub()
+                                      For Each objForm As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
+                                          If objForm.GetType.Name.Contains("MessageBox") Then
+                                              listMessages.Add(CStr(objForm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(objForm)))
+                                              objForm.Close()
+                                          End If
+                                      Next
+                                  End Sub
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(91)
+            objMain.lstHouses.SelectedIndex = 0
+            objTimer.Start()
+            Dim intFaults As Integer = PlatinumHistoryAndServiceTests.LoggedFaults(91).Length
+            Dim listEmpty As New List(Of String)
+            For Each objMenu As System.Windows.Forms.ToolStripMenuItem In objMain.mnuController.Items
+                For Each objItem As System.Windows.Forms.ToolStripMenuItem In objMenu.DropDownItems.Cast(Of System.Windows.Forms.ToolStripMenuItem).ToList
+                    Dim intMessages As Integer = listMessages.Count
+                    objItem.PerformClick()
+                    If Not setEmpty.Contains(objMenu.Text & "|" & objItem.Text) AndAlso listMessages.Count = intMessages AndAlso objMain.dgvTable.Rows.Count = 0 Then listEmpty.Add(objMenu.Text & "|" & objItem.Text)
+                Next
+            Next
+            Assert.Empty(listEmpty)
+            Assert.Empty(PlatinumHistoryAndServiceTests.LoggedFaults(91).Skip(intFaults))
+        Finally
+            objTimer.Dispose()
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
 End Class
