@@ -302,4 +302,19 @@ Namespace Global.PlatinumPro
 
     End Class
 
+    ''' <summary>
+    ''' The history settings of the history view (command 249, a choice: no file fixes it, and 4.06's
+    ''' command 80 is the Platinum hot key Temperature and humidity).
+    ''' </summary>
+    Public Class HistoryViewHistoryPropertyTable
+        Inherits HistoryPropertyBaseTable
+
+        Public Sub New()
+            MyBase.New()
+            m_intTableCommandID = 249
+            m_strTableName = "HistoryViewTableProperty"
+        End Sub
+
+    End Class
+
 End Namespace

@@ -310,7 +310,7 @@ Partial Public Class cControl_PlatinumPro
             Case "Table Of Events"
                 _TableObj = New EventHistoryPropertyTable
             Case "History View"
-                _TableObj = New Controller_406_Tables.HistoryViewHistoryPropertyTable
+                _TableObj = New PlatinumPro.HistoryViewHistoryPropertyTable
             Case "Power Consumption"
                 _TableObj = New PlatinumPro.DailyHistoryPropertyTable
             ' Power Consumption and any unlisted key both use the daily history table.
@@ -333,6 +333,11 @@ Partial Public Class cControl_PlatinumPro
         ' History View also needs its item definitions and a pressure conversion for display.
         If RequestedTableKey = "History View" Then
             _TableRelatedObjectList.Add(New HistoryViewItemsDefinition())
+            ' The items the controller logs (History Setup) give the view its columns and record size.
+            InitiateRelatedTable()
+            GetCommandSize(CType(_TableRelatedObjectList(0), cTable))
+            ReadHistoryTable(_TableRelatedObjectList(0))
+            m_objTablesConfigurator.TableName = _TableObj.TableName
             RequestedTableKey = ""
             CType(_TableObj, HistoryView).PressureConvertFunction = AddressOf m_objMain_Screen.PressureToView
         End If
@@ -348,6 +353,7 @@ Partial Public Class cControl_PlatinumPro
         CType(_TableObj, SolnoLio.cHistoryTable).LogReadHistory = m_boolLogReadHistory
         InitializeRequestedTableObject(_TableObj, m_strRequestedTableMultiLanguageName)
         PrepareToShowTable()
+        If TypeOf _TableObj Is HistoryView Then CType(_TableObj, HistoryView).LoadRelatedTableData()
     End Sub
 
 

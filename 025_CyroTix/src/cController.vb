@@ -326,6 +326,15 @@ Public Class cController
     Public Overridable Function ReadHistoryTable(ByVal Table As Object) As Boolean
         Dim objHistory As SolnoLio.cHistoryTable = TryCast(Table, SolnoLio.cHistoryTable)
         If objHistory Is Nothing Then Return True
+        ' A table that holds no records (the Platinum history setup) is read whole.
+        If TypeOf Table Is PlatinumPro.cPlatinumProHistoryTable AndAlso Not CType(Table, PlatinumPro.cPlatinumProHistoryTable).IsHistoryTable Then
+            Dim byteArrayTable(objHistory.TableSize) As Byte
+            ' In blocks of whole items, each its selected flag and group (2 bytes).
+            If Not m_objCommincationMessageAssembly.ReadMessage(byteArrayTable, CByte(m_intControllerNumber), CUShort(objHistory.TableCmd), CUShort(objHistory.TableSize), CUShort(0), CByte(objHistory.Table_Version), 2) Then Return False
+            objHistory.ConvertSettingHexStringToByteBuffer(Utilities.BytesToHex(byteArrayTable))
+            objHistory.CopyData(DataDirection.Receive)
+            Return True
+        End If
         If m_objHistoryDBManager Is Nothing Then m_objHistoryDBManager = New clsHistoryDBManager(HistoryFolder, modGlobals.config_set.global_set.Item(modGlobals.config_set.comm_set.conn_type), ControllerInfo)
         m_objHistoryDBManager.LoadHistoryDB(objHistory)
         objHistory.SaveHistoryTableDatabaseFunction = AddressOf m_objHistoryDBManager.SaveHistoryDB

@@ -203,8 +203,9 @@ Public Class frmMain
         m_objTableGrid = New datagridTable
         m_objTableGrid.Initialize(dtTable)
         TableObj.SetRowsAndColsNum()
-        ' A history table brings its own columns and records (ConvertDataFromStructureToDataTable).
-        If Not TypeOf TableObj Is SolnoLio.cHistoryTable Then TableObj.AddRowsAndColumnsToDatatable(m_objTableGrid)
+        ' A history table brings its own columns and records (ConvertDataFromStructureToDataTable);
+        ' the Platinum history setup holds no records and is laid out as other tables are.
+        If Not TypeOf TableObj Is SolnoLio.cHistoryTable OrElse (TypeOf TableObj Is PlatinumPro.cPlatinumProHistoryTable AndAlso Not TableObj.IsHistoryTable) Then TableObj.AddRowsAndColumnsToDatatable(m_objTableGrid)
         TableObj.ConvertDataFromStructureToDataTable(m_objTableGrid)
         dgvTable.DataSource = dtTable
         dgvTable.ColumnHeadersVisible = TableObj.ShowColumnsHeader

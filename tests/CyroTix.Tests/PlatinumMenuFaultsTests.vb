@@ -1,0 +1,74 @@
+Imports CyroTix
+
+''' <summary>
+''' Menu items of the Platinum house of stubs/Controller/PlatinumHouse.txt that ended, hung or blanked
+''' the program (issue 40): each now shows its table.
+''' </summary>
+Public Class PlatinumMenuFaultsTests
+
+    ''' <summary>
+    ''' A grid row's cells as they show.
+    ''' </summary>
+    Private Shared Function Row(ByVal Main As frmMain, ByVal Index As Integer) As String
+        Return String.Join("|", Main.dgvTable.Rows(Index).Cells.Cast(Of System.Windows.Forms.DataGridViewCell).Select(Function(c) Convert.ToString(c.FormattedValue)))
+    End Function
+
+    <Fact>
+    Public Sub TheHistorySetupShowsTheItemsTheControllerLogsAndTheHistoryViewTheirRecords()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(130)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "HISTORY", "History Setup")
+            Assert.StartsWith("Growth Day|True|", Row(objMain, 0))
+            Assert.StartsWith("Target Temperature|False|", Row(objMain, 2))
+            PlatinumMenuTablesTests.OpenMenu(objMain, "HISTORY", "History View")
+            Assert.Equal("House Temperature Avg", objMain.dgvTable.Columns(2).HeaderText)
+            Assert.Equal("21|08:30|24.0", Row(objMain, 1))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Explore()
+        Dim MenuName As String = Environment.GetEnvironmentVariable("X40").Split(">"c)(0)
+        Dim TableName As String = Environment.GetEnvironmentVariable("X40").Split(">"c)(1)
+        Dim objMain As New frmMain
+        Dim strOut As String = "/tmp/explore40.txt"
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(130)
+            objMain.lstHouses.SelectedIndex = 0
+            Dim intStart As Integer = 0
+            For Each strLog As String In Directory.GetFiles(DalnoMex.modConsts.LogsFolder)
+                File.AppendAllText(strOut, "LOGFILE " & strLog & " " & File.ReadAllLines(strLog).Length & vbLf)
+            Next
+            Try
+                Dim t As New System.Threading.Thread(Sub()
+                                                         System.Threading.Thread.Sleep(20000)
+                                                         File.AppendAllText(strOut, "HANG " & TableName & vbLf)
+                                                     End Sub)
+                t.IsBackground = True
+                t.Start()
+                PlatinumMenuTablesTests.OpenMenu(objMain, MenuName, TableName)
+                t.Abort()
+                File.AppendAllText(strOut, "=== " & TableName & " OK label=" & objMain.lblTable.Text & " rows=" & objMain.dgvTable.Rows.Count & " cols=" & objMain.dgvTable.Columns.Count & vbLf)
+                For i As Integer = 0 To Math.Min(5, objMain.dgvTable.Rows.Count) - 1
+                    File.AppendAllText(strOut, String.Join("|", objMain.dgvTable.Rows(i).Cells.Cast(Of System.Windows.Forms.DataGridViewCell).Select(Function(c) Convert.ToString(c.FormattedValue))) & vbLf)
+                Next
+            Catch ex As Exception
+                File.AppendAllText(strOut, "=== " & TableName & " EXC " & ex.ToString & vbLf)
+            End Try
+            For Each strLog As String In Directory.GetFiles(DalnoMex.modConsts.LogsFolder)
+                File.AppendAllText(strOut, "LOG " & strLog & vbLf & String.Join(vbLf, File.ReadAllLines(strLog).Skip(If(strLog.EndsWith("DalnoMex.Log"), 292, 22)).Where(Function(l) Not l.Contains("WriteLoggerFile")).Take(60)) & vbLf)
+            Next
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+End Class
