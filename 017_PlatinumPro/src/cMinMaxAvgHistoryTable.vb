@@ -48,7 +48,11 @@ Public Class cMinMaxAvgHistoryTable
         End If
         _Offset = CInt(m_intCurrentPCIndex)
         _BytesToRead = m_intNofRecordsInBlockSizeInBytes
-        Return MyBase.ReadData(Primery, Secondery, offset)
+        If MyBase.ReadData(Primery, Secondery, offset) Then Return True
+        ' A block that fails ends the read, as in the other history tables, so the saving task stops.
+        Utilities.WriteErrorToFile("cMinMaxAvgHistoryTable", "ReadData", CByte(m_intControllerID), m_intTableCommandID, "FAILED TO READ NEXT BLOCK FROM CONTROLLER", 0, False, "")
+        m_boolReadingInProcess = False
+        Return False
     End Function
 
     ''' <summary>

@@ -33,6 +33,23 @@ Public Class PlatinumMenuFaultsTests
     End Sub
 
     <Fact>
+    Public Sub AnAmmoniaHistoryTheControllerDoesNotGiveEndsAndIsLogged()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(131)
+            objMain.lstHouses.SelectedIndex = 0
+            ' Opened on a thread of its own, so that a read that never ends fails the test.
+            Assert.True(System.Threading.Tasks.Task.Run(Sub() PlatinumMenuTablesTests.OpenMenu(objMain, "HISTORY", "Ammonia")).Wait(20000))
+            Assert.Equal("Maximum ammonia", objMain.dgvTable.Columns(3).HeaderText)
+            Assert.Contains(File.ReadAllLines(Path.Combine(DalnoMex.modConsts.LogsFolder, "DalnoMex.Log")), Function(l) l.Contains("[Module: cMinMaxAvgHistoryTable],,[Function: ReadData]"))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Explore()
         Dim MenuName As String = Environment.GetEnvironmentVariable("X40").Split(">"c)(0)
         Dim TableName As String = Environment.GetEnvironmentVariable("X40").Split(">"c)(1)
