@@ -215,6 +215,8 @@ Public Class frmMain
         m_objTableDisplay.Initialize(dgvTable, lblTable, objFormat, lblTable.Font)
         ' A table shown read-only (a curve, a history) leaves the grid so; the next one decides anew.
         dgvTable.ReadOnly = False
+        ' So does a table that hid the grid while it laid it out and failed (Stir Fan Levels).
+        dgvTable.Visible = True
         TableObj.PrepareGridForDisplay(m_objTableDisplay)
     End Sub
 

@@ -50,6 +50,25 @@ Public Class PlatinumMenuFaultsTests
     End Sub
 
     <Fact>
+    Public Sub TheStirFanLevelsShowTheirThirtyLevelsAndLeaveTheGridShown()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(132)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "DEVICE", "Stir Fan Levels")
+            Assert.True(objMain.dgvTable.Visible)
+            Assert.Equal(30, objMain.dgvTable.Rows.Count)
+            Assert.Equal("30", Row(objMain, 29))
+            PlatinumMenuTablesTests.OpenMenu(objMain, "DEVICE", "Light")
+            Assert.True(objMain.dgvTable.Visible)
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Explore()
         Dim MenuName As String = Environment.GetEnvironmentVariable("X40").Split(">"c)(0)
         Dim TableName As String = Environment.GetEnvironmentVariable("X40").Split(">"c)(1)
