@@ -7,6 +7,7 @@ Public Enum SIDE_VENT
     ' Names the PlatinumPro (017) tables use.
     TUNNEL = Tunnel_Curtain
     ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
-    NOT_SELECTED = 2
+    ' No side vent chosen is the controller's 0 (a choice: no file fixes it).
+    NOT_SELECTED = Vent
     YES_ZONE_DEVICE = 3
 End Enum

@@ -69,6 +69,36 @@ Public Class PlatinumMenuFaultsTests
     End Sub
 
     <Fact>
+    Public Sub TheVentAndCurtainLevelsAndTheCurtainSetupSayTheHouseHasNoVentMode()
+        Dim objMain As New frmMain
+        Dim listMessages As New List(Of String)
+        ' The message is a modal box: keep its text and close it as soon as it shows.
+        Dim objTimer As New System.Windows.Forms.Timer With {.Interval = 200}
+        AddHandler objTimer.Tick, Sub()
+                                      For Each objForm As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
+                                          If objForm.GetType.Name.Contains("MessageBox") Then
+                                              listMessages.Add(CStr(objForm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(objForm)))
+                                              objForm.Close()
+                                          End If
+                                      Next
+                                  End Sub
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(133)
+            objMain.lstHouses.SelectedIndex = 0
+            objTimer.Start()
+            PlatinumMenuTablesTests.OpenMenu(objMain, "DEVICE", "Vent And Curtain Levels")
+            PlatinumMenuTablesTests.OpenMenu(objMain, "INSTALLATION", "Curtain Setup")
+            objTimer.Stop()
+            Assert.Equal({"No vent mode defined", "No vent mode defined Or Analog Output"}, listMessages)
+        Finally
+            objTimer.Dispose()
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Explore()
         Dim MenuName As String = Environment.GetEnvironmentVariable("X40").Split(">"c)(0)
         Dim TableName As String = Environment.GetEnvironmentVariable("X40").Split(">"c)(1)
@@ -79,6 +109,24 @@ Public Class PlatinumMenuFaultsTests
             PlatinumMenuTablesTests.ScanHouseFile(130)
             objMain.lstHouses.SelectedIndex = 0
             Dim intStart As Integer = 0
+            Try
+                Dim objC As Object = mySite.current_node.Value
+                Dim bf = System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.FlattenHierarchy
+                Dim t As Type = objC.GetType
+                Dim fo = Function(n As String)
+                             Dim tt As Type = t
+                             Do Until tt Is Nothing
+                                 Dim fi = tt.GetField(n, bf)
+                                 If fi IsNot Nothing Then Return fi.GetValue(objC)
+                                 tt = tt.BaseType
+                             Loop
+                             Return "?"
+                         End Function
+                Dim pc As Object = fo("m_objProgramConfigData")
+                File.AppendAllText(strOut, "canopen=" & Convert.ToString(fo("m_boolVentAndCurtainTableCanOpen")) & " msg=" & Convert.ToString(fo("m_strVentAndCurtainsMsg")) & " minvent=" & Convert.ToString(pc.MinimumVentilation) & " tunnel=" & Convert.ToString(pc.TunnelVentilation) & " natural=" & Convert.ToString(pc.NaturalVentilation) & " side=" & Convert.ToString(pc.SideVentSelection) & vbLf)
+            Catch ex As Exception
+                File.AppendAllText(strOut, "REFL " & ex.ToString & vbLf)
+            End Try
             For Each strLog As String In Directory.GetFiles(DalnoMex.modConsts.LogsFolder)
                 File.AppendAllText(strOut, "LOGFILE " & strLog & " " & File.ReadAllLines(strLog).Length & vbLf)
             Next
