@@ -342,6 +342,8 @@ Partial Public Class cControl_PlatinumPro
             CType(_TableObj, HistoryView).PressureConvertFunction = AddressOf m_objMain_Screen.PressureToView
         End If
 
+        ' Feed shows its growth days through the controller's time, as its collect does.
+        If RequestedTableKey = "Feed" Then _TableRelatedObjectList.Add(New Ralsator.Time)
         If _TableObj IsNot Nothing Then
             RequestedTableKey = ""
         End If

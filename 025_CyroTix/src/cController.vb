@@ -394,6 +394,9 @@ Public Class cController
     Public Sub KeepTableForOffline(ByVal Table As Object)
         If IsOffline OrElse Table Is Nothing Then Exit Sub
         Try
+            ' A table that read nothing (a history with no record past those saved, a table that
+            ' could not be set up) has no buffer to keep.
+            If GetType(SolnoLio.cTable).GetField("conv_buf", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Table) Is Nothing Then Exit Sub
             KeepBufferForOffline(CStr(Table.TableName), CByte(Table.TableCmd), CType(Table.Table_Version, TableVersion), Utilities.HexToBytes(Table.ConvertTableBufferToHexString), CStr(Table.ScaleMode))
         Catch ex As Exception
             Utilities.WriteErrorToFile("cController", "KeepTableForOffline", CByte(m_intControllerNumber), , ex.ToString)

@@ -99,11 +99,41 @@ Public Class PlatinumMenuFaultsTests
     End Sub
 
     <Fact>
+    Public Sub TheFeedHistoryOpensAndAHistoryOpenedAgainKeepsNothingForOffline()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(134)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "HISTORY", "Feed")
+            Assert.Equal("Feed", objMain.lblTable.Text)
+            PlatinumMenuTablesTests.OpenMenu(objMain, "HISTORY", "Temperature")
+            ' The second time the controller has no record past those saved.
+            PlatinumMenuTablesTests.OpenMenu(objMain, "HISTORY", "Temperature")
+            Assert.Equal(2, objMain.dgvTable.Rows.Count)
+            Assert.DoesNotContain(File.ReadAllLines(Path.Combine(DalnoMex.modConsts.LogsFolder, "DalnoMex.Log")), Function(l) l.StartsWith("[ERROR MSG:]") AndAlso l.Contains("[Function: SetReferenceToRequestedControllerTable]") OrElse l.Contains("[Function: KeepTableForOffline]") OrElse l.Contains("[Function: GetTableBufferAsHexString]"))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Explore()
         Dim MenuName As String = Environment.GetEnvironmentVariable("X40").Split(">"c)(0)
         Dim TableName As String = Environment.GetEnvironmentVariable("X40").Split(">"c)(1)
         Dim objMain As New frmMain
         Dim strOut As String = "/tmp/explore40.txt"
+        Dim objTimerX As New System.Windows.Forms.Timer With {.Interval = 200}
+        AddHandler objTimerX.Tick, Sub()
+                                      For Each objForm As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
+                                          If objForm.GetType.Name.Contains("MessageBox") Then
+                                              File.AppendAllText(strOut, "MSGBOX " & CStr(objForm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(objForm)) & vbLf)
+                                              objForm.Close()
+                                          End If
+                                      Next
+                                  End Sub
+        objTimerX.Start()
         Try
             objMain.Show()
             PlatinumMenuTablesTests.ScanHouseFile(130)
@@ -122,6 +152,14 @@ Public Class PlatinumMenuFaultsTests
                              Loop
                              Return "?"
                          End Function
+                If TableName = "Feed" Then
+                    Try
+                        Dim objA As New Ralsator.HistoryFeed
+                        objA.InitializeTable(fo("m_objTablesConfigurator"), New List(Of Object))
+                    Catch ex As Exception
+                        File.AppendAllText(strOut, "AUGER " & ex.ToString & vbLf)
+                    End Try
+                End If
                 Dim pc As Object = fo("m_objProgramConfigData")
                 File.AppendAllText(strOut, "canopen=" & Convert.ToString(fo("m_boolVentAndCurtainTableCanOpen")) & " msg=" & Convert.ToString(fo("m_strVentAndCurtainsMsg")) & " minvent=" & Convert.ToString(pc.MinimumVentilation) & " tunnel=" & Convert.ToString(pc.TunnelVentilation) & " natural=" & Convert.ToString(pc.NaturalVentilation) & " side=" & Convert.ToString(pc.SideVentSelection) & vbLf)
             Catch ex As Exception
