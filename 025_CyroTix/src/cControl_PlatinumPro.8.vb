@@ -330,6 +330,8 @@ Partial Public Class cControl_PlatinumPro
         modGlobals.TableObj = _TableObj
         ' The preferences name the table being set up (a collect leaves its last table's name there).
         m_objTablesConfigurator.TableName = _TableObj.TableName
+        ' So does its caption, which titles its chart (a hot key leaves its own there).
+        m_objTablesConfigurator.TableCaption = m_strRequestedTableMultiLanguageName
         ' History View also needs its item definitions and a pressure conversion for display.
         If RequestedTableKey = "History View" Then
             _TableRelatedObjectList.Add(New HistoryViewItemsDefinition())

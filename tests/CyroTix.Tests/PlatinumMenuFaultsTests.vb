@@ -119,6 +119,24 @@ Public Class PlatinumMenuFaultsTests
     End Sub
 
     <Fact>
+    Public Sub TheWaterChartIsTitledWater()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(135)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "HISTORY", "Water")
+            objMain.btnGraph.PerformClick()
+            Dim objChart As Dundas.Charting.WinControl.Chart = System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).SelectMany(Function(f) f.Controls.Cast(Of System.Windows.Forms.Control)).OfType(Of Dundas.Charting.WinControl.Chart).Single
+            objChart.FindForm.Close()
+            Assert.Equal("Water", GetType(Dundas.Charting.WinControl.Title).GetField("Text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(objChart.Titles(0)))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Explore()
         Dim MenuName As String = Environment.GetEnvironmentVariable("X40").Split(">"c)(0)
         Dim TableName As String = Environment.GetEnvironmentVariable("X40").Split(">"c)(1)
