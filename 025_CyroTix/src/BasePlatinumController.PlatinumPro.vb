@@ -232,6 +232,13 @@ Partial Public Class BasePlatinumController
     End Sub
 
     ''' <summary>
+    ''' The alarm visual cleared once the controller's alarms are: the alarm message line goes.
+    ''' </summary>
+    Public Sub ClearAlarmVisual()
+        If g_frmMainForm IsNot Nothing Then g_frmMainForm.DisplayUserMessage("", m_intControllerNumber, True, False, True)
+    End Sub
+
+    ''' <summary>
     ''' Logs the active alarm messages read last (m_listAlarmsNew) with the house number.
     ''' </summary>
     Protected Sub DisplayAlarm(ByVal Alarms As PlatinumPro.ActiveAlarm)

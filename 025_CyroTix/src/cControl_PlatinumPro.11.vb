@@ -447,8 +447,8 @@ Partial Public Class cControl_PlatinumPro
         End If
 
         ' The status number is appended to the language key; for example, status 2 gives
-        ' "COMMON_Alarm_Status2".
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Alarm_Status, Language("COMMON_Alarm_Status" & MainScreenAlarmStatus), m_intControllerNumber)
+        ' "COMMON_Alarm_Status2". Active alarms show their texts instead.
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Alarm_Status, If(MainScreenAlarmStatus = 2 AndAlso m_listAlarmsNew.Count > 0, String.Join(", ", m_listAlarmsNew), Language("COMMON_Alarm_Status" & MainScreenAlarmStatus)), m_intControllerNumber)
 
     End Sub
 

@@ -16,6 +16,16 @@ Public Class clsSite
     Public m_boolReloadConfig As Boolean
 
     ''' <summary>
+    ''' A countdown for the site (clsApplicationTimers.StartCoundown): the alarm visual of the Platinum
+    ''' house on show cleared.
+    ''' </summary>
+    Public Sub CountdownTimerExpire(ByVal CountdownTarget As Object)
+        Dim objTarget As clsApplicationTimers.CountdownTarget = TryCast(CountdownTarget, clsApplicationTimers.CountdownTarget)
+        If objTarget Is Nothing OrElse objTarget.Target <> "Site" OrElse current_node Is Nothing OrElse Not TypeOf current_node.Value Is BasePlatinumController Then Exit Sub
+        If objTarget.EventID = CountdownEventsID.ClearAlarmVisual Then CType(current_node.Value, BasePlatinumController).ClearAlarmVisual()
+    End Sub
+
+    ''' <summary>
     ''' The node of the house with this controller number, Nothing when it was not found.
     ''' </summary>
     Public ReadOnly Property Node(ByVal ControllerNumber As Integer) As LinkedListNode(Of cController)

@@ -39,6 +39,7 @@ Public Module modGlobals
         Language = Utilities.Load_International_Msg(config_set.global_set.languageIndex, modConsts.LanguageFolder & LANGUAGE_FILE, Nothing)
         Language_Alarm = Utilities.Load_International_Msg(config_set.global_set.languageIndex, modConsts.LanguageFolder & ALARM_LANGUAGE_FILE, Nothing)
         EventManagerObj = New clsEventsManager
+        AddHandler EventManagerObj.CountdownTimerExpire, AddressOf mySite.CountdownTimerExpire
         g_objSensorsDBManager = New SensorsDBManager.clsSensorsDBManager(config_set.SensorsDBSet)
     End Sub
 

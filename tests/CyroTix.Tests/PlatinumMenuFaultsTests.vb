@@ -136,6 +136,45 @@ Public Class PlatinumMenuFaultsTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Reads the current house's main screen until it is shown, then lets its countdowns (a second) run out.
+    ''' </summary>
+    Private Shared Function ShowMainScreen() As DalnoMex.clsMainScreenParametersManager
+        Do While mySite.current_node.Value.ReadAndDisplayMainScreenData() = DalnoMex.MainScreenTableReadProcessStates.READING
+        Loop
+        Dim dtEnd As Date = Now.AddSeconds(1.5)
+        Do While Now < dtEnd
+            System.Windows.Forms.Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Return mySite.current_node.Value.MainScreenParametersManager
+    End Function
+
+    <Fact>
+    Public Sub AtMemoryVersion15TheAlarmShowsItsTextAndItsMessageGoesWhenItIsCleared()
+        Dim objMain As New frmMain
+        PlatinumHouseTests.MemoryVersion = 15
+        Try
+            objMain.Show()
+            ' The active alarms (7): High temperature (code 1), active, day 21.
+            Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(136, 0, "250 0F00" & PlatinumHouseTests.COMMANDS.Substring(4) & "0700005000", "7 0100010015000000"))
+            ' The reminder flags are kept for house numbers up to 63 only.
+            ReDim Preserve config_set.global_set.TempReminderFlag(136)
+            objMain.lstHouses.SelectedIndex = 0
+            Assert.Equal("High temperature", CStr(ShowMainScreen().GetItemValueByKey(DalnoMex.MainScreenParametersKeys.Alarm_Status)))
+            Assert.Equal("Alarm 136", objMain.lblMessage.Text)
+            Dim strSettings As String = Path.GetTempFileName()
+            File.WriteAllLines(strSettings, {"bytes 136 7 0 0000", "bytes 136 121 299 01"})
+            Controller.Program.LoadSettings(strSettings)
+            Assert.Equal("No alarm", CStr(ShowMainScreen().GetItemValueByKey(DalnoMex.MainScreenParametersKeys.Alarm_Status)))
+            Assert.Equal("", objMain.lblMessage.Text)
+        Finally
+            PlatinumHouseTests.MemoryVersion = 11
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub Explore()
         Dim MenuName As String = Environment.GetEnvironmentVariable("X40").Split(">"c)(0)

@@ -103,11 +103,11 @@ Public Class PlatinumProAlarmTests
             Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(41, 0, "250 0F00" & PlatinumHouseTests.COMMANDS.Substring(4) & "0700005000", "7 0100010015000000"))
             Dim objValues As DalnoMex.clsMainScreenParametersManager = ShowMainScreen()
             Assert.Equal("21", CStr(objValues.GetItemValueByKey(DalnoMex.MainScreenParametersKeys.Growth_Day)))
-            Assert.Equal("Alarm", CStr(objValues.GetItemValueByKey(DalnoMex.MainScreenParametersKeys.Alarm_Status)))
+            Assert.Equal("High temperature", CStr(objValues.GetItemValueByKey(DalnoMex.MainScreenParametersKeys.Alarm_Status)))
 
             ' Cleared, the alarms are read again only once the dashboard's alarm flag (its last byte) changes.
             ChangeController("bytes 41 7 0 0000")
-            Assert.Equal("Alarm", CStr(ShowMainScreen().GetItemValueByKey(DalnoMex.MainScreenParametersKeys.Alarm_Status)))
+            Assert.Equal("High temperature", CStr(ShowMainScreen().GetItemValueByKey(DalnoMex.MainScreenParametersKeys.Alarm_Status)))
             ChangeController("bytes 41 121 299 01")
             Assert.Equal("No alarm", CStr(ShowMainScreen().GetItemValueByKey(DalnoMex.MainScreenParametersKeys.Alarm_Status)))
         Finally
