@@ -33,6 +33,22 @@ Public Class PlatinumMenuFaultsTests
     End Sub
 
     <Fact>
+    Public Sub TheCollectedHistoryViewReadsTheRecordsInTheColumnsOfTheHistorySetup()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(137)
+            Dim objView As SolnoLio.cHistoryTable = mySite.current_node.Value.GetCollectHistoryTablesList().Single(Function(t) t.TableName = "History View")
+            Assert.True(mySite.current_node.Value.ReadHistoryTable(objView))
+            Assert.Equal(2, objView.TableDB.Rows.Count)
+            Assert.Equal("23.5", CStr(objView.TableDB.Rows(0)("HOUSE_TEMP_AVG")))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AnAmmoniaHistoryTheControllerDoesNotGiveEndsAndIsLogged()
         Dim objMain As New frmMain
         Try
