@@ -364,6 +364,22 @@ Partial Public Class cControl_PlatinumPro
 #End Region
 
 #Region "Collects"
+    ''' <summary>
+    ''' A collected History View first reads the items the controller logs (its History Setup),
+    ''' which give it its columns and record size.
+    ''' </summary>
+    Public Overrides Function ReadHistoryTable(ByVal Table As Object) As Boolean
+        If TypeOf Table Is HistoryView AndAlso CType(Table, HistoryView).TableDB Is Nothing AndAlso m_listRelaytedTablesForCollectedTable.ContainsKey("History View") Then
+            Dim objSetup As cTable = m_listRelaytedTablesForCollectedTable("History View").Last
+            objSetup.InitializeTable(m_objTablesConfigurator)
+            GetCommandSize(objSetup)
+            If Not MyBase.ReadHistoryTable(objSetup) Then Return False
+            CType(Table, HistoryView).LoadRelatedTableData()
+            GetCommandSize(CType(Table, cTable))
+        End If
+        Return MyBase.ReadHistoryTable(Table)
+    End Function
+
     Public Overrides Function GetCollectHistoryTablesList() As List(Of Object)
         Dim TablesHistoryList As New List(Of Object)()
         Me.Collect_CreateTablesObjects(TablesHistoryList, True)

@@ -59,13 +59,6 @@ Partial Public Class cControl_PlatinumPro
                         If m_listRelaytedTablesForCollectedTable.Keys.Contains(CStr(ListCollectTables(RunIndex).TableName)) Then
                             'initilize the main table with its related table
                             ListCollectTables(RunIndex).InitializeTable(m_objTablesConfigurator, m_listRelaytedTablesForCollectedTable(CStr(ListCollectTables(RunIndex).TableName)))
-                            ' The items the controller logs (History Setup) give the view its columns and record size.
-                            Dim objSetup As cTable = m_listRelaytedTablesForCollectedTable(CStr(ListCollectTables(RunIndex).TableName)).Last
-                            objSetup.InitializeTable(m_objTablesConfigurator)
-                            GetCommandSize(objSetup)
-                            ReadHistoryTable(objSetup)
-                            ListCollectTables(RunIndex).LoadRelatedTableData()
-                            GetCommandSize(ListCollectTables(RunIndex))
                         Else
                             ListCollectTables(RunIndex).InitializeTable(m_objTablesConfigurator)
                         End If
