@@ -310,7 +310,7 @@ Partial Public Class cControl_PlatinumPro
             Case "Table Of Events"
                 _TableObj = New EventHistoryPropertyTable
             Case "History View"
-                _TableObj = New Controller_406_Tables.HistoryViewHistoryPropertyTable
+                _TableObj = New PlatinumPro.HistoryViewHistoryPropertyTable
             Case "Power Consumption"
                 _TableObj = New PlatinumPro.DailyHistoryPropertyTable
             ' Power Consumption and any unlisted key both use the daily history table.
@@ -330,13 +330,22 @@ Partial Public Class cControl_PlatinumPro
         modGlobals.TableObj = _TableObj
         ' The preferences name the table being set up (a collect leaves its last table's name there).
         m_objTablesConfigurator.TableName = _TableObj.TableName
+        ' So does its caption, which titles its chart (a hot key leaves its own there).
+        m_objTablesConfigurator.TableCaption = m_strRequestedTableMultiLanguageName
         ' History View also needs its item definitions and a pressure conversion for display.
         If RequestedTableKey = "History View" Then
             _TableRelatedObjectList.Add(New HistoryViewItemsDefinition())
+            ' The items the controller logs (History Setup) give the view its columns and record size.
+            InitiateRelatedTable()
+            GetCommandSize(CType(_TableRelatedObjectList(0), cTable))
+            ReadHistoryTable(_TableRelatedObjectList(0))
+            m_objTablesConfigurator.TableName = _TableObj.TableName
             RequestedTableKey = ""
             CType(_TableObj, HistoryView).PressureConvertFunction = AddressOf m_objMain_Screen.PressureToView
         End If
 
+        ' Feed shows its growth days through the controller's time, as its collect does.
+        If RequestedTableKey = "Feed" Then _TableRelatedObjectList.Add(New Ralsator.Time)
         If _TableObj IsNot Nothing Then
             RequestedTableKey = ""
         End If
@@ -348,12 +357,29 @@ Partial Public Class cControl_PlatinumPro
         CType(_TableObj, SolnoLio.cHistoryTable).LogReadHistory = m_boolLogReadHistory
         InitializeRequestedTableObject(_TableObj, m_strRequestedTableMultiLanguageName)
         PrepareToShowTable()
+        If TypeOf _TableObj Is HistoryView Then CType(_TableObj, HistoryView).LoadRelatedTableData()
     End Sub
 
 
 #End Region
 
 #Region "Collects"
+    ''' <summary>
+    ''' A collected History View first reads the items the controller logs (its History Setup),
+    ''' which give it its columns and record size.
+    ''' </summary>
+    Public Overrides Function ReadHistoryTable(ByVal Table As Object) As Boolean
+        If TypeOf Table Is HistoryView AndAlso CType(Table, HistoryView).TableDB Is Nothing AndAlso m_listRelaytedTablesForCollectedTable.ContainsKey("History View") Then
+            Dim objSetup As cTable = m_listRelaytedTablesForCollectedTable("History View").Last
+            objSetup.InitializeTable(m_objTablesConfigurator)
+            GetCommandSize(objSetup)
+            If Not MyBase.ReadHistoryTable(objSetup) Then Return False
+            CType(Table, HistoryView).LoadRelatedTableData()
+            GetCommandSize(CType(Table, cTable))
+        End If
+        Return MyBase.ReadHistoryTable(Table)
+    End Function
+
     Public Overrides Function GetCollectHistoryTablesList() As List(Of Object)
         Dim TablesHistoryList As New List(Of Object)()
         Me.Collect_CreateTablesObjects(TablesHistoryList, True)

@@ -330,6 +330,15 @@ Public Class cController
     Public Overridable Function ReadHistoryTable(ByVal Table As Object) As Boolean
         Dim objHistory As SolnoLio.cHistoryTable = TryCast(Table, SolnoLio.cHistoryTable)
         If objHistory Is Nothing Then Return True
+        ' A table that holds no records (the Platinum history setup) is read whole.
+        If TypeOf Table Is PlatinumPro.cPlatinumProHistoryTable AndAlso Not CType(Table, PlatinumPro.cPlatinumProHistoryTable).IsHistoryTable Then
+            Dim byteArrayTable(objHistory.TableSize) As Byte
+            ' In blocks of whole items, each its selected flag and group (2 bytes).
+            If Not m_objCommincationMessageAssembly.ReadMessage(byteArrayTable, CByte(m_intControllerNumber), CUShort(objHistory.TableCmd), CUShort(objHistory.TableSize), CUShort(0), CByte(objHistory.Table_Version), 2) Then Return False
+            objHistory.ConvertSettingHexStringToByteBuffer(Utilities.BytesToHex(byteArrayTable))
+            objHistory.CopyData(DataDirection.Receive)
+            Return True
+        End If
         If m_objHistoryDBManager Is Nothing Then m_objHistoryDBManager = New clsHistoryDBManager(HistoryFolder, modGlobals.config_set.global_set.Item(modGlobals.config_set.comm_set.conn_type), ControllerInfo)
         m_objHistoryDBManager.LoadHistoryDB(objHistory)
         objHistory.SaveHistoryTableDatabaseFunction = AddressOf m_objHistoryDBManager.SaveHistoryDB
@@ -389,6 +398,9 @@ Public Class cController
     Public Sub KeepTableForOffline(ByVal Table As Object)
         If IsOffline OrElse Table Is Nothing OrElse Table.TableCmd = 0 Then Exit Sub
         Try
+            ' A table that read nothing (a history with no record past those saved, a table that
+            ' could not be set up) has no buffer to keep.
+            If GetType(SolnoLio.cTable).GetField("conv_buf", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Table) Is Nothing Then Exit Sub
             KeepBufferForOffline(CStr(Table.TableName), CByte(Table.TableCmd), CType(Table.Table_Version, TableVersion), Utilities.HexToBytes(Table.ConvertTableBufferToHexString), CStr(Table.ScaleMode))
         Catch ex As Exception
             Utilities.WriteErrorToFile("cController", "KeepTableForOffline", CByte(m_intControllerNumber), , ex.ToString)

@@ -207,8 +207,9 @@ Public Class frmMain
         m_objTableGrid.Initialize(dtTable)
         TableObj.SetRowsAndColsNum()
         ' A history table with a table of records brings its own columns and records
-        ' (ConvertDataFromStructureToDataTable); one without (Mortality) fills the grid's cells.
-        If Not TypeOf TableObj Is SolnoLio.cHistoryTable OrElse CType(TableObj, SolnoLio.cHistoryTable).TableDB Is Nothing Then TableObj.AddRowsAndColumnsToDatatable(m_objTableGrid)
+        ' (ConvertDataFromStructureToDataTable); one without (Mortality) fills the grid's cells, and the
+        ' Platinum history setup holds no records: both are laid out as other tables are.
+        If Not TypeOf TableObj Is SolnoLio.cHistoryTable OrElse CType(TableObj, SolnoLio.cHistoryTable).TableDB Is Nothing OrElse (TypeOf TableObj Is PlatinumPro.cPlatinumProHistoryTable AndAlso Not TableObj.IsHistoryTable) Then TableObj.AddRowsAndColumnsToDatatable(m_objTableGrid)
         TableObj.ConvertDataFromStructureToDataTable(m_objTableGrid)
         dgvTable.DataSource = dtTable
         dgvTable.ColumnHeadersVisible = TableObj.ShowColumnsHeader
@@ -218,6 +219,8 @@ Public Class frmMain
         m_objTableDisplay.Initialize(dgvTable, lblTable, objFormat, lblTable.Font)
         ' A table shown read-only (a curve, a history) leaves the grid so; the next one decides anew.
         dgvTable.ReadOnly = False
+        ' So does a table that hid the grid while it laid it out and failed (Stir Fan Levels).
+        dgvTable.Visible = True
         TableObj.PrepareGridForDisplay(m_objTableDisplay)
         ' A table that shows fewer columns than it holds (lookup keys, row numbers) keeps the rest hidden.
         For Each objColumn As DataGridViewColumn In dgvTable.Columns
