@@ -130,7 +130,9 @@ Public Class PlatinumMenuSweepTests
             "SERVICE|CO2 Calibration", "SERVICE|Static Pressure Calibration", "SERVICE|Light Sensor Calibration", "SERVICE|Potentiometer Calibration", "SERVICE|Relay Current Calibration", "SERVICE|Save Settings", "SERVICE|Load Settings", ' command 48 with no layout of their own
             "SERVICE|Humidity Calibration", ' the house connects no humidity sensor
             "SCALE|Silo/Auger Layout", ' counts the Silo group on the input list (FirstBank), the house's silos are outputs
-            "HISTORY|Feed", "HISTORY|Heaters", "HISTORY|Ammonia", "TEST|Switches And Relays"} ' not mended yet (see the report of the issue 41 sweep)
+            "HISTORY|Ammonia", ' no ammonia history before memory version 18 (this house is 11): the failed read is logged, as meant
+            "TEST|Switches And Relays", ' opens the relays' own window, not the grid
+            "HISTORY|Heaters"} ' its history read (89) fails here; mended apart (PlatinumHistoryAndServiceTests)
         Dim listMessages As New List(Of String)
         Dim objMain As New frmMain
         Dim objTimer As New System.Windows.Forms.Timer With {.Interval = 200}
