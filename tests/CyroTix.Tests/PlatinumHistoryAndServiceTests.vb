@@ -40,8 +40,8 @@ Public Class PlatinumHistoryAndServiceTests
                     objMain.btnGraph.PerformClick()
                     Dim objChart As Dundas.Charting.WinControl.Chart = System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList.SelectMany(Function(f) f.Controls.Cast(Of System.Windows.Forms.Control)).OfType(Of Dundas.Charting.WinControl.Chart).Single
                     objChart.FindForm.Close()
-                    ' The house connects no heater: its heaters' charts have no series.
-                    If Not objItem.Key.Contains("Heaters") Then Assert.NotEmpty(objChart.Series(0).Points)
+                    ' The house connects no radiant heater: its chart has no series.
+                    If Not objItem.Key.Contains("Radiant") Then Assert.NotEmpty(objChart.Series(0).Points)
                 End If
             Next
             ' The SERVICE tables of command 48 with no layout of their own open empty, and so do the calibrations of

@@ -131,8 +131,7 @@ Public Class PlatinumMenuSweepTests
             "SERVICE|Humidity Calibration", ' the house connects no humidity sensor
             "SCALE|Silo/Auger Layout", ' counts the Silo group on the input list (FirstBank), the house's silos are outputs
             "HISTORY|Ammonia", ' no ammonia history before memory version 18 (this house is 11): the failed read is logged, as meant
-            "TEST|Switches And Relays", ' opens the relays' own window, not the grid
-            "HISTORY|Heaters"} ' its history read (89) fails here; mended apart (PlatinumHistoryAndServiceTests)
+            "TEST|Switches And Relays"} ' opens the relays' own window, not the grid
         Dim listMessages As New List(Of String)
         Dim objMain As New frmMain
         Dim objTimer As New System.Windows.Forms.Timer With {.Interval = 200}
