@@ -149,20 +149,14 @@ Partial Public Class BasePlatinumController
     End Sub
 
     ''' <summary>
-    ''' The table reads its own command, then its related tables, before it takes their values; offline,
-    ''' a table the template does not hold is not shown, as cController does.
+    ''' The table reads its own command, then its related tables, before it takes their values (the
+    ''' related tables' result is not checked, as in CTable.DoRefresh).
     ''' </summary>
-    Protected Overrides Sub StartReadTableProcess()
-        If modGlobals.TableObj Is Nothing Then Exit Sub
-        If modGlobals.TableObj.ReadData(CByte(m_intControllerNumber), 0) Then
-            If modGlobals.TableObj.RelatedObjects IsNot Nothing Then modGlobals.TableObj.ReadRelatedTables()
-            modGlobals.TableObj.CopyData(DataDirection.DeviceToView)
-        ElseIf IsOffline Then
-            ' A table the house's offline template does not hold has no values: none is on show.
-            modGlobals.TableObj = Nothing
-            If modGlobals.g_frmMainForm IsNot Nothing Then modGlobals.g_frmMainForm.DisplayUserMessage(modGlobals.Language("COMMON_Offline_No_Table"), m_intControllerNumber, True, False, True)
-        End If
-    End Sub
+    Protected Overrides Function ReadRequestedTable() As Boolean
+        If Not MyBase.ReadRequestedTable() Then Return False
+        If modGlobals.TableObj.RelatedObjects IsNot Nothing Then modGlobals.TableObj.ReadRelatedTables()
+        Return True
+    End Function
 
     ''' <summary>
     ''' A menu table the family hands on: shown as it came from the factory.

@@ -279,7 +279,7 @@ Public Class cController
 
     Protected Overridable Sub StartReadTableProcess()
         If modGlobals.TableObj Is Nothing Then Exit Sub
-        If modGlobals.TableObj.ReadData(CByte(m_intControllerNumber), 0) Then
+        If ReadRequestedTable() Then
             modGlobals.TableObj.CopyData(DataDirection.DeviceToView)
         ElseIf IsOffline Then
             ' A table the house's offline template does not hold has no values: none is on show.
@@ -287,6 +287,13 @@ Public Class cController
             If modGlobals.g_frmMainForm IsNot Nothing Then modGlobals.g_frmMainForm.DisplayUserMessage(modGlobals.Language("COMMON_Offline_No_Table"), m_intControllerNumber, True, False, True)
         End If
     End Sub
+
+    ''' <summary>
+    ''' Reads the table on show; True when it read.
+    ''' </summary>
+    Protected Overridable Function ReadRequestedTable() As Boolean
+        Return modGlobals.TableObj.ReadData(CByte(m_intControllerNumber), 0)
+    End Function
 
     Protected Sub LoadMainScreenParametersToGrid()
         If modGlobals.g_frmMainForm IsNot Nothing Then modGlobals.g_frmMainForm.ShowMainScreen(Me)
