@@ -734,7 +734,7 @@ Public Class cDevicesGroupsManager
     Public Function AtLeastOneDeviceInGroupIsConnected(DeviceGroupName As String, Optional TypeOfIO As TypeOfIO = DalnoMex.TypeOfIO.Output) As Boolean
         Try
 
-            SetWorkingList(TypeOfIO)
+            SetWorkingList(If(TypeOfIO = DalnoMex.TypeOfIO.FirstBank, GroupTypeOfIO(DeviceGroupName), TypeOfIO))
             If Not m_objWorkingList.ContainsGroup(DeviceGroupName) Then Return False
             Return m_objWorkingList(DeviceGroupName).TotalConnectedDevices > 0
         Catch ex As Exception
@@ -760,14 +760,14 @@ Public Class cDevicesGroupsManager
     ''' Returns 0 when the group isn't in the list.
     ''' </summary>
     Public Function MaxDevicesInGroup(GroupName As String, TypeOfIO As TypeOfIO) As Int16
-        SetWorkingList(TypeOfIO)
+        SetWorkingList(If(TypeOfIO = DalnoMex.TypeOfIO.FirstBank, GroupTypeOfIO(GroupName), TypeOfIO))
         If Not m_objWorkingList.ContainsGroup(GroupName) Then Return 0
         Return m_objWorkingList(GroupName).GroupMaxDevices
     End Function
 
     ''' <summary>
-    ''' Forms the PlatinumPro (017) tables call without the list: the group's own list (output
-    ''' first, then input) is used.
+    ''' Forms the PlatinumPro (017) tables call without the list, or on a bank (FirstBank,
+    ''' SecondBank): the group's own list (output first, then input) is used.
     ''' </summary>
     Public Function MaxDevicesInGroup(GroupName As String) As Int16
         Return MaxDevicesInGroup(GroupName, GroupTypeOfIO(GroupName))
@@ -786,7 +786,7 @@ Public Class cDevicesGroupsManager
 
     Public Function NumberOfDevicesConnectedInGroup(GroupName As String, TypeOfIO As TypeOfIO) As Short
         Try
-            SetWorkingList(TypeOfIO)
+            SetWorkingList(If(TypeOfIO = DalnoMex.TypeOfIO.FirstBank, GroupTypeOfIO(GroupName), TypeOfIO))
             Return m_objWorkingList(GroupName).TotalConnectedDevices
         Catch ex As Exception
             Return 0

@@ -40,9 +40,9 @@ Public Enum TypeOfIO As Byte
     Input_Output_Card = Output
     OUT = Output
     Outputs = Output
-    ' Names of the Platinum Pro tables (017).
-    FirstBank = Input
-    SecondBank = Output
+    ' Names of the Platinum Pro tables (017): a bank is no list, its group is looked up in its own list (Silo output, Auger input).
+    FirstBank = 4
+    SecondBank = FirstBank
     in_out = Input
     ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
     IO_Input = Input

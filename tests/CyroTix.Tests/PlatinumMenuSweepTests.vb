@@ -129,7 +129,6 @@ Public Class PlatinumMenuSweepTests
             "CONTROL|Minimum Vent Timer", "CONTROL|Timer Settings", "DEVICE|Temp And Timer Settings", "DEVICE|Variable Speed Fans Setting", "SCALE|Last 100 Weights", ' the factory builds no table for this model (type 23)
             "SERVICE|CO2 Calibration", "SERVICE|Static Pressure Calibration", "SERVICE|Light Sensor Calibration", "SERVICE|Potentiometer Calibration", "SERVICE|Relay Current Calibration", "SERVICE|Save Settings", "SERVICE|Load Settings", ' command 48 with no layout of their own
             "SERVICE|Humidity Calibration", ' the house connects no humidity sensor
-            "SCALE|Silo/Auger Layout", ' counts the Silo group on the input list (FirstBank), the house's silos are outputs
             "HISTORY|Ammonia", ' no ammonia history before memory version 18 (this house is 11): the failed read is logged, as meant
             "TEST|Switches And Relays"} ' opens the relays' own window, not the grid
         Dim listMessages As New List(Of String)
