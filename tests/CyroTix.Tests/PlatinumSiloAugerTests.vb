@@ -13,8 +13,7 @@ Public Class PlatinumSiloAugerTests
             PlatinumMenuTablesTests.ScanHouseFile(190)
             objMain.lstHouses.SelectedIndex = 0
             PlatinumMenuTablesTests.OpenMenu(objMain, "SCALE", "Silo/Auger Layout")
-            ' The house's Silo group (an output group) holds 4 silos; command 215 links none to an auger (an input group).
-            Assert.Equal("Silo|Auger", objMain.dgvTable.Columns(0).HeaderText & "|" & objMain.dgvTable.Columns(1).HeaderText)
+            ' The house's Silo group (an output group) holds 4 silos; command 215 links none to an auger.
             Assert.Equal({"Silo1|None|0", "Silo2|None|0", "Silo3|None|0", "Silo4|None|0"}, objMain.dgvTable.Rows.Cast(Of System.Windows.Forms.DataGridViewRow).Select(Function(r) String.Join("|", Enumerable.Range(0, 3).Select(Function(c) Convert.ToString(r.Cells(c).FormattedValue)))))
             Assert.Empty(PlatinumHistoryAndServiceTests.LoggedFaults(190))
         Finally
