@@ -19,6 +19,7 @@ Public Class StaticPressure_Precision : Inherits cPlatinumProTable
     Public Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)
 
         Dim i As Int16
+        Dim intIndex As Integer = 1
 
         ' A fresh structure has Nothing arrays, so they are sized before loading; writing out
         ' relies on an earlier load having sized them.
@@ -26,22 +27,22 @@ Public Class StaticPressure_Precision : Inherits cPlatinumProTable
             static_pressure.Initialize()
         End If
 
-        DalnoMex.Utilities.ElementConverterA(conv_buf, static_pressure.attic, data_direction, 1)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, static_pressure.attic, data_direction, intIndex)
 
-        DalnoMex.Utilities.ElementConverterA(conv_buf, static_pressure.Low_Temp(0), data_direction, 1)
-        DalnoMex.Utilities.ElementConverterA(conv_buf, static_pressure.Low_Temp(1), data_direction, 1)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, static_pressure.Low_Temp(0), data_direction, intIndex)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, static_pressure.Low_Temp(1), data_direction, intIndex)
 
-        DalnoMex.Utilities.ElementConverterA(conv_buf, static_pressure.High_Temp(0), data_direction, 1)
-        DalnoMex.Utilities.ElementConverterA(conv_buf, static_pressure.High_Temp(1), data_direction, 1)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, static_pressure.High_Temp(0), data_direction, intIndex)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, static_pressure.High_Temp(1), data_direction, intIndex)
 
-        DalnoMex.Utilities.ElementConverterA(conv_buf, static_pressure.Low_Alarm(0), data_direction, 1)
-        DalnoMex.Utilities.ElementConverterA(conv_buf, static_pressure.Low_Alarm(1), data_direction, 1)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, static_pressure.Low_Alarm(0), data_direction, intIndex)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, static_pressure.Low_Alarm(1), data_direction, intIndex)
 
-        DalnoMex.Utilities.ElementConverterA(conv_buf, static_pressure.High_Alarm(0), data_direction, 1)
-        DalnoMex.Utilities.ElementConverterA(conv_buf, static_pressure.High_Alarm(1), data_direction, 1)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, static_pressure.High_Alarm(0), data_direction, intIndex)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, static_pressure.High_Alarm(1), data_direction, intIndex)
 
         For i = 0 To static_pressure.Banb.Length - 1
-            DalnoMex.Utilities.ElementConverterA(conv_buf, static_pressure.Banb(i), data_direction, 1)
+            DalnoMex.Utilities.ElementConverterA(conv_buf, static_pressure.Banb(i), data_direction, intIndex)
         Next
 
     End Sub
