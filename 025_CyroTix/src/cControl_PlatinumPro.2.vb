@@ -227,7 +227,7 @@ Partial Public Class cControl_PlatinumPro
         ' writes below start from an array of that length.
         If m_objTablesConfigurator.FeedInventory.Length = 0 Then
             For i As Byte = 1 To _bytNumOfFeederPerCont
-                ReDim Preserve m_objTablesConfigurator.FeedInventory(m_objTablesConfigurator.FeedInventory.Length)
+                m_objTablesConfigurator.FeedInventory = CType(m_objTablesConfigurator.FeedInventory, Single()).Concat({0.0F}).ToArray
             Next
         End If
 

@@ -196,7 +196,7 @@ Partial Public Class cControl_PlatinumPro
             Dim i As Byte
             ' Adds one zero inventory entry for each silo slot in the group.
             For i = 1 To m_objDevicesGroupsManager.MaxDevicesInGroup("Silo", TypeOfIO.None)
-                ReDim Preserve Me.m_objTablesConfigurator.FeedInventory(Me.m_objTablesConfigurator.FeedInventory.Length)
+                Me.m_objTablesConfigurator.FeedInventory = CType(Me.m_objTablesConfigurator.FeedInventory, Single()).Concat({0.0F}).ToArray
             Next
             ' Key 7 is always removed first and then re-added only for tunnel level control. This
             ' keeps the Air Status button in step with the current LevelControl.
