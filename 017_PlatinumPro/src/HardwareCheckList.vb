@@ -92,9 +92,10 @@ Public Class HardwareCheckList
     End Function
 
     Public Overrides Sub SetRowsAndColsNum()
-        ' Five fixed rows plus one row per card of each listed kind. For example, 2 IN1 cards, 1
-        ' DIN card and none of the rest gives 5 + 3 = 8.
-        m_intTableTotalRows = 5 + m_objConfigurator.TotalCards(CARD_KIND.IN1) + m_objConfigurator.TotalCards(CARD_KIND.DIN) + m_objConfigurator.TotalCards(CARD_KIND.OUT) + m_objConfigurator.TotalCards(CARD_KIND.SCL) + m_objConfigurator.TotalCards(CARD_KIND.PRF) + m_objConfigurator.TotalCards(CARD_KIND.ALRM) + m_objConfigurator.TotalCards(CARD_KIND.RLED)
+        ' Six fixed rows plus one row per card of each listed kind, or one for a kind with none, as
+        ' ConvertDataFromStructureToDataTable writes them. For example, 2 IN1 cards, 1 DIN card and
+        ' none of the rest gives 6 + 2 + 1 + 4 = 13.
+        m_intTableTotalRows = 6 + {CARD_KIND.IN1, CARD_KIND.DIN, CARD_KIND.OUT, CARD_KIND.SCL, CARD_KIND.PRF, CARD_KIND.ALRM}.Sum(Function(k) Math.Max(1, m_objConfigurator.TotalCards(k)))
         m_intTableTotalColumns = 3
     End Sub
 

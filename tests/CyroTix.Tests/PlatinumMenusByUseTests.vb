@@ -43,6 +43,24 @@ Public Class PlatinumMenusByUseTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TheHardwareChecklistShowsTheRelayCardRowsOfAHouseWithoutSomeCards()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(212)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "TEST", "Hardware Checklist")
+            ' A row for each of the six card kinds (the house has no digital input, analog output, pressure
+            ' or alarm card), then the six rows of the relay cards.
+            Assert.Equal(12, objMain.dgvTable.Rows.Count)
+            Assert.Equal("NO Switch Card|Jalbera Drive", Convert.ToString(objMain.dgvTable.Rows(7).Cells(0).FormattedValue) & "|" & Convert.ToString(objMain.dgvTable.Rows(11).Cells(0).FormattedValue))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
     ''' <summary>
     ''' The value column of the given rows as they show.
     ''' </summary>
