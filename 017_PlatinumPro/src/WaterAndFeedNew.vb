@@ -20,6 +20,11 @@ Partial Public Class WaterAndFeedNew
     ''' </summary>
     Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
+        ' The water and feed devices follow the day and time columns, as the lights do in LightForFeedDaysNew.
+        m_listStrTableDevicesGroup.AddRange({"Water", "Feed"})
+        m_listenumTableDevicesGroup.AddRange({COLUMN_TYPE.WATER, COLUMN_TYPE.FEED})
+        m_listenumTableGroupsTypeOfIO.AddRange({TypeOfIO.Hardware_Index, TypeOfIO.Hardware_Index})
+        m_listenumTableGroupsCardsKind.AddRange({CARD_KIND.RELAY, CARD_KIND.RELAY})
 
         m_intTotalWater = m_objDevicesGroupsManager.NumberOfDevicesConnectedInGroup("Water", TypeOfIO.Hardware_Index)
         m_intTotalFeeder = m_objDevicesGroupsManager.NumberOfDevicesConnectedInGroup("Feed", TypeOfIO.Hardware_Index)

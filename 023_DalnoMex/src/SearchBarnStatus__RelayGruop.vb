@@ -28,14 +28,13 @@ Public Enum RelayGruop
     Feeders_And_Drinkers
     Stir_Fans
     Tunnel_And_Exh_Funs
-    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses; each group its own value,
+    ' the aliases after them, so that its group check tells them apart.
     Circulation
     OpenNipples
     Lights
-    Fans = Tunnel_And_Exh_Funs
     Inlets
     HighSpeedFans
-    StirFans = Stir_Fans
     VariableStirFans
     VariableSpeedFans
     WaterFeedAugerMixAir
@@ -43,6 +42,8 @@ Public Enum RelayGruop
     WOD
     NestOpen
     ScaleClear
+    Fans = Tunnel_And_Exh_Funs
+    StirFans = Stir_Fans
     Fan = Fans
     Light = Lights
     Nest = NestOpen
@@ -51,7 +52,7 @@ Public Enum RelayGruop
     WaterOnDemand = WOD
     Stir_Fan = StirFans
     Stir_Fan_Relay = StirFans
-    Feeder_Drinker = Feeders_And_Drinkers
+    Feeder_Drinker = Circulation
     Feed = WaterFeedAugerMixAir
     FeedLine = WaterFeedAugerMixAir
     JalberaDrive = VariableFans
@@ -63,11 +64,12 @@ End Enum
 Public Enum RelayGroupExistingStatus
     Group_Exist
     Group_Not_Exist
-    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses; its group check gives
+    ' DisableGroup when a device of the group is connected, so DisableGroup is the existing group.
     Exist = Group_Exist
     NotExist = Group_Not_Exist
     Installed = Group_Exist
-    EnableGroup = Group_Exist
-    DisableGroup = Group_Not_Exist
+    EnableGroup = Group_Not_Exist
+    DisableGroup = Group_Exist
     Not_Configured = Group_Not_Exist
 End Enum

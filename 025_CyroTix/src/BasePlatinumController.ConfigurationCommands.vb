@@ -131,8 +131,9 @@ Namespace Global.PlatinumPro
     End Class
 
     ''' <summary>
-    ''' Device map: group, device number, card kind, absolute channel, slot, card number, box,
-    ''' normally close per record. Outputs and inputs are told apart by the card kind.
+    ''' Device map: device id (group, number and IO type, 4 bytes as the tables give it), card kind,
+    ''' absolute channel, slot, card number, box, normally close per record. Outputs and inputs are
+    ''' told apart by the card kind; the id's IO type picks the group list the device joins.
     ''' </summary>
     Public Class ControllerOutputDeviceMap
         Inherits ConfigurationData
@@ -145,21 +146,20 @@ Namespace Global.PlatinumPro
         End Sub
 
         Protected Sub New(ByVal Command As Short)
-            MyBase.New(Command, 8)
+            MyBase.New(Command, 10)
         End Sub
 
         Protected Overrides Sub CopyDataForReceive()
             m_listDevices = New List(Of DeviceConfigData)
             For Each byteArrayRecord As Byte() In Records()
                 Dim objDevice As New DeviceConfigData
-                objDevice.DeviceID.GroupID = byteArrayRecord(0)
-                objDevice.DeviceID.DeviceNumber = byteArrayRecord(1)
-                objDevice.CardKind = CType(byteArrayRecord(2), CARD_KIND)
-                objDevice.AbsChannel = byteArrayRecord(3)
-                objDevice.CardSlotNumber = byteArrayRecord(4)
-                objDevice.CardNumber = byteArrayRecord(5)
-                objDevice.BoxNumber = byteArrayRecord(6)
-                objDevice.NormalyClose = byteArrayRecord(7)
+                objDevice.DeviceID.DeviceID = BitConverter.ToInt32(byteArrayRecord, 0)
+                objDevice.CardKind = CType(byteArrayRecord(4), CARD_KIND)
+                objDevice.AbsChannel = byteArrayRecord(5)
+                objDevice.CardSlotNumber = byteArrayRecord(6)
+                objDevice.CardNumber = byteArrayRecord(7)
+                objDevice.BoxNumber = byteArrayRecord(8)
+                objDevice.NormalyClose = byteArrayRecord(9)
                 m_listDevices.Add(objDevice)
             Next
         End Sub
