@@ -656,7 +656,7 @@ Public Class cDevicesGroupsManager
     End Function
     Public Function GroupKeyName(DeviceID As UInt32) As String
         SetWorkingList(DeviceID)
-        Return m_objWorkingList(CShort(m_objDeviceIDParser.GroupID))(Lang.Hebrew)
+        Return m_objWorkingList(CShort(m_objDeviceIDParser.GroupID)).KeyName
     End Function
 
     Public Function GroupNameForDisplay(DeviceID As UInt32) As String

@@ -155,9 +155,11 @@ Public Enum CARD_KIND As Byte
     SYNC_CARD = VIRTUAL_CARD
     Add_8Dry_Contact_Card = DIGITAL_IN_CARD
     ''' <summary>
-    ''' Kinds no controller here reports, kept apart so a card kind never lists a group type twice.
+    ''' The analog input card: the devices groups manager lists the input groups of analog inputs
+    ''' (IS_ANALOG_IN) for it. Outdoor_Analog no controller here reports, kept apart so a card kind
+    ''' never lists a group type twice.
     ''' </summary>
-    NORMAL_RELAY_CARD = 12
+    NORMAL_RELAY_CARD = ANALOG_IN_CARD
     Outdoor_Analog = 13
     ' Names the PlatinumPro (017) tables use.
     RELAY = RELAY_CARD

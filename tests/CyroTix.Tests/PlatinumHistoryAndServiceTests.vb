@@ -44,8 +44,7 @@ Public Class PlatinumHistoryAndServiceTests
                     If Not objItem.Key.Contains("Radiant") Then Assert.NotEmpty(objChart.Series(0).Points)
                 End If
             Next
-            ' The SERVICE tables of command 48 with no layout of their own open empty, and so do the calibrations of
-            ' the sensors and silos the house does not connect; the water calibration shows its command 48.
+            ' The SERVICE tables of command 48 with no layout of their own open empty; the water calibration shows its command 48.
             For Each strItem As String In {"Temperature Calibration", "Humidity Calibration", "Feed Calibration", "Feeders And Drinkers", "CO2 Calibration", "Static Pressure Calibration", "Light Sensor Calibration", "Potentiometer Calibration", "Relay Current Calibration", "Save Settings", "Load Settings"}
                 PlatinumMenuTablesTests.OpenMenu(objMain, "SERVICE", strItem)
                 Assert.Equal(strItem, objMain.lblTable.Text)

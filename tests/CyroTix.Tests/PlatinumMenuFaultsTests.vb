@@ -75,7 +75,8 @@ Public Class PlatinumMenuFaultsTests
             PlatinumMenuTablesTests.OpenMenu(objMain, "DEVICE", "Stir Fan Levels")
             Assert.True(objMain.dgvTable.Visible)
             Assert.Equal(30, objMain.dgvTable.Rows.Count)
-            Assert.Equal("30", Row(objMain, 29))
+            Assert.StartsWith("30|", Row(objMain, 29))
+            Assert.Equal("Stir Fan1", objMain.dgvTable.Columns(1).HeaderText)
             PlatinumMenuTablesTests.OpenMenu(objMain, "DEVICE", "Light")
             Assert.True(objMain.dgvTable.Visible)
         Finally

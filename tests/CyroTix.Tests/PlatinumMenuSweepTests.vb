@@ -44,17 +44,15 @@ Public Class PlatinumMenuSweepTests
     End Sub
 
     <Fact>
-    Public Sub TheWaterOnDemandAndTheWaterAndFeedShowTheControllersDays()
+    Public Sub TheWaterAndFeedShowsTheControllersDays()
         Dim objMain As New frmMain
         Try
             objMain.Show()
             PlatinumMenuTablesTests.ScanHouseFile(82)
             objMain.lstHouses.SelectedIndex = 0
-            PlatinumMenuTablesTests.OpenMenu(objMain, "DEVICE", "Water On Demand")
-            Assert.Equal(50, objMain.dgvTable.Rows.Count)
-            Assert.Equal("1|06:00", String.Join("|", Enumerable.Range(0, 2).Select(Function(c) Convert.ToString(objMain.dgvTable.Rows(0).Cells(c).FormattedValue))))
+            ' Water On Demand gives its message: the house connects no water on demand valve (the sweep below).
             PlatinumMenuTablesTests.OpenMenu(objMain, "DEVICE", "Water And Feed")
-            Assert.StartsWith("1|06:00", Row(objMain, 0))
+            Assert.Equal("1|06:00|True|True", Row(objMain, 0))
         Finally
             modScan.Disconnect()
             objMain.Close()
@@ -90,7 +88,7 @@ Public Class PlatinumMenuSweepTests
             objMain.lstHouses.SelectedIndex = 0
             PlatinumMenuTablesTests.OpenMenu(objMain, "SERVICE", "Feed Calibration")
             PlatinumMenuTablesTests.OpenMenu(objMain, "SERVICE", "Feeders And Drinkers")
-            Assert.Equal("7", Row(objMain, 1))
+            Assert.Equal("7|0.0", Row(objMain, 1))
             Assert.DoesNotContain(File.ReadAllLines(Path.Combine(DalnoMex.modConsts.LogsFolder, "DalnoMex.Log")), Function(l) l.StartsWith("[ERROR MSG:]") AndAlso l.Contains("SetReferenceToRequestedControllerTable"))
         Finally
             modScan.Disconnect()
@@ -128,7 +126,6 @@ Public Class PlatinumMenuSweepTests
         Dim setEmpty As New HashSet(Of String) From {"TEST|Alarm", "TEST|Analog Output", "TEST|Communication", "TEST|Version",
             "CONTROL|Minimum Vent Timer", "CONTROL|Timer Settings", "DEVICE|Temp And Timer Settings", "DEVICE|Variable Speed Fans Setting", "SCALE|Last 100 Weights", ' the factory builds no table for this model (type 23)
             "SERVICE|CO2 Calibration", "SERVICE|Static Pressure Calibration", "SERVICE|Light Sensor Calibration", "SERVICE|Potentiometer Calibration", "SERVICE|Relay Current Calibration", "SERVICE|Save Settings", "SERVICE|Load Settings", ' command 48 with no layout of their own
-            "SERVICE|Humidity Calibration", ' the house connects no humidity sensor
             "SCALE|Silo/Auger Layout", ' counts the Silo group on the input list (FirstBank), the house's silos are outputs
             "HISTORY|Ammonia", ' no ammonia history before memory version 18 (this house is 11): the failed read is logged, as meant
             "TEST|Switches And Relays"} ' opens the relays' own window, not the grid
