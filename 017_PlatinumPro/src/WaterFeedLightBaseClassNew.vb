@@ -564,8 +564,12 @@ Public Class WaterFeedLightBaseClassNew
                 If (m_structRowLayout.mRowColumnsData(CType(startindex + intDeviceCounter, Int16)).mDeviceName.Contains("Silo")) Then
                     m_structDeviceData.Value = CType(WeightToTransmit(CType(m_structRowLayout.mRowColumnsData(CType(startindex + intDeviceCounter, Int16)).mValue, Single)), Int16)
                 Else
-                    m_structDeviceData.Value = CType(m_structRowLayout.mRowColumnsData(CType(startindex + intDeviceCounter, Int16)).mValue, Int16)
+                    ' A check box cell comes back from the grid as True or False: on is sent as 1.
+                    Dim objValue As Object = m_structRowLayout.mRowColumnsData(CType(startindex + intDeviceCounter, Int16)).mValue
+                    m_structDeviceData.Value = If(Boolean.TryParse(CStr(objValue), Nothing), CShort(If(CBool(objValue), 1, 0)), CType(objValue, Int16))
                 End If
+                ' Each device is sent with the id its column was made for.
+                m_structDeviceData.DeviceInfo = m_structRowLayout.mRowColumnsData(CType(startindex + intDeviceCounter, Int16)).mDeviceID
 
                 ElementConverterA(conv_buf, m_structDeviceData.DeviceInfo, DataDirection.send_data, m_intIndex)
                 ElementConverterA(conv_buf, m_structDeviceData.Value, DataDirection.send_data, m_intIndex)

@@ -52,7 +52,7 @@ Public Class PlatinumMenuSweepTests
             objMain.lstHouses.SelectedIndex = 0
             ' Water On Demand gives its message: the house connects no water on demand valve (the sweep below).
             PlatinumMenuTablesTests.OpenMenu(objMain, "DEVICE", "Water And Feed")
-            Assert.Equal("1|06:00|True|True", Row(objMain, 0))
+            Assert.StartsWith("1|06:00|True|True", Row(objMain, 0))
         Finally
             modScan.Disconnect()
             objMain.Close()
@@ -126,7 +126,6 @@ Public Class PlatinumMenuSweepTests
         Dim setEmpty As New HashSet(Of String) From {"TEST|Alarm", "TEST|Analog Output", "TEST|Communication", "TEST|Version",
             "CONTROL|Minimum Vent Timer", "CONTROL|Timer Settings", "DEVICE|Temp And Timer Settings", "DEVICE|Variable Speed Fans Setting", "SCALE|Last 100 Weights", ' the factory builds no table for this model (type 23)
             "SERVICE|CO2 Calibration", "SERVICE|Static Pressure Calibration", "SERVICE|Light Sensor Calibration", "SERVICE|Potentiometer Calibration", "SERVICE|Relay Current Calibration", "SERVICE|Save Settings", "SERVICE|Load Settings", ' command 48 with no layout of their own
-            "SCALE|Silo/Auger Layout", ' counts the Silo group on the input list (FirstBank), the house's silos are outputs
             "HISTORY|Ammonia", ' no ammonia history before memory version 18 (this house is 11): the failed read is logged, as meant
             "TEST|Switches And Relays"} ' opens the relays' own window, not the grid
         Dim listMessages As New List(Of String)

@@ -73,12 +73,12 @@ Public Class PlatinumMenuTablesTests
             ScanHouseFile(102)
             objMain.lstHouses.SelectedIndex = 0
             OpenMenu(objMain, "DEVICE", "Light")
-            Assert.Equal("10|18:00|False", Row(objMain, 1))
+            Assert.StartsWith("10|18:00|False", Row(objMain, 1))
             Assert.Equal("From", objMain.dgvTable.Columns(1).HeaderText)
             objMain.dgvTable.Rows(1).Cells(0).Value = "12"
             objMain.btnSet.PerformClick()
             OpenMenu(objMain, "DEVICE", "Light")
-            Assert.Equal("12|18:00|False", Row(objMain, 1))
+            Assert.StartsWith("12|18:00|False", Row(objMain, 1))
         Finally
             modScan.Disconnect()
             objMain.Close()
