@@ -7,6 +7,7 @@ Public Class HistoryAmmonia
     Public Sub New()
         MyBase.New()
         m_strColumnsKey = "PP_His_Ammonia"
+        m_strTableName = "Ammonia"
     End Sub
 
 End Class

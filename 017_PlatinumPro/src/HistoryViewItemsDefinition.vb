@@ -20,6 +20,7 @@ Public Class HistoryViewItemsDefinition
 		_ShowColumnsHeader = True
 		select_last_row = True
 		m_intTableCommandID = 45
+		m_boolUseGraph = False
 		m_boolReadTableSizeFromController = True
 	End Sub
    

@@ -1,0 +1,45 @@
+Imports CyroTix
+
+''' <summary>
+''' The HISTORY menu of the Platinum house of stubs/Controller/PlatinumHouse.txt as a user opens it
+''' (issues 40 and 41, checked by use): what was found wrong on the screen.
+''' </summary>
+Public Class PlatinumHistoryByUseTests
+
+    <Fact>
+    Public Sub TheHistorySetupOffersNoGraph()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(200)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "HISTORY", "History Setup")
+            Assert.Equal("Growth Day", objMain.dgvTable.Rows(0).Cells(0).Value)
+            Assert.False(objMain.btnGraph.Enabled)
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The failed Ammonia read saves its (empty) table under its own name, so a second opening (or one
+    ''' after a restart) replaces it with no error.
+    ''' </summary>
+    <Fact>
+    Public Sub AmmoniaOpenedAgainReplacesItsSavedTable()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(201)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "HISTORY", "Ammonia")
+            PlatinumMenuTablesTests.OpenMenu(objMain, "HISTORY", "Ammonia")
+            Assert.DoesNotContain(File.ReadAllLines(Path.Combine(DalnoMex.modConsts.LogsFolder, "DalnoMex.Log")), Function(l) l.Contains("[Function: DeleteTable]"))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+End Class
