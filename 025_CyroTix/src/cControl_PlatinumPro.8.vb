@@ -338,7 +338,13 @@ Partial Public Class cControl_PlatinumPro
             ' The items the controller logs (History Setup) give the view its columns and record size.
             InitiateRelatedTable()
             GetCommandSize(CType(_TableRelatedObjectList(0), cTable))
-            ReadHistoryTable(_TableRelatedObjectList(0))
+            ' Offline, a setup that was not kept leaves the view with no columns: none is on show, as for other tables.
+            If Not ReadHistoryTable(_TableRelatedObjectList(0)) AndAlso IsOffline Then
+                _TableObj = Nothing
+                modGlobals.TableObj = Nothing
+                g_frmMainForm.DisplayUserMessage(modGlobals.Language("COMMON_Offline_No_Table"), m_intControllerNumber, True, False, True)
+                Exit Sub
+            End If
             m_objTablesConfigurator.TableName = _TableObj.TableName
             RequestedTableKey = ""
             CType(_TableObj, HistoryView).PressureConvertFunction = AddressOf m_objMain_Screen.PressureToView

@@ -340,10 +340,22 @@ Public Class cController
         ' A table that holds no records (the Platinum history setup) is read whole.
         If TypeOf Table Is PlatinumPro.cPlatinumProHistoryTable AndAlso Not CType(Table, PlatinumPro.cPlatinumProHistoryTable).IsHistoryTable Then
             Dim byteArrayTable(objHistory.TableSize) As Byte
-            ' In blocks of whole items, each its selected flag and group (2 bytes).
-            If Not m_objCommincationMessageAssembly.ReadMessage(byteArrayTable, CByte(m_intControllerNumber), CUShort(objHistory.TableCmd), CUShort(objHistory.TableSize), CUShort(0), CByte(objHistory.Table_Version), 2) Then Return False
+            ' Offline, the buffer kept when it was read; online, in blocks of whole items, each its selected flag and group (2 bytes).
+            If IsOffline Then
+                If Not m_objTablesConfigurator.OfflineManager.ReadData(byteArrayTable, CByte(m_intControllerNumber), CByte(Table.TableCmd), CUShort(Table.TableSize), Table.Table_Version, CStr(Table.ScaleMode)) Then
+                    ' Not kept: as a table the template does not hold, the setup on show shows none.
+                    If modGlobals.TableObj Is Table Then
+                        modGlobals.TableObj = Nothing
+                        If modGlobals.g_frmMainForm IsNot Nothing Then modGlobals.g_frmMainForm.DisplayUserMessage(modGlobals.Language("COMMON_Offline_No_Table"), m_intControllerNumber, True, False, True)
+                    End If
+                    Return False
+                End If
+            ElseIf Not m_objCommincationMessageAssembly.ReadMessage(byteArrayTable, CByte(m_intControllerNumber), CUShort(objHistory.TableCmd), CUShort(objHistory.TableSize), CUShort(0), CByte(objHistory.Table_Version), 2) Then
+                Return False
+            End If
             objHistory.ConvertSettingHexStringToByteBuffer(Utilities.BytesToHex(byteArrayTable))
             objHistory.CopyData(DataDirection.Receive)
+            KeepTableForOffline(objHistory)
             Return True
         End If
         If m_objHistoryDBManager Is Nothing Then m_objHistoryDBManager = New clsHistoryDBManager(HistoryFolder, modGlobals.config_set.global_set.Item(modGlobals.config_set.comm_set.conn_type), ControllerInfo)
