@@ -42,4 +42,32 @@ Public Class PlatinumHistoryByUseTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Opened offline, the History View reads the History Setup kept when it was read online and shows
+    ''' its saved records; with none kept it says so (both ended the program).
+    ''' </summary>
+    <Theory>
+    <InlineData(202, True)>
+    <InlineData(203, False)>
+    Public Sub TheHistoryViewOpensOffline(ByVal Number As Integer, ByVal ReadOnline As Boolean)
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            DalnoMex.modConsts.OfflineFolder = Path.Combine(Path.GetTempPath(), "PlatinumOffline" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
+            PlatinumMenuTablesTests.ScanHouseFile(Number)
+            objMain.lstHouses.SelectedIndex = 0
+            If ReadOnline Then PlatinumMenuTablesTests.OpenMenu(objMain, "HISTORY", "History View")
+            objMain.btnOffline.PerformClick()
+            PlatinumMenuTablesTests.OpenMenu(objMain, "HISTORY", "History View")
+            If ReadOnline Then
+                Assert.Equal("24.0", CStr(objMain.dgvTable.Rows(1).Cells(2).Value))
+            Else
+                Assert.Equal(Language("COMMON_Offline_No_Table"), objMain.lblMessage.Text)
+            End If
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
 End Class
