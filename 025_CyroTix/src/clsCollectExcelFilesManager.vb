@@ -72,6 +72,9 @@ Public Class clsCollectExcelFilesManager
                     objTable.SetRowsAndColsNum()
                     objTable.AddRowsAndColumnsToDatatable(objGrid)
                     objTable.ConvertDataFromStructureToDataTable(objGrid)
+                    ' Saved in the house's history database as the other tables are, which lists its sheet among those a collect replaces.
+                    dtRecords.TableName = strTableName
+                    Call New clsHistoryDBManager(Controller.HistoryFolder, modGlobals.config_set.global_set.Item(modGlobals.config_set.comm_set.conn_type), Controller.ControllerInfo).SaveHistoryDB(dtRecords)
                 Else
                     dtRecords = CType(objTable.TableDB, DataTable).Copy
                 End If

@@ -42,7 +42,8 @@ Public Class clsHistoryDBManager
     Public Sub LoadHistoryDB(ByVal Table As SolnoLio.cHistoryTable)
         SyncLock m_objLock
             Dim dtSaved As DataTable = OpenDB().GetTable(Table.TableName)
-            If dtSaved Is Nothing Then Exit Sub
+            ' A table that keeps its records in no data table (Feed, Mortality) takes none back; its collect saves them for its sheet.
+            If dtSaved Is Nothing OrElse Table.TableDB Is Nothing Then Exit Sub
             For Each drSaved As DataRow In dtSaved.Rows
                 Dim drRecord As DataRow = Table.TableDB.NewRow
                 For Each dcColumn As DataColumn In Table.TableDB.Columns

@@ -70,4 +70,32 @@ Public Class PlatinumHistoryByUseTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A second "Collect history" replaces the Feed and Mortality sheets too (it logged DuplicateNameException).
+    ''' </summary>
+    <Fact>
+    Public Sub ASecondCollectReplacesTheFeedAndMortalitySheets()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(204)
+            objMain.lstHouses.SelectedIndex = 0
+            For intCollect As Integer = 1 To 2
+                objMain.lblMessage.Text = ""
+                objMain.btnCollect.PerformClick()
+                Dim dtEnd As Date = Now.AddSeconds(60)
+                Do Until objMain.lblMessage.Text.StartsWith(Language("COMMON_Collect_Saved")) OrElse Now > dtEnd
+                    System.Windows.Forms.Application.DoEvents()
+                    Threading.Thread.Sleep(50)
+                Loop
+            Next
+            Assert.DoesNotContain(File.ReadAllLines(Path.Combine(DalnoMex.modConsts.LogsFolder, "DalnoMex.Log")), Function(l) l.StartsWith("[ERROR") AndAlso (l.Contains("UpdateExcelDataset") OrElse l.Contains("btnCollect_Click")))
+            Dim strFile As String = Path.Combine(mySite.current_node.Value.HistoryFolder, "EXCEL_Files", "House204.xlsx")
+            Assert.Equal(3, New SpreadsheetLight.SLDocument(strFile, "Mortality").GetWorksheetStatistics.NumberOfRows)
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
 End Class
