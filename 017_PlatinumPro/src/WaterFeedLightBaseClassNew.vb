@@ -47,6 +47,10 @@ Public Class WaterFeedLightBaseClassNew
 
     Protected m_intTotalConectedDevices As Int16
 
+    Public Sub New()
+        ' The grid shows the headers PrepareGridForDisplay gives its day, time and device columns.
+        _ShowColumnsHeader = True
+    End Sub
 
     ''' <summary>
     ''' The negative values are the fixed day and time columns. AddColumn also takes them as

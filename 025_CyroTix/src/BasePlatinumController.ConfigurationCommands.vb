@@ -62,7 +62,6 @@ Namespace Global.PlatinumPro
         End Sub
 
         Protected Overrides Sub CopyDataForReceive()
-            Dim intAbsChannel As Integer = 1
             m_objCards = New CardsConfigData
             For Each byteArrayRecord As Byte() In Records()
                 Dim objCard As New CardAttribute
@@ -73,8 +72,7 @@ Namespace Global.PlatinumPro
                 objCard.CardSubType = CType(byteArrayRecord(4), RelayCardType)
                 objCard.CardError = byteArrayRecord(5)
                 objCard.CardEnumNum = CByte(m_objCards.CardsMap.Where(Function(x) x.CardKind = objCard.CardKind).Count)
-                objCard.CardFirstAbsChannel = intAbsChannel
-                intAbsChannel += objCard.CardTotalChannels
+                objCard.CardFirstAbsChannel = 1 + m_objCards.CardsMap.Where(Function(x) x.CardKind = objCard.CardKind).Sum(Function(x) CInt(x.CardTotalChannels))
                 m_objCards.Add(objCard)
             Next
         End Sub

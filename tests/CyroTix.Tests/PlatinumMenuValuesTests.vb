@@ -29,7 +29,7 @@ Public Class PlatinumMenuValuesTests
             For Each arrItem As String() In {({"DEVICE", "Extra Systems", "0", "Start Time|06:00|00:00"}), ({"DEVICE", "Variable Speed Fan Levels", "29", "30"}),
                                              ({"MANAGEMENT", "Alarm Setting", "1", "Tilt Off|2.5"}), ({"SCALE", "Scale Layout", "2", "3|Feed Bin 1"}),
                                              ({"SCALE", "Scale Test", "1", "A2D|1234|2345"}), ({"INSTALLATION", "Setup", "1", "Temperature Unit|Celsius"}),
-                                             ({"INSTALLATION", "Analog Sensors", "0", "9|Temperature|1"})}
+                                             ({"INSTALLATION", "Analog Sensors", "0", "1|Temperature|1"})}
                 Dim intLogged As Integer = LoggedSince(0).Length
                 PlatinumMenuTablesTests.OpenMenu(objMain, arrItem(0), arrItem(1))
                 Assert.StartsWith(arrItem(3), Row(objMain, CInt(arrItem(2))))
