@@ -32,7 +32,7 @@ Public Class PlatinumHistoryAndServiceTests
                 {"HISTORY|Feed Conversion", "1|0.060|12|0.90"}, {"HISTORY|Heaters", "1"}, {"HISTORY|Radiant Heaters", "1"},
                 {"HISTORY|Table Of Events", "1|Power on|1|14\12\2026 8:30:0"}, {"HISTORY|Scale History", "1|0.060|0.015|85|120|0.060|0.015|85|120|"},
                 {"HISTORY|Power Consumption", "1|10|5|2|1|18|0"}, {"HISTORY|CO2", "0|800|1000|1200"},
-                {"TEST|Analog Sensors", "1|None|512|24"}, {"TEST|Digital Sensors", "1|0|1|0|0|0|0|0"}}
+                {"TEST|Analog Sensors", "1|Temperature 1|512|23.5"}, {"TEST|Digital Sensors", "1|0|1|0|0|0|0|0"}}
             For Each objItem In dicFirstRows
                 PlatinumMenuTablesTests.OpenMenu(objMain, objItem.Key.Split("|"c)(0), objItem.Key.Split("|"c)(1))
                 Assert.StartsWith(objItem.Value, Row(objMain, 0))
