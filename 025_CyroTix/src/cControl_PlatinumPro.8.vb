@@ -341,8 +341,7 @@ Partial Public Class cControl_PlatinumPro
             ' Offline, a setup that was not kept leaves the view with no columns: none is on show, as for other tables.
             If Not ReadHistoryTable(_TableRelatedObjectList(0)) AndAlso IsOffline Then
                 _TableObj = Nothing
-                modGlobals.TableObj = Nothing
-                g_frmMainForm.DisplayUserMessage(modGlobals.Language("COMMON_Offline_No_Table"), m_intControllerNumber, True, False, True)
+                ShowNoOfflineTable()
                 Exit Sub
             End If
             m_objTablesConfigurator.TableName = _TableObj.TableName

@@ -282,11 +282,28 @@ Public Class cController
         If ReadRequestedTable() Then
             modGlobals.TableObj.CopyData(DataDirection.DeviceToView)
         ElseIf IsOffline Then
-            ' A table the house's offline template does not hold has no values: none is on show.
-            modGlobals.TableObj = Nothing
-            If modGlobals.g_frmMainForm IsNot Nothing Then modGlobals.g_frmMainForm.DisplayUserMessage(modGlobals.Language("COMMON_Offline_No_Table"), m_intControllerNumber, True, False, True)
+            ShowNoOfflineTable()
         End If
     End Sub
+
+    ''' <summary>
+    ''' A table the house's offline template does not hold has no values: none is on show, and the
+    ''' message line says so.
+    ''' </summary>
+    Protected Sub ShowNoOfflineTable()
+        modGlobals.TableObj = Nothing
+        If modGlobals.g_frmMainForm IsNot Nothing Then modGlobals.g_frmMainForm.DisplayUserMessage(modGlobals.Language("COMMON_Offline_No_Table"), m_intControllerNumber, True, False, True)
+    End Sub
+
+    ''' <summary>
+    ''' The house's history database, opened once.
+    ''' </summary>
+    Public ReadOnly Property HistoryDBManager As clsHistoryDBManager
+        Get
+            If m_objHistoryDBManager Is Nothing Then m_objHistoryDBManager = New clsHistoryDBManager(HistoryFolder, modGlobals.config_set.global_set.Item(modGlobals.config_set.comm_set.conn_type), ControllerInfo)
+            Return m_objHistoryDBManager
+        End Get
+    End Property
 
     ''' <summary>
     ''' Reads the table on show; True when it read.
@@ -344,10 +361,7 @@ Public Class cController
             If IsOffline Then
                 If Not m_objTablesConfigurator.OfflineManager.ReadData(byteArrayTable, CByte(m_intControllerNumber), CByte(Table.TableCmd), CUShort(Table.TableSize), Table.Table_Version, CStr(Table.ScaleMode)) Then
                     ' Not kept: as a table the template does not hold, the setup on show shows none.
-                    If modGlobals.TableObj Is Table Then
-                        modGlobals.TableObj = Nothing
-                        If modGlobals.g_frmMainForm IsNot Nothing Then modGlobals.g_frmMainForm.DisplayUserMessage(modGlobals.Language("COMMON_Offline_No_Table"), m_intControllerNumber, True, False, True)
-                    End If
+                    If modGlobals.TableObj Is Table Then ShowNoOfflineTable()
                     Return False
                 End If
             ElseIf Not m_objCommincationMessageAssembly.ReadMessage(byteArrayTable, CByte(m_intControllerNumber), CUShort(objHistory.TableCmd), CUShort(objHistory.TableSize), CUShort(0), CByte(objHistory.Table_Version), 2) Then
@@ -358,8 +372,7 @@ Public Class cController
             KeepTableForOffline(objHistory)
             Return True
         End If
-        If m_objHistoryDBManager Is Nothing Then m_objHistoryDBManager = New clsHistoryDBManager(HistoryFolder, modGlobals.config_set.global_set.Item(modGlobals.config_set.comm_set.conn_type), ControllerInfo)
-        m_objHistoryDBManager.LoadHistoryDB(objHistory)
+        HistoryDBManager.LoadHistoryDB(objHistory)
         objHistory.SaveHistoryTableDatabaseFunction = AddressOf m_objHistoryDBManager.SaveHistoryDB
         Dim objIndex As SolnoLio.cTable = Nothing
         SetReferenceToHistoryDBPropertyCommand(objIndex, objHistory.TableName)

@@ -74,7 +74,7 @@ Public Class clsCollectExcelFilesManager
                     objTable.ConvertDataFromStructureToDataTable(objGrid)
                     ' Saved in the house's history database as the other tables are, which lists its sheet among those a collect replaces.
                     dtRecords.TableName = strTableName
-                    Call New clsHistoryDBManager(Controller.HistoryFolder, modGlobals.config_set.global_set.Item(modGlobals.config_set.comm_set.conn_type), Controller.ControllerInfo).SaveHistoryDB(dtRecords)
+                    Controller.HistoryDBManager.SaveHistoryDB(dtRecords)
                 Else
                     dtRecords = CType(objTable.TableDB, DataTable).Copy
                 End If
