@@ -63,16 +63,7 @@ Public Class PlatinumHotKeysTests
     Public Sub AHotKeyTheHouseCantShowGivesItsMessageAndLeavesTheTableOnShow()
         Dim objMain As New frmMain
         Dim listMessages As New List(Of String)
-        ' The message is a modal box: keep its text and close it as soon as it shows.
-        Dim objTimer As New Timer With {.Interval = 200}
-        AddHandler objTimer.Tick, Sub()
-                                      For Each objForm As Form In Application.OpenForms.Cast(Of Form).ToList
-                                          If objForm.GetType.Name.Contains("MessageBox") Then
-                                              listMessages.Add(CStr(objForm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(objForm)))
-                                              objForm.Close()
-                                          End If
-                                      Next
-                                  End Sub
+        Dim objTimer As System.Windows.Forms.Timer = PlatinumMenuTablesTests.CatchMessages(listMessages)
         Try
             objMain.Show()
             Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(48, 0, COMMANDS, TEMPERATURE_AND_HUMIDITY))

@@ -89,16 +89,7 @@ Public Class PlatinumMenuFaultsTests
     Public Sub TheVentAndCurtainLevelsAndTheCurtainSetupSayTheHouseHasNoVentMode()
         Dim objMain As New frmMain
         Dim listMessages As New List(Of String)
-        ' The message is a modal box: keep its text and close it as soon as it shows.
-        Dim objTimer As New System.Windows.Forms.Timer With {.Interval = 200}
-        AddHandler objTimer.Tick, Sub()
-                                      For Each objForm As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
-                                          If objForm.GetType.Name.Contains("MessageBox") Then
-                                              listMessages.Add(CStr(objForm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(objForm)))
-                                              objForm.Close()
-                                          End If
-                                      Next
-                                  End Sub
+        Dim objTimer As System.Windows.Forms.Timer = PlatinumMenuTablesTests.CatchMessages(listMessages)
         Try
             objMain.Show()
             PlatinumMenuTablesTests.ScanHouseFile(133)

@@ -130,15 +130,7 @@ Public Class PlatinumMenuSweepTests
             "TEST|Switches And Relays"} ' opens the relays' own window, not the grid
         Dim listMessages As New List(Of String)
         Dim objMain As New frmMain
-        Dim objTimer As New System.Windows.Forms.Timer With {.Interval = 200}
-        AddHandler objTimer.Tick, Sub()
-                                      For Each objForm As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
-                                          If objForm.GetType.Name.Contains("MessageBox") Then
-                                              listMessages.Add(CStr(objForm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(objForm)))
-                                              objForm.Close()
-                                          End If
-                                      Next
-                                  End Sub
+        Dim objTimer As System.Windows.Forms.Timer = PlatinumMenuTablesTests.CatchMessages(listMessages)
         Try
             objMain.Show()
             PlatinumMenuTablesTests.ScanHouseFile(91)

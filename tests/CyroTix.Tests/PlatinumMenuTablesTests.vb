@@ -40,6 +40,22 @@ Public Class PlatinumMenuTablesTests
         Main.mnuController.Items.Cast(Of System.Windows.Forms.ToolStripMenuItem).Single(Function(m) m.Text = MenuName).DropDownItems.Cast(Of System.Windows.Forms.ToolStripMenuItem).Single(Function(m) m.Text = TableName).PerformClick()
     End Sub
 
+    ''' <summary>
+    ''' A timer that keeps the text of each message box (a modal box) in Messages and closes it as soon as it shows.
+    ''' </summary>
+    Friend Shared Function CatchMessages(ByVal Messages As List(Of String)) As System.Windows.Forms.Timer
+        Dim objTimer As New System.Windows.Forms.Timer With {.Interval = 200}
+        AddHandler objTimer.Tick, Sub()
+                                      For Each objForm As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
+                                          If objForm.GetType.Name.Contains("MessageBox") Then
+                                              Messages.Add(CStr(objForm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(objForm)))
+                                              objForm.Close()
+                                          End If
+                                      Next
+                                  End Sub
+        Return objTimer
+    End Function
+
     Private Shared Function Row(ByVal Main As frmMain, ByVal Index As Integer) As String
         Return String.Join("|", Main.dgvTable.Rows(Index).Cells.Cast(Of System.Windows.Forms.DataGridViewCell).Select(Function(c) Convert.ToString(c.Value)))
     End Function
