@@ -6,6 +6,14 @@ Imports Communication
 ''' through the program's own forms and modules.
 ''' </summary>
 Public Class CyroTixStartTests
+    Implements IDisposable
+
+    ''' <summary>
+    ''' A test's last guard that has not fired yet leaves the dialogs of the tests after it open.
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_intDrives += 1
+    End Sub
 
     ''' <summary>
     ''' Starts the program's globals over folders of their own, as on a first start.

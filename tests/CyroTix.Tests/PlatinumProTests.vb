@@ -41,6 +41,9 @@ Public Class PlatinumProTests
             Next
         Next
         DalnoMex.modConsts.SkinFolder = strSkinFolder
+        ' The thousands of tables' icons and image lists are finalized now, not while the next test draws.
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
         Assert.True(listFailures.Count = 0, String.Join(vbLf, listFailures.Select(Function(x) x.Substring(x.IndexOf("/"c, x.IndexOf("/"c) + 1) + 1)).Distinct.Take(40)))
     End Sub
 
