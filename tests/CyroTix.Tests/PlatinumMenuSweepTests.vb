@@ -152,6 +152,10 @@ Public Class PlatinumMenuSweepTests
             Assert.Empty(PlatinumHistoryAndServiceTests.LoggedFaults(91).Skip(intFaults))
         Finally
             objTimer.Dispose()
+            ' The relays' window draws with the main window's relay pictures, which go with it.
+            For Each frmRelays As frmRelaysLayout In System.Windows.Forms.Application.OpenForms.OfType(Of frmRelaysLayout).ToList
+                frmRelays.Close()
+            Next
             modScan.Disconnect()
             objMain.Close()
         End Try
