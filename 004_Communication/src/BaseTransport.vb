@@ -86,9 +86,10 @@ Public MustInherit Class BaseTransport
     Public MustOverride Function DoneReceiveMessage(ByVal MessageSize As Integer) As Boolean Implements ITransport.DoneReceiveMessage
 
     ''' <summary>
-    ''' Untyped Queue, so items are Objects and must be cast when dequeued.
+    ''' Untyped Queue, so items are Objects and must be cast when dequeued. It is filled on the
+    ''' port's or poll timer's thread and emptied on the reader's, so each call is synchronized.
     ''' </summary>
-    Protected m_objFifo As New Queue
+    Protected m_objFifo As Queue = Queue.Synchronized(New Queue)
     Protected m_intWaitTimeForEstablishConnection As Integer = 90000
 
 #Region " Abstract Methods "

@@ -337,12 +337,10 @@ Public Class Internet
             ' at least NumberOfBytesToRead elements and the queue at least that many bytes, so
             ' check BytesToRead first.
             Dim intCntr As Integer
-            SyncLock m_objFifo
-                For intCntr = 0 To NumberOfBytesToRead - 1
+            For intCntr = 0 To NumberOfBytesToRead - 1
 
-                    Data(intCntr) = CByte(m_objFifo.Dequeue())
-                Next
-            End SyncLock
+                Data(intCntr) = CByte(m_objFifo.Dequeue())
+            Next
 
             Return True
 
@@ -448,12 +446,9 @@ Public Class Internet
                 ' that many bytes are queued.
                 m_intInternalBufferNextPosition = m_objStreem.Read(m_byteArrayInputBuffer, 0, m_intTCPClientReceiveBufferSize)
 
-                ' The queue is filled on the timer's thread and emptied on the caller's.
-                SyncLock m_objFifo
-                    For intCntr As Integer = 0 To m_intInternalBufferNextPosition - 1
-                        m_objFifo.Enqueue(m_byteArrayInputBuffer(intCntr))
-                    Next
-                End SyncLock
+                For intCntr As Integer = 0 To m_intInternalBufferNextPosition - 1
+                    m_objFifo.Enqueue(m_byteArrayInputBuffer(intCntr))
+                Next
             End If
         Catch ex As Exception
             Log("[Internet],[m_timer_Elapsed],[" & ex.ToString & "]", True)
