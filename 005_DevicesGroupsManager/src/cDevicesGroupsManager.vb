@@ -254,6 +254,12 @@ Public Class cDevicesGroupsManager
         m_objWorkingList = m_arrayObjDeviceGroupLists(IOType)
 
     End Sub
+    ''' <summary>
+    ''' A bank (FirstBank, SecondBank) is no list: the group is looked up in its own list.
+    ''' </summary>
+    Private Sub SetWorkingList(GroupName As String, IOType As TypeOfIO)
+        SetWorkingList(If(IOType = TypeOfIO.FirstBank, GroupTypeOfIO(GroupName), IOType))
+    End Sub
     Private Sub SetWorkingList(CardKind As CARD_KIND)
         Dim m_enumTypeOfIO As TypeOfIO = GetTypeOfIOFromCardKind(CardKind)
         m_objWorkingList = m_arrayObjDeviceGroupLists(m_enumTypeOfIO)
@@ -734,7 +740,7 @@ Public Class cDevicesGroupsManager
     Public Function AtLeastOneDeviceInGroupIsConnected(DeviceGroupName As String, Optional TypeOfIO As TypeOfIO = DalnoMex.TypeOfIO.Output) As Boolean
         Try
 
-            SetWorkingList(If(TypeOfIO = DalnoMex.TypeOfIO.FirstBank, GroupTypeOfIO(DeviceGroupName), TypeOfIO))
+            SetWorkingList(DeviceGroupName, TypeOfIO)
             If Not m_objWorkingList.ContainsGroup(DeviceGroupName) Then Return False
             Return m_objWorkingList(DeviceGroupName).TotalConnectedDevices > 0
         Catch ex As Exception
@@ -760,7 +766,7 @@ Public Class cDevicesGroupsManager
     ''' Returns 0 when the group isn't in the list.
     ''' </summary>
     Public Function MaxDevicesInGroup(GroupName As String, TypeOfIO As TypeOfIO) As Int16
-        SetWorkingList(If(TypeOfIO = DalnoMex.TypeOfIO.FirstBank, GroupTypeOfIO(GroupName), TypeOfIO))
+        SetWorkingList(GroupName, TypeOfIO)
         If Not m_objWorkingList.ContainsGroup(GroupName) Then Return 0
         Return m_objWorkingList(GroupName).GroupMaxDevices
     End Function
@@ -786,7 +792,7 @@ Public Class cDevicesGroupsManager
 
     Public Function NumberOfDevicesConnectedInGroup(GroupName As String, TypeOfIO As TypeOfIO) As Short
         Try
-            SetWorkingList(If(TypeOfIO = DalnoMex.TypeOfIO.FirstBank, GroupTypeOfIO(GroupName), TypeOfIO))
+            SetWorkingList(GroupName, TypeOfIO)
             Return m_objWorkingList(GroupName).TotalConnectedDevices
         Catch ex As Exception
             Return 0
