@@ -135,6 +135,12 @@ Partial Public Class cControl_PlatinumPro
         ' The previous form is closed before a new one replaces the reference.
         CloseRelayTestForm()
         m_frmRelaysTestLayout = New frmRelaysLayout
+        ' Closing the window ends the relay test LoadRelayTest starts: its timer, status and status line.
+        AddHandler m_frmRelaysTestLayout.FormClosed, Sub()
+                                                          ApplicationTimersClassObj.relaysTableTimer.Stop()
+                                                          _RelayTestStatus = RelayTestStaus.Idle
+                                                          g_frmMainForm.DisplayUserMessage("", m_intControllerNumber, True, False, True)
+                                                      End Sub
 
         m_frmRelaysTestLayout.AddPanel(m_intControllerNumber, m_ObjRelayTestLayoutManager.RelaysContainerPanel)
 

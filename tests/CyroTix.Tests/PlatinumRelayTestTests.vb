@@ -44,4 +44,24 @@ Public Class PlatinumRelayTestTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ClosingTheRelayTestWindowEndsTheRelayTest()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(38, 0, "121/8 " & RELAYS_1_3))
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "TEST", "Switches And Relays")
+            Assert.True(ApplicationTimersClassObj.relaysTableTimer.Enabled)
+            System.Windows.Forms.Application.OpenForms.OfType(Of frmRelaysLayout).Single.Close()
+            ' The relays are read no more, and the status line no longer says data is sent.
+            Assert.False(ApplicationTimersClassObj.relaysTableTimer.Enabled)
+            Assert.Equal("", objMain.lblMessage.Text)
+        Finally
+            ApplicationTimersClassObj.relaysTableTimer.Stop()
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
 End Class
