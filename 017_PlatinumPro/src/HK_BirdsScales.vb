@@ -25,7 +25,7 @@ Public Class HK_BirdsScales : Inherits cPlatinumProTable
     End Structure
     Private m_structHK As HK_Scales_Struct
 
-    Private m_objDownGridProperties As GridProperties
+    Private m_objDownGridProperties As New GridProperties
 
     ''' <summary>
     ''' Holds 2 or 4, set in InitializeTable. It sizes the arrays, the copy loops and the
@@ -57,6 +57,10 @@ Public Class HK_BirdsScales : Inherits cPlatinumProTable
     ''' </summary>
     Public Overrides Sub InitializeTable(TablePreferncesSet As Object, Optional RelatedObjects As List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
+        m_intTableCommandID = 81 ' a choice, as no file gives its command (README)
+        m_objDtForDownGrid = New DataTable
+        m_objDtForDownGrid.Columns.Add()
+        m_objDtForDownGrid.Rows.Add()
         'check if this platinum version has total bird scales
         Select Case m_enumPlatinumType
             ' These controller types always have two scales, whatever the table version.
@@ -359,8 +363,8 @@ Public Class HK_BirdsScales : Inherits cPlatinumProTable
     End Sub
 
     ''' <summary>
-    ''' This reads m_objDownGridProperties, which only the DownGridProperties getter creates. The
-    ''' refresh only goes ahead once that instance has a data table attached.
+    ''' This reads m_objDownGridProperties, which the DownGridProperties getter builds anew. The
+    ''' refresh only goes ahead once that instance has a data table attached (by the getter).
     ''' </summary>
     Private Sub UpdateDownGrid(Optional ByVal UpdateGrid As Boolean = True)
         If Not IsNothing(m_objDownGridProperties.Data) Then

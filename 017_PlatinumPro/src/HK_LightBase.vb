@@ -16,7 +16,7 @@ Public Class HK_LightBase
     Protected strFeed As String
     Protected strNoFeed As String
     Protected m_strListLightMultiLang As List(Of String)
-    Private m_objDownGridProperties As GridProperties
+    Private m_objDownGridProperties As New GridProperties
     Private TOTAL_LIGHT_COMM As Byte
 
 
@@ -38,6 +38,8 @@ Public Class HK_LightBase
 
     Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
+        m_intTableCommandID = 130 ' a choice, as no file gives its command (README)
+        m_objDtForDownGrid = New DataTable
 
         Dim i As Short
 
@@ -88,7 +90,8 @@ Public Class HK_LightBase
 
         ' Row labels use the same device group as SetRowsAndColsNum, "Light" up to version 3 and
         ' "LightDimmer" above. Their count drives the display loops, so both must agree. Each call
-        ' appends, so a second initialisation would duplicate the labels.
+        ' builds them anew.
+        m_strListLightMultiLang = New List(Of String)
         Select Case Me.Table_Version
             Case 0 To 3
                 For i = 1 To m_objDevicesGroupsManager.MaxDevicesInGroup("Light", TypeOfIO.IO)

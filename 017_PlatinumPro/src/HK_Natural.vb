@@ -63,9 +63,9 @@ Public Class HK_Natural
     Private m_IsNatural As Byte
     Private m_NaturalAsTunnel As Byte
 
-    Private m_objDownGridProperties As GridProperties
+    Private m_objDownGridProperties As New GridProperties
 
-    Protected m_listObjCurtainSet As List(Of HK_Natural_Curtains)
+    Protected m_listObjCurtainSet As New List(Of HK_Natural_Curtains)
 
     ''' <summary>
     ''' Counts are read from the table on every get, so they follow rows and columns added later.
@@ -84,8 +84,10 @@ Public Class HK_Natural
     Dim Refresh_Grid As Boolean
     Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
+        m_intTableCommandID = 127 ' a choice, as no file gives its command (README)
 
         Refresh_Grid = True
+        m_objDtForDownGrid = New DataTable
 
         m_intRecordSize = Utilities.sizeof(m_structHK.Natural_Conditions) + Utilities.sizeof(m_structHK.Natural_Sensors)
         Dim curtains_total As Byte = 0

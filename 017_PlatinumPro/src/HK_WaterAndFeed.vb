@@ -40,6 +40,7 @@ Public Class HK_WaterAndFeed
 
     Public Overrides Sub InitializeTable(TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
+        m_intTableCommandID = 129 ' a choice, as no file gives its command (README)
 
         m_listStrStatusDisplay.Add(Language("PP_On_Off0"))
         m_listStrStatusDisplay.Add(Language("PP_On_Off1"))
@@ -301,7 +302,7 @@ Public Class HK_WaterAndFeed
         End Select
     End Sub
 
-    Protected m_strListWaterMultiLang, m_strListFeedMultiLang, m_strListAugerMultiLang As List(Of String)
+    Protected m_strListWaterMultiLang, m_strListFeedMultiLang, m_strListAugerMultiLang As New List(Of String)
     Protected MAX_FEEDER_FOR_READING_DATA As Byte
     Protected MAX_WATER_FOR_READING_DATA As Byte
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)

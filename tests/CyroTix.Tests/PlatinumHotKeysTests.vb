@@ -40,6 +40,25 @@ Public Class PlatinumHotKeysTests
     End Sub
 
     <Fact>
+    Public Sub TheBirdScalesAndLightHotKeysShowTheControllersValues()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(57)
+            objMain.lstHouses.SelectedIndex = 0
+            ' Bird scales (command 81), female: average 1.950, reference 2.000, last 1.980, 120 weighed; Light (130): on, 50 %, 45 %.
+            ClickHotKey(objMain, MachineStatus.Controller_Hot_Key.Bird_Scale_key)
+            Assert.Equal("Bird scales", objMain.lblTable.Text)
+            Assert.Equal({"1.950", "2.000", "1.980", "120"}, objMain.dgvTable.Rows(0).Cells.Cast(Of DataGridViewCell).Skip(1).Select(Function(c) CStr(c.Value)))
+            ClickHotKey(objMain, MachineStatus.Controller_Hot_Key.Light_Key)
+            Assert.Equal({"LIGHT 1", "On", "50%", "45%"}, objMain.dgvTable.Rows(0).Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.Value)))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TheHotKeysOpenTheirTablesWithTheControllersValues()
         Dim objMain As New frmMain
         Try
