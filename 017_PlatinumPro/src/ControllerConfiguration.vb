@@ -80,7 +80,8 @@ Namespace Global.ControllerConfiguration
 
         ''' <summary>
         ''' True when the signature of this kind differs from the one saved last; with no kind,
-        ''' when any of them does. A kind the controller never reported has not changed.
+        ''' when any of them does. A kind the controller never reported has not changed; a kind whose
+        ''' configuration is not held here (they are kept in memory only, so after a restart) has.
         ''' </summary>
         Public Function SignatureHasChanged(Optional ByVal Type As Object = Nothing) As Boolean
             If Type Is Nothing Then
@@ -88,6 +89,8 @@ Namespace Global.ControllerConfiguration
             End If
             Dim enumType As SignatureType = CType(Type, SignatureType)
             If Not m_dicCurrentSignatures.ContainsKey(enumType) Then Return False
+            ' The system, program and IO map signatures stand for the hardware, program and IO map configurations, numbered alike.
+            If Not m_dicConfigurations.ContainsKey(CType(CInt(enumType), ConfigurationType)) Then Return True
             If Not m_dicSavedSignatures.ContainsKey(enumType) Then Return True
             Return m_dicSavedSignatures(enumType) <> m_dicCurrentSignatures(enumType)
         End Function

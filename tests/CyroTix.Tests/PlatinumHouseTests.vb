@@ -93,6 +93,32 @@ Public Class PlatinumHouseTests
     End Sub
 
     <Fact>
+    Public Sub ALaterStartOfTheHouseReadsItsDeviceGroupsAndDeviceMapAnew()
+        Dim objMain As New frmMain
+        Dim listMessages As New List(Of String)
+        Dim objTimer As System.Windows.Forms.Timer = PlatinumMenuTablesTests.CatchMessages(listMessages)
+        m_strRoot = Path.Combine(Path.GetTempPath(), "PlatinumHouse" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
+        Try
+            objMain.Show()
+            ' Started first with no device groups (as PlatinumHouse15.txt), then on the same settings with the house file's.
+            Assert.Equal(1, ScanPlatinumHouse(227, 0))
+            modScan.Disconnect()
+            PlatinumMenuTablesTests.ScanHouseFile(227)
+            objMain.lstHouses.SelectedIndex = 0
+            objTimer.Start()
+            PlatinumMenuTablesTests.OpenMenu(objMain, "DEVICE", "Light")
+            objTimer.Stop()
+            Assert.Empty(listMessages)
+            Assert.Equal("Light 1", objMain.dgvTable.Columns(2).HeaderText)
+        Finally
+            m_strRoot = Nothing
+            objTimer.Dispose()
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TheHousePasswordIsAskedAndOnlyTheControllersOneOpensIt()
         Dim objMain As New frmMain
         Try

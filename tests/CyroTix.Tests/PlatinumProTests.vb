@@ -113,7 +113,11 @@ Public Class PlatinumProTests
             Dim objFirst = Configurator(strFolder, "P1")
             Assert.True(objFirst.SignatureHasChanged(DalnoMex.SignatureType.Program))
             objFirst.SaveSignature(DalnoMex.SignatureType.Program)
-            Assert.False(Configurator(strFolder, "P1").SignatureHasChanged(DalnoMex.SignatureType.Program))
+            ' Started again, the configurator takes the saved signature as unchanged once it holds the configuration.
+            Dim objSecond = Configurator(strFolder, "P1")
+            Assert.True(objSecond.SignatureHasChanged(DalnoMex.SignatureType.Program))
+            objSecond.UpdateConfiguration(DalnoMex.ConfigurationType.Program, New DalnoMex.cProgramConfigData(CType(20, DalnoMex.Memory_Version)))
+            Assert.False(objSecond.SignatureHasChanged(DalnoMex.SignatureType.Program))
             Assert.True(Configurator(strFolder, "P2").SignatureHasChanged(DalnoMex.SignatureType.Program))
             Assert.True(Configurator(strFolder, "P1").SignatureHasChanged(DalnoMex.SignatureType.IoMap))
         Finally
