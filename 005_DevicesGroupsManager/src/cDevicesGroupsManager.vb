@@ -54,9 +54,7 @@ Public Class cDevicesGroupsManager
             ' ControllerID + "\", for example Farm_A\House_3\ for farm A and controller 3.
             m_strConfigPath = New System.IO.DirectoryInfo(SettingFolder + "Farm_" + FarmName + "\" + "House_" & HouseInfo.ControllerID & "\")
             'Check if file is exist in config folder
-            ' One named after no signature (EMPTY: the controller gave none) may hold another
-            ' controller's groups, so they are read anew from the template.
-            If Signature <> "EMPTY" AndAlso File.Exists(SettingFolder + "Farm_" + FarmName + "\" + "House_" & HouseInfo.ControllerID & "\" & ConfigFileName.Replace("Groups.db", "Groups_" + Signature + ".db")) Then
+            If File.Exists(SettingFolder + "Farm_" + FarmName + "\" + "House_" & HouseInfo.ControllerID & "\" & ConfigFileName.Replace("Groups.db", "Groups_" + Signature + ".db")) Then
                 m_boolNewGroupDefinition = False ' Set new definition to false becasue the new version of groups is found
                 m_strConfigFile = New FileInfo(m_strConfigPath.FullName + ConfigFileName.Replace("Groups.db", "Groups_" + Signature + ".db"))
 

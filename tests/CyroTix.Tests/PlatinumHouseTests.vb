@@ -93,15 +93,15 @@ Public Class PlatinumHouseTests
     End Sub
 
     <Fact>
-    Public Sub ALaterStartOfTheHouseReadsItsDeviceGroupsAndDeviceMapAnew()
+    Public Sub ALaterStartOfTheHouseReadsItsDeviceMapAnew()
         Dim objMain As New frmMain
         Dim listMessages As New List(Of String)
         Dim objTimer As System.Windows.Forms.Timer = PlatinumMenuTablesTests.CatchMessages(listMessages)
         m_strRoot = Path.Combine(Path.GetTempPath(), "PlatinumHouse" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
         Try
             objMain.Show()
-            ' Started first with no device groups (as PlatinumHouse15.txt), then on the same settings with the house file's.
-            Assert.Equal(1, ScanPlatinumHouse(227, 0))
+            ' The house file started twice on one settings folder: the second start finds its signatures saved.
+            PlatinumMenuTablesTests.ScanHouseFile(227)
             modScan.Disconnect()
             PlatinumMenuTablesTests.ScanHouseFile(227)
             objMain.lstHouses.SelectedIndex = 0
