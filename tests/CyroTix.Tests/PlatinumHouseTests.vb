@@ -93,6 +93,32 @@ Public Class PlatinumHouseTests
     End Sub
 
     <Fact>
+    Public Sub ALaterStartOfTheHouseReadsItsDeviceMapAnew()
+        Dim objMain As New frmMain
+        Dim listMessages As New List(Of String)
+        Dim objTimer As System.Windows.Forms.Timer = PlatinumMenuTablesTests.CatchMessages(listMessages)
+        m_strRoot = Path.Combine(Path.GetTempPath(), "PlatinumHouse" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
+        Try
+            objMain.Show()
+            ' The house file started twice on one settings folder: the second start finds its signatures saved.
+            PlatinumMenuTablesTests.ScanHouseFile(227)
+            modScan.Disconnect()
+            PlatinumMenuTablesTests.ScanHouseFile(227)
+            objMain.lstHouses.SelectedIndex = 0
+            objTimer.Start()
+            PlatinumMenuTablesTests.OpenMenu(objMain, "DEVICE", "Light")
+            objTimer.Stop()
+            Assert.Empty(listMessages)
+            Assert.Equal("Light 1", objMain.dgvTable.Columns(2).HeaderText)
+        Finally
+            m_strRoot = Nothing
+            objTimer.Dispose()
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TheHousePasswordIsAskedAndOnlyTheControllersOneOpensIt()
         Dim objMain As New frmMain
         Try
