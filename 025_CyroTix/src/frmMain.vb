@@ -12,6 +12,15 @@ Public Class frmMain
     Public Sub New()
         InitializeComponent()
         g_frmMainForm = Me
+        ' The table grid's events the tables register for (RaiseGridEvent), each with its cell.
+        AddHandler dgvTable.CellClick, Sub(s, e) RaiseGridEvent(DataGridViewEvents.CellClick, e.RowIndex, e.ColumnIndex)
+        AddHandler dgvTable.CellEnter, Sub(s, e) RaiseGridEvent(DataGridViewEvents.CellEnter, e.RowIndex, e.ColumnIndex)
+        AddHandler dgvTable.CellContentClick, Sub(s, e) RaiseGridEvent(DataGridViewEvents.CellContentClick, e.RowIndex, e.ColumnIndex)
+        AddHandler dgvTable.CellValueChanged, Sub(s, e) RaiseGridEvent(DataGridViewEvents.CellValueChanged, e.RowIndex, e.ColumnIndex)
+        AddHandler dgvTable.CellMouseClick, Sub(s, e) RaiseGridEvent(DataGridViewEvents.CellMouseClick, e.RowIndex, e.ColumnIndex)
+        AddHandler dgvTable.CellValidating, Sub(s, e) RaiseGridEvent(DataGridViewEvents.CellValidating, e.RowIndex, e.ColumnIndex)
+        AddHandler dgvTable.SelectionChanged, Sub() RaiseGridEvent(DataGridViewEvents.SelectionChanged, dgvTable.CurrentCellAddress.Y, dgvTable.CurrentCellAddress.X)
+        AddHandler dgvTable.CurrentCellDirtyStateChanged, Sub() RaiseGridEvent(DataGridViewEvents.CurrentCellDirtyStateChanged, dgvTable.CurrentCellAddress.Y, dgvTable.CurrentCellAddress.X)
     End Sub
 
     Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -122,12 +131,14 @@ Public Class frmMain
     ''' </summary>
     Private Sub ShowControllerMenu(ByVal Controller As cController)
         mnuController.Items.Clear()
+        m_listGridEvents = New List(Of TableGridEventsHandlerDefinition)
         ' The grid scrolls back to its first cell before its columns go: Mono's grid keeps the first column it
         ' shows when they go, and would paint the columns before it in an empty grid.
         If dgvTable.RowCount > 0 AndAlso dgvTable.ColumnCount > 0 Then dgvTable.CurrentCell = dgvTable(0, 0)
         dgvTable.DataSource = Nothing
         lblTable.Text = ""
         btnSet.Enabled = False
+        btnGraph.Enabled = False
         Dim objMenus As SolnoLio.clsControllerMenu = Controller.ControllerMenus
         If objMenus Is Nothing Then Exit Sub
         Dim intLanguage As Integer = config_set.global_set.languageIndex
@@ -155,6 +166,10 @@ Public Class frmMain
         Dim listGridEvents As New List(Of TableGridEventsHandlerDefinition)
         mySite.current_node.Value.SetReferenceToRequestedControllerTable(MenuName, TableKey, TableName, listGridEvents)
         ShowTable(TableName)
+        ' The grid's events go to the table once it is on show (see RaiseGridEvent); the relay status a
+        ' devices table gives for its chosen row (its lower grid's one cell) goes to the message line.
+        m_listGridEvents = listGridEvents
+        If TableObj IsNot Nothing Then TableObj.UpdateLowerGridMethod = New Action(Of GridProperties)(Sub(objGrid) DisplayUserMessage(CStr(objGrid.Data.Rows(0)(0)), 0, True, False, True))
         mySite.current_node.Value.KeepTableForOffline(TableObj)
     End Sub
 
@@ -190,11 +205,17 @@ Public Class frmMain
 
     Private m_objTableGrid As datagridTable
     Private m_objTableDisplay As datagridDisplay
+    ''' <summary>
+    ''' The grid events the table on show registered for (its RegisterForGridEvents); a table shown
+    ''' after it, or another house, drops them.
+    ''' </summary>
+    Private m_listGridEvents As New List(Of TableGridEventsHandlerDefinition)
 
     ''' <summary>
     ''' Shows TableObj in the table grid, as the table lays itself out.
     ''' </summary>
     Private Sub ShowTable(ByVal TableName As String)
+        m_listGridEvents = New List(Of TableGridEventsHandlerDefinition)
         dgvTable.DataSource = Nothing
         ' Columns a table added to the grid itself (the levels' fan columns) go with it.
         dgvTable.Columns.Clear()
@@ -225,6 +246,40 @@ Public Class frmMain
         ' A table that shows fewer columns than it holds (lookup keys, row numbers) keeps the rest hidden.
         For Each objColumn As DataGridViewColumn In dgvTable.Columns
             objColumn.Visible = TableObj.ColumnsToDisplay <= 0 OrElse objColumn.Index < TableObj.ColumnsToDisplay
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' An edited cell is checked by the table on show when its edit ends: the table puts back its last
+    ''' good value (help_array) or keeps the number within its limits, in the grid's data.
+    ''' </summary>
+    Private Sub dgvTable_CellEndEdit(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles dgvTable.CellEndEdit
+        If TableObj Is Nothing Then Exit Sub
+        TableObj.ValueValidation(e.RowIndex, e.ColumnIndex, m_objTableGrid)
+        RaiseGridEvent(DataGridViewEvents.CellEndEdit, e.RowIndex, e.ColumnIndex)
+    End Sub
+
+    ''' <summary>
+    ''' Calls the handler of each definition the table on show registered for GridEvent with the grid's
+    ''' data and the cell. One that asks the window to act (PerformActionInUpperLevel) with ActionData
+    ''' (a fan's new mode picture, its level's capacity) has each ActionData item put into the cell of
+    ''' ActionRows/ActionColumns; of a picture cell, its picture (Mono's grid inserts a cell set in a
+    ''' row's place rather than replace the one there). The other actions the tables ask are no one's
+    ''' here: Validation is the end of an edit's check (dgvTable_CellEndEdit), UpdateLowerGrid names a
+    ''' lower grid the window doesn't have.
+    ''' </summary>
+    Private Sub RaiseGridEvent(ByVal GridEvent As DataGridViewEvents, ByVal Row As Integer, ByVal Column As Integer)
+        If Row < 0 OrElse Column < 0 Then Exit Sub
+        For Each objEvent As TableGridEventsHandlerDefinition In m_listGridEvents.Where(Function(d) d.GridEvent = GridEvent).ToList
+            Dim boolPutData As Boolean = objEvent.PerformActionInUpperLevel AndAlso objEvent.ActionData IsNot Nothing
+            ' The lists hand back what this event's handler gives (they hold placeholders before).
+            If boolPutData Then objEvent.ActionRows.Clear() : objEvent.ActionColumns.Clear() : objEvent.ActionData.Clear()
+            If objEvent.EventHandler IsNot Nothing Then objEvent.EventHandler(New GridProperties With {.Data = m_objTableGrid.GetDataTable, .EditedCellRow = Row, .EditedCellColumn = Column})
+            If Not boolPutData Then Continue For
+            For i As Integer = 0 To objEvent.ActionData.Count - 1
+                Dim objData As Object = objEvent.ActionData(i)
+                dgvTable(objEvent.ActionColumns(i), objEvent.ActionRows(i)).Value = If(TypeOf objData Is DataGridViewCell, CType(objData, DataGridViewCell).Value, objData)
+            Next
         Next
     End Sub
 

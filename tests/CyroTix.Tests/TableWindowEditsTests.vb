@@ -1,0 +1,67 @@
+''' <summary>
+''' The table window joins the tables' own cell checks and grid events: an edited cell is checked by its
+''' table when its edit ends, a click on a fan cell of the levels steps its mode, and Graph waits for a
+''' table of the house chosen.
+''' </summary>
+Public Class TableWindowEditsTests
+
+    <Fact>
+    Public Sub LettersTypedIntoACO2TreatmentCellArePutBackWhenItsEditEnds()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(201)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "CONTROL", "CO2 Treatment")
+            ' Day 1's Stop Value, 2500.
+            objMain.dgvTable.CurrentCell = objMain.dgvTable(2, 0)
+            objMain.dgvTable.BeginEdit(False)
+            objMain.dgvTable.EditingControl.Text = "abc"
+            objMain.dgvTable.EndEdit()
+            Assert.Equal("2500", CStr(objMain.dgvTable(2, 0).Value))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AClickOnAFanCellOfTheLevelsStepsItsModeAndSetSendsIt()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(202)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "DEVICE", "Levels Of Ventilation")
+            Dim objPicture As Object = objMain.dgvTable(4, 0).Value
+            ' Level 1's Exhaust Fan1 (Continues) is clicked, as the grid raises it.
+            GetType(Windows.Forms.DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(objMain.dgvTable, {New Windows.Forms.DataGridViewCellEventArgs(4, 0)})
+            Assert.NotSame(objPicture, objMain.dgvTable(4, 0).Value)
+            objMain.btnSet.PerformClick()
+            PlatinumMenuTablesTests.OpenMenu(objMain, "DEVICE", "Levels Of Ventilation")
+            ' Level 1 (0.5, 60, 240), its fan now in Cycle (2).
+            Assert.Contains("0000003F3C00F000" & "0500000202", CStr(modGlobals.TableObj.ConvertTableBufferToHexString))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub GraphIsDisabledAfterAnotherHouseIsChosen()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            RSC2HouseTests.ScanBreeder(204)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "HISTORY", "History")
+            Assert.True(objMain.btnGraph.Enabled)
+            objMain.lstHouses.SelectedIndex = 1
+            Assert.False(objMain.btnGraph.Enabled)
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+End Class
