@@ -49,9 +49,11 @@ Public Class FlockBroiler
     Public Overrides Sub ValueValidation(row_num As Integer, col_num As Integer, ByRef dg_table As datagridTable)
         Dim CurValue As Object = dg_table(row_num, col_num)
         Try
-            ' Only the growth day cell is range-checked; a bad value gets back the last accepted one.
+            ' Only the growth day cell is checked; an empty, non-numeric or out-of-range value gets back the last accepted one.
             If col_num = 1 And row_num = 0 Then
-                If Utilities.CheckMinMaxValue(CurValue, 0, 999) Then
+                If Not IsNumeric(CurValue) Then
+                    dg_table(row_num, col_num) = help_array(row_num, col_num)
+                ElseIf Utilities.CheckMinMaxValue(CurValue, 0, 999) Then
                     help_array(row_num, col_num) = CurValue
                 Else
                     Utilities.ShowMinMaxMsg(Language("PP_Message5"), 0, 999)

@@ -173,8 +173,9 @@ Public Class Time
         End Try
     End Sub
 
+    ''' <summary>Row 0 is the time of day (hh:mm); the date and the day of week come from their own controls.</summary>
     Public Overrides Sub ValueValidation(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
-
+        If row_num = 0 AndAlso col_num = 1 Then Ralsator.CheckTimeCell(dg_table, help_array, row_num, col_num)
     End Sub
 
     Private Function FromNumToDay(ByRef Day_Renamed As Byte) As String

@@ -5,6 +5,16 @@
 ''' </summary>
 Public Class TableWindowEditsTests
 
+    ''' <summary>
+    ''' Types Text into the table grid's cell and ends the edit, as a user does.
+    ''' </summary>
+    Private Shared Sub EditCell(ByVal Main As frmMain, ByVal Column As Integer, ByVal Row As Integer, ByVal Text As String)
+        Main.dgvTable.CurrentCell = Main.dgvTable(Column, Row)
+        Main.dgvTable.BeginEdit(False)
+        Main.dgvTable.EditingControl.Text = Text
+        Main.dgvTable.EndEdit()
+    End Sub
+
     <Fact>
     Public Sub LettersTypedIntoACO2TreatmentCellArePutBackWhenItsEditEnds()
         Dim objMain As New frmMain
@@ -14,11 +24,13 @@ Public Class TableWindowEditsTests
             objMain.lstHouses.SelectedIndex = 0
             PlatinumMenuTablesTests.OpenMenu(objMain, "CONTROL", "CO2 Treatment")
             ' Day 1's Stop Value, 2500.
-            objMain.dgvTable.CurrentCell = objMain.dgvTable(2, 0)
-            objMain.dgvTable.BeginEdit(False)
-            objMain.dgvTable.EditingControl.Text = "abc"
-            objMain.dgvTable.EndEdit()
+            EditCell(objMain, 2, 0, "abc")
             Assert.Equal("2500", CStr(objMain.dgvTable(2, 0).Value))
+            ' Time And Date takes no time past 23:59.
+            PlatinumMenuTablesTests.OpenMenu(objMain, "MANAGEMENT", "Time And Date")
+            Dim strTime As String = CStr(objMain.dgvTable(1, 0).Value)
+            EditCell(objMain, 1, 0, "25:99")
+            Assert.Equal(strTime, CStr(objMain.dgvTable(1, 0).Value))
         Finally
             modScan.Disconnect()
             objMain.Close()
@@ -48,17 +60,28 @@ Public Class TableWindowEditsTests
     End Sub
 
     <Fact>
-    Public Sub GraphIsDisabledAfterAnotherHouseIsChosen()
+    Public Sub AnRSC2FlockPutsLettersBackAndGraphIsDisabledAfterAnotherHouseIsChosen()
         Dim objMain As New frmMain
+        Dim listMessages As New List(Of String)
+        Dim objTimer As System.Windows.Forms.Timer = PlatinumMenuTablesTests.CatchMessages(listMessages)
         Try
             objMain.Show()
             RSC2HouseTests.ScanBreeder(204)
             objMain.lstHouses.SelectedIndex = 0
+            ' The broiler's Flock puts letters in its growth day back.
+            PlatinumMenuTablesTests.OpenMenu(objMain, "CONTROL", "Flock")
+            Dim strDay As String = CStr(objMain.dgvTable(1, 0).Value)
+            objTimer.Start()
+            EditCell(objMain, 1, 0, "abc")
+            objTimer.Stop()
+            Assert.Empty(listMessages)
+            Assert.Equal(strDay, CStr(objMain.dgvTable(1, 0).Value))
             PlatinumMenuTablesTests.OpenMenu(objMain, "HISTORY", "History")
             Assert.True(objMain.btnGraph.Enabled)
             objMain.lstHouses.SelectedIndex = 1
             Assert.False(objMain.btnGraph.Enabled)
         Finally
+            objTimer.Dispose()
             modScan.Disconnect()
             objMain.Close()
         End Try
