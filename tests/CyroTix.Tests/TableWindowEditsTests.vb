@@ -1,0 +1,90 @@
+''' <summary>
+''' The table window joins the tables' own cell checks and grid events: an edited cell is checked by its
+''' table when its edit ends, a click on a fan cell of the levels steps its mode, and Graph waits for a
+''' table of the house chosen.
+''' </summary>
+Public Class TableWindowEditsTests
+
+    ''' <summary>
+    ''' Types Text into the table grid's cell and ends the edit, as a user does.
+    ''' </summary>
+    Private Shared Sub EditCell(ByVal Main As frmMain, ByVal Column As Integer, ByVal Row As Integer, ByVal Text As String)
+        Main.dgvTable.CurrentCell = Main.dgvTable(Column, Row)
+        Main.dgvTable.BeginEdit(False)
+        Main.dgvTable.EditingControl.Text = Text
+        Main.dgvTable.EndEdit()
+    End Sub
+
+    <Fact>
+    Public Sub LettersTypedIntoACO2TreatmentCellArePutBackWhenItsEditEnds()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(201)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "CONTROL", "CO2 Treatment")
+            ' Day 1's Stop Value, 2500.
+            EditCell(objMain, 2, 0, "abc")
+            Assert.Equal("2500", CStr(objMain.dgvTable(2, 0).Value))
+            ' Time And Date takes no time past 23:59.
+            PlatinumMenuTablesTests.OpenMenu(objMain, "MANAGEMENT", "Time And Date")
+            Dim strTime As String = CStr(objMain.dgvTable(1, 0).Value)
+            EditCell(objMain, 1, 0, "25:99")
+            Assert.Equal(strTime, CStr(objMain.dgvTable(1, 0).Value))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AClickOnAFanCellOfTheLevelsStepsItsModeAndSetSendsIt()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(202)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "DEVICE", "Levels Of Ventilation")
+            Dim objPicture As Object = objMain.dgvTable(4, 0).Value
+            ' Level 1's Exhaust Fan1 (Continues) is clicked, as the grid raises it.
+            GetType(Windows.Forms.DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(objMain.dgvTable, {New Windows.Forms.DataGridViewCellEventArgs(4, 0)})
+            Assert.NotSame(objPicture, objMain.dgvTable(4, 0).Value)
+            objMain.btnSet.PerformClick()
+            PlatinumMenuTablesTests.OpenMenu(objMain, "DEVICE", "Levels Of Ventilation")
+            ' Level 1 (0.5, 60, 240), its fan now in Cycle (2).
+            Assert.Contains("0000003F3C00F000" & "0500000202", CStr(modGlobals.TableObj.ConvertTableBufferToHexString))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AnRSC2FlockPutsLettersBackAndGraphIsDisabledAfterAnotherHouseIsChosen()
+        Dim objMain As New frmMain
+        Dim listMessages As New List(Of String)
+        Dim objTimer As System.Windows.Forms.Timer = PlatinumMenuTablesTests.CatchMessages(listMessages)
+        Try
+            objMain.Show()
+            RSC2HouseTests.ScanBreeder(204)
+            objMain.lstHouses.SelectedIndex = 0
+            ' The broiler's Flock puts letters in its growth day back.
+            PlatinumMenuTablesTests.OpenMenu(objMain, "CONTROL", "Flock")
+            Dim strDay As String = CStr(objMain.dgvTable(1, 0).Value)
+            objTimer.Start()
+            EditCell(objMain, 1, 0, "abc")
+            objTimer.Stop()
+            Assert.Empty(listMessages)
+            Assert.Equal(strDay, CStr(objMain.dgvTable(1, 0).Value))
+            PlatinumMenuTablesTests.OpenMenu(objMain, "HISTORY", "History")
+            Assert.True(objMain.btnGraph.Enabled)
+            objMain.lstHouses.SelectedIndex = 1
+            Assert.False(objMain.btnGraph.Enabled)
+        Finally
+            objTimer.Dispose()
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+End Class
