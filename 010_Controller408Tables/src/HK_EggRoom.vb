@@ -114,7 +114,7 @@ Public Class HK_EggRoom
             m_objDtForDownGrid.Rows.Add(newRow)
         Next
 
-        m_objDtForDownGrid.Rows(0)(0) = Language("")
+        m_objDtForDownGrid.Rows(0)(0) = ""
         m_objDtForDownGrid.Rows(0)(1) = Language("PP_ONN")
         m_objDtForDownGrid.Rows(0)(2) = Language("PP_OFF")
         m_objDtForDownGrid.Rows(0)(3) = Language("PP_Status")

@@ -29,7 +29,8 @@ Public Class HK_WaterMeter
 
         m_intRecordSize = struct_size
 
-        ' Labels are numbered from 1, so list index i-1 names meter i.
+        ' Labels are numbered from 1, so list index i-1 names meter i; a second initialization (the hot key's) starts them over.
+        m_strListWaterMeter.Clear()
         For i As Short = 1 To m_objDevicesGroupsManager.MaxDevicesInGroup("WaterMeter", TypeOfIO.WriteRead)
             m_strListWaterMeter.Add(Language("History_Water") & " " & i)
         Next

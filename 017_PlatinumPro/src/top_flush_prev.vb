@@ -34,7 +34,7 @@ Public Class HK_CurtainsBase
         Dim loopx As Integer
 
         str_length = 1
-        incoming_outgoing_index = 0
+        incoming_outgoing_index = 1
 
         ' The three arrays go through one running index in this order, so the loop order is the
         ' record's field order (15 targets, 15 positions, 15 steps) for both directions.

@@ -83,4 +83,31 @@ Public Class PlatinumHotKeysTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TheCurtainsFeedAndWaterMeterHotKeysShowTheControllersValues()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(171)
+            objMain.lstHouses.SelectedIndex = 0
+            Dim intFaults As Integer = PlatinumHistoryAndServiceTests.LoggedFaults(171).Length
+            ' Curtains (command 86, 90 bytes): tunnel 1 at step 3, the attic at 10 %.
+            ClickHotKey(objMain, MachineStatus.Controller_Hot_Key.Curtains_Key)
+            Assert.Equal({"Tunnel 1", "3", "10"}, {CStr(objMain.dgvTable.Rows(4).Cells(0).Value), CStr(objMain.dgvTable.Rows(4).Cells(3).Value), CStr(objMain.dgvTable.Rows(11).Cells(2).Value)})
+            ClickHotKey(objMain, MachineStatus.Controller_Hot_Key.Feed_Bin_key)
+            Assert.Equal({"Feeding", "1250"}, {CStr(objMain.dgvTable.Rows(0).Cells(1).Value), CStr(objMain.dgvTable.Rows(0).Cells(2).Value)})
+            ClickHotKey(objMain, MachineStatus.Controller_Hot_Key.Egg_Room)
+            ' Water meter (command 258): meters 1 and 11 side by side, of the house's 20.
+            ClickHotKey(objMain, MachineStatus.Controller_Hot_Key.WaterMeter)
+            Assert.Equal({"1500", "700"}, {CStr(objMain.dgvTable.Rows(0).Cells(1).Value), CStr(objMain.dgvTable.Rows(0).Cells(3).Value)})
+            ' Egg counters has no layout and no command: shown empty, nothing read.
+            ClickHotKey(objMain, MachineStatus.Controller_Hot_Key.Egg_Counters)
+            Assert.Equal({"Egg counters", "0"}, {objMain.lblTable.Text, CStr(objMain.dgvTable.Rows.Count)})
+            Assert.Empty(PlatinumHistoryAndServiceTests.LoggedFaults(171).Skip(intFaults))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
 End Class
