@@ -307,8 +307,7 @@ Public Class BasePlatinumController
     ''' <summary>
     ''' A hot key of the main window's hot keys panel: its table becomes the table on show, read
     ''' from the controller as a menu table is. False when the hot key made no table (it showed its
-    ''' message instead). A table that fails to read is logged and none is on show; one with no command of
-    ''' its own (no layout: Egg counters) is not read, and shows empty.
+    ''' message instead). A table that fails to read is logged and none is on show.
     ''' </summary>
     Public Function SetReferenceToRequestedHotKey(ByVal HotKey As MachineStatus.Controller_Hot_Key) As Boolean
         Dim objHotKeyTable As cTable = Nothing
@@ -321,7 +320,7 @@ Public Class BasePlatinumController
         modGlobals.TableObj = objHotKeyTable
         Try
             PrepareToShowTable()
-            If objHotKeyTable.TableCmd <> 0 Then StartReadTableProcess()
+            StartReadTableProcess()
         Catch ex As Exception
             Utilities.WriteErrorToFile("BasePlatinumController", "SetReferenceToRequestedHotKey", m_intControllerNumber, 0, ex.ToString)
             modGlobals.TableObj = Nothing

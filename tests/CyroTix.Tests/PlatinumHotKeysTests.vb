@@ -119,9 +119,9 @@ Public Class PlatinumHotKeysTests
             ' Water meter (command 258): meters 1 and 11 side by side, of the house's 20.
             ClickHotKey(objMain, MachineStatus.Controller_Hot_Key.WaterMeter)
             Assert.Equal({"1500", "700"}, {CStr(objMain.dgvTable.Rows(0).Cells(1).Value), CStr(objMain.dgvTable.Rows(0).Cells(3).Value)})
-            ' Egg counters has no layout and no command: shown empty, nothing read.
+            ' Egg counters (command 166): a count per egg counter of the house's 4.
             ClickHotKey(objMain, MachineStatus.Controller_Hot_Key.Egg_Counters)
-            Assert.Equal({"Egg counters", "0"}, {objMain.lblTable.Text, CStr(objMain.dgvTable.Rows.Count)})
+            Assert.Equal({"Egg counters", "Egg Counter 1", "12500", "11980", "9875", "0"}, {objMain.lblTable.Text, CStr(objMain.dgvTable.Rows(0).Cells(0).Value)}.Concat(objMain.dgvTable.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(1).Value))))
             Assert.Empty(PlatinumHistoryAndServiceTests.LoggedFaults(171).Skip(intFaults))
         Finally
             modScan.Disconnect()
