@@ -145,10 +145,10 @@ Namespace Global.ControllerConfiguration
         End Function
 
         ''' <summary>
-        ''' The card of this kind that holds the channel (0-based within the kind), or Nothing.
+        ''' The card of this kind that holds the channel (1-based within the kind), or Nothing.
         ''' </summary>
         Private Function CardByChannel(ByVal Kind As CARD_KIND, ByVal Channel As Integer, ByRef ChannelInCard As Integer) As CardAttribute?
-            ChannelInCard = Channel
+            ChannelInCard = Channel - 1
             For Each objCard As CardAttribute In CardsOf(Kind)
                 If ChannelInCard < objCard.CardTotalChannels Then Return objCard
                 ChannelInCard -= objCard.CardTotalChannels

@@ -128,17 +128,18 @@ Public Class PlatinumProTests
     <Fact>
     Public Sub ConfiguratorCountsCardsAndChannelsOfTheHardware()
         Dim objHardware As New DalnoMex.CardsConfigData
-        objHardware.Add(New DalnoMex.CardAttribute With {.CardKind = DalnoMex.CARD_KIND.RELAY_CARD, .CardSlotNumber = 2, .CardTotalChannels = 8, .CardFirstAbsChannel = 0, .CardSubType = DalnoMex.RelayCardType.NO})
-        objHardware.Add(New DalnoMex.CardAttribute With {.CardKind = DalnoMex.CARD_KIND.RELAY_CARD, .CardSlotNumber = 5, .CardTotalChannels = 4, .CardFirstAbsChannel = 8, .CardSubType = DalnoMex.RelayCardType.WINCH})
+        objHardware.Add(New DalnoMex.CardAttribute With {.CardKind = DalnoMex.CARD_KIND.RELAY_CARD, .CardSlotNumber = 2, .CardTotalChannels = 8, .CardFirstAbsChannel = 1, .CardSubType = DalnoMex.RelayCardType.NO})
+        objHardware.Add(New DalnoMex.CardAttribute With {.CardKind = DalnoMex.CARD_KIND.RELAY_CARD, .CardSlotNumber = 5, .CardTotalChannels = 4, .CardFirstAbsChannel = 9, .CardSubType = DalnoMex.RelayCardType.WINCH})
         Dim objManager = Configurator(Path.GetTempPath, "P")
         Assert.False(objManager.CardExist(DalnoMex.CARD_KIND.RELAY_CARD))
         objManager.UpdateConfiguration(DalnoMex.ConfigurationType.Hardware, objHardware)
         Assert.Equal(2, objManager.TotalCards(DalnoMex.CARD_KIND.RELAY_CARD))
         Assert.Equal(12, objManager.TotalRelays)
         Assert.Equal(5, objManager.CardSlotNumber(DalnoMex.CARD_KIND.RELAY_CARD, 9))
-        Assert.Equal(2, objManager.ActualChannelNumber(DalnoMex.CARD_KIND.RELAY_CARD, 9))
+        ' A kind's channels count from 1 (as the cards command 230 is read): relay 9 is the second card's first.
+        Assert.Equal(1, objManager.ActualChannelNumber(DalnoMex.CARD_KIND.RELAY_CARD, 9))
         Assert.Equal(DalnoMex.RelayCardType.WINCH, objManager.RelayCardTypeBySlotNumber(5))
-        Assert.Equal(11, objManager.LastExistChannelNumber(DalnoMex.CARD_KIND.RELAY_CARD))
+        Assert.Equal(12, objManager.LastExistChannelNumber(DalnoMex.CARD_KIND.RELAY_CARD))
     End Sub
 
 End Class

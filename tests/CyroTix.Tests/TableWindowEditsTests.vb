@@ -87,4 +87,21 @@ Public Class TableWindowEditsTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TheRelayLayoutShowsTheChosenRelaysCardAndNumberInTheMessageLine()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(206)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "INSTALLATION", "Relay Layout")
+            ' Relay 1's row, its Function cell; the relay card counts its relays from 1.
+            objMain.dgvTable.CurrentCell = objMain.dgvTable(1, 0)
+            Assert.EndsWith("Card:1 Relay:1", objMain.lblMessage.Text)
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
 End Class
