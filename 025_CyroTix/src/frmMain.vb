@@ -256,6 +256,8 @@ Public Class frmMain
     Private Sub dgvTable_CellEndEdit(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles dgvTable.CellEndEdit
         If TableObj Is Nothing Then Exit Sub
         TableObj.ValueValidation(e.RowIndex, e.ColumnIndex, m_objTableGrid)
+        ' A message the check gave (its limits) let the grid paint the typed value, which the check put back.
+        dgvTable.InvalidateCell(e.ColumnIndex, e.RowIndex)
         RaiseGridEvent(DataGridViewEvents.CellEndEdit, e.RowIndex, e.ColumnIndex)
     End Sub
 

@@ -76,6 +76,15 @@ Public Class TableWindowEditsTests
             objTimer.Stop()
             Assert.Empty(listMessages)
             Assert.Equal(strDay, CStr(objMain.dgvTable(1, 0).Value))
+            ' A day past 999 gets the limits' message, and the cell is painted again with the day put back.
+            Dim strPainted As String = Nothing
+            AddHandler objMain.dgvTable.CellPainting, Sub(sender, e) If e.RowIndex = 0 AndAlso e.ColumnIndex = 1 Then strPainted = CStr(e.FormattedValue)
+            objTimer.Start()
+            EditCell(objMain, 1, 0, "1500")
+            objTimer.Stop()
+            objMain.dgvTable.Update()
+            Assert.Single(listMessages)
+            Assert.Equal(strDay, strPainted)
             PlatinumMenuTablesTests.OpenMenu(objMain, "HISTORY", "History")
             Assert.True(objMain.btnGraph.Enabled)
             objMain.lstHouses.SelectedIndex = 1
