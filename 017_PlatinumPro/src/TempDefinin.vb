@@ -56,7 +56,7 @@ Public Class TempDefinitionBase
         Dim item_index_s As Integer = 1
         Dim i As UInt32
       
-        Dim index As UInt32
+        Dim index As Integer
         Dim Temp As Byte
         For i = 1 To m_intTableTotalRows
 

@@ -67,6 +67,23 @@ Public Class PlatinumMenuValuesTests
     End Sub
 
     <Fact>
+    Public Sub TempDefinitionOfAHouseWithNoTemperatureSensorShowsItsRecords()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            ' No device groups (as PlatinumHouse15.txt): a record of Temp Definition is a device id alone.
+            Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(171, 0, "53 000000000000000000000000"))
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "INSTALLATION", "Temp Definition")
+            Assert.Equal(3, objMain.dgvTable.Rows.Count)
+            Assert.Equal(1, objMain.dgvTable.Columns.Count)
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TheAmmoniaTreatmentShowsEachDayFromItsOwnRecord()
         Dim objMain As New frmMain
         Try
