@@ -44,6 +44,8 @@ Public Class clsHistoryDBManager
             Dim dtSaved As DataTable = OpenDB().GetTable(Table.TableName)
             ' A table that keeps its records in no data table (Feed, Mortality) takes none back; its collect saves them for its sheet.
             If dtSaved Is Nothing OrElse Table.TableDB Is Nothing Then Exit Sub
+            ' Records saved with other columns (the house's device groups have changed since, as heaters gone or back) are read anew.
+            If dtSaved.Columns.Count <> Table.TableDB.Columns.Count OrElse dtSaved.Columns.Cast(Of DataColumn).Any(Function(c) Not Table.TableDB.Columns.Contains(c.ColumnName)) Then Exit Sub
             For Each drSaved As DataRow In dtSaved.Rows
                 Dim drRecord As DataRow = Table.TableDB.NewRow
                 For Each dcColumn As DataColumn In Table.TableDB.Columns

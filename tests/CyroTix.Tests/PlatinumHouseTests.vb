@@ -93,6 +93,32 @@ Public Class PlatinumHouseTests
     End Sub
 
     <Fact>
+    Public Sub TheHeatersHistoryShowsItsValuesAfterAStartWithNoHeaters()
+        Dim objMain As New frmMain
+        m_strRoot = Path.Combine(Path.GetTempPath(), "PlatinumHouse" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(229)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "HISTORY", "Heaters")
+            modScan.Disconnect()
+            ' The same house, on the same history database, with no device groups (no heaters), then the house file again.
+            Assert.Equal(1, ScanPlatinumHouse(229, 0))
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "HISTORY", "Heaters")
+            modScan.Disconnect()
+            PlatinumMenuTablesTests.ScanHouseFile(229)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "HISTORY", "Heaters")
+            Assert.Equal("1|01:00|00:30", String.Join("|", objMain.dgvTable.Rows(0).Cells.Cast(Of System.Windows.Forms.DataGridViewCell).Select(Function(c) Convert.ToString(c.Value))))
+        Finally
+            m_strRoot = Nothing
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ALaterStartOfTheHouseReadsItsDeviceMapAnew()
         Dim objMain As New frmMain
         Dim listMessages As New List(Of String)
