@@ -64,4 +64,32 @@ Public Class PlatinumRelayTestTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TheRelayTestReadsThroughTheNewLinkAfterConnectAgain()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            modGlobals.g_objRelaysTest = Nothing
+            Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(42, 0, "121/8 " & RELAYS_1_3))
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "TEST", "Switches And Relays")
+            System.Windows.Forms.Application.OpenForms.OfType(Of frmRelaysLayout).Single.Close()
+            ' The stand-in stops, which closes the link, and Connect again (as btnConnect does) makes a new link and new controllers.
+            CType(GetType(Communication.CommunicationManager).GetProperty("m_objTransporter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(modScan.CommunicationManagerObj), Communication.ITransport).Disconnect()
+            objMain.lstHouses.Items.Clear()
+            Assert.True(modScan.ConnectToFarm())
+            Assert.Equal(1, modScan.ScanHouses(42, 42))
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "TEST", "Switches And Relays")
+            CType(mySite.current_node.Value, BasePlatinumController).ReadRelayTest()
+            Dim objWindow As System.Windows.Forms.Form = System.Windows.Forms.Application.OpenForms.OfType(Of frmRelaysLayout).Single
+            Assert.Equal({1, 0, 1}, {RelayPicture(objWindow, 1), RelayPicture(objWindow, 2), RelayPicture(objWindow, 3)})
+            objWindow.Close()
+        Finally
+            ApplicationTimersClassObj.relaysTableTimer.Stop()
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
 End Class
