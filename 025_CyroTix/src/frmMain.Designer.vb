@@ -37,6 +37,8 @@ Partial Class frmMain
         Me.mnuController = New System.Windows.Forms.MenuStrip()
         Me.lblTable = New System.Windows.Forms.Label()
         Me.dgvTable = New System.Windows.Forms.DataGridView()
+        Me.lblDownGrid = New System.Windows.Forms.Label()
+        Me.dgvDownGrid = New System.Windows.Forms.DataGridView()
         Me.btnCollect = New System.Windows.Forms.Button()
         Me.btnSaveSettingFile = New System.Windows.Forms.Button()
         Me.btnLoadSettingFile = New System.Windows.Forms.Button()
@@ -45,6 +47,7 @@ Partial Class frmMain
         Me.MonthCalendar1 = New System.Windows.Forms.MonthCalendar()
         CType(Me.dgvMainScreen, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.dgvTable, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.dgvDownGrid, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
         'lblConnectionType
@@ -179,6 +182,25 @@ Partial Class frmMain
         Me.dgvTable.Size = New System.Drawing.Size(400, 280)
         Me.dgvTable.TabIndex = 11
         '
+        'lblDownGrid
+        '
+        Me.lblDownGrid.Location = New System.Drawing.Point(590, 280)
+        Me.lblDownGrid.Name = "lblDownGrid"
+        Me.lblDownGrid.Size = New System.Drawing.Size(400, 15)
+        Me.lblDownGrid.Visible = False
+        '
+        'dgvDownGrid
+        '
+        Me.dgvDownGrid.AllowUserToAddRows = False
+        Me.dgvDownGrid.AllowUserToDeleteRows = False
+        Me.dgvDownGrid.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.Fill
+        Me.dgvDownGrid.Location = New System.Drawing.Point(590, 295)
+        Me.dgvDownGrid.Name = "dgvDownGrid"
+        Me.dgvDownGrid.RowHeadersVisible = False
+        Me.dgvDownGrid.Size = New System.Drawing.Size(400, 85)
+        Me.dgvDownGrid.TabIndex = 17
+        Me.dgvDownGrid.Visible = False
+        '
         'MonthCalendar1
         '
         Me.MonthCalendar1.MaxSelectionCount = 1
@@ -261,6 +283,8 @@ Partial Class frmMain
         Me.Controls.Add(Me.mnuController)
         Me.Controls.Add(Me.lblTable)
         Me.Controls.Add(Me.dgvTable)
+        Me.Controls.Add(Me.lblDownGrid)
+        Me.Controls.Add(Me.dgvDownGrid)
         Me.Controls.Add(Me.btnCollect)
         Me.Controls.Add(Me.btnSaveSettingFile)
         Me.Controls.Add(Me.btnLoadSettingFile)
@@ -273,6 +297,7 @@ Partial Class frmMain
         Me.Text = "CyroTix"
         CType(Me.dgvMainScreen, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.dgvTable, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.dgvDownGrid, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
@@ -296,6 +321,8 @@ Partial Class frmMain
     Friend WithEvents mnuController As System.Windows.Forms.MenuStrip
     Friend WithEvents lblTable As System.Windows.Forms.Label
     Friend WithEvents dgvTable As System.Windows.Forms.DataGridView
+    Friend WithEvents lblDownGrid As System.Windows.Forms.Label
+    Friend WithEvents dgvDownGrid As System.Windows.Forms.DataGridView
     Friend WithEvents btnCollect As System.Windows.Forms.Button
     Friend WithEvents btnSaveSettingFile As System.Windows.Forms.Button
     Friend WithEvents btnLoadSettingFile As System.Windows.Forms.Button

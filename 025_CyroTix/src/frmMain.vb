@@ -21,6 +21,9 @@ Public Class frmMain
         AddHandler dgvTable.CellValidating, Sub(s, e) RaiseGridEvent(DataGridViewEvents.CellValidating, e.RowIndex, e.ColumnIndex)
         AddHandler dgvTable.SelectionChanged, Sub() RaiseGridEvent(DataGridViewEvents.SelectionChanged, dgvTable.CurrentCellAddress.Y, dgvTable.CurrentCellAddress.X)
         AddHandler dgvTable.CurrentCellDirtyStateChanged, Sub() RaiseGridEvent(DataGridViewEvents.CurrentCellDirtyStateChanged, dgvTable.CurrentCellAddress.Y, dgvTable.CurrentCellAddress.X)
+        ' The lower grid's, with its own data and cell.
+        AddHandler dgvDownGrid.SelectionChanged, Sub() RaiseGridEvent(DataGridViewEvents.DownGridSelectionChanged, dgvDownGrid.CurrentCellAddress.Y, dgvDownGrid.CurrentCellAddress.X, m_objDownGrid)
+        AddHandler dgvDownGrid.CellValueChanged, Sub(s, e) RaiseGridEvent(DataGridViewEvents.DownGridTextChanged, e.RowIndex, e.ColumnIndex, m_objDownGrid)
     End Sub
 
     Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -136,6 +139,7 @@ Public Class frmMain
         ' shows when they go, and would paint the columns before it in an empty grid.
         If dgvTable.RowCount > 0 AndAlso dgvTable.ColumnCount > 0 Then dgvTable.CurrentCell = dgvTable(0, 0)
         dgvTable.DataSource = Nothing
+        ShowDownGrid(False)
         lblTable.Text = ""
         btnSet.Enabled = False
         btnGraph.Enabled = False
@@ -166,10 +170,8 @@ Public Class frmMain
         Dim listGridEvents As New List(Of TableGridEventsHandlerDefinition)
         mySite.current_node.Value.SetReferenceToRequestedControllerTable(MenuName, TableKey, TableName, listGridEvents)
         ShowTable(TableName)
-        ' The grid's events go to the table once it is on show (see RaiseGridEvent); the relay status a
-        ' devices table gives for its chosen row (its lower grid's one cell) goes to the message line.
+        ' The grid's events go to the table once it is on show (see RaiseGridEvent).
         m_listGridEvents = listGridEvents
-        If TableObj IsNot Nothing Then TableObj.UpdateLowerGridMethod = New Action(Of GridProperties)(Sub(objGrid) DisplayUserMessage(CStr(objGrid.Data.Rows(0)(0)), 0, True, False, True))
         mySite.current_node.Value.KeepTableForOffline(TableObj)
     End Sub
 
@@ -210,6 +212,10 @@ Public Class frmMain
     ''' after it, or another house, drops them.
     ''' </summary>
     Private m_listGridEvents As New List(Of TableGridEventsHandlerDefinition)
+    ''' <summary>
+    ''' The lower grid on show, as its table described it (DownGridProperties).
+    ''' </summary>
+    Private m_objDownGrid As GridProperties
 
     ''' <summary>
     ''' Shows TableObj in the table grid, as the table lays itself out.
@@ -219,10 +225,13 @@ Public Class frmMain
         dgvTable.DataSource = Nothing
         ' Columns a table added to the grid itself (the levels' fan columns) go with it.
         dgvTable.Columns.Clear()
+        ShowDownGrid(False)
         btnSet.Enabled = TableObj IsNot Nothing AndAlso Not TypeOf TableObj Is SolnoLio.cHistoryTable
         btnGraph.Enabled = TableObj IsNot Nothing AndAlso TableObj.EnableDisableGraph
         lblTable.Text = If(TableObj Is Nothing, "", TableName)
         If TableObj Is Nothing Then Exit Sub
+        ' The lower grid the table fills again (a relay's status, feed totals) is read anew from the table.
+        TableObj.UpdateLowerGridMethod = New Action(Of GridProperties)(Sub(objGrid) ShowDownGrid(True))
         Dim dtTable As New DataTable
         m_objTableGrid = New datagridTable
         m_objTableGrid.Initialize(dtTable)
@@ -247,6 +256,36 @@ Public Class frmMain
         For Each objColumn As DataGridViewColumn In dgvTable.Columns
             objColumn.Visible = TableObj.ColumnsToDisplay <= 0 OrElse objColumn.Index < TableObj.ColumnsToDisplay
         Next
+        ShowDownGrid(True)
+    End Sub
+
+    ''' <summary>
+    ''' Shows the lower grid of the table on show while the table has one (ShowDownGrid), as its
+    ''' DownGridProperties describe it, under a table grid that makes room for it; Show False, or a table
+    ''' without one, hides it. One alignment given serves the columns after it too.
+    ''' </summary>
+    Private Sub ShowDownGrid(ByVal Show As Boolean)
+        Show = Show AndAlso TableObj IsNot Nothing AndAlso TableObj.ShowDownGrid
+        dgvTable.Height = If(Show, 175, 280)
+        lblDownGrid.Visible = Show
+        dgvDownGrid.Visible = Show
+        If Not Show Then dgvDownGrid.DataSource = Nothing : Exit Sub
+        m_objDownGrid = TableObj.DownGridProperties
+        dgvDownGrid.DataSource = m_objDownGrid.Data
+        dgvDownGrid.ReadOnly = m_objDownGrid.IsReadOnly
+        dgvDownGrid.ColumnHeadersVisible = m_objDownGrid.ShowColumnsHeaders
+        lblDownGrid.Text = If(m_objDownGrid.ShowCaption AndAlso m_objDownGrid.Data IsNot Nothing, m_objDownGrid.Data.TableName, "")
+        For Each objColumn As DataGridViewColumn In dgvDownGrid.Columns
+            If m_objDownGrid.ColumnsAlignment IsNot Nothing Then objColumn.DefaultCellStyle.Alignment = m_objDownGrid.ColumnsAlignment(Math.Min(objColumn.Index, m_objDownGrid.ColumnsAlignment.Count - 1))
+        Next
+        If m_objDownGrid.GridCellsDefinition Is Nothing Then Exit Sub
+        Dim objDisplay As New datagridDisplay
+        objDisplay.Initialize(dgvDownGrid)
+        For Each objCell As GridCellDefinition In m_objDownGrid.GridCellsDefinition
+            If objCell.CellType = GridCellType.ComboBox Then objDisplay.CellPresentation(objCell.CellRow, objCell.CellColumn) = New DataGridViewComboBoxCell
+            If objCell.CellType = GridCellType.CheckBox Then objDisplay.CellPresentation(objCell.CellRow, objCell.CellColumn) = New DataGridViewCheckBoxCell
+            dgvDownGrid(objCell.CellColumn, objCell.CellRow).ReadOnly = objCell.IsReadOnly OrElse m_objDownGrid.IsReadOnly
+        Next
     End Sub
 
     ''' <summary>
@@ -263,20 +302,24 @@ Public Class frmMain
 
     ''' <summary>
     ''' Calls the handler of each definition the table on show registered for GridEvent with the grid's
-    ''' data and the cell. One that asks the window to act (PerformActionInUpperLevel) with ActionData
+    ''' data (the table grid's, or Grid, the lower grid's) and the cell. One that asks the window to act (PerformActionInUpperLevel) with ActionData
     ''' (a fan's new mode picture, its level's capacity) has each ActionData item put into the cell of
     ''' ActionRows/ActionColumns; of a picture cell, its picture (Mono's grid inserts a cell set in a
     ''' row's place rather than replace the one there). The other actions the tables ask are no one's
-    ''' here: Validation is the end of an edit's check (dgvTable_CellEndEdit), UpdateLowerGrid names a
-    ''' lower grid the window doesn't have.
+    ''' here: Validation is the end of an edit's check (dgvTable_CellEndEdit). UpdateLowerGrid shows the
+    ''' table's lower grid anew.
     ''' </summary>
-    Private Sub RaiseGridEvent(ByVal GridEvent As DataGridViewEvents, ByVal Row As Integer, ByVal Column As Integer)
+    Private Sub RaiseGridEvent(ByVal GridEvent As DataGridViewEvents, ByVal Row As Integer, ByVal Column As Integer, Optional ByVal Grid As GridProperties = Nothing)
         If Row < 0 OrElse Column < 0 Then Exit Sub
+        If Grid.Data Is Nothing Then Grid.Data = m_objTableGrid.GetDataTable
+        Grid.EditedCellRow = Row
+        Grid.EditedCellColumn = Column
         For Each objEvent As TableGridEventsHandlerDefinition In m_listGridEvents.Where(Function(d) d.GridEvent = GridEvent).ToList
             Dim boolPutData As Boolean = objEvent.PerformActionInUpperLevel AndAlso objEvent.ActionData IsNot Nothing
             ' The lists hand back what this event's handler gives (they hold placeholders before).
             If boolPutData Then objEvent.ActionRows.Clear() : objEvent.ActionColumns.Clear() : objEvent.ActionData.Clear()
-            If objEvent.EventHandler IsNot Nothing Then objEvent.EventHandler(New GridProperties With {.Data = m_objTableGrid.GetDataTable, .EditedCellRow = Row, .EditedCellColumn = Column})
+            If objEvent.EventHandler IsNot Nothing Then objEvent.EventHandler(Grid)
+            If objEvent.ActionToPerform = ActionToPerformInUpperLevel.UpdateLowerGrid Then ShowDownGrid(True)
             If Not boolPutData Then Continue For
             For i As Integer = 0 To objEvent.ActionData.Count - 1
                 Dim objData As Object = objEvent.ActionData(i)
@@ -324,6 +367,7 @@ Public Class frmMain
     Private Sub btnSet_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSet.Click
         If SetTableObj Is Nothing OrElse mySite.current_node Is Nothing Then Exit Sub
         dgvTable.EndEdit()
+        dgvDownGrid.EndEdit()
         SetTableObj.UpdateStruct(m_objTableGrid, m_objTableDisplay)
         SetTableObj.CopyData(DataDirection.ViewToTransmit)
         ' Offline there is no controller to send to.

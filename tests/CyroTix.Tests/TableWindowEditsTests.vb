@@ -97,7 +97,7 @@ Public Class TableWindowEditsTests
     End Sub
 
     <Fact>
-    Public Sub TheRelayLayoutShowsTheChosenRelaysCardAndNumberInTheMessageLine()
+    Public Sub TheRelayLayoutShowsTheChosenRelaysCardAndNumberInItsLowerGrid()
         Dim objMain As New frmMain
         Try
             objMain.Show()
@@ -106,7 +106,27 @@ Public Class TableWindowEditsTests
             PlatinumMenuTablesTests.OpenMenu(objMain, "INSTALLATION", "Relay Layout")
             ' Relay 1's row, its Function cell; the relay card counts its relays from 1.
             objMain.dgvTable.CurrentCell = objMain.dgvTable(1, 0)
-            Assert.EndsWith("Card:1 Relay:1", objMain.lblMessage.Text)
+            Assert.EndsWith("Card:1 Relay:1", CStr(objMain.dgvDownGrid(0, 0).Value))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FeedInventoryShowsItsTotalsAndActiveBinsInItsLowerGridAndLightShowsNone()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(207)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "MANAGEMENT", "Feed Inventory")
+            Dim funcRow As Func(Of Integer, String) = Function(i) String.Join("|", objMain.dgvDownGrid.Rows(i).Cells.Cast(Of Windows.Forms.DataGridViewCell).Select(Function(c) Convert.ToString(c.Value)))
+            Assert.True(objMain.dgvDownGrid.Visible)
+            Assert.Equal("|Update Feed|1000|500|0|0", funcRow(0))
+            Assert.Equal("|Active|V|V|V|V", funcRow(1))
+            PlatinumMenuTablesTests.OpenMenu(objMain, "DEVICE", "Light")
+            Assert.False(objMain.dgvDownGrid.Visible)
         Finally
             modScan.Disconnect()
             objMain.Close()
