@@ -197,6 +197,7 @@ Partial Class frmMain
         Me.dgvDownGrid.Location = New System.Drawing.Point(590, 295)
         Me.dgvDownGrid.Name = "dgvDownGrid"
         Me.dgvDownGrid.RowHeadersVisible = False
+        Me.dgvDownGrid.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
         Me.dgvDownGrid.Size = New System.Drawing.Size(400, 85)
         Me.dgvDownGrid.TabIndex = 17
         Me.dgvDownGrid.Visible = False

@@ -170,8 +170,10 @@ Public Class frmMain
         Dim listGridEvents As New List(Of TableGridEventsHandlerDefinition)
         mySite.current_node.Value.SetReferenceToRequestedControllerTable(MenuName, TableKey, TableName, listGridEvents)
         ShowTable(TableName)
-        ' The grid's events go to the table once it is on show (see RaiseGridEvent).
+        ' The grid's events go to the table once it is on show (see RaiseGridEvent), the cell chosen as it
+        ' showed first (a devices table's relay status in its lower grid).
         m_listGridEvents = listGridEvents
+        RaiseGridEvent(DataGridViewEvents.SelectionChanged, dgvTable.CurrentCellAddress.Y, dgvTable.CurrentCellAddress.X)
         mySite.current_node.Value.KeepTableForOffline(TableObj)
     End Sub
 
@@ -265,14 +267,15 @@ Public Class frmMain
     ''' without one, hides it. One alignment given serves the columns after it too.
     ''' </summary>
     Private Sub ShowDownGrid(ByVal Show As Boolean)
-        Show = Show AndAlso TableObj IsNot Nothing AndAlso TableObj.ShowDownGrid
-        dgvTable.Height = If(Show, 175, 280)
-        lblDownGrid.Visible = Show
-        dgvDownGrid.Visible = Show
-        If Not Show Then dgvDownGrid.DataSource = Nothing : Exit Sub
+        Dim boolShow As Boolean = Show AndAlso TableObj IsNot Nothing AndAlso TableObj.ShowDownGrid
+        dgvTable.Height = If(boolShow, lblDownGrid.Top, dgvDownGrid.Bottom) - dgvTable.Top
+        lblDownGrid.Visible = boolShow
+        dgvDownGrid.Visible = boolShow
+        If Not boolShow Then dgvDownGrid.DataSource = Nothing : Exit Sub
         m_objDownGrid = TableObj.DownGridProperties
         dgvDownGrid.DataSource = m_objDownGrid.Data
-        dgvDownGrid.ReadOnly = m_objDownGrid.IsReadOnly
+        ' A lower grid whose cells the table doesn't define (a status line, totals) has none to edit.
+        dgvDownGrid.ReadOnly = m_objDownGrid.IsReadOnly OrElse m_objDownGrid.GridCellsDefinition Is Nothing
         dgvDownGrid.ColumnHeadersVisible = m_objDownGrid.ShowColumnsHeaders
         lblDownGrid.Text = If(m_objDownGrid.ShowCaption AndAlso m_objDownGrid.Data IsNot Nothing, m_objDownGrid.Data.TableName, "")
         For Each objColumn As DataGridViewColumn In dgvDownGrid.Columns
@@ -302,12 +305,12 @@ Public Class frmMain
 
     ''' <summary>
     ''' Calls the handler of each definition the table on show registered for GridEvent with the grid's
-    ''' data (the table grid's, or Grid, the lower grid's) and the cell. One that asks the window to act (PerformActionInUpperLevel) with ActionData
-    ''' (a fan's new mode picture, its level's capacity) has each ActionData item put into the cell of
-    ''' ActionRows/ActionColumns; of a picture cell, its picture (Mono's grid inserts a cell set in a
-    ''' row's place rather than replace the one there). The other actions the tables ask are no one's
-    ''' here: Validation is the end of an edit's check (dgvTable_CellEndEdit). UpdateLowerGrid shows the
-    ''' table's lower grid anew.
+    ''' data (the table grid's, or Grid, the lower grid's) and the cell. One that asks the window to act
+    ''' (PerformActionInUpperLevel) with ActionData (a fan's new mode picture, its level's capacity) has
+    ''' each ActionData item put into the cell of ActionRows/ActionColumns; of a picture cell, its picture
+    ''' (Mono's grid inserts a cell set in a row's place rather than replace the one there). UpdateLowerGrid
+    ''' shows the table's lower grid anew; the other actions the tables ask are no one's here (Validation
+    ''' is the end of an edit's check, dgvTable_CellEndEdit).
     ''' </summary>
     Private Sub RaiseGridEvent(ByVal GridEvent As DataGridViewEvents, ByVal Row As Integer, ByVal Column As Integer, Optional ByVal Grid As GridProperties = Nothing)
         If Row < 0 OrElse Column < 0 Then Exit Sub
