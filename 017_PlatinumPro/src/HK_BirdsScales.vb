@@ -58,6 +58,7 @@ Public Class HK_BirdsScales : Inherits cPlatinumProTable
     Public Overrides Sub InitializeTable(TablePreferncesSet As Object, Optional RelatedObjects As List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
         m_intTableCommandID = 81 ' a choice, as no file gives its command (README)
+        m_boolShowDownGrid = True
         m_objDtForDownGrid = New DataTable
         m_objDtForDownGrid.Columns.Add()
         m_objDtForDownGrid.Rows.Add()

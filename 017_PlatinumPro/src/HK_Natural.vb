@@ -87,6 +87,7 @@ Public Class HK_Natural
         m_intTableCommandID = 127 ' a choice, as no file gives its command (README)
 
         Refresh_Grid = True
+        m_boolShowDownGrid = True
         m_objDtForDownGrid = New DataTable
 
         m_intRecordSize = Utilities.sizeof(m_structHK.Natural_Conditions) + Utilities.sizeof(m_structHK.Natural_Sensors)

@@ -129,4 +129,22 @@ Public Class PlatinumHotKeysTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TheBirdScalesAndNaturalHotKeysShowTheirLowerGrids()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(215)
+            objMain.lstHouses.SelectedIndex = 0
+            ' Bird scales (command 81): feed allowed; Natural (127): from day 1 to 40, 06:00 to 18:00.
+            ClickHotKey(objMain, MachineStatus.Controller_Hot_Key.Bird_Scale_key)
+            Assert.Equal({"True", "Active : Yes"}, {CStr(objMain.dgvDownGrid.Visible), CStr(objMain.dgvDownGrid(0, 0).Value)})
+            ClickHotKey(objMain, MachineStatus.Controller_Hot_Key.ChickenChaseHotKey)
+            Assert.Equal({"True", "1 -- 40", "06:00 -- 18:00"}, {CStr(objMain.dgvDownGrid.Visible), CStr(objMain.dgvDownGrid(1, 0).Value), CStr(objMain.dgvDownGrid(1, 1).Value)})
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
 End Class
