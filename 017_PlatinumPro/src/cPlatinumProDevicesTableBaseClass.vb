@@ -231,7 +231,7 @@ Public MustInherit Class cPlatinumProDevicesTableBaseClass
             Case 0 To 7
                 If Me.CardKind = DalnoMex.CARD_KIND.RELAY Then
                     Me.m_enumRelayCardType = m_objConfigurator.RelayCardTypeBySlotNumber(m_intCardNumber)
-                    RELAY_TYPE_STRING = Language("RelayCardTypeNames_" + m_enumRelayCardType.ToString)
+                    RELAY_TYPE_STRING = Language("RelayCardTypeNames_" + RelayCardTypeName(m_enumRelayCardType))
                 End If
 
             Case 8 To 22
@@ -239,13 +239,13 @@ Public MustInherit Class cPlatinumProDevicesTableBaseClass
                     ' From memory version 8 on, RelayCardTypeBySlotNumber gets the lookup result
                     ' plus 1. For versions 0 to 7 it gets the result unchanged.
                     Me.m_enumRelayCardType = m_objConfigurator.RelayCardTypeBySlotNumber(m_intCardNumber + 1)
-                    RELAY_TYPE_STRING = Language("RelayCardTypeNames_" + m_enumRelayCardType.ToString)
+                    RELAY_TYPE_STRING = Language("RelayCardTypeNames_" + RelayCardTypeName(m_enumRelayCardType))
                 End If
                 m_intCardNumber += 1
             Case Else
                 If Me.CardKind = DalnoMex.CARD_KIND.RELAY Then
                     Me.m_enumRelayCardType = m_objConfigurator.RelayCardTypeBySlotNumber(m_intCardNumber + 1)
-                    RELAY_TYPE_STRING = Language("RelayCardTypeNames_" + m_enumRelayCardType.ToString)
+                    RELAY_TYPE_STRING = Language("RelayCardTypeNames_" + RelayCardTypeName(m_enumRelayCardType))
                     m_intCardNumber += 1
                 ElseIf CardKind = CARD_KIND.SCALE Then
                     Dim subtype As Integer = ScaleCardSublist(Channel_Num - 1).SubType
@@ -280,6 +280,14 @@ Public MustInherit Class cPlatinumProDevicesTableBaseClass
         ' the line is only the card text.
         m_strDownGridString = String.Format("{0,-1}" + strTotalPadding + "{1,1}", RELAY_TYPE_STRING, strCardName)
     End Sub
+    ''' <summary>
+    ''' The name RelayCardType gives the card type first (NONE, NO, NC, WINCH, EMERGENCY), as the
+    ''' RelayCardTypeNames_ language keys end: its other names for the same values (OFF_ON, ResetCard ...)
+    ''' may be the one ToString gives.
+    ''' </summary>
+    Private Shared Function RelayCardTypeName(ByVal CardType As RelayCardType) As String
+        Return GetType(RelayCardType).GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static).First(Function(objField) CByte(objField.GetValue(Nothing)) = CardType).Name
+    End Function
     ''' <summary>
     ''' Load the list of installed devices to corresponding all devices temp ds 
     ''' </summary>

@@ -8,9 +8,9 @@ Public Class PlatinumMenuTablesTests
 
     ''' <summary>
     ''' Scans house Number on a stand-in holding the tables and history of the house file (its password
-    ''' left out), its commands list with the file's byte changes laid over it.
+    ''' left out), its commands list with the file's byte changes laid over it, and Tables (command and bytes) over the file's.
     ''' </summary>
-    Friend Shared Sub ScanHouseFile(ByVal Number As Integer)
+    Friend Shared Sub ScanHouseFile(ByVal Number As Integer, ParamArray Tables() As String)
         Dim strFolder As String = AppDomain.CurrentDomain.BaseDirectory
         Do Until File.Exists(Path.Combine(strFolder, "stubs", "Controller", "PlatinumHouse.txt"))
             strFolder = Path.GetDirectoryName(strFolder.TrimEnd(Path.DirectorySeparatorChar))
@@ -29,6 +29,7 @@ Public Class PlatinumMenuTablesTests
                 (CInt(strEntry(2)) And 255).ToString("X2") & (CInt(strEntry(2)) >> 8).ToString("X2") & CInt(strEntry(3)).ToString("X2") & (CInt(strEntry(4)) And 255).ToString("X2") & (CInt(strEntry(4)) >> 8).ToString("X2")
         Next
         listTables.Add("250 " & strCommands)
+        listTables.AddRange(Tables)
         Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(Number, 0, listTables.ToArray))
         Dim strHistory As String = Path.GetTempFileName()
         File.WriteAllLines(strHistory, arrLines.Where(Function(l) l.StartsWith("history 4 ")).Select(Function(l) "history " & Number & l.Substring(9)))
