@@ -267,12 +267,13 @@ Public Class frmMain
     ''' without one, hides it. One alignment given serves the columns after it too.
     ''' </summary>
     Private Sub ShowDownGrid(ByVal Show As Boolean)
-        Dim boolShow As Boolean = Show AndAlso TableObj IsNot Nothing AndAlso TableObj.ShowDownGrid
+        If Show AndAlso TableObj IsNot Nothing AndAlso TableObj.ShowDownGrid Then m_objDownGrid = TableObj.DownGridProperties Else m_objDownGrid = Nothing
+        ' A table that gives no lower grid's data (the Feed bin hot key) shows none.
+        Dim boolShow As Boolean = m_objDownGrid.Data IsNot Nothing
         dgvTable.Height = If(boolShow, lblDownGrid.Top, dgvDownGrid.Bottom) - dgvTable.Top
         lblDownGrid.Visible = boolShow
         dgvDownGrid.Visible = boolShow
         If Not boolShow Then dgvDownGrid.DataSource = Nothing : Exit Sub
-        m_objDownGrid = TableObj.DownGridProperties
         dgvDownGrid.DataSource = m_objDownGrid.Data
         ' A lower grid whose cells the table doesn't define (a status line, totals) has none to edit.
         dgvDownGrid.ReadOnly = m_objDownGrid.IsReadOnly OrElse m_objDownGrid.GridCellsDefinition Is Nothing
