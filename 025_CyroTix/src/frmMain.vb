@@ -271,7 +271,7 @@ Public Class frmMain
         ' A table that gives no lower grid's data (the Feed bin hot key) shows none.
         Dim boolShow As Boolean = m_objDownGrid.Data IsNot Nothing
         dgvTable.Height = If(boolShow, lblDownGrid.Top, dgvDownGrid.Bottom) - dgvTable.Top
-        lblDownGrid.Visible = boolShow
+        lblDownGrid.Visible = boolShow AndAlso m_objDownGrid.ShowCaption
         dgvDownGrid.Visible = boolShow
         If Not boolShow Then dgvDownGrid.DataSource = Nothing : Exit Sub
         dgvDownGrid.DataSource = m_objDownGrid.Data
