@@ -278,7 +278,7 @@ Public Class frmMain
         ' A lower grid whose cells the table doesn't define (a status line, totals) has none to edit.
         dgvDownGrid.ReadOnly = m_objDownGrid.IsReadOnly OrElse m_objDownGrid.GridCellsDefinition Is Nothing
         dgvDownGrid.ColumnHeadersVisible = m_objDownGrid.ShowColumnsHeaders
-        lblDownGrid.Text = If(m_objDownGrid.ShowCaption AndAlso m_objDownGrid.Data IsNot Nothing, m_objDownGrid.Data.TableName, "")
+        lblDownGrid.Text = If(m_objDownGrid.ShowCaption, m_objDownGrid.Data.TableName, "")
         For Each objColumn As DataGridViewColumn In dgvDownGrid.Columns
             If m_objDownGrid.ColumnsAlignment IsNot Nothing Then objColumn.DefaultCellStyle.Alignment = m_objDownGrid.ColumnsAlignment(Math.Min(objColumn.Index, m_objDownGrid.ColumnsAlignment.Count - 1))
         Next
