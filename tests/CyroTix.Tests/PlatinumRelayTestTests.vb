@@ -70,7 +70,7 @@ Public Class PlatinumRelayTestTests
         Try
             objMain.Show()
             modGlobals.g_objRelaysTest = Nothing
-            Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(42, 0, "121/8 " & RELAYS_1_3))
+            Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(49, 0, "121/8 " & RELAYS_1_3))
             objMain.lstHouses.SelectedIndex = 0
             PlatinumMenuTablesTests.OpenMenu(objMain, "TEST", "Switches And Relays")
             System.Windows.Forms.Application.OpenForms.OfType(Of frmRelaysLayout).Single.Close()
@@ -78,7 +78,7 @@ Public Class PlatinumRelayTestTests
             CType(GetType(Communication.CommunicationManager).GetProperty("m_objTransporter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(modScan.CommunicationManagerObj), Communication.ITransport).Disconnect()
             objMain.lstHouses.Items.Clear()
             Assert.True(modScan.ConnectToFarm())
-            Assert.Equal(1, modScan.ScanHouses(42, 42))
+            Assert.Equal(1, modScan.ScanHouses(49, 49))
             objMain.lstHouses.SelectedIndex = 0
             PlatinumMenuTablesTests.OpenMenu(objMain, "TEST", "Switches And Relays")
             CType(mySite.current_node.Value, BasePlatinumController).ReadRelayTest()
