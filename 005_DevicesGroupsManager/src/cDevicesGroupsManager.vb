@@ -94,10 +94,11 @@ Public Class cDevicesGroupsManager
             Dim filePaths As String() = Directory.GetFiles(m_objConfigFolder.FullName)
             ' The match text is the part before the first underscore,
             ' "ControllersDevicesGroups". It is searched in the full path that GetFiles
-            ' returns, ignoring case.
+            ' returns, ignoring case. The file of the current signature stays: the next start
+            ' (or Open offline) with this signature takes its groups from it, reading none.
             Dim FileToRemoveFromList As String = m_strFileToDelete.Substring(0, m_strFileToDelete.IndexOf("_"))
             For Each filename As String In filePaths
-                If filename.ToUpper.Contains(FileToRemoveFromList.ToUpper) Then
+                If filename.ToUpper.Contains(FileToRemoveFromList.ToUpper) AndAlso filename <> m_strConfigFile.FullName Then
                     File.Delete(filename)
                 End If
             Next

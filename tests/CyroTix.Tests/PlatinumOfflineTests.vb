@@ -41,4 +41,29 @@ Public Class PlatinumOfflineTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TheRelayLayoutReadOnALaterStartOpensOfflineWithItsDeviceGroups()
+        Dim objMain As New frmMain
+        Dim objRoot As Reflection.FieldInfo = GetType(PlatinumHouseTests).GetField("m_strRoot", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        objRoot.SetValue(Nothing, Path.Combine(Path.GetTempPath(), "PlatinumHouse" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar)
+        Try
+            objMain.Show()
+            DalnoMex.modConsts.OfflineFolder = Path.Combine(Path.GetTempPath(), "PlatinumOffline" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
+            Directory.CreateDirectory(DalnoMex.modConsts.OfflineFolder)
+            ' The second start on one settings folder takes the device groups from the groups file the first saved (no 231, 232 read).
+            PlatinumMenuTablesTests.ScanHouseFile(243)
+            modScan.Disconnect()
+            PlatinumMenuTablesTests.ScanHouseFile(243)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "INSTALLATION", "Relay Layout")
+            objMain.btnOffline.PerformClick()
+            PlatinumMenuTablesTests.OpenMenu(objMain, "INSTALLATION", "Relay Layout")
+            Assert.Equal("ExhaustFan", CStr(objMain.dgvTable.Rows(0).Cells(1).Value))
+        Finally
+            objRoot.SetValue(Nothing, Nothing)
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
 End Class
