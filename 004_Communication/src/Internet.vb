@@ -500,6 +500,14 @@ Public Class Internet
         Return x
     End Function
 
+    ''' <summary>
+    ''' Closes the link to the server, as the serial transports close their port.
+    ''' </summary>
+    Overrides Sub ClosePort()
+        m_timer.Stop()
+        DisconnectTCPClient()
+    End Sub
+
     Overrides Function DoneReceiveMessage(ByVal MessageSize As Integer) As Boolean
         Return True
     End Function

@@ -208,4 +208,22 @@ Public Class CyroTixStartTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub DisconnectClosesTheLinkToTheFarm()
+        StartProgram()
+        Dim objListener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        objListener.Start()
+        config_set.comm_set.conn_type = TransportersType.IPType
+        config_set.comm_set.IPPort = CType(objListener.LocalEndpoint, Net.IPEndPoint).Port
+        Assert.True(modScan.ConnectToFarm())
+        Using objLink As Net.Sockets.TcpClient = objListener.AcceptTcpClient()
+            modScan.Disconnect()
+            objLink.ReceiveTimeout = 5000
+            Dim buffer(1023) As Byte
+            Do While objLink.GetStream.Read(buffer, 0, buffer.Length) > 0
+            Loop
+        End Using
+        objListener.Stop()
+    End Sub
+
 End Class
