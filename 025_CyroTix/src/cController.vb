@@ -424,11 +424,18 @@ Public Class cController
     Private m_objOfflineSaving As clsOfflineManager
 
     ''' <summary>
-    ''' Keeps the buffer of a table read from the controller in the house's offline template, so
-    ''' the house opens offline with these values; a table with no command of its own has none.
+    ''' Keeps the buffer of a table read from the controller, and those of the related tables read
+    ''' with it (not theirs: a related table may name the table again), in the house's offline template, so the house opens offline with these values; a
+    ''' table with no command of its own has none, and the template reads a command of one byte.
     ''' </summary>
-    Public Sub KeepTableForOffline(ByVal Table As Object)
-        If IsOffline OrElse Table Is Nothing OrElse Table.TableCmd = 0 Then Exit Sub
+    Public Sub KeepTableForOffline(ByVal Table As Object, Optional ByVal WithRelatedTables As Boolean = True)
+        If IsOffline OrElse Table Is Nothing Then Exit Sub
+        If WithRelatedTables AndAlso Table.RelatedObjects IsNot Nothing Then
+            For Each objRelated As Object In Table.RelatedObjects
+                KeepTableForOffline(objRelated, False)
+            Next
+        End If
+        If Table.TableCmd = 0 OrElse Table.TableCmd > Byte.MaxValue Then Exit Sub
         Try
             ' A table that read nothing (a history with no record past those saved, a table that
             ' could not be set up) has no buffer to keep.

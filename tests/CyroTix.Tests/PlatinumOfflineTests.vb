@@ -42,7 +42,7 @@ Public Class PlatinumOfflineTests
     End Sub
 
     <Fact>
-    Public Sub TheRelayLayoutReadOnALaterStartOpensOfflineWithItsDeviceGroups()
+    Public Sub TablesReadOnALaterStartOpenOfflineWithTheirDeviceGroupsAndRelatedTables()
         Dim objMain As New frmMain
         Dim objRoot As Reflection.FieldInfo = GetType(PlatinumHouseTests).GetField("m_strRoot", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
         objRoot.SetValue(Nothing, Path.Combine(Path.GetTempPath(), "PlatinumHouse" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar)
@@ -56,9 +56,13 @@ Public Class PlatinumOfflineTests
             PlatinumMenuTablesTests.ScanHouseFile(243)
             objMain.lstHouses.SelectedIndex = 0
             PlatinumMenuTablesTests.OpenMenu(objMain, "INSTALLATION", "Relay Layout")
+            PlatinumMenuTablesTests.OpenMenu(objMain, "CONTROL", "System Parameters")
             objMain.btnOffline.PerformClick()
             PlatinumMenuTablesTests.OpenMenu(objMain, "INSTALLATION", "Relay Layout")
             Assert.Equal("ExhaustFan", CStr(objMain.dgvTable.Rows(0).Cells(1).Value))
+            ' Its related tables were kept with it (the active silo, the inlets of command 141).
+            PlatinumMenuTablesTests.OpenMenu(objMain, "CONTROL", "System Parameters")
+            Assert.Equal("30", PlatinumRelatedTablesTests.Value(objMain, "Inlet 2 Day"))
         Finally
             objRoot.SetValue(Nothing, Nothing)
             modScan.Disconnect()

@@ -9,7 +9,7 @@ Public Class PlatinumRelatedTablesTests
     ''' <summary>
     ''' The value shown beside the grid row named Name.
     ''' </summary>
-    Private Shared Function Value(ByVal Main As frmMain, ByVal Name As String) As String
+    Friend Shared Function Value(ByVal Main As frmMain, ByVal Name As String) As String
         Return Convert.ToString(Main.dgvTable.Rows.Cast(Of System.Windows.Forms.DataGridViewRow).First(Function(r) Convert.ToString(r.Cells(0).Value) = Name).Cells(1).FormattedValue)
     End Function
 
