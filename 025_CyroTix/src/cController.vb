@@ -425,8 +425,9 @@ Public Class cController
 
     ''' <summary>
     ''' Keeps the buffer of a table read from the controller, and those of the related tables read
-    ''' with it (not theirs: a related table may name the table again), in the house's offline template, so the house opens offline with these values; a
-    ''' table with no command of its own has none, and the template reads a command of one byte.
+    ''' with it (not theirs: a related table may name the table again), in the house's offline
+    ''' template, so the house opens offline with these values; a table with no command of its own
+    ''' has none, and the template reads a command of one byte.
     ''' </summary>
     Public Sub KeepTableForOffline(ByVal Table As Object, Optional ByVal WithRelatedTables As Boolean = True)
         If IsOffline OrElse Table Is Nothing Then Exit Sub

@@ -23,7 +23,7 @@ Public Class PlatinumHouseTests
     ''' <summary>
     ''' When set, the folder the next scans run in (a new one otherwise).
     ''' </summary>
-    Private Shared m_strRoot As String
+    Friend Shared m_strRoot As String
     ''' <summary>
     ''' The memory version the next scanned house plays.
     ''' </summary>

@@ -29,15 +29,14 @@ Public Class PlatinumMenusByUseTests
     Public Sub ASecondStartOnTheSameHouseLoadsItsSilosWithoutAnError()
         Dim objMain As New frmMain
         ' The saved house of the first scan, as after a restart of the program.
-        Dim objRoot As Reflection.FieldInfo = GetType(PlatinumHouseTests).GetField("m_strRoot", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
-        objRoot.SetValue(Nothing, Path.Combine(Path.GetTempPath(), "PlatinumHouse" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar)
+        PlatinumHouseTests.m_strRoot = Path.Combine(Path.GetTempPath(), "PlatinumHouse" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
         Try
             PlatinumMenuTablesTests.ScanHouseFile(211)
             modScan.Disconnect()
             PlatinumMenuTablesTests.ScanHouseFile(211)
             Assert.Empty(PlatinumHistoryAndServiceTests.LoggedFaults(211))
         Finally
-            objRoot.SetValue(Nothing, Nothing)
+            PlatinumHouseTests.m_strRoot = Nothing
             modScan.Disconnect()
             objMain.Dispose()
         End Try

@@ -44,8 +44,7 @@ Public Class PlatinumOfflineTests
     <Fact>
     Public Sub TablesReadOnALaterStartOpenOfflineWithTheirDeviceGroupsAndRelatedTables()
         Dim objMain As New frmMain
-        Dim objRoot As Reflection.FieldInfo = GetType(PlatinumHouseTests).GetField("m_strRoot", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
-        objRoot.SetValue(Nothing, Path.Combine(Path.GetTempPath(), "PlatinumHouse" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar)
+        PlatinumHouseTests.m_strRoot = Path.Combine(Path.GetTempPath(), "PlatinumHouse" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
         Try
             objMain.Show()
             DalnoMex.modConsts.OfflineFolder = Path.Combine(Path.GetTempPath(), "PlatinumOffline" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
@@ -64,7 +63,7 @@ Public Class PlatinumOfflineTests
             PlatinumMenuTablesTests.OpenMenu(objMain, "CONTROL", "System Parameters")
             Assert.Equal("30", PlatinumRelatedTablesTests.Value(objMain, "Inlet 2 Day"))
         Finally
-            objRoot.SetValue(Nothing, Nothing)
+            PlatinumHouseTests.m_strRoot = Nothing
             modScan.Disconnect()
             objMain.Close()
         End Try
