@@ -224,6 +224,8 @@ Public Class frmMain
     ''' </summary>
     Private Sub ShowTable(ByVal TableName As String)
         m_listGridEvents = New List(Of TableGridEventsHandlerDefinition)
+        ' Back to the first cell before the columns go, as in ShowControllerMenu; the next table opens there.
+        If dgvTable.RowCount > 0 AndAlso dgvTable.ColumnCount > 0 Then dgvTable.CurrentCell = dgvTable(0, 0)
         dgvTable.DataSource = Nothing
         ' Columns a table added to the grid itself (the levels' fan columns) go with it.
         dgvTable.Columns.Clear()

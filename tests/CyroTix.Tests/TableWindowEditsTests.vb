@@ -133,4 +133,33 @@ Public Class TableWindowEditsTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub AScrolledTableLeavesNeitherItsScrollToTheNextTableNorAnEmptyItemToPaintItsColumns()
+        Dim objMain As New frmMain
+        Dim enumFlags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        ' A click on each scroll bar's track, right and down, as a user does; the current cell stays.
+        Dim subScroll As Action = Sub()
+                                      objMain.dgvTable.Refresh()
+                                      For Each strBar As String In {"HorizontalScrollBar", "VerticalScrollBar"}
+                                          GetType(Windows.Forms.ScrollBar).GetMethod("LargeIncrement", enumFlags).Invoke(GetType(Windows.Forms.DataGridView).GetProperty(strBar, enumFlags).GetValue(objMain.dgvTable), Nothing)
+                                      Next
+                                  End Sub
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(233)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "DEVICE", "Cool Pad")
+            subScroll()
+            PlatinumMenuTablesTests.OpenMenu(objMain, "MANAGEMENT", "Feed Inventory")
+            Assert.Equal({0, 0}, {objMain.dgvTable.HorizontalScrollingOffset, objMain.dgvTable.VerticalScrollingOffset})
+            subScroll()
+            ' Timer Settings leaves the grid empty; it is painted.
+            PlatinumMenuTablesTests.OpenMenu(objMain, "CONTROL", "Timer Settings")
+            objMain.dgvTable.DrawToBitmap(New Drawing.Bitmap(objMain.dgvTable.Width, objMain.dgvTable.Height), objMain.dgvTable.ClientRectangle)
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
 End Class
