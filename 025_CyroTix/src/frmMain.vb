@@ -196,8 +196,9 @@ Public Class frmMain
 
     Public Sub OpenHotKey(ByVal HotKey As MachineStatus.Controller_Hot_Key, ByVal HotKeyName As String)
         If mySite.current_node Is Nothing Then Exit Sub
-        If Not CType(mySite.current_node.Value, BasePlatinumController).SetReferenceToRequestedHotKey(HotKey) Then Exit Sub
-        ' A hot key table the controller didn't give is logged and none is on show.
+        ' A hot key that gave its message instead of a table leaves none on show, as a menu item's message does;
+        ' a hot key table the controller didn't give is logged and none is on show.
+        If Not CType(mySite.current_node.Value, BasePlatinumController).SetReferenceToRequestedHotKey(HotKey) Then TableObj = Nothing
         Try
             ShowTable(HotKeyName)
         Catch ex As Exception

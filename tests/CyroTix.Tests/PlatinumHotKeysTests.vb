@@ -79,7 +79,7 @@ Public Class PlatinumHotKeysTests
     End Sub
 
     <Fact>
-    Public Sub AHotKeyTheHouseCantShowGivesItsMessageAndLeavesTheTableOnShow()
+    Public Sub AHotKeyTheHouseCantShowGivesItsMessageAndLeavesNoTableToSet()
         Dim objMain As New frmMain
         Dim listMessages As New List(Of String)
         Dim objTimer As System.Windows.Forms.Timer = PlatinumMenuTablesTests.CatchMessages(listMessages)
@@ -93,8 +93,8 @@ Public Class PlatinumHotKeysTests
             ClickHotKey(objMain, MachineStatus.Controller_Hot_Key.Analog_Output_Key)
             objTimer.Stop()
             Assert.Equal({"The Analog output card is not installed"}, listMessages)
-            Assert.Equal("Temperature and humidity", objMain.lblTable.Text)
-            Assert.Equal("23.5", CStr(objMain.dgvTable.Rows(0).Cells(1).Value))
+            ' As after a menu item's message: the last table is no longer on show, nor sent by Set.
+            Assert.Equal({"", "0", "False"}, {objMain.lblTable.Text, CStr(objMain.dgvTable.ColumnCount), CStr(objMain.btnSet.Enabled)})
         Finally
             objTimer.Dispose()
             modScan.Disconnect()
