@@ -374,6 +374,9 @@ Public Class frmMain
         dgvDownGrid.EndEdit()
         SetTableObj.UpdateStruct(m_objTableGrid, m_objTableDisplay)
         SetTableObj.CopyData(DataDirection.ViewToTransmit)
+        ' A table whose copy cleared its lower grid for its next UpdateDownGrid (Feed Inventory's set
+        ' points) has that refresh, as when it showed.
+        If TableObj.GetType.GetMethod("UpdateDownGrid") IsNot Nothing Then TableObj.UpdateDownGrid()
         ' Offline there is no controller to send to.
         If mySite.current_node.Value.IsOffline Then
             DisplayUserMessage(Language("COMMON_Offline_Not_Sent"), 0, True, True, True)

@@ -138,4 +138,22 @@ Public Class PlatinumMenuValuesTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub FeedInventoryShowsItsSetPointsAgainAfterSet()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(147)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "MANAGEMENT", "Feed Inventory")
+            objMain.btnSet.PerformClick()
+            ' The set points of command 146 and the active bins, as when the table showed.
+            Dim funcRow As Func(Of Integer, String) = Function(i) String.Join("|", objMain.dgvDownGrid.Rows(i).Cells.Cast(Of System.Windows.Forms.DataGridViewCell).Select(Function(c) Convert.ToString(c.Value)))
+            Assert.Equal({"|Update Feed|1000|500|0|0", "|Active|V|V|V|V"}, {funcRow(0), funcRow(1)})
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
 End Class
