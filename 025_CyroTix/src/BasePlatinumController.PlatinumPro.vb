@@ -293,6 +293,14 @@ Partial Public Class BasePlatinumController
         m_frmRelaysTestLayout = Nothing
     End Sub
 
+    ''' <summary>
+    ''' The house's relay test window goes with the house (Connect again, another farm).
+    ''' </summary>
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then CloseRelayTestForm()
+        MyBase.Dispose(disposing)
+    End Sub
+
     Protected Function ReminderWindowIsActive() As Boolean
         Return m_frmTeperatureReminder IsNot Nothing AndAlso Not m_frmTeperatureReminder.IsDisposed AndAlso m_frmTeperatureReminder.Visible
     End Function

@@ -73,11 +73,14 @@ Public Class PlatinumRelayTestTests
             Assert.Equal(1, PlatinumHouseTests.ScanPlatinumHouse(49, 0, "121/8 " & RELAYS_1_3))
             objMain.lstHouses.SelectedIndex = 0
             PlatinumMenuTablesTests.OpenMenu(objMain, "TEST", "Switches And Relays")
-            System.Windows.Forms.Application.OpenForms.OfType(Of frmRelaysLayout).Single.Close()
+            Dim objOldWindow As System.Windows.Forms.Form = System.Windows.Forms.Application.OpenForms.OfType(Of frmRelaysLayout).Single
             ' The stand-in stops, which closes the link, and Connect again (as btnConnect does) makes a new link and new controllers.
             CType(GetType(Communication.CommunicationManager).GetProperty("m_objTransporter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(modScan.CommunicationManagerObj), Communication.ITransport).Disconnect()
             objMain.lstHouses.Items.Clear()
             Assert.True(modScan.ConnectToFarm())
+            ' The old house's relay test window, left open, goes with its house, and its relay test with it.
+            Assert.True(objOldWindow.IsDisposed)
+            Assert.False(ApplicationTimersClassObj.relaysTableTimer.Enabled)
             Assert.Equal(1, modScan.ScanHouses(49, 49))
             objMain.lstHouses.SelectedIndex = 0
             PlatinumMenuTablesTests.OpenMenu(objMain, "TEST", "Switches And Relays")
