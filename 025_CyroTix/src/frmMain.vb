@@ -235,7 +235,7 @@ Public Class frmMain
         btnGraph.Enabled = TableObj IsNot Nothing AndAlso TableObj.EnableDisableGraph
         lblTable.Text = If(TableObj Is Nothing, "", TableName)
         If TableObj Is Nothing Then Exit Sub
-        ' The lower grid the table fills again (a relay's status, feed totals) is read anew from the table.
+        ' The lower grid the table fills again (a relay's status, feed set points) is read anew from the table.
         TableObj.UpdateLowerGridMethod = New Action(Of GridProperties)(Sub(objGrid) ShowDownGrid(True))
         Dim dtTable As New DataTable
         m_objTableGrid = New datagridTable
