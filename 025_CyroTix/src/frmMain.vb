@@ -167,6 +167,8 @@ Public Class frmMain
     ''' </summary>
     Public Sub OpenTable(ByVal MenuName As String, ByVal TableKey As String, ByVal TableName As String)
         If mySite.current_node Is Nothing Then Exit Sub
+        ' A cell still in edit (a menu item takes no focus) is checked by its own table before the next one comes.
+        dgvTable.EndEdit()
         Dim listGridEvents As New List(Of TableGridEventsHandlerDefinition)
         mySite.current_node.Value.SetReferenceToRequestedControllerTable(MenuName, TableKey, TableName, listGridEvents)
         ShowTable(TableName)

@@ -31,6 +31,11 @@ Public Class TableWindowEditsTests
             Dim strTime As String = CStr(objMain.dgvTable(1, 0).Value)
             EditCell(objMain, 1, 0, "25:99")
             Assert.Equal(strTime, CStr(objMain.dgvTable(1, 0).Value))
+            ' A cell left in edit when a menu item opens another table is checked by its own table.
+            objMain.dgvTable.BeginEdit(False)
+            objMain.dgvTable.EditingControl.Text = "25:99"
+            PlatinumMenuTablesTests.OpenMenu(objMain, "CONTROL", "CO2 Treatment")
+            Assert.Equal("2500", CStr(objMain.dgvTable(2, 0).Value))
         Finally
             modScan.Disconnect()
             objMain.Close()
