@@ -294,7 +294,7 @@ Partial Public Class BasePlatinumController
     End Sub
 
     ''' <summary>
-    ''' The house's relay test window goes with the house (Connect again, another farm).
+    ''' The house's relay test window goes with the house (Connect again, to this farm or another).
     ''' </summary>
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         If disposing Then CloseRelayTestForm()
