@@ -134,11 +134,7 @@ Public Class frmMain
     ''' </summary>
     Private Sub ShowControllerMenu(ByVal Controller As cController)
         mnuController.Items.Clear()
-        m_listGridEvents = New List(Of TableGridEventsHandlerDefinition)
-        ' The grid scrolls back to its first cell before its columns go: Mono's grid keeps the first column it
-        ' shows when they go, and would paint the columns before it in an empty grid.
-        If dgvTable.RowCount > 0 AndAlso dgvTable.ColumnCount > 0 Then dgvTable.CurrentCell = dgvTable(0, 0)
-        dgvTable.DataSource = Nothing
+        ClearTableGrid()
         ShowDownGrid(False)
         lblTable.Text = ""
         btnSet.Enabled = False
@@ -223,13 +219,21 @@ Public Class frmMain
     Private m_objDownGrid As GridProperties
 
     ''' <summary>
+    ''' Empties the table grid and its grid events. The grid scrolls back to its first cell
+    ''' before its columns go: Mono's grid keeps the first column it shows when they go, and would paint the
+    ''' columns before it in an empty grid; the next table opens at its first cell.
+    ''' </summary>
+    Private Sub ClearTableGrid()
+        m_listGridEvents = New List(Of TableGridEventsHandlerDefinition)
+        If dgvTable.RowCount > 0 AndAlso dgvTable.ColumnCount > 0 Then dgvTable.CurrentCell = dgvTable(0, 0)
+        dgvTable.DataSource = Nothing
+    End Sub
+
+    ''' <summary>
     ''' Shows TableObj in the table grid, as the table lays itself out.
     ''' </summary>
     Private Sub ShowTable(ByVal TableName As String)
-        m_listGridEvents = New List(Of TableGridEventsHandlerDefinition)
-        ' Back to the first cell before the columns go, as in ShowControllerMenu; the next table opens there.
-        If dgvTable.RowCount > 0 AndAlso dgvTable.ColumnCount > 0 Then dgvTable.CurrentCell = dgvTable(0, 0)
-        dgvTable.DataSource = Nothing
+        ClearTableGrid()
         ' Columns a table added to the grid itself (the levels' fan columns) go with it.
         dgvTable.Columns.Clear()
         ShowDownGrid(False)
