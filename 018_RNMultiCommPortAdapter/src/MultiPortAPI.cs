@@ -278,9 +278,9 @@ namespace RN_MultiCommPortAdapter
                 if (m_boolIsReadyResponse)
                 {
                     ReadXMLResponseFile(ResponseLocation, ResponseFile, ref res);
-                    // Success is set only when XML was loaded; otherwise the result left by the
-                    // read is kept.
-                    if (res.xData != null)
+                    // Success is set only when XML was loaded and no error file was found;
+                    // otherwise the result left by the read is kept.
+                    if (res.xData != null && res.result.eResultType != resultType.Error)
                     {
                         res.result.eResultType = resultType.Success;
                     }
