@@ -172,10 +172,10 @@ namespace PrireVan
 					eRes.eResultType = resultType.error;
 					return eRes;
 				}
-				// The extension, dot included (".log" from "a.log"), is used as the delete pattern
-				// and replaces any pattern the caller gave. Since the target file has the same
+				// A wildcard and the extension, dot included ("*.log" from "a.log"), are used as the
+				// delete pattern and replace any pattern the caller gave. Since the target file has the same
 				// extension, an existing copy of it is deleted before the append.
-				PatternOfFilesToBeDelete = FileName.Substring(FileName.LastIndexOf('.'));
+				PatternOfFilesToBeDelete = "*" + FileName.Substring(FileName.LastIndexOf('.'));
 			}
 
 			if (PatternOfFilesToBeDelete != "")
@@ -582,12 +582,11 @@ namespace PrireVan
 			if (TargetFileName == "")
 				TargetFileName = SourceFileName;
 
-			if (File.Exists(TargetPath + TargetFileName))
+			if (File.Exists(TargetPath + TargetFileName) && !OveriteExist)
 			{
-				// This renames SourceFileName, not the target, so the copy below looks for a
-				// source file that does not exist, and the timestamp in the name depends on the
-				// culture's date format.
-				SourceFileName = SourceFileName + " - Copy - " + DateTime.Now.ToString().Replace(@"\", "").Replace(@"/", "").Replace(":", "").Replace(" ", "");
+				// Without overwrite the copy gets a new target name; the timestamp in the name
+				// depends on the culture's date format.
+				TargetFileName = TargetFileName + " - Copy - " + DateTime.Now.ToString().Replace(@"\", "").Replace(@"/", "").Replace(":", "").Replace(" ", "");
 			}
 
 			try
@@ -652,8 +651,8 @@ namespace PrireVan
 				}
 			}
 
-			// With SearchOption.AllDirectories, only the bare file name is passed on, so files in
-			// subfolders are looked up in SourcePath itself.
+			// With SearchOption.AllDirectories, each file is copied from its own subfolder into
+			// TargetPath.
 			List<string> FilesFound
 			  = Directory.GetFiles(SourcePath, SearchPattern, SearchOption).ToList();
 
@@ -666,7 +665,7 @@ namespace PrireVan
 					{
 						string FileNameOnly = FilePath.Substring(FilePath.LastIndexOf("\\") + 1);
 
-						movRes = File_CopyOne(SourcePath, FileNameOnly, TargetPath, FileNameOnly, OveriteExist, CreateNotExistTargetDirectory, DeleteSource);
+						movRes = File_CopyOne(System.IO.Path.GetDirectoryName(FilePath), FileNameOnly, TargetPath, FileNameOnly, OveriteExist, CreateNotExistTargetDirectory, DeleteSource);
 
 						if (movRes.eResultType != resultType.ok)
 							throw new Exception(movRes.sFreeText);
@@ -692,8 +691,12 @@ namespace PrireVan
 				eRes.eResultType = resultType.error;
 				return eRes;
 			}
-			// Every outcome that reaches this point is reported as ok, whatever nFailCounter
-			// counted.
+			// Any failure counted in the loop is reported as an error.
+			if (nFailCounter > 0)
+			{
+				eRes.eResultType = resultType.error;
+				return eRes;
+			}
 			eRes.sFreeText = "File Successfully Copied.";
 			eRes.eResultType = resultType.ok;
 
@@ -803,12 +806,16 @@ namespace PrireVan
 				List<string> FilesFound
 				  = Directory.GetFiles(SourcePath, SearchPattern, SearchOption).ToList();
 
+				bool bMoveFailed = false;
 				foreach (string FullFileName in FilesFound)
 				{
-					// Results of each move are ignored; only exceptions from GetFiles reach the
-					// catch.
-					File_MoveOne(SourcePath, TargetPath, System.IO.Path.GetFileName(FullFileName), OveriteExist, eYesNo.yes);
+					// A failed move is noted and the rest are still tried; the failure then
+					// reaches the catch.
+					if (File_MoveOne(System.IO.Path.GetDirectoryName(FullFileName), TargetPath, System.IO.Path.GetFileName(FullFileName), OveriteExist, eYesNo.yes).eResultType != resultType.ok)
+						bMoveFailed = true;
 				}
+				if (bMoveFailed)
+					throw new Exception("Not all files were moved.");
 			}
 			catch (Exception ex)
 			{
@@ -1279,9 +1286,8 @@ namespace PrireVan
 				}
 				else if (Data_Type.GetType().Name == "Boolean" | Data_Type.GetType().Name == "bool")
 				{
-					// A byte is boxed here and unboxed as T; when T is bool the unboxing cast
-					// throws InvalidCastException, because a boxed byte cannot be unboxed as bool.
-					Data_Type = (T)(object)Buff[Index];
+					// Any non-zero byte reads as true; the bool is boxed and unboxed as T.
+					Data_Type = (T)(object)(Buff[Index] != 0);
 					Index = Index + 1;
 				}
 			}
@@ -1320,7 +1326,7 @@ namespace PrireVan
 
 		/// <summary>
 		/// Same contract as ElementConverterA, for enum values. The reads choose by the underlying
-		/// type, but the width added to Index comes from SizeOfBasicType.
+		/// type, and the width added to Index comes from the underlying type too.
 		/// </summary>
 		public static void ElementConverterE<T>(ref byte[] Buff, ref T Data_Type, DataDirection ConvertDirection, ref int Index)
 		{
@@ -1330,10 +1336,8 @@ namespace PrireVan
 			// The underlying type picks which read is used, for example Int16 for an enum declared
 			// as ": short".
 			Type enumType = Enum.GetUnderlyingType(Data_Type.GetType());
-			// SizeOfBasicType tests the enum value itself, and an enum value is not a short, int
-			// or byte, so this returns 0 for every enum. DATA_TO_PC then leaves Index where it
-			// was, and the write loop below copies nothing.
-			ReadToWriteSize = SizeOfBasicType(Data_Type);
+			// The width is that of the underlying type, e.g. 2 for an enum declared as ": short".
+			ReadToWriteSize = System.Runtime.InteropServices.Marshal.SizeOf(enumType);
 
 			if (ConvertDirection == DataDirection.DATA_TO_PC)
 			{
@@ -1371,9 +1375,9 @@ namespace PrireVan
 				bytes = new byte[ReadToWriteSize];
 				try
 				{
-					// BitConverter has no GetBytes overload that takes an enum type, so this
-					// lookup gives null and the catch below always runs for enums.
-					bytes = (byte[])typeof(BitConverter).GetMethod("GetBytes", new Type[] { Data_Type.GetType() }).Invoke(null, new Object[] { Data_Type });
+					// The value is passed as its underlying type, so the matching GetBytes overload
+					// is found; for byte there is none and the catch below writes the single byte.
+					bytes = (byte[])typeof(BitConverter).GetMethod("GetBytes", new Type[] { enumType }).Invoke(null, new Object[] { Convert.ChangeType(Data_Type, enumType) });
 				}
 				catch (Exception)
 				{
