@@ -15,8 +15,7 @@ Public Class MainScreen
             If PressureCardFailed Then Return FailString
             If _PressureUnit = DalnoMex.PressureUnits.NotAvailable Then Return "- - -"
             ' Pressure is held in hundredths, so a raw 125 shows as 1.25 before unit conversion.
-            Dim ret = Me.PressureToView(m_structMainScreen.Pressure / 100)
-            Return ret
+            Return Me.PressureToView(m_structMainScreen.Pressure / 100)
         End Get
     End Property
 
@@ -30,8 +29,7 @@ Public Class MainScreen
 
     Public Overrides ReadOnly Property Target_Pressure
         Get
-            Dim ret = Me.PressureToView(m_structMainScreen.target_Pressure / 100)
-            Return ret
+            Return Me.PressureToView(m_structMainScreen.target_Pressure / 100)
         End Get
 
     End Property
@@ -43,8 +41,7 @@ Public Class MainScreen
             ' -10000 marks a missing circuit breaker sensor.
             tmpValue = m_structMainScreen.circuit_breaker_temp
             If tmpValue = -10000 Then Return "- - -"
-            Dim ret = Me.TempToView_Int(tmpValue)
-            Return ret
+            Return Me.TempToView_Int(tmpValue)
         End Get
     End Property
 
