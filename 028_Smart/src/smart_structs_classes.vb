@@ -531,8 +531,7 @@ Public Class MainScreen
             Else
                 ' SM_OFF_ON1 labels the on total and SM_OFF_ON0 the off total, which matches the 1
                 ' = on, 0 = off keys the relays use.
-                Dim retVal = Language("SM_OFF_ON1") & " " & m_structMainScreen.Cycle_Total_On & "/" & Language("SM_OFF_ON0") & " " & m_structMainScreen.Cycle_Total_Off
-                Return retVal
+                Return Language("SM_OFF_ON1") & " " & m_structMainScreen.Cycle_Total_On & "/" & Language("SM_OFF_ON0") & " " & m_structMainScreen.Cycle_Total_Off
             End If
         End Get
     End Property
