@@ -22,12 +22,12 @@ Partial Public Class Utilities
 
         For Each fld As FieldInfo In objRecord.GetType.GetFields
             valName = fld.Name
-            If (CType(fld, FieldInfo)).FieldType.IsPrimitive Then
+            If fld.FieldType.IsPrimitive Then
                 ReturnedFields = fld.Name & ","
-                return_value = CType(fld, FieldInfo).GetValue((objRecord))
-            ElseIf (CType(fld, FieldInfo)).FieldType.IsArray Then
+                return_value = fld.GetValue((objRecord))
+            ElseIf fld.FieldType.IsArray Then
                 If Not LastReturnedFields.Contains(fld.Name & NextIndexToReturn.ToString & ",") Then
-                    val = (CType(fld, FieldInfo).GetValue((objRecord)))
+                    val = (fld.GetValue((objRecord)))
                     ' For an array field F of length 3 starting at -1, successive calls return
                     ' elements 0, 1, 2 under keys "F-1,", "F0,", "F1,", then the index resets to
                     ' -1; "F-1," is then already recorded, so the next call moves past the array.
@@ -59,17 +59,17 @@ Partial Public Class Utilities
         Dim col As DataColumn
         Dim val As Object
         For Each fld As FieldInfo In objRecord.GetType.GetFields
-            If (CType(fld, FieldInfo)).FieldType.IsPrimitive Then
+            If fld.FieldType.IsPrimitive Then
                 If NestedTypeName <> "" Then NestedTypeName &= "_"
                 FieldName = NestedTypeName & fld.Name
                 If FieldName <> "GrowthDay" And FieldName <> "RecordIndex" And FieldName.ToLower <> "day" And Not FieldName.ToLower.Contains("day") Then
                     col = New DataColumn(FieldName, Type.GetType("System.String"))
                 Else
-                    col = New DataColumn(FieldName, CType(fld, FieldInfo).FieldType)
+                    col = New DataColumn(FieldName, fld.FieldType)
                 End If
                 EmptyDataTable.Columns.Add(col)
-            ElseIf (CType(fld, FieldInfo)).FieldType.IsArray Then
-                val = (CType(fld, FieldInfo).GetValue((objRecord)))
+            ElseIf fld.FieldType.IsArray Then
+                val = (fld.GetValue((objRecord)))
                 If (CType(val, Array))(0).GetType.IsValueType Then
                     'numeric 
                     For i As Integer = 0 To CType(val, Array).Length - 1
