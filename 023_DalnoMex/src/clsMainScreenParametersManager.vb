@@ -18,7 +18,7 @@ Public Class clsMainScreenParametersManager
 	Private m_strListAllwaysDisplayParamsNames As New List(Of String)
 	Private m_enumListDisplayedItemsKeys As New List(Of MainScreenParametersKeys)
 	Private m_enumListRelevantItemsKeys As New List(Of MainScreenParametersKeys)
-	Private m_strItemToSearch As MainScreenParametersKeys ' Changed to MainScreenParametersKeys type Was String
+	Private m_enumItemToSearch As MainScreenParametersKeys ' Changed to MainScreenParametersKeys type Was String
 	Private m_strSearchItemBy As String
 	Private m_intItemIndex, m_intItemIndexInGrid As Integer
 	Private m_enumControllerType As ControllerType
@@ -282,7 +282,7 @@ Public Class clsMainScreenParametersManager
 
 	''' <summary>
 	''' Predicate for List.FindIndex. The value to match and the field to compare come through
-	''' m_strItemToSearch and m_strSearchItemBy, so both must be set just before each search.
+	''' m_enumItemToSearch and m_strSearchItemBy, so both must be set just before each search.
 	''' </summary>
 	Private Function FindItem(item As MainScreenParameterExtendDefinition) As Boolean
 		If IsNothing(item) Then
@@ -290,11 +290,11 @@ Public Class clsMainScreenParametersManager
 		End If
 		Select Case m_strSearchItemBy
 			Case "Key"
-				If item.Key = m_strItemToSearch Then
+				If item.Key = m_enumItemToSearch Then
 					Return True
 				End If
 			Case "Name"
-				If item.Name = m_strItemToSearch Then
+				If item.Name = m_enumItemToSearch Then
 					Return True
 				End If
 		End Select
@@ -307,7 +307,7 @@ Public Class clsMainScreenParametersManager
 
 	Private Function ItemExist(ItemKey As MainScreenParametersKeys) As Boolean
 		m_structItem = Nothing
-		m_strItemToSearch = ItemKey
+		m_enumItemToSearch = ItemKey
 		m_strSearchItemBy = "Key"
 		m_intItemIndex = m_structListMainScreenParamsDef.FindIndex(AddressOf FindItem)
 		If m_intItemIndex < 0 Then
@@ -666,7 +666,7 @@ Public Class clsMainScreenParametersManager
 #Region " Accessors "
 
 	Public Function GetItemListIndex(ItemName As String) As Integer
-		m_strItemToSearch = CType(ItemName, MainScreenParametersKeys)
+		m_enumItemToSearch = CType(ItemName, MainScreenParametersKeys)
 		m_strSearchItemBy = "Name"
 		m_intItemIndex = m_structListMainScreenParamsDef.FindIndex(AddressOf FindItem)
 		If m_intItemIndex < 0 Then
@@ -684,7 +684,7 @@ Public Class clsMainScreenParametersManager
 	End Function
 
 	Public Function GetItemIndex(ItemKey As MainScreenParametersKeys) As Integer
-		m_strItemToSearch = ItemKey
+		m_enumItemToSearch = ItemKey
 		m_strSearchItemBy = "Key"
 		m_intItemIndex = m_structListMainScreenParamsDef.FindIndex(AddressOf FindItem)
 		If m_intItemIndex < 0 Then
@@ -718,7 +718,7 @@ Public Class clsMainScreenParametersManager
 
 	Public Function GetItemNameByKey(ItemKey As MainScreenParametersKeys) As String
 		Try
-			m_strItemToSearch = ItemKey
+			m_enumItemToSearch = ItemKey
 			m_strSearchItemBy = "Key"
 			m_intItemIndex = m_structListMainScreenParamsDef.FindIndex(AddressOf FindItem)
 			If m_intItemIndex < 0 Then
@@ -739,7 +739,7 @@ Public Class clsMainScreenParametersManager
 	End Function
 
 	Public Function GetItemDisplayStatusByKey(ItemKey As String) As Boolean
-		m_strItemToSearch = CType(ItemKey, MainScreenParametersKeys)
+		m_enumItemToSearch = CType(ItemKey, MainScreenParametersKeys)
 		m_strSearchItemBy = "Key"
 		m_intItemIndex = m_structListMainScreenParamsDef.FindIndex(AddressOf FindItem)
 		If m_intItemIndex < 0 Then
