@@ -503,8 +503,7 @@ Partial Public Class Utilities
             Do While (Mid(from_string, i_prev, 1)) = " "
                 i_prev = i_prev - 1
             Loop
-            Dim result As String = Mid(from_string, 1, i_prev)
-            Return result
+            Return Mid(from_string, 1, i_prev)
         Catch ex As Exception
             Return from_string
         End Try
