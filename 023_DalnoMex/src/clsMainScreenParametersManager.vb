@@ -587,8 +587,7 @@ Public Class clsMainScreenParametersManager
 		Get
 			' The hidden count includes items that are not relevant, even when their display
 			' status is on.
-			Dim result As Integer = NumberOfItems - NumberOfDisplayedItems
-			Return result
+			Return NumberOfItems - NumberOfDisplayedItems
 		End Get
 	End Property
 
