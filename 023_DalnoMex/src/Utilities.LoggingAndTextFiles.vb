@@ -85,7 +85,7 @@ Partial Public Class Utilities
 
         ' LogsFolder is joined by plain concatenation here and in SaveDBBufferToXml, so it must
         ' end with a path separator.
-        LogObj = New TeldaRo.cTeldaRo(My.Application.Info.ProductName & ".Log", LogsFolder, LogsFolder & "Archive", version, 5000000)
+        LogObj = New TeldaRo.cTeldaRo(My.Application.Info.ProductName & ".Log", LogsFolder, LogsFolder & "Archive", version, MAX_LOG_FILE_SIZE)
     End Sub
     Public Shared Sub CloseLogger()
         LogObj = Nothing
