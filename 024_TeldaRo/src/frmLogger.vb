@@ -35,7 +35,7 @@ Friend Class frmLogger
         End If
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClose.Click
+    Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClose.Click
         Me.frmSearch.Close()
         ' Hiding keeps the form and its log for reuse.
         Me.Hide()
@@ -54,7 +54,7 @@ Friend Class frmLogger
         Me.Text = My.Application.Info.ProductName & " Log"
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFreeze.Click
+    Private Sub btnFreeze_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFreeze.Click
         Me.freeze = Not Me.freeze
         If Me.freeze Then Me.btnFreeze.Text = "Continue" Else Me.btnFreeze.Text = "Freeze"
     End Sub
