@@ -27,14 +27,14 @@ Partial Public Class Utilities
         End If
 
         Dim Index As Integer
-        Dim Seconds_Renamed As String
+        Dim ValueWithoutColon As String
         ' The colon is removed before the length check, so "12:30" is handled as the four digits
         ' "1230".
         Index = InStr(CStr(Value), ":")
         If Index > 0 Then
-            Seconds_Renamed = Mid(CStr(Value), 1, Index - 1)
-            Seconds_Renamed = Seconds_Renamed & Mid(CStr(Value), Index + 1)
-            Value = Seconds_Renamed
+            ValueWithoutColon = Mid(CStr(Value), 1, Index - 1)
+            ValueWithoutColon = ValueWithoutColon & Mid(CStr(Value), Index + 1)
+            Value = ValueWithoutColon
         End If
         If Not IsNumeric(Value) And Value <> ":" Then
             Value = OldValue
