@@ -12,7 +12,7 @@ Partial Public Class Utilities
     ''' Value is ByRef, so the caller's variable ends up holding the same result this function
     ''' returns.
     ''' </summary>
-    Public Shared Function Check_Time(ByRef Value As Object, ByRef OldValue As Object, Optional ByVal str_Renamed As String = "Value must be in range 00:00 ... 23:59") As Object
+    Public Shared Function Check_Time(ByRef Value As Object, ByRef OldValue As Object, Optional ByVal ErrorMessage As String = "Value must be in range 00:00 ... 23:59") As Object
 
 
         Dim bError As Boolean
@@ -89,7 +89,7 @@ Partial Public Class Utilities
                     Minutes1 = Right(CStr(Value), 2)
                 Else
                     Value = OldValue
-                    MsgBox(str_Renamed)
+                    MsgBox(ErrorMessage)
                     Return Value
                 End If
                 If Hours1 > 23 Then
@@ -110,14 +110,14 @@ Partial Public Class Utilities
         ' was already replaced.
         If bError Then
             Value = OldValue
-            MessageBox.Show(str_Renamed, "", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(ErrorMessage, "", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End If
 
         Return Value
 
 MyErrorHandler:
         Value = OldValue
-        MessageBox.Show(str_Renamed)
+        MessageBox.Show(ErrorMessage)
         Return Value
     End Function
 
