@@ -374,7 +374,7 @@ Partial Public Class CommunicationManager
         ' The transport error enumeration and CommunicationErrorCodes are aligned with a fixed
         ' offset of 12, so a transport error code 3 becomes communication error 15. Adding or
         ' reordering values in either enumeration changes this mapping.
-        Return CType(m_objTransporter.ErrorCode + 12, CommunicationErrorCodes)
+        Return CType(m_objTransporter.ErrorCode + CommunicationErrorCodes.CE_TRANSPORTER_ERROR_CODES_START, CommunicationErrorCodes)
     End Function
     'Create and init all members which ned to be avilable to create internet transporter object
     Private Sub CreateInternetTransporter(ByVal _IChipSerialNumber As String, _
