@@ -96,7 +96,7 @@ Partial Public Class Utilities
         Dim row_index As Integer = 0
         Dim defined_combo As New combo_def
 
-        defined_combo.kuku = list
+        defined_combo.ItemList = list
 
         defined_combo.grid_row = row_in_grid
         defined_combo.name = combo_name

@@ -10,7 +10,7 @@ Public Structure combo_def
     ''' <summary>
     ''' The combo's own item list (a List or SortedList), when the items are not language keys.
     ''' </summary>
-    Public kuku As Object
+    Public ItemList As Object
     ''' <summary>
     ''' Set once the combo cell is in the grid (017/003 SystemParameters skip such rows).
     ''' </summary>

@@ -181,17 +181,17 @@ Partial Public Class SystemParameters
             dg_display.CellPresentation(row_data.grid_row, 1) = New DataGridViewComboBoxCell
             For i = 0 To row_data.nof_combo_rows - 1
 
-                If row_data.kuku IsNot Nothing Then
-                    Dim a As String = row_data.kuku.GetType.Name
+                If row_data.ItemList IsNot Nothing Then
+                    Dim a As String = row_data.ItemList.GetType.Name
                     ' SortedList is tested before List because its type name also contains "List".
-                    ' A kuku whose type name has neither adds no items.
+                    ' An ItemList whose type name has neither adds no items.
                     If a.Contains("SortedList") Then
-                        dg_display.ComboCellList(row_data.grid_row, 1) = row_data.kuku.values(i)
+                        dg_display.ComboCellList(row_data.grid_row, 1) = row_data.ItemList.values(i)
                     ElseIf a.Contains("List") Then
-                        dg_display.ComboCellList(row_data.grid_row, 1) = row_data.kuku(i)
+                        dg_display.ComboCellList(row_data.grid_row, 1) = row_data.ItemList(i)
                     End If
                 Else
-                    ' With no kuku, items come from Language using the row name followed by the
+                    ' With no ItemList, items come from Language using the row name followed by the
                     ' index. A row with three items reads the keys name0, name1 and name2.
                     dg_display.ComboCellList(row_data.grid_row, 1) = Language(row_data.name & i)
                 End If
@@ -237,12 +237,12 @@ Partial Public Class SystemParameters
             dg_display.CellPresentation(row_data.grid_row, 1) = New DataGridViewComboBoxCell
             For i = 0 To row_data.nof_combo_rows - 1
 
-                If row_data.kuku IsNot Nothing Then
-                    Dim a As String = row_data.kuku.GetType.Name
+                If row_data.ItemList IsNot Nothing Then
+                    Dim a As String = row_data.ItemList.GetType.Name
                     If a.Contains("SortedList") Then
-                        dg_display.ComboCellList(row_data.grid_row, 1) = row_data.kuku.values(i)
+                        dg_display.ComboCellList(row_data.grid_row, 1) = row_data.ItemList.values(i)
                     ElseIf a.Contains("List") Then
-                        dg_display.ComboCellList(row_data.grid_row, 1) = row_data.kuku(i)
+                        dg_display.ComboCellList(row_data.grid_row, 1) = row_data.ItemList(i)
                     End If
                 Else
                     dg_display.ComboCellList(row_data.grid_row, 1) = Language(row_data.name & i)
