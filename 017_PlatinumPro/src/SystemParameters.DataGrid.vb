@@ -204,76 +204,76 @@ Partial Public Class SystemParameters
     ''' section.
     ''' </summary>
     Protected Overridable Sub UpdateDataGridPrecision(ByRef dg_table As datagridTable)
-        Dim NameCount, QuantityCount, CodeAddressCount, ComboCount As Integer
-        NameCount = 0
-        QuantityCount = 0
-        CodeAddressCount = 0
-        ComboCount = 0
+        Dim row_num, combo_row_index, header_row_index, Decimal_row_index As Integer
+        row_num = 0
+        combo_row_index = 0
+        header_row_index = 0
+        Decimal_row_index = 0
 
-        UpdateTemperatueCurveSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
-        UpdateVariableHeaterSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
-        UpdateHumidityAndCO2SetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+        UpdateTemperatueCurveSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
+        UpdateVariableHeaterSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
+        UpdateHumidityAndCO2SetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         ' Ammonia settings exist only from memory version 18.
         If m_intMemoryVersion >= 18 Then
-            UpdateAmmoniaSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+            UpdateAmmoniaSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         End If
 
-        UpdatePressureSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+        UpdatePressureSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
 
         ' Only these two level-control modes add a section; any other mode adds neither.
         If m_objProgramSetup.LevelControl = DalnoMex.LevelControl.VentLeveByWeight Then
-            UpdateVentLevelsByWeghtSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+            UpdateVentLevelsByWeghtSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         ElseIf m_objProgramSetup.LevelControl = DalnoMex.LevelControl.MinMaxLEVEL Then
-            UpdateMinMaxLevelSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+            UpdateMinMaxLevelSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         End If
 
-        UpdateVentLevelsSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+        UpdateVentLevelsSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
 
         ' Case 17 matches first, so the "17 To 23" branch is reached only for versions 18 to 23.
         ' Version 0 matches no range and falls to Case Else.
         Select Case m_intMemoryVersion
             Case 1 To 16
-                UpdateCurtainSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                UpdateCurtainSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
             Case 17
-                UpdateCurtainNEWSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                UpdateCurtainNEWSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
             Case 17 To 23
-                UpdateCurtainSetInGridVer5(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                UpdateCurtainSetInGridVer5(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
             Case Else
-                UpdateCurtainSetInGridVer7(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                UpdateCurtainSetInGridVer7(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         End Select
 
-        UpdateCoolPadAndFoggersSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+        UpdateCoolPadAndFoggersSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         ' Memory version 6 has no light section.
         If Not m_intMemoryVersion = 6 Then
-            UpdateLightSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+            UpdateLightSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         End If
 
-        UpdateWaterAndFeedSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+        UpdateWaterAndFeedSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
 
         ' The listed controller types get no emergency section; the empty Case is what excludes
         ' them.
         Select Case m_enumPlatinumType
             Case CType(1103, ControllerType), CType(1104, ControllerType), CType(1111, ControllerType), CType(1113, ControllerType), CType(1115, ControllerType), CType(1116, ControllerType), CType(1119, ControllerType)
             Case Else
-                UpdateEmergencySetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                UpdateEmergencySetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         End Select
 
         ' The natural program is shown for version 6 and for 8 and up, except on type 1103.
         If m_intMemoryVersion = 6 Or m_intMemoryVersion >= 8 Then
             If Not PlatinumType = CType(1103, ControllerType) Then
-                UpdateNaturalProgram(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                UpdateNaturalProgram(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
             End If
         End If
         ' Water on demand needs memory version 11 or later, and is not shown on type 1103.
         If m_intMemoryVersion >= 11 Then
             If Not PlatinumType = CType(1103, ControllerType) Then
-                UpdateWaterOnDemand(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                UpdateWaterOnDemand(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
             End If
         End If
 
-        UpdateAlarmSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+        UpdateAlarmSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         ' The name counter after the last section is the table's row total.
-        m_intTableTotalRows = NameCount
+        m_intTableTotalRows = row_num
 
 
     End Sub
@@ -284,35 +284,35 @@ Partial Public Class SystemParameters
     ''' curtain branch covers versions 8 to 16 here. Later versions get Ver5, never Ver7.
     ''' </summary>
     Protected Overridable Sub UpdateDataGridPigs(ByRef dg_table As datagridTable)
-        Dim NameCount, QuantityCount, CodeAddressCount, ComboCount As Integer
-        NameCount = 0
-        QuantityCount = 0
-        CodeAddressCount = 0
-        ComboCount = 0
+        Dim row_num, combo_row_index, header_row_index, Decimal_row_index As Integer
+        row_num = 0
+        combo_row_index = 0
+        header_row_index = 0
+        Decimal_row_index = 0
 
-        UpdateTemperatueCurveSetInGridForPigs(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
-        UpdateVariableHeaterSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
-        UpdateFloorHeaterSetInGridForPigs(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
-        UpdateHumidityAndCO2SetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+        UpdateTemperatueCurveSetInGridForPigs(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
+        UpdateVariableHeaterSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
+        UpdateFloorHeaterSetInGridForPigs(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
+        UpdateHumidityAndCO2SetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         If m_intMemoryVersion >= 18 Then
-            UpdateAmmoniaSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+            UpdateAmmoniaSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         End If
 
-        UpdatePressureSetInGridForPigs(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+        UpdatePressureSetInGridForPigs(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
 
-        UpdateVentLevelsSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+        UpdateVentLevelsSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
 
         Select Case m_intMemoryVersion
             Case 1 To 16
-                UpdateCurtainSetInGridForPigs(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                UpdateCurtainSetInGridForPigs(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
             Case 17
-                UpdateCurtainNEWSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                UpdateCurtainNEWSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
             Case Else
-                UpdateCurtainSetInGridVer5(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                UpdateCurtainSetInGridVer5(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         End Select
 
-        UpdateCoolPadAndFoggersSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
-        UpdateWaterAndFeedSetInGridForPigs(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+        UpdateCoolPadAndFoggersSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
+        UpdateWaterAndFeedSetInGridForPigs(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
 
 
         ' Types 1117 and 1120 get no emergency section.
@@ -320,15 +320,15 @@ Partial Public Class SystemParameters
             Case CType(1117, ControllerType)
             Case CType(1120, ControllerType)
             Case Else
-                UpdateEmergencySetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                UpdateEmergencySetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         End Select
 
         If Not PlatinumType = CType(1103, ControllerType) Then
-            UpdateNaturalProgram(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+            UpdateNaturalProgram(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         End If
 
-        UpdateAlarmSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
-        m_intTableTotalRows = NameCount
+        UpdateAlarmSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
+        m_intTableTotalRows = row_num
 
     End Sub
 
@@ -338,84 +338,84 @@ Partial Public Class SystemParameters
     ''' </summary>
     Protected Overridable Sub UpdateDataGridVerStandard(ByRef dg_table As datagridTable)
 
-        Dim NameCount, QuantityCount, CodeAddressCount, ComboCount As Integer
-        NameCount = 0
-        QuantityCount = 0
-        CodeAddressCount = 0
-        ComboCount = 0
+        Dim row_num, combo_row_index, header_row_index, Decimal_row_index As Integer
+        row_num = 0
+        combo_row_index = 0
+        header_row_index = 0
+        Decimal_row_index = 0
 
-        UpdateTemperatueCurveSetInGridForSTD(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+        UpdateTemperatueCurveSetInGridForSTD(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         If m_intMemoryVersion >= 11 Then
-            UpdateHumSetInGridForSTD(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+            UpdateHumSetInGridForSTD(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         End If
         If m_intMemoryVersion >= 18 Then
-            UpdateCo2SetInGridForSTD(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
-            UpdateAmmoniaSetInGridForSTD(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+            UpdateCo2SetInGridForSTD(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
+            UpdateAmmoniaSetInGridForSTD(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         End If
-        UpdatePressureSetInGridForSTD(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
-        UpdateTempTimerSetInGridForSTD(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+        UpdatePressureSetInGridForSTD(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
+        UpdateTempTimerSetInGridForSTD(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
 
         ' Up to version 23 the older stir-fan rows are used; 0 and 24 and up take the new ones.
         Select Case m_intMemoryVersion
             Case 1 To 23
-                UpdateStirFanSetInGridForSTD(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                UpdateStirFanSetInGridForSTD(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
             Case Else
-                UpdateStirFanSetInGridForSTDNew(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                UpdateStirFanSetInGridForSTDNew(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         End Select
 
-        UpdateRadiantHeaterSetInGridForSTD(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+        UpdateRadiantHeaterSetInGridForSTD(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
 
-        UpdateCoolPadSetInGridForSTD(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+        UpdateCoolPadSetInGridForSTD(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         If m_intMemoryVersion >= 11 Then
-            UpdateCurtainCalibrationSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+            UpdateCurtainCalibrationSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         End If
         ' Version 0 matches no range here and gets the newest standard curtain layout.
         Select Case m_intMemoryVersion
             Case 1 To 16
-                UpdateCurtainAtticSetInGridForSTD(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                UpdateCurtainAtticSetInGridForSTD(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
             Case 17
-                UpdateCurtainSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                UpdateCurtainSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
             Case 18 To 23
-                UpdateCurtainSetInGridNewSTD(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                UpdateCurtainSetInGridNewSTD(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
             Case Else
-                UpdateCurtainSetInGridNewSTDNew(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                UpdateCurtainSetInGridNewSTDNew(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         End Select
 
-        UpdateLightSetInGridForSTD(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+        UpdateLightSetInGridForSTD(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         ' From version 17, types 1109 and 1113 get breeder water and feed rows plus feed
         ' inventory. Version 23 and up use the Ver23 breeder rows.
         If m_intMemoryVersion >= 17 Then
             Select Case m_enumPlatinumType
                 Case CType(1109, ControllerType), CType(1113, ControllerType)
                     If m_intMemoryVersion >= 23 Then
-                        UpdateWaterAndFeedBreederMemVer23SetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                        UpdateWaterAndFeedBreederMemVer23SetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
                     Else
-                        UpdateWaterAndFeedBreederSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                        UpdateWaterAndFeedBreederSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
                     End If
-                    UpdateFeedInventorySetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                    UpdateFeedInventorySetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
                 Case Else
-                    UpdateWaterAndFeedSetInGridForSTD(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                    UpdateWaterAndFeedSetInGridForSTD(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
             End Select
         Else
-            UpdateWaterAndFeedSetInGridForSTD(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+            UpdateWaterAndFeedSetInGridForSTD(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         End If
 
         ' This is the same excluded type list as in the precision layout.
         Select Case m_enumPlatinumType
             Case CType(1103, ControllerType), CType(1104, ControllerType), CType(1111, ControllerType), CType(1113, ControllerType), CType(1115, ControllerType), CType(1116, ControllerType), CType(1119, ControllerType)
             Case Else
-                UpdateEmergencySetInGridForSTD(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                UpdateEmergencySetInGridForSTD(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         End Select
 
-        UpdateFoggersSetInGridForSTD(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
-        UpdateVSpeedSetInGridForSTD(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+        UpdateFoggersSetInGridForSTD(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
+        UpdateVSpeedSetInGridForSTD(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         If m_intMemoryVersion >= 11 Then
             If Not PlatinumType = CType(1103, ControllerType) Then
-                UpdateWaterOnDemand(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                UpdateWaterOnDemand(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
             End If
         End If
-        UpdateAlarmSetInGridForSTD(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
-        m_intTableTotalRows = NameCount
+        UpdateAlarmSetInGridForSTD(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
+        m_intTableTotalRows = row_num
 
     End Sub
 
@@ -425,56 +425,56 @@ Partial Public Class SystemParameters
     ''' type check.
     ''' </summary>
     Protected Overridable Sub UpdateDataGridPrecisionBreeder(ByRef dg_table As datagridTable)
-        Dim NameCount, QuantityCount, CodeAddressCount, ComboCount As Integer
-        NameCount = 0
-        QuantityCount = 0
-        CodeAddressCount = 0
-        ComboCount = 0
+        Dim row_num, combo_row_index, header_row_index, Decimal_row_index As Integer
+        row_num = 0
+        combo_row_index = 0
+        header_row_index = 0
+        Decimal_row_index = 0
 
-        UpdateTemperatueCurveSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
-        UpdateVariableHeaterSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
-        UpdateHumidityAndCO2SetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+        UpdateTemperatueCurveSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
+        UpdateVariableHeaterSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
+        UpdateHumidityAndCO2SetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         If m_intMemoryVersion >= 18 Then
-            UpdateAmmoniaSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+            UpdateAmmoniaSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         End If
-        UpdatePressureSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+        UpdatePressureSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
 
         If m_objProgramSetup.LevelControl = DalnoMex.LevelControl.VentLeveByWeight Then
-            UpdateVentLevelsByWeghtSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+            UpdateVentLevelsByWeghtSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         ElseIf m_objProgramSetup.LevelControl = DalnoMex.LevelControl.MinMaxLEVEL Then
-            UpdateMinMaxLevelSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+            UpdateMinMaxLevelSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         End If
 
-        UpdateVentLevelsSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+        UpdateVentLevelsSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
 
         ' Versions 8 to 16 fall to Case Else here and get the Ver7 curtain layout, unlike
         ' UpdateDataGridPrecision, which uses UpdateCurtainSetInGrid for them.
         Select Case m_intMemoryVersion
             Case 17
-                UpdateCurtainNEWSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                UpdateCurtainNEWSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
             Case 18 To 23
-                UpdateCurtainSetInGridVer5(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                UpdateCurtainSetInGridVer5(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
             Case Else
-                UpdateCurtainSetInGridVer7(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+                UpdateCurtainSetInGridVer7(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         End Select
 
-        UpdateCoolPadAndFoggersSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
-        UpdateLightSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+        UpdateCoolPadAndFoggersSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
+        UpdateLightSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
 
 
         If m_intMemoryVersion >= 23 Then
-            UpdateWaterAndFeedBreederMemVer23SetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+            UpdateWaterAndFeedBreederMemVer23SetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         Else
-            UpdateWaterAndFeedBreederSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+            UpdateWaterAndFeedBreederSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         End If
 
-        UpdateFeedInventorySetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+        UpdateFeedInventorySetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
 
-        UpdateNaturalProgram(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
+        UpdateNaturalProgram(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
 
-        UpdateWaterOnDemand(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
-        UpdateAlarmSetInGrid(dg_table, NameCount, QuantityCount, CodeAddressCount, ComboCount)
-        m_intTableTotalRows = NameCount
+        UpdateWaterOnDemand(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
+        UpdateAlarmSetInGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
+        m_intTableTotalRows = row_num
 
 
     End Sub
