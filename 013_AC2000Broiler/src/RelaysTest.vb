@@ -324,8 +324,8 @@ Public Class RelaysTest
     Public Overrides Sub SetRowsAndColsNum()
 
         ' 14 rows across two blocks give the 28 relays numbered in PrepareGridForDisplay.
-        m_intTableTotalRows = CInt(14)
-        m_intTableTotalColumns = CInt(6)
+        m_intTableTotalRows = 14
+        m_intTableTotalColumns = 6
 
     End Sub
 
