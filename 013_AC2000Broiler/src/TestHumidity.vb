@@ -203,8 +203,7 @@ Public Class TestHumidity
 
     Private Function A_D_Hum(ByVal atd As Single) As Single
         ' Uses 0.163 percent per count, so raw 400 gives 65.2.
-        Dim ritorno As Single = (atd * 0.163)
-        Return ritorno
+        Return (atd * 0.163)
     End Function
 
 
