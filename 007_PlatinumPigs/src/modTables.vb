@@ -290,8 +290,7 @@ Public Class GrowthDay
                 Exit Sub
             End If
 
-            Dim temp As Integer = row_num
-            Select Case temp
+            Select Case row_num
                 ' The lower limit of -2 matches the lowest start day a new flock can set.
                 Case 0
                     max_value = 999
