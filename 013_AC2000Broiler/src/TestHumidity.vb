@@ -141,7 +141,7 @@ Public Class TestHumidity
                     dg_table(i, 1) = Format(A_D_Hum(m_structHumid.Humid(i)), "0.0")
                 Else
                     ' Remaining controllers use 2.55 counts per percent, so raw 255 shows 100.0.
-                    dg_table(i, 1) = Format(m_structHumid.Humid(i) / 2.55, "0.0")
+                    dg_table(i, 1) = Format(m_structHumid.Humid(i) / AD_HUM, "0.0")
                 End If
             End If
         Next
@@ -166,7 +166,7 @@ Public Class TestHumidity
                         dg_table(i, 1) = Format(A_D_Hum(m_structHumid_Co2.Humid_Co2(i)), "0.0")
                     Else
 
-                        dg_table(i, 1) = Format(m_structHumid_Co2.Humid_Co2(i) / 2.55, "0.0")
+                        dg_table(i, 1) = Format(m_structHumid_Co2.Humid_Co2(i) / AD_HUM, "0.0")
                     End If
                 End If
             Next
@@ -182,7 +182,7 @@ Public Class TestHumidity
                         If ControllerType = 31 Or ACType = 2 Or ControllerVersionMajor >= 8 Then
                             dg_table(i, 1) = Format(A_D_Hum(m_structHumid_Co2.Humid_Co2(i)), "0.0")
                         Else
-                            dg_table(i, 1) = Format(m_structHumid_Co2.Humid_Co2(i) / 2.55, "0.0")
+                            dg_table(i, 1) = Format(m_structHumid_Co2.Humid_Co2(i) / AD_HUM, "0.0")
                         End If
                     End If
                 End If
