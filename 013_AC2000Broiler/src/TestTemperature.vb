@@ -147,14 +147,14 @@ Public Class TestTemperature
                 ElseIf ControllerVersionMajor = 7 And ControllerType = 2 Then
 
                     If SensorTemperatureLimit = 0 Then
-                        dg_table(i, 1) = TempToView(A_D_Convert(Temp_Struct.Temp(i), 5.1))
+                        dg_table(i, 1) = TempToView(A_D_Convert(Temp_Struct.Temp(i), A_D_multiplier))
                         ' Here calibration is added to the raw count before conversion; the other
                         ' branches add it to the converted temperature.
-                        dg_table(i, 2) = TempToView(A_D_Convert(Temp_Struct.Temp(i) + m_objCalibrationTemperature.Calib_Struct.Calib(i + 1), 5.1))
+                        dg_table(i, 2) = TempToView(A_D_Convert(Temp_Struct.Temp(i) + m_objCalibrationTemperature.Calib_Struct.Calib(i + 1), A_D_multiplier))
                     Else
 
-                        dg_table(i, 1) = Format(A_D_Convert_Thai(Temp_Struct.Temp(i), 5.1), "0.0")
-                        dg_table(i, 2) = Format(A_D_Convert_Thai(Temp_Struct.Temp(i), 5.1) + m_objCalibrationTemperature.Calib_Struct.Calib(i + 1), "0.0")
+                        dg_table(i, 1) = Format(A_D_Convert_Thai(Temp_Struct.Temp(i), A_D_multiplier), "0.0")
+                        dg_table(i, 2) = Format(A_D_Convert_Thai(Temp_Struct.Temp(i), A_D_multiplier) + m_objCalibrationTemperature.Calib_Struct.Calib(i + 1), "0.0")
 
 
                     End If
