@@ -167,7 +167,7 @@ Public Class SetupPig
 
         ' The list runs over the stored codes 0 (Pascal) to 5 (mm wg) that PressUnitSetup reads.
         For pressure_unit As Byte = 0 To 5
-            dg_display.ComboCellList(2, 1) = Language("PP_Pressure_Unit" & CByte(pressure_unit))
+            dg_display.ComboCellList(2, 1) = Language("PP_Pressure_Unit" & pressure_unit)
         Next
 
 
