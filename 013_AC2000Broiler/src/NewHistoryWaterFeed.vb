@@ -175,7 +175,7 @@ Public Class NewHistoryWaterFeed
     End Sub
 
     Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
-        MyBase.InitializeTable(CType(TablePreferncesSet, Object), RelatedObjects)
+        MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
 
         For index As Integer = 0 To Me._RelatedObjects.Count - 1
             Select Case _RelatedObjects(index).GetType().Name
