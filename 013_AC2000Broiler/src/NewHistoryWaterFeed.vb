@@ -193,7 +193,7 @@ Public Class NewHistoryWaterFeed
         Dim daily_water As UInt16, daily_feed As UInt16, growth_day As UInt16, old_growth_day As UInt16
         Dim obj_value As Object
         For cnt As Integer = 0 To Me.m_intNofRecordsInBlock - 1
-            Me.m_objHistoryRecord = CType(New HistoryRecordData, Object)
+            Me.m_objHistoryRecord = New HistoryRecordData
             ' The read order below has to follow the record's byte order. From version 3 on, each
             ' record holds growth day, feed and water, and only the value for this table is kept.
             If Me.Table_Version >= 3 Then
