@@ -2,7 +2,7 @@ Imports CyroTix
 
 ''' <summary>
 ''' The HISTORY menu of the Platinum house of stubs/Controller/PlatinumHouse.txt as a user opens it
-''' (issues 40 and 41, checked by use): what was found wrong on the screen.
+''' (checked by use): what was found wrong on the screen.
 ''' </summary>
 Public Class PlatinumHistoryByUseTests
 

@@ -2,7 +2,7 @@ Imports CyroTix
 
 ''' <summary>
 ''' Menu items of the Platinum house of stubs/Controller/PlatinumHouse.txt that ended, hung or blanked
-''' the program (issue 40): each now shows its table.
+''' the program: each now shows its table.
 ''' </summary>
 Public Class PlatinumMenuFaultsTests
 
