@@ -24,18 +24,18 @@ Public Class HK_TempAndHumidity
         ' Related objects are matched by short type name only. If a type is missing, its field
         ' stays Nothing and ReadData or CopyData then throws. If a type appears twice, the
         ' later one is kept.
-        For i = 0 To DirectCast(_RelatedObjects, List(Of Object)).Count - 1
-            Dim obj_Type As String = DirectCast(_RelatedObjects, List(Of Object)).Item(i).GetType.Name
+        For i = 0 To _RelatedObjects.Count - 1
+            Dim obj_Type As String = _RelatedObjects.Item(i).GetType.Name
             If obj_Type = "HotKeyFlag" Then
-                m_objHotKeyFlag = DirectCast(_RelatedObjects, List(Of Object)).Item(i)
+                m_objHotKeyFlag = _RelatedObjects.Item(i)
             ElseIf obj_Type = "HotKeys" Then
-                m_objHotKeys = DirectCast(_RelatedObjects, List(Of Object)).Item(i)
+                m_objHotKeys = _RelatedObjects.Item(i)
             ElseIf obj_Type = "MainScreen" Then
-                m_objMainScreen = DirectCast(_RelatedObjects, List(Of Object)).Item(i)
+                m_objMainScreen = _RelatedObjects.Item(i)
             ElseIf obj_Type = "Setup" Then
-                m_objInstallSetup = DirectCast(_RelatedObjects, List(Of Object)).Item(i)
+                m_objInstallSetup = _RelatedObjects.Item(i)
             ElseIf obj_Type = "ZeroPressure" Then
-                m_objZeroPress = DirectCast(_RelatedObjects, List(Of Object)).Item(i)
+                m_objZeroPress = _RelatedObjects.Item(i)
             End If
         Next
     End Sub
