@@ -37,11 +37,11 @@ Public Class ControlMode
         ' Keeps the related object whose runtime type name is exactly "Setup"; if several match,
         ' the last one wins. DisplayDataGridVer3 reads GrowingZones from it, so a Setup must be
         ' present here.
-        For iIndex As Integer = 0 To CType(_RelatedObjects, List(Of Object)).Count - 1
+        For iIndex As Integer = 0 To _RelatedObjects.Count - 1
 
-            Select Case CType(_RelatedObjects, List(Of Object))(iIndex).GetType().Name
+            Select Case _RelatedObjects(iIndex).GetType().Name
                 Case "Setup"
-                    m_objInstallSetup = CType(CType(_RelatedObjects, List(Of Object))(iIndex), Setup)
+                    m_objInstallSetup = CType(_RelatedObjects(iIndex), Setup)
             End Select
         Next
 
