@@ -40,10 +40,10 @@ Public Class HumidityTreatment
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
         ' Only an object whose type name is Setup is kept; if several are passed, the last one
         ' wins.
-        For index As Integer = 0 To CType(_RelatedObjects, System.Collections.Generic.List(Of Object)).Count - 1
-            Select Case CType(_RelatedObjects, System.Collections.Generic.List(Of Object))(index).GetType.Name
+        For index As Integer = 0 To _RelatedObjects.Count - 1
+            Select Case _RelatedObjects(index).GetType.Name
                 Case "Setup"
-                    m_objInstall_setup = CType(_RelatedObjects, System.Collections.Generic.List(Of Object))(index)
+                    m_objInstall_setup = _RelatedObjects(index)
             End Select
         Next
     End Sub
