@@ -242,12 +242,12 @@ Public Class WindProgram
         ' last accepted value.
         If (dg_table(row_num, col_num).ToString() = "") Then
 
-            dg_table(row_num, col_num) = CType(help_array, Object(,))(row_num, col_num)
+            dg_table(row_num, col_num) = help_array(row_num, col_num)
             Exit Sub
 
         ElseIf (Utilities.CheckMinus(dg_table(row_num, col_num)) = False) Or (IsNumeric(dg_table(row_num, col_num)) = False) Then
 
-            dg_table(row_num, col_num) = CType(help_array, Object(,))(row_num, col_num)
+            dg_table(row_num, col_num) = help_array(row_num, col_num)
             Exit Sub
 
         End If
@@ -275,13 +275,13 @@ Public Class WindProgram
         If (Utilities.CheckMinMaxValue(dg_table(row_num, col_num), checkMinVal, checkMaxVal) = False) Then
 
             Utilities.ShowMinMaxMsg(CType(Language.Item("PPE_Message3"), String), checkMinVal, checkMaxVal)
-            dg_table(row_num, col_num) = CType(help_array, Object(,))(row_num, col_num)
+            dg_table(row_num, col_num) = help_array(row_num, col_num)
 
         Else
 
             ' Accepting the value updates the fallback, so a later bad entry returns to this
             ' value.
-            CType(help_array, Object(,))(row_num, col_num) = dg_table(row_num, col_num)
+            help_array(row_num, col_num) = dg_table(row_num, col_num)
 
         End If
 
