@@ -178,7 +178,7 @@ Public Class GrowthDay
                 Else
                     ' Declining the new flock restores all three cells to the last accepted values
                     ' and cancels the send.
-                    dg_table.Item(2, 1, -1) = CType(Me.help_array(2, 1), Object)
+                    dg_table.Item(2, 1, -1) = Me.help_array(2, 1)
                     dg_table.Item(0, 1, -1) = CShort(m_intGrowthDay)
                     dg_table.Item(1, 1, -1) = CInt(Me.m_objFlockNum.FlockNumber)
                     Me.TurnGridCellsForeColorToBlack(dg_table, dg_display)
@@ -244,7 +244,7 @@ Public Class GrowthDay
             ' An entry containing a decimal point is replaced by the last accepted value, with no
             ' message.
             If (InStr(1, CStr(val), ".") <> 0) Then
-                dg_table.Item(row_num, col_num, -1) = CType(Me.help_array(row_num, col_num), Object)
+                dg_table.Item(row_num, col_num, -1) = Me.help_array(row_num, col_num)
                 Exit Sub
             End If
 
@@ -265,7 +265,7 @@ Public Class GrowthDay
                     Else
                         Me.m_objMainFormSendButton.Enabled = False
                         Utilities.ShowMinMaxMsg(CStr(Me.Language("PPE_Message3")), low_limit, upper_limit)
-                        dg_table.Item(row_num, col_num, -1) = CType(Me.help_array(row_num, col_num), Object)
+                        dg_table.Item(row_num, col_num, -1) = Me.help_array(row_num, col_num)
                         Exit Sub
                     End If
 
@@ -280,7 +280,7 @@ Public Class GrowthDay
                     Else
                         Me.m_objMainFormSendButton.Enabled = False
                         Utilities.ShowMinMaxMsg(CStr(Me.Language("PPE_Message3")), low_limit, upper_limit)
-                        dg_table.Item(row_num, col_num, -1) = CType(Me.help_array(row_num, col_num), Object)
+                        dg_table.Item(row_num, col_num, -1) = Me.help_array(row_num, col_num)
                         Exit Sub
                     End If
             End Select
