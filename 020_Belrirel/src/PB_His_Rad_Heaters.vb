@@ -172,7 +172,7 @@ Public Class HistoryHeaters
         ' The chart gets its own copy of the table, so later grid updates do not reach it.
         temp_table = dg_table.GetDataTable.Copy
         m_objChart = New ZalviNo.Chart(temp_table, form_title, file_path, TableCaption, 10, 0)
-        m_objChart.Language = CType(LangCollection, MyCol)
+        m_objChart.Language = LangCollection
         m_objChart.Y_ValueType = ChartValueTypes.Time
         m_objChart.AllowUpdateChart = False
         m_objChart.InitializeChart()

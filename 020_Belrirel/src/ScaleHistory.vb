@@ -239,7 +239,7 @@ Public Class ScaleHistory
 
         m_objChart = New Chart(charttable, form_title, file_path, TableCaption, 15, 0)
 
-        m_objChart.Language = CType(LangCollection, MyCol)
+        m_objChart.Language = LangCollection
         m_objChart.AllowUpdateChart = False
 
         m_objChart.AxisYInterval = 0
