@@ -164,8 +164,8 @@ Partial Public Class MinMaxLevelByTime
                         Dim yvalue() As Double = datapoint.YValues
                         ' Series i maps to grid column i + 1, because column 0 holds the time.
                         ' Point j maps to row j.
-                        If my_dt(j, i + 1) <> CStr(String.Format("{0:" & m_objChart.SeriesFormat(i) & "}", yvalue(0))) Then
-                            my_dt(j, i + 1) = CStr(String.Format("{0:" & m_objChart.SeriesFormat(i) & "}", yvalue(0)))
+                        If my_dt(j, i + 1) <> String.Format("{0:" & m_objChart.SeriesFormat(i) & "}", yvalue(0)) Then
+                            my_dt(j, i + 1) = String.Format("{0:" & m_objChart.SeriesFormat(i) & "}", yvalue(0))
                             ValueValidation(j, i + 1, my_dt)
                             changed = True
                             ' Only the first changed point is applied on each mouse-up.
