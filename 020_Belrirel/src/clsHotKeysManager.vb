@@ -244,7 +244,7 @@ Public Class clsHotKeysManager
    Public Function AddHotKeyTable(ByVal HotKeyTable As cTable, ByVal HouseID As Integer, ByVal HotKeyNumber As Byte) As Boolean
 
        ' A table with the same name, house and number is not added twice.
-       If (HotKeyTableExist(CStr(HotKeyTable.ToString), HouseID, HotKeyNumber)) Then
+       If (HotKeyTableExist(HotKeyTable.ToString, HouseID, HotKeyNumber)) Then
            Return False
        Else
            AddTableToList(HotKeyTable, HouseID, HotKeyNumber)
