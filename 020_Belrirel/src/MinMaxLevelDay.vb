@@ -408,7 +408,7 @@ Public Class MinMaxLevelDay
 
         ' The MouseUp handler writes chart edits back into this same grid table.
         my_dt = dg_table
-        AddHandler DirectCast(m_objChart.ActiveChart, Dundas.Charting.WinControl.Chart).MouseUp, AddressOf ChangeChartValues
+        AddHandler m_objChart.ActiveChart.MouseUp, AddressOf ChangeChartValues
         m_objChart.ShowChart()
         Return True
 
