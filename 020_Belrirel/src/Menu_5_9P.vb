@@ -138,7 +138,7 @@ Partial Public Class HistoryDigitalCounters
         Dim SourceTable As New DataTable
         ' The chart gets a copy, so changes to its table do not reach the grid's table.
         SourceTable = dg_table.GetDataTable.Copy()
-        m_objChart = New ZalviNo.Chart(SourceTable, form_title, file_path, TableCaption, 14, 0)
+        m_objChart = New ZalviNo.Chart(SourceTable, form_title, file_path, TableCaption, table_index.HistoryDigitalCounters, 0)
         m_objChart.Language = LangCollection
 
 
