@@ -171,7 +171,7 @@ Public Class HistoryHeaters
         Dim temp_table As New DataTable
         ' The chart gets its own copy of the table, so later grid updates do not reach it.
         temp_table = dg_table.GetDataTable.Copy
-        m_objChart = New ZalviNo.Chart(temp_table, form_title, file_path, TableCaption, 10, 0)
+        m_objChart = New ZalviNo.Chart(temp_table, form_title, file_path, TableCaption, table_index.HistoryHeaters, 0)
         m_objChart.Language = LangCollection
         m_objChart.Y_ValueType = ChartValueTypes.Time
         m_objChart.AllowUpdateChart = False
