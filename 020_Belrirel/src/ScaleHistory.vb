@@ -237,7 +237,7 @@ Public Class ScaleHistory
 
         charttable = dg_table.GetDataTable.Copy
 
-        m_objChart = New Chart(charttable, form_title, file_path, TableCaption, 15, 0)
+        m_objChart = New Chart(charttable, form_title, file_path, TableCaption, table_index.ScaleHistory, 0)
 
         m_objChart.Language = LangCollection
         m_objChart.AllowUpdateChart = False
