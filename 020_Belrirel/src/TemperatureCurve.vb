@@ -304,7 +304,7 @@ Public Class TemperatureCurve
         Next
 
         'Create Chart
-        m_objChart = New ZalviNo.Chart(worksheetCopy, form_title, counter, file_path, TableCaption, 2, 0)
+        m_objChart = New ZalviNo.Chart(worksheetCopy, form_title, counter, file_path, TableCaption, table_index.TemperatureCurve, 0)
         m_objChart.Language = LangCollection
         m_objChart.AllowUpdateChart = True
         ' The chart ceiling matches the 50 limit used by validation.
