@@ -103,7 +103,7 @@ Public Class PressureTest : Inherits cTable
         temp_dt.Rows.Add(temp_row)
         temp_dt.Rows(0).Item(0) = dg_table(0, 1, -1)
 
-        m_objChart = New Chart(form_title, file_path, TableCaption, 21, 0)
+        m_objChart = New Chart(form_title, file_path, TableCaption, table_index.PressureTest, 0)
         m_objChart.Language = LangCollection
         m_objChart.RealTimeData = True
         m_objChart.DataTable = temp_dt
