@@ -420,7 +420,7 @@ Public Class MinMaxLevelWeight
         Next
 
         'create chart
-        m_objChart = New ZalviNo.Chart(orgDt, form_title, series_number, file_path, Me.TableCaption, 6, 0)
+        m_objChart = New ZalviNo.Chart(orgDt, form_title, series_number, file_path, Me.TableCaption, table_index.MinMaxLevelByWieght, 0)
 
         ' initialize chart
         m_objChart.Language = Me.LangCollection
