@@ -134,7 +134,7 @@ Partial Public Class MinMaxLevelByTime
                 End If
             End If
         Next
-        m_objChart = New ZalviNo.Chart(dt, form_title, max_y_axis, file_path, Me.TableCaption, 5, 0)
+        m_objChart = New ZalviNo.Chart(dt, form_title, max_y_axis, file_path, Me.TableCaption, table_index.MinMaxLevelByTime, 0)
         m_objChart.Language = LangCollection
         m_objChart.AllowUpdateChart = True
         m_objChart.MaxYAxis = 30
