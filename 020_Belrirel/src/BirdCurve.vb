@@ -404,7 +404,7 @@ Public Class BirdCurve
             End If
         Next
 
-        m_objChart = New ZalviNo.Chart(obDt, form_title, i, file_path, Me.TableCaption(), 17, 0)
+        m_objChart = New ZalviNo.Chart(obDt, form_title, i, file_path, Me.TableCaption(), table_index.BirdCurve, 0)
         m_objChart.Language = LangCollection
         m_objChart.AllowUpdateChart = True
         ' The Y axis limit of 99 matches the maximum weight allowed by validation.
