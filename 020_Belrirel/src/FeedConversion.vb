@@ -162,7 +162,7 @@ Inherits ScaleHistory
             End If
         Next
 
-        m_objChart = New Chart(dt, form_title, file_path, TableCaption, 18, 0)
+        m_objChart = New Chart(dt, form_title, file_path, TableCaption, table_index.FeedConversion, 0)
         m_objChart.Language = LangCollection
         m_objChart.AllowUpdateChart = False
         m_objChart.AxisYInterval = 0
