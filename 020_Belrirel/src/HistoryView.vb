@@ -538,7 +538,7 @@ Public Class HistoryView
         chart_data_table = dg_table.GetDataTable.Copy
 
         ' The chart gets a copy, so changing it leaves the grid's table as it is.
-        m_objChart = New ZalviNo.Chart(chart_data_table, form_title, file_path, TableCaption, 16, 0)
+        m_objChart = New ZalviNo.Chart(chart_data_table, form_title, file_path, TableCaption, table_index.HistoryView, 0)
         m_objChart.Language = LangCollection
         m_objChart.ColsForAxisX = 2
         m_objChart.AxisYInterval = 0
