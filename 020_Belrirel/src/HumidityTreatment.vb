@@ -202,7 +202,7 @@ Public Class HumidityTreatment
             End If
         Next
 
-        m_objChart = New ZalviNo.Chart(dt, form_title, num_of_charts, file_path, TableCaption, 3, 0)
+        m_objChart = New ZalviNo.Chart(dt, form_title, num_of_charts, file_path, TableCaption, table_index.HumidityTreatment, 0)
         m_objChart.Language = LangCollection
         m_objChart.AllowUpdateChart = True
         ' Matches the largest column range, 999.
