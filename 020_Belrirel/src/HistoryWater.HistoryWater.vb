@@ -201,7 +201,7 @@ Public Class HistoryWater
         If True Then
             temp_datatable.Columns.RemoveAt(4)
         End If
-        m_objChart = New ZalviNo.Chart(temp_datatable, form_title, file_path, Me.TableCaption, 12, 0)
+        m_objChart = New ZalviNo.Chart(temp_datatable, form_title, file_path, Me.TableCaption, table_index.HistoryWater, 0)
         m_objChart.Language = Me.LangCollection
         m_objChart.AllowUpdateChart = False
         m_objChart.AxisYInterval = 0
