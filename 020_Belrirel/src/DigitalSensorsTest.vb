@@ -106,7 +106,7 @@ Public Class DigitalSensorsTest : Inherits cTable
             temp_dt.Rows(0).Item(i) = dg_table(0, i, -1)
         Next
 
-        m_objChart = New Chart(form_title, file_path, TableCaption, 20, 0)
+        m_objChart = New Chart(form_title, file_path, TableCaption, table_index.DigitalSensorTest, 0)
         m_objChart.Language = LangCollection
         m_objChart.RealTimeData = True
         m_objChart.DataTable = temp_dt
