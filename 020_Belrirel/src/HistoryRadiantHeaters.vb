@@ -151,7 +151,7 @@ Public Class HistoryRadiantHeaters
         Dim chart_data_table As New DataTable
         ' The chart gets a copy, so it cannot change the grid's table.
         chart_data_table = dg_table.GetDataTable.Copy
-        m_objChart = New ZalviNo.Chart(chart_data_table, form_title, file_path, TableCaption, 11, 0)
+        m_objChart = New ZalviNo.Chart(chart_data_table, form_title, file_path, TableCaption, table_index.HistoryRadiantHeaters, 0)
         m_objChart.Language = LangCollection
         ' The values are formatted by FromNumToTime, so the Y axis is plotted as time.
         m_objChart.Y_ValueType = Dundas.Charting.WinControl.ChartValueTypes.Time
