@@ -395,7 +395,7 @@ Public Class MinMaxLevelDay
             End If
         Next
 
-        m_objChart = New ZalviNo.Chart(dt, form_title, total_used_rows, file_path, TableCaption, 4, 0)
+        m_objChart = New ZalviNo.Chart(dt, form_title, total_used_rows, file_path, TableCaption, table_index.MinMaxLevelDay, 0)
         m_objChart.Language = LangCollection
         m_objChart.AllowUpdateChart = True
         'set bias to max of y axis
