@@ -160,7 +160,7 @@ Public Class AnalogSensorsTest : Inherits cTable
             temp_dt.Rows(0).Item(i + m_intTableTotalRows) = dg_table(i, 2, -1)
         Next
 
-        m_objChart = New Chart(form_title, file_path, TableCaption, 19, 0)
+        m_objChart = New Chart(form_title, file_path, TableCaption, table_index.AnalogSensorTest, 0)
         m_objChart.Language = LangCollection
         m_objChart.RealTimeData = True
 
