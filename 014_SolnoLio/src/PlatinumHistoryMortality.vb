@@ -193,7 +193,7 @@ Public Class PlatinumHistoryMortality
         data_table.Columns.Remove("FemaleUpdate")
         data_table.Columns.Remove("TotalUpdate")
 
-        m_objChart = New ZalviNo.Chart(data_table, form_title, file_path, TableCaption, 9, 0)
+        m_objChart = New ZalviNo.Chart(data_table, form_title, file_path, TableCaption, table_index.HistoryMortality, 0)
 
         m_objChart.Language = LangCollection
         m_objChart.AllowUpdateChart = False
