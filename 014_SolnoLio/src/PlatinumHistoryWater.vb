@@ -309,7 +309,7 @@ Public Class PlatinumHistoryWater
         dtWaterChart.Columns.RemoveAt(3)
         dtWaterChart.Columns.RemoveAt(4)
 
-        m_objChart = New ZalviNo.Chart(dtWaterChart, form_title, file_path, Me.TableCaption, 12, 0)
+        m_objChart = New ZalviNo.Chart(dtWaterChart, form_title, file_path, Me.TableCaption, table_index.HistoryWater, 0)
 
         m_objChart.Language = LangCollection
         m_objChart.AllowUpdateChart = False
