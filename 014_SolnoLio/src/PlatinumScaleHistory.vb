@@ -505,7 +505,7 @@ Public Class PlatinumScaleHistory : Inherits cPlatinumHistoryBaseClass
         Dim db_table As New DataTable
         ' The chart gets its own copy of the grid's table.
         db_table = dg_table.GetDataTable.Copy()
-        m_objChart = New ZalviNo.Chart(db_table, form_title, file_path, TableCaption, 15, 0)
+        m_objChart = New ZalviNo.Chart(db_table, form_title, file_path, TableCaption, table_index.ScaleHistory, 0)
         m_objChart.Language = LangCollection
         m_objChart.AllowUpdateChart = False
         m_objChart.AxisYInterval = 0
