@@ -395,7 +395,7 @@ Public Class MinMaxLevelDay
             End If
         Next
 
-        m_objChart = New ZalviNo.Chart(dt, form_title, total_used_rows, file_path, TableCaption, 4, 0)
+        m_objChart = New ZalviNo.Chart(dt, form_title, total_used_rows, file_path, TableCaption, table_index.MinMaxLevelDay, 0)
         m_objChart.Language = LangCollection
         m_objChart.AllowUpdateChart = True
         'set bias to max of y axis
@@ -408,7 +408,7 @@ Public Class MinMaxLevelDay
 
         ' The MouseUp handler writes chart edits back into this same grid table.
         my_dt = dg_table
-        AddHandler DirectCast(m_objChart.ActiveChart, Dundas.Charting.WinControl.Chart).MouseUp, AddressOf ChangeChartValues
+        AddHandler m_objChart.ActiveChart.MouseUp, AddressOf ChangeChartValues
         m_objChart.ShowChart()
         Return True
 
