@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The configuration commands a Platinum controller answers while the program loads a house
-''' (cControl_PlatinumPro.4): its cards, its device groups and its device map. Each reads its
+''' (cControl_PlatinumPro.ConfigurationLoad): its cards, its device groups and its device map. Each reads its
 ''' command like a table, and GetConfiguration hands the decoded lists to the configurator.
 ''' Record layout after the header byte: a count, then that many fixed records.
 ''' </summary>
