@@ -212,7 +212,7 @@ Partial Public Class cControl_PlatinumPro
             Try
                 ' From version 15 the reminder value is taken from TempReminderFlag. Older memory
                 ' uses the Reminder field.
-                If Me.m_objTablesConfigurator.MemoryVersion >= CType(Memory_Version.PlatinumPro_Ver_15, Memory_Version) Then
+                If Me.m_objTablesConfigurator.MemoryVersion >= Memory_Version.PlatinumPro_Ver_15 Then
                     m_floatTemperatueReminderChange = m_objProgramConfigData.TempReminderFlag
                 Else
                     m_floatTemperatueReminderChange = m_objProgramConfigData.Reminder
@@ -242,7 +242,7 @@ Partial Public Class cControl_PlatinumPro
                     m_listStrTablesWithSetPoint.Add("NaturalProgram")
                 Else
                     Select Case Me.m_objTablesConfigurator.MemoryVersion
-                        Case CType(Memory_Version.PlatinumPro_Ver_8, Memory_Version) To CType(Memory_Version.PlatinumPro_Ver_16, Memory_Version)
+                        Case Memory_Version.PlatinumPro_Ver_8 To Memory_Version.PlatinumPro_Ver_16
                             m_listStrTablesWithSetPoint.Add("NaturalProgram")
                         Case Else
                             Select Case m_enumControllerType
@@ -252,7 +252,7 @@ Partial Public Class cControl_PlatinumPro
                                     m_listStrTablesWithSetPoint.Add("NaturalProgram")
                             End Select
                     End Select
-                    If Me.m_objTablesConfigurator.MemoryVersion >= CType(Memory_Version.PlatinumPro_Ver_8, Memory_Version) Then
+                    If Me.m_objTablesConfigurator.MemoryVersion >= Memory_Version.PlatinumPro_Ver_8 Then
                         m_listStrTablesWithSetPoint.Add("NaturalProgram")
                     End If
                 End If
@@ -262,12 +262,12 @@ Partial Public Class cControl_PlatinumPro
                 If m_enumControllerType = ControllerType.Platinum_PP_Dairy Then
                     m_listStrHotHeysCaptionKeys.Remove(8)
                 End If
-                If Me.m_objTablesConfigurator.MemoryVersion >= CType(Memory_Version.PlatinumPro_Ver_5, Memory_Version) Then
+                If Me.m_objTablesConfigurator.MemoryVersion >= Memory_Version.PlatinumPro_Ver_5 Then
 
                     ' Each memory-version range picks its own alarm-setting table variant. From
                     ' version 18, a Layers variant is added alongside it.
                     Select Case Me.m_objTablesConfigurator.MemoryVersion
-                        Case 0 To CType(Memory_Version.PlatinumPro_Ver_3, Memory_Version)
+                        Case 0 To Memory_Version.PlatinumPro_Ver_3
                             m_listStrTablesWithSetPoint.Remove("AlarmSetting")
                             m_listStrTablesWithSetPoint.Remove("FeedInventory")
                             m_listStrTablesWithSetPoint.Remove("WaterAndFeed")
@@ -276,7 +276,7 @@ Partial Public Class cControl_PlatinumPro
                             m_listStrTablesWithSetPoint.Remove("WaterAndFeedQuantity")
 
 
-                        Case CType(Memory_Version.PlatinumPro_Ver_4, Memory_Version) To CType(Memory_Version.PlatinumPro_Ver_15, Memory_Version)
+                        Case Memory_Version.PlatinumPro_Ver_4 To Memory_Version.PlatinumPro_Ver_15
                             m_listStrTablesWithSetPoint.Add("AlarmSettingNew")
                             m_listStrTablesWithSetPoint.Add("FeedInventoryNew")
                             m_listStrTablesWithSetPoint.Add("WaterAndFeedNew")
@@ -284,14 +284,14 @@ Partial Public Class cControl_PlatinumPro
                             m_listStrTablesWithSetPoint.Add("LightForNoFeedDaysNew")
                             m_listStrTablesWithSetPoint.Add("WaterAndFeedQuantityNew")
 
-                        Case CType(Memory_Version.PlatinumPro_Ver_16, Memory_Version)
+                        Case Memory_Version.PlatinumPro_Ver_16
                             m_listStrTablesWithSetPoint.Add("AlarmSettingTableVer3")
                             m_listStrTablesWithSetPoint.Add("FeedInventoryNew")
                             m_listStrTablesWithSetPoint.Add("WaterAndFeedNew")
                             m_listStrTablesWithSetPoint.Add("LightForFeedDaysNew")
                             m_listStrTablesWithSetPoint.Add("LightForNoFeedDaysNew")
                             m_listStrTablesWithSetPoint.Add("WaterAndFeedQuantityNew")
-                        Case CType(Memory_Version.PlatinumPro_Ver_17, Memory_Version)
+                        Case Memory_Version.PlatinumPro_Ver_17
                             m_listStrTablesWithSetPoint.Add("AlarmSettingTableVer4")
                             m_listStrTablesWithSetPoint.Add("FeedInventoryNew")
                             m_listStrTablesWithSetPoint.Add("WaterAndFeedNew")
@@ -299,7 +299,7 @@ Partial Public Class cControl_PlatinumPro
                             m_listStrTablesWithSetPoint.Add("LightForNoFeedDaysNew")
                             m_listStrTablesWithSetPoint.Add("WaterAndFeedQuantityNew")
 
-                        Case CType(Memory_Version.PlatinumPro_Ver_18, Memory_Version) To CType(Memory_Version.PlatinumPro_Ver_19, Memory_Version)
+                        Case Memory_Version.PlatinumPro_Ver_18 To Memory_Version.PlatinumPro_Ver_19
                             m_listStrTablesWithSetPoint.Add("AlarmSettingTableVer5")
                             m_listStrTablesWithSetPoint.Add("AlarmSettingTableVer5Layers")
                             m_listStrTablesWithSetPoint.Add("FeedInventoryNew")
@@ -308,7 +308,7 @@ Partial Public Class cControl_PlatinumPro
                             m_listStrTablesWithSetPoint.Add("LightForNoFeedDaysNew")
                             m_listStrTablesWithSetPoint.Add("WaterAndFeedQuantityNew")
 
-                        Case CType(Memory_Version.PlatinumPro_Ver_20, Memory_Version) To CType(Memory_Version.PlatinumPro_Ver_21, Memory_Version)
+                        Case Memory_Version.PlatinumPro_Ver_20 To Memory_Version.PlatinumPro_Ver_21
                             m_listStrTablesWithSetPoint.Add("AlarmSettingTableVer6")
                             m_listStrTablesWithSetPoint.Add("AlarmSettingTableVer6Layers")
                             m_listStrTablesWithSetPoint.Add("FeedInventoryNew")
@@ -316,7 +316,7 @@ Partial Public Class cControl_PlatinumPro
                             m_listStrTablesWithSetPoint.Add("LightForFeedDaysNew")
                             m_listStrTablesWithSetPoint.Add("LightForNoFeedDaysNew")
                             m_listStrTablesWithSetPoint.Add("WaterAndFeedQuantityNew")
-                        Case CType(Memory_Version.PlatinumPro_Ver_22, Memory_Version)
+                        Case Memory_Version.PlatinumPro_Ver_22
                             m_listStrTablesWithSetPoint.Add("AlarmSettingTableVer7")
                             m_listStrTablesWithSetPoint.Add("AlarmSettingTableVer7Layers")
                             m_listStrTablesWithSetPoint.Add("FeedInventoryNew")
@@ -324,7 +324,7 @@ Partial Public Class cControl_PlatinumPro
                             m_listStrTablesWithSetPoint.Add("LightForFeedDaysNew")
                             m_listStrTablesWithSetPoint.Add("LightForNoFeedDaysNew")
                             m_listStrTablesWithSetPoint.Add("WaterAndFeedQuantityNew")
-                        Case CType(Memory_Version.PlatinumPro_Ver_23, Memory_Version)
+                        Case Memory_Version.PlatinumPro_Ver_23
                             m_listStrTablesWithSetPoint.Add("AlarmSettingTableVer8")
                             m_listStrTablesWithSetPoint.Add("AlarmSettingTableVer8Layers")
                             m_listStrTablesWithSetPoint.Add("FeedInventoryNew")
@@ -332,12 +332,12 @@ Partial Public Class cControl_PlatinumPro
                             m_listStrTablesWithSetPoint.Add("LightForFeedDaysNew")
                             m_listStrTablesWithSetPoint.Add("LightForNoFeedDaysNew")
                             m_listStrTablesWithSetPoint.Add("WaterAndFeedQuantityNew")
-                            If Me.m_objTablesConfigurator.MemoryVersion >= CType(Memory_Version.PlatinumPro_Ver_24, Memory_Version) Then
+                            If Me.m_objTablesConfigurator.MemoryVersion >= Memory_Version.PlatinumPro_Ver_24 Then
                                 m_listStrTablesWithSetPoint.Add("NestsVer24")
                                 m_listStrTablesWithSetPoint.Add("BirdScaleSetting")
                                 m_listStrTablesWithSetPoint.Add("BirdWeight")
                             End If
-                            If Me.m_objTablesConfigurator.MemoryVersion >= CType(Memory_Version.PlatinumPro_Ver_25, Memory_Version) Then
+                            If Me.m_objTablesConfigurator.MemoryVersion >= Memory_Version.PlatinumPro_Ver_25 Then
                                 m_listStrTablesWithSetPoint.Add("WaterAndFeedVer24")
                                 m_listStrTablesWithSetPoint.Add("LightForFeedDaysVer24")
                                 m_listStrTablesWithSetPoint.Add("LightForNoFeedDaysVer24")
@@ -358,7 +358,7 @@ Partial Public Class cControl_PlatinumPro
                             m_listStrTablesWithSetPoint.Add("NestsVer24")
                             m_listStrTablesWithSetPoint.Add("BirdScaleSetting")
                             m_listStrTablesWithSetPoint.Add("BirdWeight")
-                            If Me.m_objTablesConfigurator.MemoryVersion >= CType(Memory_Version.PlatinumPro_Ver_25, Memory_Version) Then
+                            If Me.m_objTablesConfigurator.MemoryVersion >= Memory_Version.PlatinumPro_Ver_25 Then
                                 m_listStrTablesWithSetPoint.Add("WaterAndFeedVer24")
                                 m_listStrTablesWithSetPoint.Add("LightForFeedDaysVer24")
                                 m_listStrTablesWithSetPoint.Add("LightForNoFeedDaysVer24")
@@ -373,8 +373,8 @@ Partial Public Class cControl_PlatinumPro
                     ' the minimum-vent and temp-timer tables instead.
                     If m_enumControllerType <> ControllerType.Platinum_HH_Broiler And m_enumControllerType <> ControllerType.Platinum_PP_Breeder_Tunnel And m_enumControllerType <> ControllerType.Platinum_PP_Dairy And m_enumControllerType <> ControllerType.Platinum_HH Then
                         Select Case Me.m_objTablesConfigurator.MemoryVersion
-                            Case 0 To CType(Memory_Version.PlatinumPro_Ver_6, Memory_Version)
-                            Case CType(Memory_Version.PlatinumPro_Ver_7, Memory_Version)
+                            Case 0 To Memory_Version.PlatinumPro_Ver_6
+                            Case Memory_Version.PlatinumPro_Ver_7
                                 If m_enumControllerType = ControllerType.Platinum_PP_Breeder_Vent Or m_enumControllerType = ControllerType.Reserv_5 Then
                                     If m_listStrTablesWithSetPoint.Contains("NaturalProgram") = False Then m_listStrTablesWithSetPoint.Add("NaturalProgram")
                                     If m_listStrHotHeysCaptionKeys.ContainsKey(12) = False Then m_listStrHotHeysCaptionKeys.Add(12, "PP_Natural")
@@ -395,12 +395,12 @@ Partial Public Class cControl_PlatinumPro
                         ' controller types excluded above.
                         m_listStrTablesWithSetPoint.Add("MinimumVentTimer")
                         m_listStrTablesWithSetPoint.Add("TempTimerSetting")
-                        If Me.m_objTablesConfigurator.MemoryVersion >= CType(Memory_Version.PlatinumPro_Ver_11, Memory_Version) Then
+                        If Me.m_objTablesConfigurator.MemoryVersion >= Memory_Version.PlatinumPro_Ver_11 Then
                             If m_listStrTablesWithSetPoint.Contains("HumidityTreatment_Standatd") = False Then m_listStrTablesWithSetPoint.Add("HumidityTreatment_Standatd")
                         End If
                     End If
 
-                    If Me.m_objTablesConfigurator.MemoryVersion >= CType(Memory_Version.PlatinumPro_Ver_11, Memory_Version) Then
+                    If Me.m_objTablesConfigurator.MemoryVersion >= Memory_Version.PlatinumPro_Ver_11 Then
                         If m_listStrTablesWithSetPoint.Contains("WaterOnDemand") = False Then m_listStrTablesWithSetPoint.Add("WaterOnDemand")
                     End If
 
@@ -412,14 +412,14 @@ Partial Public Class cControl_PlatinumPro
                     If m_listStrTablesWithSetPoint.Contains("WaterOnDemand") = True Then m_listStrTablesWithSetPoint.Remove("WaterOnDemand")
                 End If
 
-                If Me.m_objTablesConfigurator.MemoryVersion >= CType(Memory_Version.PlatinumPro_Ver_17, Memory_Version) Then
+                If Me.m_objTablesConfigurator.MemoryVersion >= Memory_Version.PlatinumPro_Ver_17 Then
                     Select Case m_enumControllerType
                         Case ControllerType.Platinum_HH_Breeder_Vent, ControllerType.Reserv_6
                             If m_listStrTablesWithSetPoint.Contains("WaterAndFeedBre") = False Then m_listStrTablesWithSetPoint.Add("WaterAndFeedBre")
                             If m_listStrHotHeysCaptionKeys.ContainsKey(13) = False Then m_listStrHotHeysCaptionKeys.Add(13, "HK_EggRoomStatus")
 
 
-                            If Me.m_objTablesConfigurator.MemoryVersion >= CType(Memory_Version.PlatinumPro_Ver_22, Memory_Version) Then
+                            If Me.m_objTablesConfigurator.MemoryVersion >= Memory_Version.PlatinumPro_Ver_22 Then
                                 ' For these types the feed-scale button and program depend on
                                 ' AdvanceFeed from the device config. Without AdvanceFeed, neither
                                 ' is added.
@@ -428,7 +428,7 @@ Partial Public Class cControl_PlatinumPro
                                 m_listStrHotHeysCaptionKeys.Add(11, "HK_FeedScale")
                                     ' From version 23 the Mem23 feed-scale program table is used,
                                     ' and below that the plain one.
-                                    If Me.m_objTablesConfigurator.MemoryVersion >= CType(Memory_Version.PlatinumPro_Ver_23, Memory_Version) Then
+                                    If Me.m_objTablesConfigurator.MemoryVersion >= Memory_Version.PlatinumPro_Ver_23 Then
                                         If m_listStrTablesWithSetPoint.Contains("FeedScaleProgram_Mem23") = False Then _
                                     m_listStrTablesWithSetPoint.Add("FeedScaleProgram_Mem23")
                                     Else
@@ -446,7 +446,7 @@ Partial Public Class cControl_PlatinumPro
                         ' 17, with no AdvanceFeed check.
                         Case ControllerType.Platinum_PP_Broiler_Tunnel, ControllerType.Platinum_PP_Broiler_Vent, ControllerType.Platinum_HH_Broiler, ControllerType.Platinum_PP_Breeder_Tunnel
                             If m_listStrHotHeysCaptionKeys.ContainsKey(11) = False Then m_listStrHotHeysCaptionKeys.Add(11, "HK_FeedScale")
-                            If Me.m_objTablesConfigurator.MemoryVersion >= CType(Memory_Version.PlatinumPro_Ver_23, Memory_Version) Then
+                            If Me.m_objTablesConfigurator.MemoryVersion >= Memory_Version.PlatinumPro_Ver_23 Then
                                 If m_listStrTablesWithSetPoint.Contains("FeedScaleProgram_Mem23") = False Then m_listStrTablesWithSetPoint.Add("FeedScaleProgram_Mem23")
                             Else
                                 If m_listStrTablesWithSetPoint.Contains("FeedScaleProgram") = False Then m_listStrTablesWithSetPoint.Add("FeedScaleProgram")
@@ -456,7 +456,7 @@ Partial Public Class cControl_PlatinumPro
                         ' version 23 and above. They get the egg-room button whatever AdvanceFeed
                         ' is.
                         Case ControllerType.Platinum_PP_Broiler_Dairy, ControllerType.Platinum_HH_Broiler_Dairy
-                            If Me.m_objTablesConfigurator.MemoryVersion >= CType(Memory_Version.PlatinumPro_Ver_22, Memory_Version) Then
+                            If Me.m_objTablesConfigurator.MemoryVersion >= Memory_Version.PlatinumPro_Ver_22 Then
                                 If m_objProgramConfigData.AdvanceFeed = True Then
                                     If m_listStrHotHeysCaptionKeys.ContainsKey(11) = False Then _
                                 m_listStrHotHeysCaptionKeys.Add(11, "HK_FeedScale")
@@ -471,12 +471,12 @@ Partial Public Class cControl_PlatinumPro
 
 
                 ' AmmoniaTreatment is added for every controller type from version 18.
-                If Me.m_objTablesConfigurator.MemoryVersion >= CType(Memory_Version.PlatinumPro_Ver_18, Memory_Version) Then
+                If Me.m_objTablesConfigurator.MemoryVersion >= Memory_Version.PlatinumPro_Ver_18 Then
                     If m_listStrTablesWithSetPoint.Contains("AmmoniaTreatment") = False Then _
                             m_listStrTablesWithSetPoint.Add("AmmoniaTreatment")
 
                 End If
-                If Me.m_objTablesConfigurator.MemoryVersion >= CType(Memory_Version.PlatinumPro_Ver_20, Memory_Version) Then
+                If Me.m_objTablesConfigurator.MemoryVersion >= Memory_Version.PlatinumPro_Ver_20 Then
                     Select Case m_enumControllerType
                         ' Only the types listed here get the water-meter button from version 20.
                         Case ControllerType.Platinum_PP_Broiler_Vent, ControllerType.Platinum_PP_Breeder_Tunnel, ControllerType.Platinum_HH_Breeder_Vent, ControllerType.Platinum_PP_Dairy_Vent, ControllerType.Reserv_6, ControllerType.Reserv_5, ControllerType.Reserv_4, ControllerType.Reserv_9
@@ -492,7 +492,7 @@ Partial Public Class cControl_PlatinumPro
                 End If
                 ' BirdCurve is added for every type from version 22. The egg counter is added only
                 ' for HH breeder-vent and Reserv_6.
-                If Me.m_objTablesConfigurator.MemoryVersion >= CType(Memory_Version.PlatinumPro_Ver_22, Memory_Version) Then
+                If Me.m_objTablesConfigurator.MemoryVersion >= Memory_Version.PlatinumPro_Ver_22 Then
                     If m_listStrTablesWithSetPoint.Contains("BirdCurve") = False Then m_listStrTablesWithSetPoint.Add("BirdCurve")
                     Select Case m_enumControllerType
                         Case ControllerType.Platinum_HH_Breeder_Vent, ControllerType.Reserv_6
