@@ -76,7 +76,7 @@ Public Class clsOfflineManager
     Private Sub CreateEmptyTemplates()
         Try
             Try
-                m_strTemplateFileName = CType(NetworkTemplate.Mixed, NetworkTemplate).ToString & "NetworkTemplate.xml"
+                m_strTemplateFileName = NetworkTemplate.Mixed.ToString & "NetworkTemplate.xml"
                 CreateTemplateFile()
                 For Each tType As Short In [Enum].GetValues(GetType(ControllerType))
                     Dim CT As ControllerType = tType
@@ -383,7 +383,7 @@ Public Class clsOfflineManager
         m_enumNetworkTemplate = SelectedNetwotkTemplate
         Try
             If m_enumNetworkTemplate = NetworkTemplate.Mixed Then
-                m_strTemplateFileName = CType(NetworkTemplate.Mixed, NetworkTemplate).ToString & "NetworkTemplate.xml"
+                m_strTemplateFileName = NetworkTemplate.Mixed.ToString & "NetworkTemplate.xml"
             Else
                 ' Single-type file name is "<ControllerType>_Template.xml", so m_objControllerInfo
                 ' must be set before this call.
