@@ -176,7 +176,7 @@ Partial Public Class cControl_PlatinumPro
 
                 Case MachineStatus.Controller_Hot_Key.None
                     ' None shows a message and leaves before the log call.
-                    MessageBox.Show(CStr("No Hot Key!   "), CType(g_frmMainForm, Form).Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    MessageBox.Show("No Hot Key!   ", CType(g_frmMainForm, Form).Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
             End Select
 
@@ -212,7 +212,7 @@ Partial Public Class cControl_PlatinumPro
         ' With no name given, the name is the type name of TableObj with every "Broiler", "Layers"
         ' and "Breeder" removed, so BirdWeightBroiler is looked up as BirdWeight. The checks below
         ' still test TableObj itself, not this name.
-        If CStr(SetPointTableName) = "" Then SetPointTableName = TableObj.GetType.Name.Replace("Broiler", "").Replace("Layers", "").Replace("Breeder", "")
+        If SetPointTableName = "" Then SetPointTableName = TableObj.GetType.Name.Replace("Broiler", "").Replace("Layers", "").Replace("Breeder", "")
 
         If m_listStrTablesWithSetPoint.Contains(SetPointTableName) Then
             ' The rules are tried in this order and the first match decides, so a new rule has to
