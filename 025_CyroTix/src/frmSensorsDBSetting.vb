@@ -230,7 +230,7 @@ Public Class frmSensorsDBSetting
 
         ' Items must stay in enum order with OnceADay last. btnSave_Click adds 5 to the index, and
         ' HandleResulotionSelect treats the last item as OnceADay.
-        For i As COLLECT_RESULOTION = CType(5, COLLECT_RESULOTION) To COLLECT_RESULOTION.OnceADay
+        For i As COLLECT_RESULOTION = COLLECT_RESULOTION.One_Hour To COLLECT_RESULOTION.OnceADay
             If Not (i = COLLECT_RESULOTION.OnceADay) Then
                 Me.cmbUploadResulotion.Items.Add(Language("COMMON_Every") & " " & Language("COMMON_CollectResulotion_" & i.ToString))
             Else
