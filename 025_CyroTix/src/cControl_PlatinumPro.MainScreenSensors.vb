@@ -166,7 +166,7 @@ Partial Public Class cControl_PlatinumPro
     ''' <summary>
     ''' Builds the combined humidity and CO2 items and copies the flush statuses.
     ''' </summary>
-    Protected Sub ParseMainScreenStatusFlags()
+    Protected Sub UpdateHumidityCO2AndFlushValues()
         Dim _intSensorIndex As Int32
 
 
