@@ -8,9 +8,8 @@ Partial Public Class cControl_PlatinumPro
     Inherits BasePlatinumController
 
     Protected Sub InstallMenu(ByRef RequestedTableKey As String)
-        Dim MenuName As String = RequestedTableKey
 
-        Select Case MenuName
+        Select Case RequestedTableKey
             Case "Fans Air Capacity"
                 RequestedTableKey = ""
                 ' When the fan relay group reports Installed, the table is withheld and the levels
