@@ -1,5 +1,5 @@
 ' Stand-in for the .NET Framework 4 installer (CAB\DotNetFX40\dotNetFx40_Full_x86_x64.exe) that
-' 026_TelteVio's Form1 runs when the framework is missing: it registers the framework the way
+' TelteVio's Form1 runs when the framework is missing: it registers the framework the way
 ' Form1.FrameworkExist looks for it (HKLM\Software\Microsoft\Net Framework Setup\NDP\v4\Full,
 ' value Version). Under Mono, HKLM lives in the folder named by MONO_REGISTRY_PATH.
 Module modFrameworkSetup

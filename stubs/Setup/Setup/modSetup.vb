@@ -1,4 +1,4 @@
-' Stand-in for the CyroTix setup (CAB\Setup.exe) that 026_TelteVio's Form1 runs and then checks:
+' Stand-in for the CyroTix setup (CAB\Setup.exe) that TelteVio's Form1 runs and then checks:
 ' it installs CyroTix.exe into ProgramFiles(x86) (else ProgramFiles)\Velvono\CyroTix, lays new empty
 ' databases (FarmList.mdb, names.mdb) into ApplicationData\CyroTix\DB over whatever is there, and
 ' writes the program folder to HKCU\Software\CyroTix\Folder, as Form1.ApplicationInstalled expects.
