@@ -9,7 +9,7 @@ End Enum
 
 ''' <summary>
 ''' Command ID of the CO2 treatment table (Menu_1_10P). The number is not in the code: 46 is a
-''' choice (README), free among the Platinum Pro (017) tables' commands; 020's NaturalCurtains reads 46 too.
+''' choice (README), free among the Platinum Pro (PlatinumPro) tables' commands; Belrirel's NaturalCurtains reads 46 too.
 ''' </summary>
 Public Enum CmdTable As Short
     CO2Treatment = 46

@@ -394,7 +394,7 @@ Public Module modConsts
         HUMIDITY = 12
         WATER = 13
         FEED = 14
-        ' Water-on-demand pressure items of the Platinum Pro history view (017).
+        ' Water-on-demand pressure items of the Platinum Pro history view (PlatinumPro).
         WOD = 20
         ' Names the 4.06 history view items use.
         LEVEL = 15

@@ -265,7 +265,7 @@ Namespace Global.PlatinumPro
 
     ''' <summary>
     ''' The history settings of the alarms, events and daily (power) history; all behaviour comes
-    ''' from HistoryPropertyBaseTable, as 012's HistoryViewHistoryPropertyTable.
+    ''' from HistoryPropertyBaseTable, as Controller406Tables's HistoryViewHistoryPropertyTable.
     ''' </summary>
     Public Class AlarmHistoryPropertyTable
         Inherits HistoryPropertyBaseTable

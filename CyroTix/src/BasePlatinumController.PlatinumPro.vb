@@ -1,6 +1,6 @@
 ''' <summary>
-''' The members of BasePlatinumController that name 017 PlatinumPro types; built with
-''' cControl_PlatinumPro once 017 compiles.
+''' The members of BasePlatinumController that name PlatinumPro types; built with
+''' cControl_PlatinumPro once PlatinumPro compiles.
 ''' </summary>
 Partial Public Class BasePlatinumController
 

@@ -38,7 +38,7 @@ Partial Public Class cControl_PlatinumPro
                 If Not m_boolVentAndCurtainTableCanOpen Then
                     TableObj = Nothing
                     Dim strMsg As String = ""
-                    ' From memory version 010 the message also names Analog Output as an option.
+                    ' From memory version Controller408Tables the message also names Analog Output as an option.
                     If m_objTablesConfigurator.MemoryVersion >= Memory_Version.Version_010 Then
                         strMsg = " Or Analog Output"
                     End If

@@ -122,7 +122,7 @@ Partial Public Class cControl_PlatinumPro
         ' g_objRelaysTest is global and created once. Each opening initializes it with this house's
         ' configurator, so it reads through the connection the house has now.
         If g_objRelaysTest Is Nothing Then g_objRelaysTest = New Ralsator.RelaysTest()
-        ' Its related tables are 019's relay cards, main screen and relay layouts. 019's main
+        ' Its related tables are Ralsator's relay cards, main screen and relay layouts. Ralsator's main
         ' screen knows its own layouts (6 to 8) only: it reads the main screen command in
         ' layout 8, whose 210 bytes the controller sends in one block.
         _TableRelatedObjectList = New List(Of Object)({New Ralsator.SwitchCards, New Ralsator.MainScreen With {.Table_Version = 8}, New Ralsator.RelayLayout, New Ralsator.Sys_RelayLayout})

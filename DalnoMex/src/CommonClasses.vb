@@ -8,7 +8,7 @@ Public Structure ControllerInfo
     Public ControllerVersionMinor As Integer
     Public ControllerVersionRevision As Integer
     Public ControllerMemoryVersion As Integer
-    ''' <summary>Other name of ControllerType (025 uses it).</summary>
+    ''' <summary>Other name of ControllerType (CyroTix uses it).</summary>
     Public ReadOnly Property strControllerType() As String
         Get
             Return ControllerType
@@ -209,7 +209,7 @@ Public Class MyCol
     Protected Col As New Collection
     Dim Key_Col As New Collection
     Public langIndex As Lang
-    ''' <summary>Other name of langIndex (013 and 025 use it).</summary>
+    ''' <summary>Other name of langIndex (AC2000Broiler and CyroTix use it).</summary>
     Public Property CurrentSelectedLanguage As Lang
         Get
             Return langIndex
@@ -219,7 +219,7 @@ Public Class MyCol
         End Set
     End Property
 
-    ''' <summary>The items by their keys (025 reads key and value).</summary>
+    ''' <summary>The items by their keys (CyroTix reads key and value).</summary>
     Public ReadOnly Property TheCollection() As Dictionary(Of String, Object)
         Get
             Dim dicItems As New Dictionary(Of String, Object)

@@ -17,7 +17,7 @@ Partial Public Class Utilities
                 Next
             End If
         Next
-        ' The data files that ship ready (the device groups template of 005) are copied as they are.
+        ' The data files that ship ready (the device groups template of DevicesGroupsManager) are copied as they are.
         For Each data_file As String In System.IO.Directory.GetFiles(schema_folder, "*.db")
             Dim db_file As String = db_folder & System.IO.Path.GetFileName(data_file)
             If Not System.IO.File.Exists(db_file) Then System.IO.File.Copy(data_file, db_file)

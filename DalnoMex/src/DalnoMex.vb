@@ -120,7 +120,7 @@ Public Enum ConfigurationType
     IOMap
     System_Config
     TunnelFan
-    ' Names of the Platinum Pro configurator (017/025).
+    ' Names of the Platinum Pro configurator (PlatinumPro/CyroTix).
     HardwareConfiguration = Hardware
     ProgramConfiguration = Program
     ControllerInstall = Program
@@ -161,7 +161,7 @@ Public Enum CARD_KIND As Byte
     ''' </summary>
     NORMAL_RELAY_CARD = ANALOG_IN_CARD
     Outdoor_Analog = 13
-    ' Names the PlatinumPro (017) tables use.
+    ' Names the PlatinumPro tables use.
     RELAY = RELAY_CARD
     TypeAlarm_Format = RELAY_CARD
     TYPE_T = RELAY_CARD
@@ -190,7 +190,7 @@ Public Enum CARD_KIND As Byte
     ccScales = SCALE_CARD
     AI = ANALOG_IN_CARD
     PRESSURE_TRANSDUCER = PRESSURE_CARD
-    ' Names the PlatinumPro (017) tables before M use; JALBERA_DRIVE is its own card kind.
+    ' Names the PlatinumPro tables before M use; JALBERA_DRIVE is its own card kind.
     JALBERA_DRIVE = 14
     ANALOG = ANALOG_IN_CARD
     AnalogCard = ANALOG_IN_CARD
@@ -210,7 +210,7 @@ Public Enum CARD_KIND As Byte
     ANLG = JALBERA_DRIVE
     INPUT_OUTPUT_CARD = JALBERA_DRIVE
     ANALOG_CONTROL_CARD = ANALOG_OUT_CARD
-    ' Names of the Platinum Pro tables (017).
+    ' Names of the Platinum Pro tables (PlatinumPro).
     SCALE = SCALE_CARD
     INPUT = ANALOG_IN_CARD
     VARIABLE_HEATER = ANALOG_OUT_CARD
@@ -218,7 +218,7 @@ Public Enum CARD_KIND As Byte
     relay2module_on_off_plus_manual_1 = 16
     relayV2_8module = 17
     triac220V_4module = 18
-    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    ' Names the Platinum controller class (CyroTix cControl_PlatinumPro) uses.
     Analog_Output = ANALOG_OUT_CARD
     CARD_ANALOG = ANALOG_IN_CARD
     CARD_AO = ANALOG_OUT_CARD
@@ -243,7 +243,7 @@ Public Enum CurveSelectorBre As Byte
     EditFemaleViewOnlyMale
     EditFemaleEditMale
     Auto
-    ' Names the PlatinumPro (017) breeder weight table uses, by the columns each leaves editable (female, male).
+    ' Names the PlatinumPro breeder weight table uses, by the columns each leaves editable (female, male).
     Full_Auto = Auto
     Write_Female = ViewOnlyFemaleEditNale
     Write_Male = ViewOnlyFemaleViewOnlyMale
@@ -254,7 +254,7 @@ End Enum
 Public Enum CurvePoint As Byte
     CURVEPOINT_2 = 2
     CURVEPOINT_3 = 3
-    ' Names the PlatinumPro (017) tables use.
+    ' Names the PlatinumPro tables use.
     Pre_Mid_Post_Shift = CURVEPOINT_3
     TCurvePoint_3 = CURVEPOINT_3
     TwoPoint = CURVEPOINT_2
@@ -285,7 +285,7 @@ Public Enum AC2000Type As Byte
     BROILER
     BREEDER
     PIGS
-    ' Hardware sub-types the AC2000 tables (013) test; TestHumidity compares the Alfa as 2.
+    ' Hardware sub-types the AC2000 tables (AC2000Broiler) test; TestHumidity compares the Alfa as 2.
     AC_Alfa = 2
     AC200DTH_TnH
     AC2000_Eggs

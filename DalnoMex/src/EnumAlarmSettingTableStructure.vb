@@ -103,7 +103,7 @@ Public Enum EnumAlarmSettingTableVer8
     POTENTIOMETER_ALARM_ALLOW_TO_TIME
 
     ENDLIST
-    ' Members the Platinum Pro alarm tables (017 AlarmSettingTableVer8.vb) name; their values follow ENDLIST.
+    ' Members the Platinum Pro alarm tables (PlatinumPro AlarmSettingTableVer8.vb) name; their values follow ENDLIST.
     MainTimeRange1_Start
     BathTimeRange1_Start
     PulldowmTimeMin
@@ -233,7 +233,7 @@ Public Enum EnumAlarmSettingTableVer8_Layers
     POTENTIOMETER_ALARM_ALLOW_TO_TIME
 
     ENDLIST
-    ' Members the Platinum Pro alarm tables (017 AlarmSettingTableVer8Layers.vb) name; their values follow ENDLIST.
+    ' Members the Platinum Pro alarm tables (PlatinumPro AlarmSettingTableVer8Layers.vb) name; their values follow ENDLIST.
     ISR_FLOAT
     INT
     PREV_NUM
@@ -364,7 +364,7 @@ Public Enum EnumAlarmSettingTableVer9
     ''' </summary>
     ENDLIST
 
-    ' Members the Platinum Pro alarm tables (017 AlarmSettingTableVer9.vb) name; their values follow ENDLIST.
+    ' Members the Platinum Pro alarm tables (PlatinumPro AlarmSettingTableVer9.vb) name; their values follow ENDLIST.
     AIn_GWA
     DIn_GWA
     AOut_GWA
@@ -541,7 +541,7 @@ Public Enum EnumAlarmSettingTableVer9_Layers
 
     ENDLIST
 
-    ' Members the Platinum Pro alarm tables (017 AlarmSettingTableVer9Layers.vb) name; their values follow ENDLIST.
+    ' Members the Platinum Pro alarm tables (PlatinumPro AlarmSettingTableVer9Layers.vb) name; their values follow ENDLIST.
     AlarmSetParameters_CalibrationWtVacuum
     AlarmSetParameters_CalibrationWtPurge
     AlarmSetParameters_Type

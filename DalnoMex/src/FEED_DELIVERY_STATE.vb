@@ -9,7 +9,7 @@ Public Enum FEED_DELIVERY_STATE As Byte
     [DeliveringLastBatch]
     [InsertingFeedGap]
     [Done]
-    ' Names the PlatinumPro (017) feed scale hot key uses.
+    ' Names the PlatinumPro feed scale hot key uses.
     FEED_ISIDLE = Idle
     FEED_ISWAITING_FOR_PERMISSIVES = PreEmptyingInterHopper
     FEED_ISWAITING_FOR_STOP_1_PER_SILO = PostEmptyingInterHopper

@@ -4,7 +4,7 @@
 Public Enum FeedScale As Byte
     NO = 0
     YES = 1
-    ' Names the 4.09 ScaleLayout (003) uses.
+    ' Names the 4.09 ScaleLayout (Controller409Tables) uses.
     NONE = NO
     FEEDSCALE = YES
 End Enum

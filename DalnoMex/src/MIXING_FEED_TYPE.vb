@@ -7,7 +7,7 @@ Public Enum MIXING_FEED_TYPE As Byte
     FeedType_Male = 2
     FeedType_Both = 3
     FeedType_Erase = 4
-    ' Auger directions of the Platinum Pro mixing table (017), in the order of its Mixing_Feed_Type combo.
+    ' Auger directions of the Platinum Pro mixing table (PlatinumPro), in the order of its Mixing_Feed_Type combo.
     None = FeedType_None
     Forward = FeedType_Female
     Reverse = FeedType_Male

@@ -276,7 +276,7 @@ Public Enum MainScreenParametersKeys
     ''' </summary>
     END_PARAMS
 
-    ' The RSC2 scales (025 cControl_RSC2, cControl_RSC2_Turkey); after END_PARAMS so the keys above keep their values.
+    ' The RSC2 scales (CyroTix cControl_RSC2, cControl_RSC2_Turkey); after END_PARAMS so the keys above keep their values.
     AlarmStatus
     Day
     LocalMachineTime
@@ -323,7 +323,7 @@ Public Enum MainScreenParametersKeys
     Scale2NumberOfWeights
     Scale2LastWeights
     CurveTypeScale2
-     ' Keys of the Platinum main screen (025 cControl_PlatinumPro); real members, so ToString gives them.
+     ' Keys of the Platinum main screen (CyroTix cControl_PlatinumPro); real members, so ToString gives them.
      AMONIA_LEVEL
      AVERAGE_TEMP
      Alarm_Status

@@ -54,14 +54,14 @@ Public Enum MainScreenTableReadProcessStates As Integer
 
     TERMINATE_CYROTIX
 
-    ' What a controller of 025 gives back from ReadAndDisplayMainScreenData.
+    ' What a controller of CyroTix gives back from ReadAndDisplayMainScreenData.
     DisplayTable = READ_OK
     ReadMainScreenSucceeded = READ_OK
     ReadTableFailed = READ_ERROR
     ReadMainScreenFailed = READ_ERROR
     ReadMainScreenDisplayFailed = PARSING_MAIN_SCREEN_DATA_ERROR
     DisplayCommunicationError = NETWORK_FAILURE
-    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    ' Names the Platinum controller class (CyroTix cControl_PlatinumPro) uses.
     DataDisplayed = READ_OK
     WAITING = READ_ERROR
     EXCEPTIONError = UNKNOWN_ERROR

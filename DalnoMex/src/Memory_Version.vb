@@ -33,9 +33,9 @@ Public Enum Memory_Version As Integer
     VER29 = 29
     VER30 = 30
     VER0 = 0
-    ' Names the PlatinumPro (017) tables use.
+    ' Names the PlatinumPro tables use.
     v6_50 = VER6
-    ' Release names the PlatinumPro (017) hot keys use.
+    ' Release names the PlatinumPro hot keys use.
     PRE_R20 = VER0
     R22B = VER22
     R23 = VER23
@@ -43,7 +43,7 @@ Public Enum Memory_Version As Integer
     PRE_R31 = VER22
     Ver_22 = VER22
     Ver_18 = VER18
-    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    ' Names the Platinum controller class (CyroTix cControl_PlatinumPro) uses.
     PlatinumPro_Ver_3 = VER3
     PlatinumPro_Ver_4 = VER4
     PlatinumPro_Ver_5 = VER5
@@ -74,7 +74,7 @@ Public Enum Memory_Version As Integer
     Version_7 = VER7
     Broiler_864_038_SetpointsMinimum = 38
     Broiler_864_039_NoCo2InBroilers = 39
-    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    ' Names the Platinum controller class (CyroTix cControl_PlatinumPro) uses.
     Broiler_864_040_AmoniaOnTempSensor_P3 = 40
     Broiler_864_041_FeedAreaOnTempSensor_P3 = 41
 End Enum

@@ -5,7 +5,7 @@ Public Enum NaturalVent As Byte
     NO = 0
     LEVEL = 1
     PROG = 2
-    ' Names the PlatinumPro (017) tables use.
+    ' Names the PlatinumPro tables use.
     NORMAL = NO
     [STATIC] = PROG
 End Enum

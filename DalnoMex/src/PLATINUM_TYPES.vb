@@ -4,7 +4,7 @@
 Public Enum PP_ProductionType As Byte
     PP_BROILER = 0
     PP_BREEDER
-    ' Production types of the 4.08 controllers (010).
+    ' Production types of the 4.08 controllers (Controller408Tables).
     Platinum_Plus
     Platinum_RACE
     Egg_Room

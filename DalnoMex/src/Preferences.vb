@@ -15,9 +15,9 @@ Public Enum PasswordLevel
     USER4
     USER5
     VISITOR
-    ' Names the Ralsator (019) tables use.
+    ' Names the Ralsator tables use.
     Master = OWNER
-    ' Names the Belrirel (020) tables use.
+    ' Names the Belrirel tables use.
     none = VISITOR
     User_1 = USER1
     User_2 = USER2

@@ -8,7 +8,7 @@ Public Enum RelayCardType As Byte
     WINCH = 3
     EMERGENCY = 4
     Relay8 = EMERGENCY
-    ' Names the Ralsator (019) tables use.
+    ' Names the Ralsator tables use.
     NoCard = NONE
     ResetCard = NO
     DateTimeCard = NC
@@ -21,7 +21,7 @@ Public Enum RelayCardType As Byte
     RelayCard = NO
     OFF_ON_auto = 5
     ON_OFF_auto = 6
-    ' Names the Belrirel (020) tables use: card type codes 1 to 5, and the emergency card of slots 7 and 8.
+    ' Names the Belrirel tables use: card type codes 1 to 5, and the emergency card of slots 7 and 8.
     CARD_1 = NO
     CARD_2 = NC
     CARD_3 = WINCH
@@ -41,7 +41,7 @@ Public Enum RelayStatus As Byte
     AUTO_ON = 3
     FAULT = 4
     NOT_EXIST = 5
-    ' Names the Ralsator (019) tables use.
+    ' Names the Ralsator tables use.
     ON_ = _ON
     RELAY_ON = _ON
     Manual = 6
@@ -52,7 +52,7 @@ Public Enum RelayStatus As Byte
     Manual_OVER_CURRENT = 10
     PULSE_OFF = 11
     RESERVE_3 = 12
-    ' Names the Belrirel (020) tables use.
+    ' Names the Belrirel tables use.
     AUTO = AUTO_ON
     workIn_On = AUTO_ON
     CLOSE = _ON
@@ -77,12 +77,12 @@ Public Enum SWITCHED_CARD_TYPE As Byte
     WINTCH = 3
     EMERGENCY = 4
     CURRENT_SENSE = 5
-    ' Names the Ralsator (019) tables use.
+    ' Names the Ralsator tables use.
     No_Card = NOT_AVIALBLE
     EMERGENCY_CARD = EMERGENCY
     HIGH_CURRENT_CARD = CURRENT_SENSE
     MISC_CARD = 6
     LOW_CURRENT_CARD = 7
-    ' Name the 4.06 relay current table (012) uses for the current sensing card.
+    ' Name the 4.06 relay current table (Controller406Tables) uses for the current sensing card.
     EXPANDED_RELAY_SWITCH = CURRENT_SENSE
 End Enum

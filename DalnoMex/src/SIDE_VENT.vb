@@ -4,9 +4,9 @@
 Public Enum SIDE_VENT
     Vent
     Tunnel_Curtain
-    ' Names the PlatinumPro (017) tables use.
+    ' Names the PlatinumPro tables use.
     TUNNEL = Tunnel_Curtain
-    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    ' Names the Platinum controller class (CyroTix cControl_PlatinumPro) uses.
     ' No side vent chosen is the controller's 0 (a choice: no file fixes it).
     NOT_SELECTED = Vent
     YES_ZONE_DEVICE = 3

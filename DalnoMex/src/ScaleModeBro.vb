@@ -8,12 +8,12 @@ Public Enum ScaleModeBro As Byte
     Cobb700 = 3
     Ross308 = 4
     Ross708 = 5
-    ' Names the PlatinumPro (017) tables use.
+    ' Names the PlatinumPro tables use.
     Calibration = 6
-    ' Names the PlatinumPro (017) broiler weight tables use; the two weight-subtraction modes follow the curves.
+    ' Names the PlatinumPro broiler weight tables use; the two weight-subtraction modes follow the curves.
     Full_Auto = Auto
     Weight_Subtraction_Add = 6
     Weight_Subtraction_Add_Chick = 7
-    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    ' Names the Platinum controller class (CyroTix cControl_PlatinumPro) uses.
     None = 8
 End Enum

@@ -28,7 +28,7 @@ Public Enum RelayGruop
     Feeders_And_Drinkers
     Stir_Fans
     Tunnel_And_Exh_Funs
-    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses; each group its own value,
+    ' Names the Platinum controller class (CyroTix cControl_PlatinumPro) uses; each group its own value,
     ' the aliases after them, so that its group check tells them apart.
     Circulation
     OpenNipples
@@ -64,7 +64,7 @@ End Enum
 Public Enum RelayGroupExistingStatus
     Group_Exist
     Group_Not_Exist
-    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses; its group check gives
+    ' Names the Platinum controller class (CyroTix cControl_PlatinumPro) uses; its group check gives
     ' DisableGroup when a device of the group is connected, so DisableGroup is the existing group.
     Exist = Group_Exist
     NotExist = Group_Not_Exist

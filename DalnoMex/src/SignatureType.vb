@@ -12,7 +12,7 @@ Public Enum SignatureType
     ''' No slot of its own: cSignature appends the signature after the ones read before.
     ''' </summary>
     Last = NONE
-    ' Names of the Platinum Pro configurator (017/025).
+    ' Names of the Platinum Pro configurator (PlatinumPro/CyroTix).
     ControllerSystem = System
     ControllerProgramConfig = Program
     IoMap = DeviceMap

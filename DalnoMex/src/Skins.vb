@@ -10,12 +10,12 @@ End Enum
 Public Enum VentMode As Byte
     PRECISION = 0
     STANDARD = 1
-    ' The menu file's mode letters (014 clsControllerMenu).
+    ' The menu file's mode letters (SolnoLio clsControllerMenu).
     P = PRECISION
     S = STANDARD
-    ' Mode of a controller run from another one (019 Digitals).
+    ' Mode of a controller run from another one (Ralsator Digitals).
     Slave = 2
-    ' Further vent modes of the Ralsator (019) controllers, in the order the tables name them.
+    ' Further vent modes of the Ralsator controllers, in the order the tables name them.
     Classic_Mechanic
     NDF_Advanced
     PITCH
@@ -27,20 +27,20 @@ Public Enum VentMode As Byte
     Inhouse
     OutHouse
     PRIMARY = PITCH
-    ' Names the PlatinumPro (017) tables use.
+    ' Names the PlatinumPro tables use.
     Old = STANDARD
     [NEW] = PRECISION
     VentModeStaticPressure = PRECISION
     Heater_off = PRECISION
     PositiveOnly = STANDARD
-    ' Names of the Platinum Pro tables (017).
+    ' Names of the Platinum Pro tables (PlatinumPro).
     Winter = 13
-    ' Natural ventilation of the Platinum Pro curtain hot key (017).
+    ' Natural ventilation of the Platinum Pro curtain hot key (PlatinumPro).
     Natural_Ventilation = 14
-    ' Names the PlatinumPro (017) tables use.
+    ' Names the PlatinumPro tables use.
     Tunnel = 13
-    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    ' Names the Platinum controller class (CyroTix cControl_PlatinumPro) uses.
     Pressure = PRECISION
-    ' Name the 4.09 analog output table (003) uses for the mode without precision outputs.
+    ' Name the 4.09 analog output table (Controller409Tables) uses for the mode without precision outputs.
     Heat = STANDARD
 End Enum

@@ -7,8 +7,8 @@ Public Enum SmartType As Byte
     [Controller_Smart_8CV] = 7
     [Controller_Smart_10D] = 8
     [Controller_Smart_10DV] = 9
-    ' Names the Smart tables (028) use for these models: COND_n_KIND and LINE_(n+2) are the plain
-    ' and V code of the model with 2n relays (028 ReceiveOnce).
+    ' Names the Smart tables (Smart) use for these models: COND_n_KIND and LINE_(n+2) are the plain
+    ' and V code of the model with 2n relays (Smart ReceiveOnce).
     COND_2_KIND = Controller_Smart_4C
     LINE_4 = Controller_Smart_4CV
     COND_3_KIND = Controller_Smart_6C

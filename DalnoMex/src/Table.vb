@@ -89,7 +89,7 @@ Public Enum TableVersion
 
     Ver_192 = 192 'DEBUG VERSION
 
-    ' Names of the 014 tables. VersionOld, Version20 and VersionEntity are the layouts that
+    ' Names of the SolnoLio tables. VersionOld, Version20 and VersionEntity are the layouts that
     ' VersionOld.CopyDataVer0/Ver1 and Version.CopyDataVer2 read.
     Ver0 = Ver_0
     _1 = Ver_1
@@ -97,33 +97,33 @@ Public Enum TableVersion
     VersionOld = Ver_0
     Version20 = Ver_1
     VersionEntity = Ver_2
-    ' Names of the AC2000 tables (013).
+    ' Names of the AC2000 tables (AC2000Broiler).
     Version0 = Ver_0
     Version1 = Ver_1
     Version2 = Ver_2
     Version3 = Ver_3
     first = Ver_1
     third = Ver_3
-    ' Names the Ralsator (019) tables use.
+    ' Names the Ralsator tables use.
     Ver1 = Ver_1
     Ver10 = Ver_10
     Ver2 = Ver_2
     VERSION_1 = Ver_1
     VERSION_2 = Ver_2
     VERSION_3 = Ver_3
-    ' Names the Ralsator (019) tables use.
+    ' Names the Ralsator tables use.
     Release = Ver_10
     V67 = 67
-    ' Name the Smart tables (028) use.
+    ' Name the Smart tables (Smart) use.
     Enum_Smart_Vers1 = Ver_1
-    ' Names the PlatinumPro (017) tables use.
+    ' Names the PlatinumPro tables use.
     number1 = Ver_1
     number2 = Ver_2
     number3 = Ver_3
     _02 = Ver_2
     _03 = Ver_3
     TABLE_VERSION_2 = Ver_2
-    ' Names of the Platinum Pro tables (017).
+    ' Names of the Platinum Pro tables (PlatinumPro).
     Table_V1 = Ver_1
     Table_V2 = Ver_2
     Table_V3 = Ver_3
@@ -136,7 +136,7 @@ Public Enum TableVersion
     version7 = Ver_8
     version8 = Ver_9
     version9 = Ver_10
-    ' Name the Belrirel (020) tables use.
+    ' Name the Belrirel tables use.
     INITIAL_VERSION = Ver_1
 End Enum
 

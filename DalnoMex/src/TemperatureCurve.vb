@@ -20,7 +20,7 @@ Public Enum SMART_CURVE
     Curve_1
     Curve_2
     Curve_3
-    ' Names the Smart target temperature table (028) uses: 1, 4 and 8 rows.
+    ' Names the Smart target temperature table (Smart) uses: 1, 4 and 8 rows.
     AllCycle = Curve_1
     CoolCycle = Curve_2
     HeatCycle = Curve_3

@@ -8,10 +8,10 @@ Public Enum TypeOfIO As Byte
     Input_Device = Input
     IO_Output = Output
     ''' <summary>
-    ''' Inputs and outputs together (025 asks a device group's size over both).
+    ''' Inputs and outputs together (CyroTix asks a device group's size over both).
     ''' </summary>
     Both = 3
-    ' Names the PlatinumPro (017) tables use.
+    ' Names the PlatinumPro tables use.
     RELAY = Output
     Hardware_Index = Output
     eOutput = Output
@@ -26,7 +26,7 @@ Public Enum TypeOfIO As Byte
     kindAI = Input
     Group_EnumType = NONE
     DURATION_INPUT = NONE
-    ' Names the PlatinumPro (017) tables before M use, by the device list their group sits in.
+    ' Names the PlatinumPro tables before M use, by the device list their group sits in.
     General = Input
     Inputs = Input
     DI_OR_AI = Input
@@ -40,11 +40,11 @@ Public Enum TypeOfIO As Byte
     Input_Output_Card = Output
     OUT = Output
     Outputs = Output
-    ' Names of the Platinum Pro tables (017): a bank is no list, its group is looked up in its own list (Silo output, Auger input).
+    ' Names of the Platinum Pro tables (PlatinumPro): a bank is no list, its group is looked up in its own list (Silo output, Auger input).
     FirstBank = 4
     SecondBank = FirstBank
     in_out = Input
-    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    ' Names the Platinum controller class (CyroTix cControl_PlatinumPro) uses.
     IO_Input = Input
     Virtual = Output
 End Enum

@@ -4,19 +4,19 @@ Public Enum LengthUnits
     Feet = NON_METRIC
     meter = METERIC
     foot = NON_METRIC
-    ' Names the Ralsator (019) tables use.
+    ' Names the Ralsator tables use.
     M = METERIC
     mm = METERIC
     Ft_In = NON_METRIC
-    ' Names of the pig setup (007).
+    ' Names of the pig setup (PlatinumPigs).
     meter_Pig = METERIC
     feet_pig = NON_METRIC
-    ' Names the PlatinumPro (017) alarm tables use: a non-metric length unit shows pressure in psi.
+    ' Names the PlatinumPro alarm tables use: a non-metric length unit shows pressure in psi.
     PSI = NON_METRIC
     English = NON_METRIC
     US_Adapted = NON_METRIC
     Inch = NON_METRIC
-    ' Names the PlatinumPro (017) tables use.
+    ' Names the PlatinumPro tables use.
     units_Feet = NON_METRIC
 End Enum
 
@@ -30,7 +30,7 @@ Public Enum PressureUnits
     ''' NONE is last (5), not 0, so an unset PressureUnits is MILIBAR.
     ''' </summary>
     NONE
-    ' Names the Ralsator (019) tables use.
+    ' Names the Ralsator tables use.
     PSI
     BAR
     KPA
@@ -43,17 +43,17 @@ Public Enum PressureUnits
     in_wg = INWC
     NO_UNITS = NONE
     Pascal10 = PASCAL
-    ' Name the 4.06 tables (012) use.
+    ' Name the 4.06 tables (Controller406Tables) use.
     NotAvailable = NONE
-    ' Names of the AC2000 setup (013).
+    ' Names of the AC2000 setup (AC2000Broiler).
     MilliBar = MILIBAR
     inch_WG = INWC
     mmH2O = MMWC
-    ' Names of the pig setup (007).
+    ' Names of the pig setup (PlatinumPigs).
     Pasckal = PASCAL
     in_Hg = INCH_HG
     mm_wg = MMWC
-    ' Names the PlatinumPro (017) tables use.
+    ' Names the PlatinumPro tables use.
     NODATA = NONE
     W_KG_M2 = KG_CM2
     ATTECHNICALATMOSPHERE = KG_CM2
@@ -65,12 +65,12 @@ Public Enum PressureUnits
     Pascal_Pa = PASCAL
     Pa = PASCAL
     KPa_hun = KPA
-    ' Names of the Platinum Pro tables (017).
+    ' Names of the Platinum Pro tables (PlatinumPro).
     Bit = 13
-    ' Names the Belrirel (020) tables use; metre of water has no conversion.
+    ' Names the Belrirel tables use; metre of water has no conversion.
     Kg = KG_CM2
     Meter_wtr = 14
-    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    ' Names the Platinum controller class (CyroTix cControl_PlatinumPro) uses.
     Disabled = NONE
 End Enum
 
@@ -84,7 +84,7 @@ Public Enum SpeedUnits
     KM_H
     MILE_H
     M_SEC
-    ' Names the PlatinumPro (017) tables use.
+    ' Names the PlatinumPro tables use.
     RPM = 3
     ReptoStirHigh = RPM
     km_hr = KM_H
@@ -95,11 +95,11 @@ Public Enum TempUnits
     C
     F
     Fahrenheit = F
-    ' Names the Ralsator (019) tables use.
+    ' Names the Ralsator tables use.
     Celsius = C
     Farenheit = F
     Farenhit = F
-    ' Name the Smart tables (028) use.
+    ' Name the Smart tables (Smart) use.
     Celcius = C
 End Enum
 
@@ -111,17 +111,17 @@ Public Enum WeightUnits
     POUND = LB
     LBS = LB
     KILOGRAMS = KG
-    ' Names the Ralsator (019) tables use.
+    ' Names the Ralsator tables use.
     ENUM_KG = KG
     KGS = KG
     Metric = KG
     Grams = KG
-    ' Names of the pig setup (007).
+    ' Names of the pig setup (PlatinumPigs).
     kg_Pig = KG
     lb_Pig = LB
-    ' Name the PlatinumPro (017) feed conversion uses.
+    ' Name the PlatinumPro feed conversion uses.
     LB_OZ = LB
-    ' Names the Belrirel (020) tables use.
+    ' Names the Belrirel tables use.
     UNITS_LB = LB
     WT_UT_METRIC = KG
     Kg_ = KG

@@ -269,7 +269,7 @@ Partial Public Class Utilities
         Return False
     End Function
     ''' <summary>
-    ''' True when the relay (device) number stands in the layout (017 HK_StirFanBase).
+    ''' True when the relay (device) number stands in the layout (PlatinumPro HK_StirFanBase).
     ''' </summary>
     Public Shared Function RelayExist(ByVal layout() As Object, ByVal relay As Object) As Boolean
         Return RelayIndex(layout, relay) >= 0

@@ -4,7 +4,7 @@
 Public Enum VAR_FAN_BY As Byte
     Cycle = 0
     Speed
-    ' Names the Smart settings (028) use.
+    ' Names the Smart settings (Smart) use.
     VarFanBy_2_4_Point = Cycle
     VarFanBySpeed = Speed
     SENSOR = Speed

@@ -4,7 +4,7 @@
 Public Enum VarHeatMode As Byte
     PROPORTIONAL = 0
     LINEAR
-    ' Names the PlatinumPro (017) tables use.
+    ' Names the PlatinumPro tables use.
     ByTemp = PROPORTIONAL
     VarHeat = PROPORTIONAL
     Output_Temperature_diff = PROPORTIONAL

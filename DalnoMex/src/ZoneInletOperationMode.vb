@@ -4,6 +4,6 @@
 Public Enum ZoneInletOperationMode As Byte
     PRESSURE = 0
     POSITION
-    ' Names the PlatinumPro (017) tables use.
+    ' Names the PlatinumPro tables use.
     ZONE_INLET_OP_APART = 2
 End Enum

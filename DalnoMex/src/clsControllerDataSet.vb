@@ -54,7 +54,7 @@ Partial Public Class Utilities
         Internet
         Demo
         OffLine
-        ' Names of 014 NamesTable; a USB or Bluetooth link reads names.mdb.
+        ' Names of SolnoLio NamesTable; a USB or Bluetooth link reads names.mdb.
         Usb
         Blueteeth
         Rs232 = Serial
@@ -482,7 +482,7 @@ Public Enum ControllerSubType As Byte
     Controller_Smart_6CV = 5
     Controller_Smart_8C = 6
     Controller_Smart_8CV = 7
-    ' Names the Smart tables (028) use; codes 2/4/6 are the 4, 6 and 8 relay models.
+    ' Names the Smart tables (Smart) use; codes 2/4/6 are the 4, 6 and 8 relay models.
     eSMART_4 = Controller_Smart_4C
     eSMART_6 = Controller_Smart_6C
     eSMART_8 = Controller_Smart_8C

@@ -816,7 +816,7 @@ Public Class clsMainScreenParametersManager
 	End Sub
 
 	''' <summary>
-	''' The form the controller classes of 025 call; each controller has its own manager.
+	''' The form the controller classes of CyroTix call; each controller has its own manager.
 	''' </summary>
 	Public Sub UpdateItemValueByKey(ItemKey As MainScreenParametersKeys, value As Object, ControllerNumber As Integer)
 		UpdateItemValueByKey(ItemKey, value)

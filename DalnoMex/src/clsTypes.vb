@@ -30,7 +30,7 @@ Public Enum ControllerType As Short
     CUBEIII = PLATINUM_PLUS
     PLATINUM_BY_EGG = PLATINUM_2_82
     SMART_CONTROLLER = SMART
-    ' Names of 014 clsControllerMenu: broiler and breeder models pick a menu mode; the two
+    ' Names of SolnoLio clsControllerMenu: broiler and breeder models pick a menu mode; the two
     ' climate models with a vent mode pick it from the vent mode.
     BRiZA = AC2000_BROILER
     eBRiZA = AC2000_PLUS_BROILER
@@ -43,7 +43,7 @@ Public Enum ControllerType As Short
     RSC2B = RSC2_TYPES.BROILER
     RSC2BRE = RSC2_TYPES.BREEDER
     RSC2T = RSC2_TYPES.TURKEY
-    ' Platinum models of 017 (PlatinumProTableFactory and its tables). Models known by their
+    ' Platinum models of PlatinumPro (PlatinumProTableFactory and its tables). Models known by their
     ' code carry it; names that only add a prefix to a code stand for that code.
     _16_DI_16_PIG_NOZZLE_ = 256
     PRO_B = 257
@@ -301,17 +301,17 @@ Public Enum ControllerType As Short
     P1104 = _1104
     P1108 = CWT_1108
     P1111 = 1111
-    ' Model the PlatinumPro (017) growth day table names.
+    ' Model the PlatinumPro growth day table names.
     ePlatinumIDF100 = 490
-    ' Model the PlatinumPro (017) Jalbera drive table names.
+    ' Model the PlatinumPro Jalbera drive table names.
     Platinum2000 = 491
-    ' Models the PlatinumPro (017) system parameters name.
+    ' Models the PlatinumPro system parameters name.
     GO_Tunnel_LS2 = 520
     Tunnel_148Flex = 521
     Tunnel_148_Plus = 522
     RCS = 523
     RCSPlus = 524
-    ' Models the Platinum controller class (025 cControl_PlatinumPro) names.
+    ' Models the Platinum controller class (CyroTix cControl_PlatinumPro) names.
     AC2000_Breeder_Twins = 600
     AC2000_Broiler_Single = 601
     AC2000_Broiler_Twins = 602
@@ -379,9 +379,9 @@ Public Enum ControllerType As Short
     PlatinumPro_Turkey = Platinum_Turkey
     PlatinumPro_AC2000 = Platinum_AC2000
     PlatinumPigs = Platinum_pig
-    ' Models the Platinum controller class (025 cControl_PlatinumPro) names.
+    ' Models the Platinum controller class (CyroTix cControl_PlatinumPro) names.
     PlatinumPro_Layers_30H = 667
-    ' Models the Platinum controller class (025 cControl_PlatinumPro) names.
+    ' Models the Platinum controller class (CyroTix cControl_PlatinumPro) names.
     PlatinumPro_Pig = 668
 End Enum
 
@@ -480,21 +480,21 @@ Public Enum DataGridViewEvents
     CellEnter
     CellEndEdit
     CellContentClick
-    ' Names the Ralsator (019) tables use.
+    ' Names the Ralsator tables use.
     CellMouseEnter
     CellValueChanged
     SelectionChanged
     DownGridSelectionChanged
     DownGridTextChanged
-    ' Names the PlatinumPro (017) tables use.
+    ' Names the PlatinumPro tables use.
     CurrentCellChanged = SelectionChanged
     EditedCellBeingEnded = CellEndEdit
-    ' Grid events the PlatinumPro (017) tables before M register for.
+    ' Grid events the PlatinumPro tables before M register for.
     CellMouseClick = 20
     CellValidating = 21
-    ' Names of the Platinum Pro tables (017).
+    ' Names of the Platinum Pro tables (PlatinumPro).
     CurrentCellDirtyStateChanged = 22
-    ' Names the Belrirel (020) tables use.
+    ' Names the Belrirel tables use.
     SelectionChange = SelectionChanged
     CellMouseDown = CellMouseClick
     DownGridCellValueChanged = DownGridTextChanged
@@ -510,24 +510,24 @@ Public Enum ActionToPerformInUpperLevel
     ShowCalender
     UpdateGrid
     PerformActionOnGridUpperCell
-    ' Names the Ralsator (019) tables use.
+    ' Names the Ralsator tables use.
     [Nothing] = None
     SelectionChanged
     ValidateDownGrid
-    ' Names the PlatinumPro (017) tables use.
+    ' Names the PlatinumPro tables use.
     ChangeImages = UpdateGrid
     ActionOnSingleCell = PerformActionOnGridUpperCell
     ChangeCellContent = PerformActionOnGridUpperCell
     Cleanup = None
-    ' Actions the PlatinumPro (017) tables before M ask of the upper level.
+    ' Actions the PlatinumPro tables before M ask of the upper level.
     UpdateLowerGrid = 20
     Validation = 21
     ValueValidation = Validation
     InvalidateColumn = 22
     RaiseValuesChangedEvent = 23
-    ' Names of the Platinum Pro tables (017).
+    ' Names of the Platinum Pro tables (PlatinumPro).
     UpdateTable = UpdateGrid
-    ' Names the Belrirel (020) tables use.
+    ' Names the Belrirel tables use.
     ChangeOwnerDisplayElement = ChangeImages
     ColumnLock = 24
 End Enum
@@ -538,7 +538,7 @@ End Enum
 Public Enum DataDirection
     DATA_TO_CONTROLLER
     DATA_TO_PC
-    ' Names the table classes use (014). SendData and ReceiveData name what the controller does.
+    ' Names the table classes use (SolnoLio). SendData and ReceiveData name what the controller does.
     ReceiveData = DATA_TO_CONTROLLER
     StructureToBuffer = DATA_TO_CONTROLLER
     write_to_plc = DATA_TO_CONTROLLER
@@ -552,7 +552,7 @@ Public Enum DataDirection
     read_from_plc = DATA_TO_PC
     DataToView = DATA_TO_PC
     TransmitToView = DATA_TO_PC
-    ' Names the Ralsator (019) tables use.
+    ' Names the Ralsator tables use.
     Pack = DATA_TO_CONTROLLER
     FromLanguage_ToProperty = DATA_TO_CONTROLLER
     from_screen = DATA_TO_CONTROLLER
@@ -567,7 +567,7 @@ Public Enum DataDirection
     FromGridToStruct = DATA_TO_CONTROLLER
     FROM_OBJECT_TO_PLC = DATA_TO_CONTROLLER
     WriteToStructure = DATA_TO_CONTROLLER
-    ' Names the pig tables (007) use.
+    ' Names the pig tables (PlatinumPigs) use.
     FromStructToController = DATA_TO_CONTROLLER
     FromControllerToStruct = DATA_TO_PC
     Copy_From_Table_To_Struct = DATA_TO_CONTROLLER
@@ -588,30 +588,30 @@ Public Enum DataDirection
     FromBufferToStructure = DATA_TO_PC
     FROM_PLC_TO_OBJECT = DATA_TO_PC
     BufferToStruct = DATA_TO_PC
-    ' Names the Smart tables (028) use.
+    ' Names the Smart tables (Smart) use.
     Device_to_DataStructure = DATA_TO_PC
     RecToPC = DATA_TO_PC
     DataStructure_to_Device = DATA_TO_CONTROLLER
-    ' Names the AC2000 tables (013) use.
+    ' Names the AC2000 tables (AC2000Broiler) use.
     GridToBuffer = DATA_TO_CONTROLLER
     StructureToArray = DATA_TO_CONTROLLER
     ObjectToByteArray = DATA_TO_CONTROLLER
     SendToErrLog = DATA_TO_CONTROLLER
     FromBufferToData = DATA_TO_PC
     ConvReadFromBuffer = DATA_TO_PC
-    ' Names the AC2000 breeder tables (016) use.
+    ' Names the AC2000 breeder tables (AC2000Breeder) use.
     WindowsToDevice = DATA_TO_CONTROLLER
     DeviceToWindows = DATA_TO_PC
-    ' Names the 4.03/4.05 tables (001, 002) use.
+    ' Names the 4.03/4.05 tables (Controller403Tables, Controller405Tables) use.
     to_struct = DATA_TO_PC
     ControllerToWindows = DATA_TO_PC
     FromByteToData = DATA_TO_PC
     DataTableToStruct = DATA_TO_CONTROLLER
-    ' Name the 4.06 tables (012) use.
+    ' Name the 4.06 tables (Controller406Tables) use.
     TABLE_TO_PC = DATA_TO_PC
-    ' Name the RSC2 controller of 025 uses.
+    ' Name the RSC2 controller of CyroTix uses.
     DeviceToView = DATA_TO_PC
-    ' Names the PlatinumPro (017) tables use.
+    ' Names the PlatinumPro tables use.
     Write = DATA_TO_CONTROLLER
     Display_Controler = DATA_TO_CONTROLLER
     Transmit = DATA_TO_CONTROLLER
@@ -651,7 +651,7 @@ Public Enum DataDirection
     FromTableToBuffer = DATA_TO_PC
     FromController = DATA_TO_PC
     Rx_Data = DATA_TO_PC
-    ' Names the PlatinumPro (017) tables before M use; BytesToStruct, ControlTable and FromTableToController by what their callers do.
+    ' Names the PlatinumPro tables before M use; BytesToStruct, ControlTable and FromTableToController by what their callers do.
     Input = DATA_TO_PC
     Output = DATA_TO_CONTROLLER
     FromByteToElement = DATA_TO_PC
@@ -687,12 +687,12 @@ Public Enum DataDirection
     DAT_RECEIVE = DATA_TO_PC
     DAT_SEND = DATA_TO_CONTROLLER
     ReadFromControllerBuffer = DATA_TO_PC
-    ' Names of the Platinum Pro tables (017).
+    ' Names of the Platinum Pro tables (PlatinumPro).
     At_Reading = DATA_TO_PC
     BufferFromCU = DATA_TO_PC
     FromStructToTable = DATA_TO_PC
     FromTableToStruct = DATA_TO_CONTROLLER
-    ' Names the Belrirel (020) tables use.
+    ' Names the Belrirel tables use.
     FromIntreactive = DATA_TO_PC
     ToIntreactive = DATA_TO_CONTROLLER
     Struct2DataArray = DATA_TO_CONTROLLER
@@ -713,13 +713,13 @@ Public Enum DataDirection
     StructureToByteArray = DATA_TO_CONTROLLER
     RightToLeft = DATA_TO_CONTROLLER
     FromTableToCollection = DATA_TO_PC
-    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    ' Names the Platinum controller class (CyroTix cControl_PlatinumPro) uses.
     TX = DATA_TO_CONTROLLER
     FromFieldsToArray = DATA_TO_CONTROLLER
     FromArrayToFields = DATA_TO_PC
     FromTableToMemory = DATA_TO_PC
     DataFromCController = DATA_TO_PC
-    ' Names the 4.09 tables (003) use.
+    ' Names the 4.09 tables (Controller409Tables) use.
     TargetToHost = DATA_TO_PC
     WriteToTable = DATA_TO_CONTROLLER
 End Enum
@@ -812,12 +812,12 @@ Public Structure GridCellDefinition
 End Structure
 
 ''' <summary>
-''' Command IDs the tables name (019 FeedInventory, WeekOfFlock; the same numbers as 020's).
+''' Command IDs the tables name (Ralsator FeedInventory, WeekOfFlock; the same numbers as Belrirel's).
 ''' </summary>
 Public Enum TableCommandID
     CMDweek_flock = 93
     CMDfeed_inventory = 98
-    ' The 4.06 history view (012): the Platinum history view and its history index.
+    ' The 4.06 history view (Controller406Tables): the Platinum history view and its history index.
     HISTORY_VIEW = 151
     REPORTS_HISTORY_VIEW_HISTORY_PROPERTY = 80
 End Enum
@@ -827,13 +827,13 @@ Public Enum GridCellType
     ComboBox
     CheckBox
     NoCellType = TextBox
-    ' Names the Ralsator (019) tables use.
+    ' Names the Ralsator tables use.
     CheckBoxCell = CheckBox
-    ' Names the PlatinumPro (017) tables use.
+    ' Names the PlatinumPro tables use.
     None = TextBox
     MaskedTextBox = TextBox
     Combo = ComboBox
-    ' Names the Belrirel (020) tables use.
+    ' Names the Belrirel tables use.
     ReadOnly_Cell = TextBox
     Numeric_Cell = TextBox
 End Enum
@@ -846,7 +846,7 @@ End Enum
 Public Enum EXIST_STATUS As Byte
     NOT_EXIST
     EXIST
-    ' Names the 4.06 tables (012) use.
+    ' Names the 4.06 tables (Controller406Tables) use.
     NotExists = NOT_EXIST
     Exists = EXIST
     DOES_NOT_EXIST = NOT_EXIST
@@ -861,11 +861,11 @@ Public Enum ActiveFeedBin As Byte
     F_BIN2
     F_BIN3
     F_BIN4
-    ' Names the Ralsator (019) tables use.
+    ' Names the Ralsator tables use.
     Feed_Bin_01 = F_BIN1
-    ' Name the PlatinumPro (017) feed inventory uses: feed from every bin.
+    ' Name the PlatinumPro feed inventory uses: feed from every bin.
     Both = ALL
-    ' Names the Belrirel (020) feed inventory uses.
+    ' Names the Belrirel feed inventory uses.
     BothFeedBinInactive = ALL
     FeedBin1Active = F_BIN1
     FeedBin2Active = F_BIN2
@@ -876,7 +876,7 @@ Public Enum Alarm_Status As Byte
     RESET
     _ON
     ''' <summary>
-    ''' The alarm slot holds no alarm (014 alarm tables).
+    ''' The alarm slot holds no alarm (SolnoLio alarm tables).
     ''' </summary>
     NoExist
     EMPTY = NoExist
@@ -887,19 +887,19 @@ Public Enum Alarm_Status As Byte
     NoActive = OFF
     INACTIV = OFF
     GONE = OFF
-    ' Names the Ralsator (019) tables use.
+    ' Names the Ralsator tables use.
     ALL_ALARMS_ARE_OFF = OFF
     NO_ACTIVE_ALARM = OFF
     ATLEAST_ONE_ALARM_IS_ON = _ON
-    ' Names the PlatinumPro (017) active alarm table uses.
+    ' Names the PlatinumPro active alarm table uses.
     NoResponse = NoExist
     NoActiveAlarmsForAlarmCode = OFF
     ActiveAlarmsForAlarmCode = _ON
-    ' Names of the Platinum Pro tables (017).
+    ' Names of the Platinum Pro tables (PlatinumPro).
     NO_Alarms = OFF
     Controll_Priority1 = _ON
     Alert_Alarms = 4
-    ' Names the Belrirel (020) main screen uses.
+    ' Names the Belrirel main screen uses.
     no_alarm = OFF
     ack_alarm = RESET
     new_alarm = _ON
@@ -936,14 +936,14 @@ Public Enum CapcityUnits
     CFM
     Amp = M3H
     m_h3 = M3H
-    ' Names the Ralsator (019) tables use.
+    ' Names the Ralsator tables use.
     CBM_H = M3H
     Metric = M3H
     cubic_meter_per_hour = M3H
-    ' Names of the pig setup (007).
+    ' Names of the pig setup (PlatinumPigs).
     M3_PIG = M3H
     ft3_PIG = CFM
-    ' Names the Belrirel (020) tables use.
+    ' Names the Belrirel tables use.
     RFM = CFM
     CP_UT_METRIC = M3H
     M3_H = M3H
@@ -1041,7 +1041,7 @@ Public Enum CommunicationStatus
     COMM_N_SENSE_CALIBRATION_PROCESS_DONE
     ABORT_BY_USER
     HANGUP_BY_USER
-    ' Names cTable.ReadRelatedTables uses (014).
+    ' Names cTable.ReadRelatedTables uses (SolnoLio).
     ReceivedAll = READING_ALL_DATA_DONE
     ControllerNotInstalled = READING_DATA_FAILED
 End Enum
@@ -1076,7 +1076,7 @@ Public Enum Lang
     KEY = NONE
     ENG = ENGLISH
     HE = HEBREW
-    ' Name the PlatinumPro (017) tables use.
+    ' Name the PlatinumPro tables use.
     heb = HEBREW
 End Enum
 #End Region
@@ -1089,24 +1089,24 @@ Public Enum Column_Special_Presentation
     asdatetime_no_time = DateColumn
     remove_edit_meaning_combobox = TextColumn
     DashesForValueFour
-    ' Names the Ralsator (019) tables use.
+    ' Names the Ralsator tables use.
     Cal_D = DateColumn
     ShowDecimalZero
     Minus
     MaxMinInRangeTT
-    ' Name the 4.05 tables (002) use.
+    ' Name the 4.05 tables (Controller405Tables) use.
     Merged
-    ' Names the PlatinumPro (017) tables use.
+    ' Names the PlatinumPro tables use.
     Title = TextColumn
     no_sign_Positive_or_Negative
     PrecisionView
     Mask
-    ' Names the PlatinumPro (017) tables before M use.
+    ' Names the PlatinumPro tables before M use.
     StringPresentation = TextColumn
     date_time = DateColumn
     Dashes = DashesForValueFour
     REG_OFF_UP = DashesForValueFour
-    ' Names the 4.06/4.09 tables (012, 003) use; the grid draws them as plain columns.
+    ' Names the 4.06/4.09 tables (Controller406Tables, Controller409Tables) use; the grid draws them as plain columns.
     BrushAlarm
     Relay_Storage
 End Enum
@@ -1144,7 +1144,7 @@ Public Enum ControllerTableFunctionalityType
     Setting_Table
     Calibration_And_Setting
     NONE
-    ' Names the Ralsator (019) tables use.
+    ' Names the Ralsator tables use.
     RO
 End Enum
 
@@ -1161,7 +1161,7 @@ Public Enum ControllerInfoCheckLevel
     CheckVersionMajorMinorOnly = CheckMajorAndMinor
     CheckIDAndVersionMajor = CheckMajorAndID
     CheckIDMajorAndMinor = CheckMajorAndMinorAndID
-    ' Names the collect and save/load settings of 025 use.
+    ' Names the collect and save/load settings of CyroTix use.
     AllFields = CheckAll
     ID = CheckIDOnly
     TypeID = CheckIDOnly
@@ -1177,7 +1177,7 @@ Public Enum CountdownEventsID
     AutoCollectStart
     AutoCollectTurnOffFinishedMessage
     ApplicationShutdown
-    ' Names the Platinum controller class (025 cControl_PlatinumPro) uses.
+    ' Names the Platinum controller class (CyroTix cControl_PlatinumPro) uses.
     UpdateAlarmVisual
     ClearAlarmVisual
 End Enum

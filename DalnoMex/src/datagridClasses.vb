@@ -212,7 +212,7 @@ Public Class datagridTable
         Return Utilities.GetRowNumFromGridByName(Me, param_name)
     End Function
 
-    ' More names the PlatinumPro (017) tables use for Item.
+    ' More names the PlatinumPro tables use for Item.
     Public Property m_struct_cell(ByVal rownum As Integer, ByVal colnum As Integer) As Object
         Get
             Return Item(rownum, colnum)

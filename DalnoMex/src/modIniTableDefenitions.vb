@@ -12,7 +12,7 @@ Public Structure combo_def
     ''' </summary>
     Public ItemList As Object
     ''' <summary>
-    ''' Set once the combo cell is in the grid (017/003 SystemParameters skip such rows).
+    ''' Set once the combo cell is in the grid (PlatinumPro/Controller409Tables SystemParameters skip such rows).
     ''' </summary>
     Public ComboAlreadyAddedToGrid As Boolean
 End Structure
@@ -64,7 +64,7 @@ Public Enum table_index
     Last100Weight
     Last24
     None
-    ' Names the chart settings (021) use: no table yet, and the four live test charts.
+    ' Names the chart settings (ZalviNo) use: no table yet, and the four live test charts.
     table_undef = None
     table_input_chart = AnalogSensorTest
     table_int_device_chart = DigitalSensorTest

@@ -773,7 +773,7 @@ Public Class cDevicesGroupsManager
     End Function
 
     ''' <summary>
-    ''' Forms the PlatinumPro (017) tables call without the list, or on a bank (FirstBank,
+    ''' Forms the PlatinumPro tables call without the list, or on a bank (FirstBank,
     ''' SecondBank): the group's own list (output first, then input) is used.
     ''' </summary>
     Public Function MaxDevicesInGroup(GroupName As String) As Int16

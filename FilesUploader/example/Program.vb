@@ -1,4 +1,4 @@
-' Example of 009 FilesUploader: mails a file with clsMail to the mail server of its settings
+' Example of FilesUploader: mails a file with clsMail to the mail server of its settings
 ' (MailHost/MailPort, 127.0.0.1:2525, where the mail stand-in stubs/Mail listens).
 ' Start: FilesUploaderExample.exe <file> <to address>
 Module Program

@@ -17,7 +17,7 @@ Public Class Sys_Ammonia_Pre
         m_intTableCommandID = 149
     End Sub
 
-    ''' <summary>The Platinum controller class (025) names the memory version on creation.</summary>
+    ''' <summary>The Platinum controller class (CyroTix) names the memory version on creation.</summary>
     Public Sub New(ByVal MemoryVersion As Integer)
         Me.New()
         m_intMemoryVersion = CShort(MemoryVersion)

@@ -13,7 +13,7 @@ Public Class Sys_CO2_STD
         m_intTotalTableDataSize = 4
     End Sub
 
-    ''' <summary>The Platinum controller class (025) names the memory version on creation.</summary>
+    ''' <summary>The Platinum controller class (CyroTix) names the memory version on creation.</summary>
     Public Sub New(ByVal MemoryVersion As Integer)
         Me.New()
         m_intMemoryVersion = CShort(MemoryVersion)

@@ -9,7 +9,7 @@ Partial Public Class WaterAndFeedNew
     Private m_intTotalSilo, m_intTotalAuger, m_intTotalFeeder, m_intTotalWater As Short
 
     Public Sub New()
-        ' The Water And Feed command of the older memory versions (019's WaterAndFeed).
+        ' The Water And Feed command of the older memory versions (Ralsator's WaterAndFeed).
         m_intTableCommandID = 39
     End Sub
 

@@ -1,4 +1,4 @@
-// Example of 018 RNMultiCommPortAdapter (with 022 PrireVan): pings a controller and reads one of its
+// Example of RNMultiCommPortAdapter (with PrireVan): pings a controller and reads one of its
 // tables through the request folders of the protocol converter (stubs/ProtocolConverter).
 // Start: RNMultiCommPortAdapterExample.exe <converter folder> <controller> <command>
 using System;

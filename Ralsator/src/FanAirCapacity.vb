@@ -31,7 +31,7 @@ Public Class FanAirCapacity
     End Property
 
     ''' <summary>
-    ''' The capacities by relay (relay 65 first), as the Platinum program configuration keeps them (025).
+    ''' The capacities by relay (relay 65 first), as the Platinum program configuration keeps them (CyroTix).
     ''' </summary>
     Public ReadOnly Property CapacityData() As List(Of ControllerFanAirCapacityData)
         Get

@@ -1,6 +1,6 @@
 Namespace Forms
     ''' <summary>
-    ''' The chart pages the sensor test tables open (the chart's table index; 020's sensor tests
+    ''' The chart pages the sensor test tables open (the chart's table index; Belrirel's sensor tests
     ''' pass the same numbers).
     ''' </summary>
     Public Class HelpForm

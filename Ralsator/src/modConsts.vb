@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Constants, enums and card structures of the Ralsator tables (imported as Ralsator.modConsts).
-''' Relays, Analog_Outputs and AnalogSensorsCodes follow the same numbering as 012's modConsts;
+''' Relays, Analog_Outputs and AnalogSensorsCodes follow the same numbering as Controller406Tables's modConsts;
 ''' LevelControl and SIDE_VENT are DalnoMex's.
 ''' </summary>
 Public Module modConsts
@@ -44,7 +44,7 @@ Public Module modConsts
         VentPosition2
     End Enum
 
-    ''' <summary>Digital input functions (as 002's modConsts); the names build the language keys.</summary>
+    ''' <summary>Digital input functions (as Controller405Tables's modConsts); the names build the language keys.</summary>
     Public Enum DigitalSensorsCodes
         None = 0
         WaterMeter1

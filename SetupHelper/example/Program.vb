@@ -1,4 +1,4 @@
-' Example of 027 SetupHelper: finds an old (1.4.27) installation of CyroTix in a folder and moves
+' Example of SetupHelper: finds an old (1.4.27) installation of CyroTix in a folder and moves
 ' its files into the new DB, Setting and History folders with CUtils, as the setup does. CUtils
 ' writes its log into the TEMP folder, so TEMP must be set.
 ' Start: SetupHelperExample.exe <old installation folder> <new folder>

@@ -146,7 +146,7 @@ Public MustInherit Class cTable : Inherits cUnits
     Protected db_TablesPath As String
     Private refresh_flag As Boolean
     Protected _IsBigEndian As Boolean
-    ' Set by the AC2000 management tables (013) for a data upload that nothing in the repo reads.
+    ' Set by the AC2000 management tables (AC2000Broiler) for a data upload that nothing in the repo reads.
     Protected m_listStrColumnsCaptionsKeys As List(Of String)
     Protected m_boolConvertDataForUpload As Boolean
     Protected m_intStartColumnIndexForConvertDataForUpload As Integer
@@ -612,7 +612,7 @@ Public MustInherit Class cTable : Inherits cUnits
     End Function
 
     ''' <summary>
-    ''' Reads one block of the main screen (the Platinum controller class of 025 reads it block by
+    ''' Reads one block of the main screen (the Platinum controller class of CyroTix reads it block by
     ''' block) into conv_buf at its offset; NackTimeout when the controller did not answer.
     ''' </summary>
     Public Function ReadMainScreen(ByVal BlockSize As Integer, ByVal BlockOffset As Integer) As Communication.ProtocolError
@@ -696,7 +696,7 @@ Public MustInherit Class cTable : Inherits cUnits
         Return Me.ReadData(Primary, CByte(0), offset)
     End Function
     ''' <summary>
-    ''' The whole table from offset 0 (the Platinum controller class, 025, reads so).
+    ''' The whole table from offset 0 (the Platinum controller class, CyroTix, reads so).
     ''' </summary>
     Public Function ReadData(ByVal Primary As Byte) As Boolean
         Return Me.ReadData(Primary, CUShort(0))

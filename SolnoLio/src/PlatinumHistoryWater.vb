@@ -53,7 +53,7 @@ Public Class PlatinumHistoryWater
         ChangeWater_2
         TotalDrink
         TotalWater
-        ' Names of 019 NewHistoryWater, whose record reads the three flowmeters into these fields.
+        ' Names of Ralsator NewHistoryWater, whose record reads the three flowmeters into these fields.
         Flowmeter_1 = Cooling
         Flowmeter_2 = Fogger
         Flowmeter_1_Old = Flushing

@@ -8,7 +8,7 @@ Public Enum ScalesTypes
     Male2
     Common
     TotalScales
-    ' Names of the 019 scale data classes (Scale2Male1Data, Female2ScaleData, Male2ScaleData, CommonScaleData).
+    ' Names of the Ralsator scale data classes (Scale2Male1Data, Female2ScaleData, Male2ScaleData, CommonScaleData).
     Combined = Sacel2Male1
     Female = Female2
     Male = Male2

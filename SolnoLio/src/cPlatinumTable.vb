@@ -29,11 +29,11 @@ Public Class PlatinumHistoryMessages
         DayOff
         Time
         TimeOff
-        ' Names of 019 NewHistoryAlarm/NewHistoryEvent.
+        ' Names of Ralsator NewHistoryAlarm/NewHistoryEvent.
         control_err_source = Source
         control_err_code = Number
         control_err_time = Time
-        ' Names of 020's history messages (VelvonoGlobals).
+        ' Names of Belrirel's history messages (VelvonoGlobals).
         DD_Number = Number
         DD_source = Source
         DD_dayoff = DayOff

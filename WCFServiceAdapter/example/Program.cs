@@ -1,4 +1,4 @@
-// Example of 006 WCFServiceAdapter: sends sensor rows to the sensors database service
+// Example of WCFServiceAdapter: sends sensor rows to the sensors database service
 // (stubs/SensorsDBService) through ServerDALClient and prints what it answers, including the error
 // table of a call the service does not offer.
 // Start: WCFServiceAdapterExample.exe [service address]   (default http://127.0.0.1:8733/SensorsDB/)

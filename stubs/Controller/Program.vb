@@ -1,6 +1,6 @@
 ' Controller stand-in (stubs/Controller): plays one or more controllers for the program on
 ' 127.0.0.1, as a network chip or an IP controller would, answering the program's own protocol
-' through the framing and CRC of 004 (Communication.CyroTixProtocol.RNPFrame, Communication.CRC16).
+' through the framing and CRC of Communication (Communication.CyroTixProtocol.RNPFrame, Communication.CRC16).
 ' Start: Controller.exe <port> [<settings file>] [-] [<id>:<type>:<protocol version>:<memory version>:<little|big> ...]
 ' Settings file lines (# starts a comment); given the argument "-", it takes the same lines from its
 ' standard input while it runs (memory changes so):

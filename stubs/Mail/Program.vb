@@ -1,4 +1,4 @@
-''' Stand-in for the mail server that 009 FilesUploader.clsMail sends to (the SMTP host of its
+''' Stand-in for the mail server that FilesUploader.clsMail sends to (the SMTP host of its
 ''' MailHost/MailPort settings): a small SMTP receiver on this machine that keeps and prints each
 ''' mail. Start: mono MailStandIn.exe [port] (default 2525); Enter stops it.
 Module Program

@@ -1,8 +1,8 @@
-' Protocol converter stand-in (stubs/ProtocolConverter): the program that serves 018's request
+' Protocol converter stand-in (stubs/ProtocolConverter): the program that serves RNMultiCommPortAdapter's request
 ' folders (req, resp, complete, dump under one folder), answering each request file by asking the
-' controller stand-in (stubs/Controller) through the program's own protocol (004 clsRNP) over IP.
+' controller stand-in (stubs/Controller) through the program's own protocol (Communication clsRNP) over IP.
 ' Start: ProtocolConverter.exe <folder> <controller port> [<controller number> ...]
-' (the controller numbers on its line, listed by 018's GetControllers).
+' (the controller numbers on its line, listed by RNMultiCommPortAdapter's GetControllers).
 
 Public Module Program
 

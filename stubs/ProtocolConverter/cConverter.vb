@@ -1,5 +1,5 @@
 ' Protocol converter stand-in (stubs/ProtocolConverter): one converter. It watches the request
-' folder and answers each request of 018 (MultiPortAPI) through 004's CommunicationManager and clsRNP:
+' folder and answers each request of RNMultiCommPortAdapter (MultiPortAPI) through Communication's CommunicationManager and clsRNP:
 ' - binary requests, named RNBL$<guid>$<type>$<controller>$<command<<24 | version<<16>$<offset>$<size>.req,
 '   get <name>.resp then <name>.complete; a failed one gets <name>ERR<protocol error code>.err in dump.
 '   mdt/device_type ping the controller; attribute gives the size its commands list (command 250)

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Stand-in for the sensors database web service: the IServerDAL contract of 025's
+''' Stand-in for the sensors database web service: the IServerDAL contract of CyroTix's
 ''' SensorsDBWebService/Reference.vb, keeping in memory (and, given a folder, as XML files) every
 ''' data set it is sent. GetLastRecords gives back the rows last sent for a farm and house.
 ''' </summary>

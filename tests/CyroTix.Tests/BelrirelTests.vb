@@ -8,7 +8,7 @@ Public Class BelrirelTests
         Public TableSize As Integer
         Public GrowthDay As Short
         Public LangCollection As New DalnoMex.LanguageCollection
-        ' The history tables (019's base is 014's history table) follow the program's events.
+        ' The history tables (Ralsator's base is SolnoLio's history table) follow the program's events.
         Public EventManager As New DalnoMex.clsEventsManager
     End Class
 

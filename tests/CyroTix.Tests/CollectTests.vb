@@ -3,7 +3,7 @@ Imports DocumentFormat.OpenXml.Packaging
 Imports DocumentFormat.OpenXml.Spreadsheet
 
 ''' <summary>
-''' Collect of history into Excel and the offline house (025). The controllers that build their
+''' Collect of history into Excel and the offline house (CyroTix). The controllers that build their
 ''' history tables (cControl_PlatinumPro, cControl_RSC2) are not in the build, so a house here is a
 ''' cController whose history tables hold their records already.
 ''' </summary>

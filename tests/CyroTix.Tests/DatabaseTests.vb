@@ -64,7 +64,7 @@ Public Class DatabaseTests
         Assert.Equal({"PrimaryKey", "GrowthDay", "Date", "Temp In", "Notes"}, dt.Columns.Cast(Of Data.DataColumn).Select(Function(c) c.ColumnName).ToArray())
         Assert.Equal({2, 4, "01/01/2021", "20", ""}, dt.Rows(0).ItemArray.Select(Function(v) If(TypeOf v Is String, v, CObj(CInt(v)))).ToArray())
         Assert.Equal("it's warm", db.GetTable("Temperature History").Rows(0)("Notes"))
-        ' The growth-day index the history tables keep, written as 013/019/020 write it.
+        ' The growth-day index the history tables keep, written as AC2000Broiler/Ralsator/Belrirel write it.
         db.OpenConnection()
         db.CreateTable("tbl_Indexes", "_TableNumber", "_Index")
         db.InsertIntoDB("tbl_Indexes", "7", "0")

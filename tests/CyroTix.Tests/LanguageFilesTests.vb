@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The language file the program ships (LanguageFiles\Common.csv beside it), read as the program
-''' reads it (023 Utilities.Load_International_Msg into a LanguageCollection), holds the keys the
+''' reads it (DalnoMex Utilities.Load_International_Msg into a LanguageCollection), holds the keys the
 ''' main screens and tables look up.
 ''' </summary>
 Public Class LanguageFilesTests

@@ -27,7 +27,7 @@ Public Class PlatinumProTests
                 For Each boolAdvanceFeed As Boolean In {False, True}
                     Dim objConfig As New DalnoMex.cProgramConfigData(CType(intVersion, DalnoMex.Memory_Version))
                     objConfig.AdvanceFeed = boolAdvanceFeed
-                    ' As 025 cControl_PlatinumPro.ConfigurationLoad.vb:51 makes it.
+                    ' As CyroTix cControl_PlatinumPro.ConfigurationLoad.vb:51 makes it.
                     Dim objFactory As New PlatinumPro.PlatinumProTableFactory(enumType, CType(intVersion, DalnoMex.TableVersion), objConfig)
                     For Each strKey As String In MenuKeys(objFactory)
                         Dim strMenu As String = strKey.Substring(1, strKey.IndexOf("]") - 1)

@@ -7,7 +7,7 @@ Imports CyroTix
 Public Class PlatinumRelayTestTests
 
     ''' <summary>
-    ''' The main screen in 019's layout 8 with relays 1 and 3 on, or with relay 2 on: output n at byte 29 + n.
+    ''' The main screen in Ralsator's layout 8 with relays 1 and 3 on, or with relay 2 on: output n at byte 29 + n.
     ''' </summary>
     Private Shared ReadOnly RELAYS_1_3 As String = New String("0"c, 60) & "01000100"
     Private Shared ReadOnly RELAY_2 As String = New String("0"c, 60) & "00010000"

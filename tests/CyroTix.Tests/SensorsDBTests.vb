@@ -1,7 +1,7 @@
 Imports DalnoMex
 
 ''' <summary>
-''' Sensors database upload (025 frmSensorsDBSetting, SensorsDBManager) against the service stand-in
+''' Sensors database upload (CyroTix frmSensorsDBSetting, SensorsDBManager) against the service stand-in
 ''' (stubs/SensorsDBService). The house is a cController holding real RSC2 tables, as the
 ''' controller classes that build them are not in the build.
 ''' </summary>

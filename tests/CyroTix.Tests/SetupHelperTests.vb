@@ -1,5 +1,5 @@
 ''' <summary>
-''' 027 CUtils called as a setup's custom action calls it: find the old (1.4.27) layout in the
+''' SetupHelper CUtils called as a setup's custom action calls it: find the old (1.4.27) layout in the
 ''' install folder, then move its data into the new DB, Setting and History folders.
 ''' </summary>
 <Collection("Setup")>

@@ -1,5 +1,5 @@
 ''' <summary>
-''' The installer wizard (026 Form1) driven through its own Install button, with the setup and
+''' The installer wizard (TelteVio Form1) driven through its own Install button, with the setup and
 ''' framework stand-ins (stubs/Setup) in CAB beside the program and every folder it works on
 ''' (application data, temp, program files) under one temp folder.
 ''' </summary>
