@@ -252,6 +252,12 @@ Public Class AlarmSetting : Inherits cPlatinumTable
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
 
         Dim currow As Integer = 0
+        header_rows_list.Clear()
+        combo_rows.Clear()
+        Decimal_rows.Clear()
+        m_intRowIndexForCombo = 0
+        m_intRowIndexForHeader = 0
+        m_intRowIndexForDecimal = 0
         Try
 
             With dg_table
@@ -643,6 +649,7 @@ Public Class AlarmSetting : Inherits cPlatinumTable
 
 
         Catch ex As Exception
+            AbortTransmit = True
             MessageBox.Show(ex.Message, "AlarmSetting::UpdateStructVer9")
         End Try
     End Sub
