@@ -469,7 +469,7 @@ Public Class RelaysTest
 
                     ' A failed layout lookup is swallowed, and the entry is still added with
                     ' relay_function left as it was.
-                    tmp_info.relay_function = _RelaysLayout(increase(ArrayOffset))
+                    tmp_info.relay_function = _RelaysLayout(index)
 
                 Catch ex As Exception
 
