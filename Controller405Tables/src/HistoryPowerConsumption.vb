@@ -206,7 +206,7 @@ Public Class HistoryPowerConsumption
             ' Add new row into DataTable
             m_dtObjTableDB.Rows.Add(m_objTableRecordToAdd)
         Catch ex As Exception
-            WriteErrorToFile("HistoryFeed", "AddReceivedRecordToDB", m_intControllerID, m_intTableCommandID, ex.ToString)
+            WriteErrorToFile("HistoryPowerConsumption", "AddReceivedRecordToDB", m_intControllerID, m_intTableCommandID, ex.ToString)
         End Try
     End Sub
 
