@@ -269,6 +269,10 @@ Public Class Sys_StirFanProgram
         Dim k As Integer = 0
         Dim j As Integer = 0
 
+        header_rows_list.Clear()
+        combo_rows.Clear()
+        Decimal_rows.Clear()
+
         With dg_table
             dg_table.AddRow()
             ' The header's row index is recorded before k moves past it, so PrepareGridForDisplay
