@@ -171,7 +171,7 @@ Public Class TempTimerSettings
                         STD_Ver2_1.Tunnel_On = DiffToTransmit(dg_table(i, 1, -1) - Diff)
                         STD_Ver2_1.Tunnel_Off = DiffToTransmit(dg_table(i, 2, -1) - Diff)
                     Case modConsts.Relays.SET_TEMPERATURE
-                        STD_Ver2_1.Set_Temperature = DiffToTransmit(dg_table(i, 1, -1))
+                        STD_Ver2_1.Set_Temperature = TempToTransmit(dg_table(i, 1, -1))
                     Case 1 To 16, 17 To 63, 118 To 121
                         ' Relay code 0 marks record 0 as disabled. Any other code enables its
                         ' record.
@@ -262,7 +262,7 @@ Public Class TempTimerSettings
                 Case 1 To 8, 9 To 16, 17 To 39, 41 To 63
                     Select Case col_num - 1
                         Case 0
-                            If Val(dg_table(row_num, col_num, -1)) > TempToView(m_intSetTemperature) Then
+                            If Val(dg_table(row_num, col_num, -1)) > m_intSetTemperature Then
                                 dg_table(row_num, col_num, -1) = help_array(row_num, col_num)
                                 MessageBox.Show(Language("PB_Message1"))
                                 Exit Sub
