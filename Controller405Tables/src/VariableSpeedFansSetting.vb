@@ -195,7 +195,7 @@ Public Class VariableSpeedFansSetting
                 upper_limit = Me.DiffToView(+20.0)
             Case 3
                 lower_limit = 0
-                upper_limit = 100
+                upper_limit = dg_table(row_num, col_num + 1)
             Case 4
                 ' Max speed may not be below the Min speed already in the same row.
                 lower_limit = dg_table(row_num, col_num - 1)
