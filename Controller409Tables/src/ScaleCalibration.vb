@@ -83,7 +83,7 @@ Public Class ScaleCalibration : Inherits cPlatinumTable
             End Select
             Value = scale_calibration.Scale_Factor(I)
             If (WeightUnit = WeightUnits.Lb) Then
-                Value = Value / 2.2026
+                Value = Value / 2.2046
             End If
             dg_table(I, 2) = String.Format(format, Value)
 
