@@ -38,12 +38,15 @@ Public Class ScaleLayout : Inherits cPlatinumTable
         Dim element_value As Byte
         Dim index As Integer
         Try
+            m_enumFeedScale = FeedScale.NONE
+            m_boolSiloSelected = False
             For index = 0 To m_arrScaleLayout.Length - 1
                 If (data_direction = DataDirection.WriteToTable) Then
                     element_value = m_arrScaleLayout(index)
                 End If
                 Utilities.ElementConverter(conv_buf, element_value, data_direction, index + 1)
                 m_arrScaleLayout(index) = element_value
+                If m_arrScaleLayout(index) = Installed_Scales.FEED_SCALE Then m_enumFeedScale = FeedScale.FEEDSCALE
                 If (m_arrScaleLayout(index) > 2 And m_arrScaleLayout(index) < 7) Then m_boolSiloSelected = True
             Next
         Catch ex As Exception
