@@ -97,6 +97,7 @@ Public Class Sys_CO2
                 Dim value As modConsts.Relays
                 ' Entry 0 holds 0, so combo position 0 stores 0 and the first existing fan is at
                 ' position 1.
+                m_ListEnumFanCombo.Clear()
                 m_ListEnumFanCombo.Add(0)
                 For relay = modConsts.Relays.TUN_FAN1 To modConsts.Relays.EXH_FAN10
                     If RelayExist(_RelaysLayout, relay) Then m_ListEnumFanCombo.Add(relay)
@@ -174,7 +175,7 @@ Public Class Sys_CO2
             ' current layout, or the dictionary lookup throws KeyNotFoundException.
             Select Case m_Fan
                 Case 0, 1
-                    m_strSelectedDevice = Language("PP_TreatmentBy" & m_Fan)
+                    m_strSelectedDevice = m_strComboList.Item(m_Fan)
                 Case Else
                     m_strSelectedDevice = m_strComboList.Item(m_Fan)
             End Select
