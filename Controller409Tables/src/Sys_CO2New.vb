@@ -168,10 +168,10 @@ Public Class Sys_CO2New
 
         '' \/ return completed String if the Direction is TargetToHost \/
         If data_direction = DalnoMex.DataDirection.TargetToHost Then
-            ' Codes 0 and 1 have their own text. Any other code must be a fan in the current
-            ' layout, or the lookup throws KeyNotFoundException.
+            ' Code 0 has its own text and code 1 takes the level entry. Any other code must be a
+            ' fan in the current layout, or the lookup throws KeyNotFoundException.
             Select Case m_structCO2.Fan
-                Case 0, 1
+                Case 0
                     m_strSelectedDevice = Language("PP_TreatmentBy" & m_structCO2.Fan)
                 Case Else
                     m_strSelectedDevice = m_strComboList.Item(m_structCO2.Fan)
