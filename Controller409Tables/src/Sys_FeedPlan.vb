@@ -128,7 +128,7 @@ Public Class Sys_FeedPlan
         ' The start time row is added at index 0 for memory version 3, shifting every later row
         ' down by one. Row positions here must stay in step with SetRowsAndColsNum and the Convert
         ' and Update methods.
-        If m_intMemoryVersion = 3 Then
+        If m_intMemoryVersion >= 3 Then
             dg_display.CellFormat(utilities.increase(t_size), 1) = "{0:00:00}"
         End If
 
@@ -152,7 +152,7 @@ Public Class Sys_FeedPlan
 
         t_size = 0
 
-        If m_intMemoryVersion = 3 Then
+        If m_intMemoryVersion >= 3 Then
             dg_display(utilities.increase(t_size), 0) = MyBase.Language("TimeStrWithFormat")
         End If
 
@@ -176,7 +176,7 @@ Public Class Sys_FeedPlan
         m_intTableTotalRows = 9
         m_intTableTotalColumns = 2
 
-        If m_intMemoryVersion = 3 Then
+        If m_intMemoryVersion >= 3 Then
             m_intTableTotalRows += 1
         End If
 
