@@ -76,7 +76,7 @@ Public Class Sys_Humidity
     Property VentilationCompensation() As Short
         Set(value As Short)
             'validate Number to set
-            If value > m_ListEnumFanCombo.Count Then
+            If value >= m_ListEnumFanCombo.Count Then
                 If m_ListEnumFanCombo.Contains(value) Then
                     m_structHumidty.Ventilation_Compensation = value
                 End If
@@ -229,12 +229,12 @@ Public Class Sys_Humidity
         ' always sends 0, and when reading its value is dropped.
         Dim _reserved_02 As Byte
         ElementConverterA(conv_buf, _reserved_02, data_direction, index)
-        ' After reading, the text shown in the treatment row is rebuilt. Values 0 and 1 use the
-        ' fixed PP_TreatmentBy keys, and any other value is looked up by relay value. A Fan value
+        ' After reading, the text shown in the treatment row is rebuilt. Value 0 uses the fixed
+        ' PP_TreatmentBy0 key, and any other value is looked up in the combo list. A Fan value
         ' with no entry in m_strComboList makes the Dictionary lookup throw KeyNotFoundException.
         If data_direction = DataDirection.FromTableToStruct Then
             Select Case m_structHumidty_New.Fan
-                Case 0 To 1
+                Case 0
                     m_strSelectedDevice = [Language]("PP_TreatmentBy" & m_structHumidty_New.Fan)
                 Case Else
                     m_strSelectedDevice = m_strComboList(m_structHumidty_New.Fan)
