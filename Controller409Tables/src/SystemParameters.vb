@@ -388,9 +388,9 @@ Public Class SystemParameters
                     Utilities.define_grid_cell_combo(increase(row_num), m_objSys_CO2New.TotalComboItems - 1, "CO2_Treatment_By_New", combo_rows)
 
                     dg_table.AddRow()
-                    .Item(row_num, 0) = Language("Sys_CO2Level_Struct.CO2TreatmentBelowHeat")
+                    .Item(row_num, 0) = Language("Sys_Humidity_Treatment_By_Heaters")
                     .Item(row_num, 1) = Language("PP_Yes_No" & m_objSys_CO2New.HumidityTreatmentbyHeaters_New)
-                    .Item(row_num, 2) = "Sys_CO2Level_Struct.CO2TreatmentBelowHeat"
+                    .Item(row_num, 2) = "m_objSys_CO2New.HumidityTreatmentbyHeaters_New"
                     .Item(row_num, 3) = row_num
                     Utilities.define_grid_cell_combo(increase(row_num), 1, "PP_Yes_No", combo_rows)
 
