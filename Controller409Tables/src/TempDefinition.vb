@@ -24,6 +24,7 @@ Public Class TempDefinition
             ' 0 or less.
             If temp_definition_ver7(y + 1).device <= 0 Then Exit For
             sensor_count = 1
+            sensor_num = ""
             For x As Integer = 1 To m_intTableTotalColumns
                 sensor_line = temp_definition_ver7(y + 1).sensors And sensor_count
                 sensor_line = sensor_line / mul2(sensor_count)
