@@ -148,8 +148,9 @@ Public MustInherit Class BaseTransport
     ''' Milliseconds since local midnight. For example, 01:02:03.004 gives 3,723,004.
     ''' </summary>
     Protected Function CurrentTimeInMilisecends() As Long
-        Dim Milisecondes As Integer = Now.Millisecond() 'milisecond
-        Dim CurrentTime As Long = Milisecondes + Now.Second() * 1000 + Now.Minute() * ONE_MINUTE + Now.Hour() * 60 * ONE_MINUTE
+        Dim dtNow As DateTime = Now
+        Dim Milisecondes As Integer = dtNow.Millisecond() 'milisecond
+        Dim CurrentTime As Long = Milisecondes + dtNow.Second() * 1000 + dtNow.Minute() * ONE_MINUTE + dtNow.Hour() * 60 * ONE_MINUTE
         Return CurrentTime
     End Function
 
