@@ -58,7 +58,8 @@ Public Class MessageAssembly
     Private m_boolFreezeRNPBytesReceiveEventHandler As Boolean = False
 
     ''' <summary>
-    ''' Raised only from the timer tick, once no read or write is flagged in process.
+    ''' Raised only from the timer tick, once no read or write is flagged in process or the wait
+    ''' time has run out.
     ''' </summary>
     Public Event ReadWritePrecessStoped()
 
@@ -308,9 +309,8 @@ Public Class MessageAssembly
     Private Sub m_timerWaitForReadWriteOpProcessToFinish_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles m_timerWaitForReadWriteOpProcessToFinish.Tick
 
         m_timerWaitForReadWriteOpProcessToFinish.Stop()
-        ' m_boolRequestToDisconnect is cleared only here. If the 5000 ms wait runs out while an
-        ' operation is still flagged, polling stops, ReadWritePrecessStoped is not raised, and
-        ' every later read or write stops before its first block.
+        ' m_boolRequestToDisconnect is cleared only here, either once no operation is flagged or
+        ' when the 5000 ms wait runs out; ReadWritePrecessStoped is raised in both cases.
         If m_boolReadWriteOpInProcess = False Then
             m_boolRequestToDisconnect = False
             Utilities.WriteLoggerFile("clsFTP", "m_timerWaitForReadWriteOpProcessToFinish_Tick", 0, 0, "Raise ReadWritePrecessStoped event", 0, True, False, "", False, True)
@@ -321,6 +321,8 @@ Public Class MessageAssembly
             If TimerExpire() Then
                 Utilities.WriteLoggerFile("clsFTP", "m_timerWaitForReadWriteOpProcessToFinish_Tick", 0, 0, "TimerExpire", 0, True, False, "", False, True)
                 m_timerWaitForReadWriteOpProcessToFinish.Enabled() = False
+                m_boolRequestToDisconnect = False
+                RaiseEvent ReadWritePrecessStoped()
                 ' Start Timer again
             Else : m_timerWaitForReadWriteOpProcessToFinish.Start()
             End If
@@ -329,9 +331,9 @@ Public Class MessageAssembly
     End Sub
 
     Private Function CurrentTimeInMiliSecond() As Long
-        ' Milliseconds since midnight, so the value restarts at zero each day. Example:
-        ' 10:02:03.456 gives 456 + 3000 + 120000 + 36000000 = 36123456.
-        CurrentTimeInMiliSecond = Now.Millisecond + Now.Second * 1000 + Now.Minute * 60000 + Now.Hour * 60 * 60000
+        ' Milliseconds from a single clock reading, counted from the start of the calendar, so
+        ' the value keeps rising across midnight.
+        CurrentTimeInMiliSecond = Now.Ticks \ TimeSpan.TicksPerMillisecond
     End Function
 
     Private Function TimerExpire() As Boolean
@@ -454,7 +456,7 @@ Public Class MessageAssembly
                                        "MeesageSize:" & TotalMessageSize & _
                                        ", Block: " & (intBlockIDX + 1).ToString & _
                                        " Offset:" & (intBlockIDX * Me.m_intCalculatedBlockSize).ToString & _
-                                       " BytesToread:" & Me.m_intArrayBytesToRead(intBlockIDX).ToString & _
+                                       " BytesToread:" & If(IsNothing(Me.m_intArrayBytesToRead), "", Me.m_intArrayBytesToRead(intBlockIDX).ToString) & _
                                        "]", 0, False, "")
                 m_boolReadWriteOpInProcess = False
                 Return False
@@ -588,6 +590,7 @@ Public Class MessageAssembly
             ' Start reading the data
 
             For intBlockIDX = 0 To Me.m_intNofMessageBlocks - 1
+                Me._CurrentBlock = intBlockIDX
                 If Me._AbortTableRead = True Or Me.m_boolRequestToDisconnect = True Then
                     boolRetVal = False
                     Exit For
@@ -649,6 +652,7 @@ Public Class MessageAssembly
             If Me.m_intTotalTablesBytes >= 20000 Then Me.m_intTotalTablesBytes = 20000
 
             m_intBytesReceived = 0
+            Me.m_boolReadWriteOpInProcess = True
             Try
                 If Me._ProtocolObj.ReadDBMessage(conv_buf, _
                                                  ControllerID, _
@@ -664,7 +668,7 @@ Public Class MessageAssembly
                     boolRetVal = False
                 End If
 
-                ' This method never sets the in-process flag; it only clears it.
+                ' Clear the in-process flag set before the read.
                 Me.m_boolReadWriteOpInProcess = False
 
                 ' Running total across DB reads; GetNumberOfRecoredsInBlock resets it.
