@@ -56,6 +56,7 @@ Public Class Modem
         m_objSerialComm.BaudRate = IIf(_BaudRate = 0, 115200, _BaudRate)
         m_objSerialComm.PortName = _PortName
         m_objSerialComm.Handshake = _HandShake
+        m_enumHandshake = _HandShake
         m_objSerialComm.StopBits = Ports.StopBits.One
         m_objSerialComm.DataBits = 8
         ' A threshold of 1 raises DataReceived for every byte that arrives.
@@ -107,6 +108,7 @@ Public Class Modem
         Try
             ' The in-process flag is set before preparing the modem so that a hangup during
             ' preparation aborts the sync.
+            m_boolAbortModemToModemSyncProcess = False
             m_boolModemToModemSyncInProcess = True
             If PrepareModemForDialing(_PortName, _BaudRate) Then
 
@@ -140,6 +142,7 @@ Public Class Modem
             ' The handlers are swapped back so that modem replies during hangup are parsed as
             ' command responses and do not go into m_objFifo.
             RemoveHandler m_objSerialComm.DataReceived, AddressOf DataReceive
+            RemoveHandler m_objSerialComm.DataReceived, AddressOf DataReceiveForCommandMode
             AddHandler m_objSerialComm.DataReceived, AddressOf DataReceiveForCommandMode
             If m_boolModemToModemSyncInProcess Then
                 m_boolAbortModemToModemSyncProcess = True
@@ -154,6 +157,7 @@ Public Class Modem
                 While (intHangupTries)
                     m_strModemResponse = ""
                     If SendATHCommand() Then
+                        m_boolHangup = False
                         m_enumModemStatus = Modem_Status.DISCONNECTED
                         ClosePort()
                         Log("[Modem],[HangupModem],[OK]", False)
@@ -221,8 +225,9 @@ Public Class Modem
 
             If m_objSerialComm Is Nothing Then Return False
 
-            ' Data must hold at least NumberOfBytesToRead elements. Any exception, including
-            ' reading past what m_objFifo holds, returns False.
+            ' Data must hold at least NumberOfBytesToRead elements. Any exception returns False,
+            ' and asking for more than m_objFifo holds returns False without dequeuing.
+            If m_objFifo.Count < NumberOfBytesToRead Then Return False
             For Reading As Integer = 0 To NumberOfBytesToRead - 1
                 Data(Reading) = m_objFifo.Dequeue()
             Next
@@ -436,8 +441,8 @@ Public Class Modem
 
         Dim intNumberOfByte As Integer
 
-        ' This counts bytes still in the port driver, not bytes already moved into m_objFifo.
-        intNumberOfByte = m_objSerialComm.BytesToRead
+        ' This counts bytes already moved into m_objFifo by the DataReceived handler.
+        intNumberOfByte = m_objFifo.Count
 
         If intNumberOfByte >= ExpectedNumberOfByte Then
             Return True
@@ -457,6 +462,7 @@ Public Class Modem
             End If
             m_objSerialComm.PortName = _PortName
             m_objSerialComm.BaudRate = _BaudRate
+            m_objSerialComm.Handshake = m_enumHandshake
             If Not OpenPort() Then
                 Return False
             End If
@@ -552,9 +558,9 @@ Public Class Modem
     Private Function QuerySystemForModemCommand(ByVal CommandString As String) As String
 
         Dim ObjectVariant As Object
-        Dim ManagementObjectCollectionVariant As ManagementObjectCollection
+        Dim ManagementObjectCollectionVariant As ManagementObjectCollection = Nothing
         Dim ManagementObjectVariant As ManagementObject
-        Dim objectCommand As ManagementObjectSearcher
+        Dim objectCommand As ManagementObjectSearcher = Nothing
 
         Try
             objectCommand = New Management.ManagementObjectSearcher("Select * From Win32_POTSModem")
@@ -579,6 +585,9 @@ Public Class Modem
         Catch ex As Exception
             Log("[Modem],[QuerySystemForModemCommand],[" & ex.ToString() & "]", True)
             Return ""
+        Finally
+            If Not ManagementObjectCollectionVariant Is Nothing Then ManagementObjectCollectionVariant.Dispose()
+            If Not objectCommand Is Nothing Then objectCommand.Dispose()
         End Try
     End Function
 
@@ -673,10 +682,10 @@ Public Class Modem
                 For intCounter = 0 To intLastArrayElementIndex
                     intIndexConnect = InStr(arrStr(intCounter), "CONNECT ")
                     intIndexBaudSign = InStr(arrStr(intCounter), "/")
-                    If intIndexBaudSign = -1 Then
-                        intIndexBaudSign = InStr(arrStr(intCounter), vbCrLf)
+                    If intIndexBaudSign = 0 Then
+                        intIndexBaudSign = Len(arrStr(intCounter))
                     End If
-                    ' Only the first line that holds both "CONNECT " and "/" is used. Every digit
+                    ' Only the first line that holds "CONNECT " is used, with or without "/". Every digit
                     ' from CONNECT to the end of that line is joined together. For example,
                     ' "CONNECT 26400/ARQ" gives 26400, and the port is set to 38400.
                     If intIndexConnect > 0 And _
@@ -1030,8 +1039,9 @@ Public Class Modem
                 ' On a recognised result the accumulated text is replaced by the short result
                 ' word, such as "BUSY". For "OK" it becomes the last chunk instead. This way text
                 ' from before the result cannot match again on the next chunk.
-                If ParseModemAnswer(m_strModemResponseForATCommand, m_strModemResponse) Then
-                    m_strModemResponseForATCommand = m_strModemResponse
+                strReceviedMessage = m_strModemResponse
+                If ParseModemAnswer(m_strModemResponseForATCommand, strReceviedMessage) Then
+                    m_strModemResponseForATCommand = strReceviedMessage
                     If Not m_objManualResetEvent Is Nothing Then
                         m_objManualResetEvent.Set()
                     End If
