@@ -72,6 +72,7 @@ Public Class Serial
             Device.Close()
         End If
 
+        If PortName = "" Then PortName = m_strPortName
         If PortName <> "" Then Device.PortName = PortName
         Device.BaudRate = IIf(BaudRate = 0, m_intBaudRate, BaudRate)
 
@@ -126,9 +127,7 @@ Public Class Serial
         Try
             If Device Is Nothing Then Return False
 
-            Device.Read(Data, 0, NumberOfBytesToRead)
-
-            Return True
+            Return Device.Read(Data, 0, NumberOfBytesToRead) = NumberOfBytesToRead
         Catch ex As Exception
             Log("[Serial],[ReceiveData],[" & ex.ToString & "]", True)
             Return False
@@ -163,8 +162,9 @@ Public Class Serial
         End If
 
         Try
-            Device.Read(m_tempBuffe, 0, m_BytesToRead)
+            m_BytesToRead = Device.Read(m_tempBuffe, 0, m_BytesToRead)
         Catch ex As Exception
+            m_BytesToRead = 0
             Log("[Serial],[ReadDataFromBufer],[" & ex.ToString & "]", True)
         End Try
 
@@ -234,7 +234,7 @@ Public Class Serial
 
 
     Public Overrides Function DoneReceiveMessage(ByVal MessageSize As Integer) As Boolean
-        Return ReceiveExpectedByteComplete(MessageSize)
+        Return m_objFifo.Count >= MessageSize
     End Function
 
     Public Overrides Function BytesToRead() As Integer
