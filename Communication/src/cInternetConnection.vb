@@ -44,10 +44,17 @@ Public Class cInternetConnection
         Catch exHttpConnect As Exception
             SetError("GetAll", CommunicationErrorCodes.CE_InternetFaildToConnectToServer, exHttpConnect.ToString())
             Return False
+        Finally
+            If response IsNot Nothing Then response.Close()
         End Try
 
 
-        KEY = m_XMLData.GetElementsByTagName("KEY").Item(0).InnerXml
+        Dim keyNode As XmlNode = m_XMLData.GetElementsByTagName("KEY").Item(0)
+        If keyNode Is Nothing Then
+            SetError("GetAll", CommunicationErrorCodes.CE_InternetGeneralError, m_XMLData.InnerXml)
+            Return False
+        End If
+        KEY = keyNode.InnerXml
         PWD = New String(vbNullChar, 32)
 
         EncodeMD5String(KEY, strPwd, PWD)
@@ -55,7 +62,7 @@ Public Class cInternetConnection
         '**************************************************************************
         ' Get the user's account information
         '**************************************************************************
-        HTTP_URL = strURL & "?Mode=1&User=" & strUser & "&Pass=" & PWD
+        HTTP_URL = strURL & "?Mode=1&User=" & Uri.EscapeDataString(strUser) & "&Pass=" & PWD
 
         Try
             request = WebRequest.Create(HTTP_URL)
@@ -83,6 +90,8 @@ Public Class cInternetConnection
         Catch xmlExp As XmlException
             SetError("GetAll", CommunicationErrorCodes.CE_InternetGeneralError, xmlExp.ToString())
             Return False
+        Finally
+            If response IsNot Nothing Then response.Close()
         End Try
 
     End Function
