@@ -33,7 +33,7 @@ Public Class clsCommunicationSimulator
                 Return False
             End If
 
-            strSearch = "//Table[@table_cmd='" & MessageCommand & "']"
+            strSearch = ".//Table[@table_cmd='" & MessageCommand & "']"
             xn = xn.SelectSingleNode(strSearch)
 
             If xn Is Nothing Then
