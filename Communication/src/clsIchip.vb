@@ -97,13 +97,13 @@ Public Class clsIchip
     End Function
 
     Private Function CheckIPNetworkType(ByVal IPAddress As Long) As IP_NETWORK_TYPE
-        If ((IPAddress And 0L) Or
-            (IPAddress And -1L) Or
-            (IPAddress And 0L) Or
-            (IPAddress And 0L) Or
-            (IPAddress And 0L) Or
-            (IPAddress And 0L) Or
-            (IPAddress And 0L)) <> 0L Then
+        Dim lngFirst As Long = IPAddress And &HFFL
+        Dim lngSecond As Long = (IPAddress >> 8) And &HFFL
+        If lngFirst = 10L OrElse
+            (lngFirst = 172L AndAlso lngSecond >= 16L AndAlso lngSecond <= 31L) OrElse
+            (lngFirst = 192L AndAlso lngSecond = 168L) OrElse
+            lngFirst = 127L OrElse
+            (lngFirst = 169L AndAlso lngSecond = 254L) Then
 
             Return IP_NETWORK_TYPE.PRIVATE_NET
         Else
