@@ -250,7 +250,7 @@ Public Class cDeviceGroup : Implements IDisposable
 	End Property
 	Friend ReadOnly Property TotalActiveDevices() As Short
 		Get
-			Return m_listActiveDevicesIds.Count
+			Return m_listActiveDevicesNumbers.Count
 		End Get
 	End Property
 
