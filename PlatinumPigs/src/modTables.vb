@@ -420,6 +420,7 @@ Public Class ScaleLayout
         Dim TempStuct As Byte = 0
         Try
 
+            Me.m_boolSiloSelected = False
             For i = 0 To Me.m_scalesType.Length - 1
                 If data_direction = DataDirection.FromStructToController Then
                     ' When writing, the enum value is sent as one byte; when reading, the
@@ -430,7 +431,7 @@ Public Class ScaleLayout
                 Utilities.ElementConverter(MyBase.conv_buf, TempStuct, data_direction, i + 1)
                 Me.m_scalesType(i) = TempStuct
                 ' Every FEED_BIN value is above 2, so any channel holding a feed bin sets
-                ' SiloSelected. Nothing in this class sets it back to False.
+                ' SiloSelected. It is cleared before the channels are checked.
                 If Me.m_scalesType(i) > 2 Then
                     Me.m_boolSiloSelected = True
                 End If
@@ -492,10 +493,14 @@ Public Class ScaleLayout
     '***********************************************
     Public Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
         With Me
+            .m_boolSiloSelected = False
             For i As Integer = 0 To Me.m_intTableTotalRows - 1
                 ' The selected combo index maps through m_listScaleLayount to an enum value, e.g.
                 ' index 2 gives FEED_BIN_2 = 4.
                 .m_scalesType(i) = .m_listScaleLayount(dg_display(i, 1))
+                If .m_scalesType(i) > 2 Then
+                    .m_boolSiloSelected = True
+                End If
             Next
         End With
     End Sub
