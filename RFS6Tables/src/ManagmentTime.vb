@@ -237,7 +237,7 @@ Partial Public Class ManagmentTime
 
                     mcStock.Visible = False
 
-                    RemoveHandler grid.CellEnter, AddressOf Me.ShowCalendar2
+                    RemoveHandler grid.CellClick, AddressOf Me.ShowCalendar2
                 End If
             End If
 
