@@ -138,7 +138,7 @@ Public Class Sys_WaterAndFeed
     End Sub
 
     Public Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
-        If m_enumProductionType = PP_ProductionType.Platinum_Plus Then
+        If m_enumProductionType <> PP_ProductionType.Platinum_RACE Then
             m_structWaterAndFeed.FeedCycle = CByte(dg_display(0, 1))
         Else
             m_structWaterAndFeed.Duration = CShort(dg_display(1, 1))
