@@ -62,15 +62,16 @@ Public Class ActiveRange
         Try
             ' The list is rebuilt in row order. It must end with exactly two entries, because
             ' CopyData reads indexes 0 and 1.
-            m_lstActiveRange.Clear()
             ' A cell value that cannot convert to Byte raises an exception. The exception is
             ' reported in the message box below.
             lByte = dg_display(0, 1)
+            Dim lByte2 As Byte = dg_display(1, 1)
+            m_lstActiveRange.Clear()
             m_lstActiveRange.Add(lByte)
-            lByte = dg_display(1, 1)
-            m_lstActiveRange.Add(lByte)
+            m_lstActiveRange.Add(lByte2)
         Catch ex As System.Exception
             System.Windows.Forms.MessageBox.Show(ex.Message, "ActiveRange::UpdateStruct")
+            AbortTransmit = True
         End Try
     End Sub
 
