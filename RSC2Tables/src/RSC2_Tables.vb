@@ -329,6 +329,7 @@ Public Class RangeMode
         Try
             m_objRangeMode.RangeMode = dg_display(0, 1)
         Catch ex As Exception
+            AbortTransmit = True
             MessageBox.Show(ex.Message, "RangeMode::UpdateStruct")
         End Try
     End Sub
