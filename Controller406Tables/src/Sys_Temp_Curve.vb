@@ -57,7 +57,7 @@ Public Class Sys_Temp_Curve
                 dg_display.SetRowAsHeader(12, 0)
             End If
         End If
-        Return True
+        Return res
     End Function
     Public Overrides Sub SetRowsAndColsNum()
         MyBase.SetRowsAndColsNum()
@@ -94,7 +94,7 @@ Public Class Sys_Temp_Curve
 
     Public Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
 
-        MyBase.UpdateStruct(dg_table, dg_display, False)
+        MyBase.UpdateStruct(dg_table, dg_display, AbortTransmit)
         If Not m_objSysVariabletHeaters Is Nothing Then
             If m_enumVentMode = DalnoMex.VentMode.PRECISION Then
                 ' Display values are converted back to transmit units before being stored in
