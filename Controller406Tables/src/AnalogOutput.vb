@@ -190,6 +190,8 @@ Public Class AnalogOutput
 
                 End If
 
+                l_min = CType(Analog_Outputs.NONE, Object)
+                l_max = CType(m_listStrAnalogOutput.Keys(m_listStrAnalogOutput.Count - 1), Object)
 
             Case 2, 3
                 ' Non-numeric entries and entries failing CheckMinus are reverted without a
