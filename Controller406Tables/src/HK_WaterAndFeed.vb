@@ -50,8 +50,8 @@ Public Class HK_WaterAndFeed
 
     End Structure
     ''' <summary>
-    ''' Entry 0 is the Off text and entry 1 the On text. The display adds 1 to a relay value, so -1
-    ''' picks Off and 0 picks On. Keep this Add order.
+    ''' Entry 0 is the Off text and entry 1 the On text. The display picks On for a relay value of 0
+    ''' and Off for any other value. Keep this Add order.
     ''' </summary>
     Public Overloads Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
@@ -79,6 +79,7 @@ Public Class HK_WaterAndFeed
 
         'water relays
         For i = 0 To 3
+            tmpByte = CByte(m_structHK.WaterRelay(i) And &HFF)
             Utilities.ElementConverterA(conv_buf, tmpByte, data_direction, length)
             ' Only 255 is remapped, to -1. Any other value must be 0 to 127 to fit the SByte.
             If tmpByte = 255 Then
@@ -90,6 +91,7 @@ Public Class HK_WaterAndFeed
 
         'feed relays
         For i = 0 To 3
+            tmpByte = CByte(m_structHK.FeedRelay(i) And &HFF)
             Utilities.ElementConverterA(conv_buf, tmpByte, data_direction, length)
             If tmpByte = 255 Then
                 m_structHK.FeedRelay(i) = -1
@@ -100,6 +102,7 @@ Public Class HK_WaterAndFeed
 
         'Volt auger
         For i = 0 To 3
+            tmpByte = CByte(m_structHK.AugerRelay(i) And &HFF)
             Utilities.ElementConverterA(conv_buf, tmpByte, data_direction, length)
             If tmpByte = 255 Then
                 m_structHK.AugerRelay(i) = -1
@@ -109,6 +112,7 @@ Public Class HK_WaterAndFeed
         Next
 
         'FreeArea2
+        tmpByte = 0
         Utilities.ElementConverterA(conv_buf, tmpByte, data_direction, length)
 
         'water qty
@@ -173,7 +177,7 @@ Public Class HK_WaterAndFeed
         'water relay info
         For ind = 0 To water_relays.Length - 1
             dg_table(ind, 0) = GetRelayLanguageString(water_relays(ind))                'A. device number
-            dg_table(ind, 1) = m_listStrStatusDisplay.Item(m_structHK.WaterRelay(ind) + 1)   'B. Status - adding 1, index is 0=((-1)=off, 0 = On)  1=ON  2=OFF
+            dg_table(ind, 1) = m_listStrStatusDisplay.Item(If(m_structHK.WaterRelay(ind) = 0, 1, 0))   'B. Status - 0 = On, any other value = Off
             ' Quantities are kept in tenths and shown with no decimals. For example, 123 shows as
             ' "12".
             dg_table(ind, 2) = String.Format("{0:0}", m_structHK.WaterQty(ind) / 10)    'C. Qty
@@ -185,7 +189,7 @@ Public Class HK_WaterAndFeed
         ' 0 to 3. When this loop ends, ind is 8.
         For ind = ind To ind + feed_relays.Length - 1
             dg_table(ind, 0) = GetRelayLanguageString(feed_relays(ind_a))                    'A. device number
-            dg_table(ind, 1) = m_listStrStatusDisplay.Item(m_structHK.FeedRelay(ind_a) + 1)   'B. Status - adding 1, index is 0=((-1)=off, 0 = On)  1=ON  2=OFF
+            dg_table(ind, 1) = m_listStrStatusDisplay.Item(If(m_structHK.FeedRelay(ind_a) = 0, 1, 0))   'B. Status - 0 = On, any other value = Off
             dg_table(ind, 2) = String.Format("{0:0}", WeightToViewNoFormat(m_structHK.FeedQty(ind_a) / 10))    'C. Qty
             ind_a += 1
         Next
