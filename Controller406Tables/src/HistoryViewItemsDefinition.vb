@@ -261,6 +261,7 @@ Public Class HistoryViewItemsDefinition
     Dim msg As String = language("PP_History_Setup_Msg0") + ControlChars.NewLine + language("PP_History_Setup_Msg1")
     Dim caption As String = language("Menu_Item_57")
     Dim response As DialogResult
+    m_boolSettingChanged = False
     Try
       Dim objHistoryItem As HISTORY_VIEW_ITEMS = HISTORY_VIEW_ITEMS.GROWTH_DAY
       While objHistoryItem <= 53
@@ -300,7 +301,7 @@ Public Class HistoryViewItemsDefinition
       End If
 
     Catch ex As Exception
-
+      AbortTransmit = True
     End Try
 
   End Sub
