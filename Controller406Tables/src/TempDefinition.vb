@@ -57,6 +57,7 @@ Public Class TempDefinition
 
                 ' The mask restarts at the first sensor bit on every row.
                 val = 1
+                sensor_num = ""
 
                 For i = 1 To Me.NOF_SENSORS
 
