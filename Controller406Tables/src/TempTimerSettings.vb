@@ -365,9 +365,7 @@ Public Class TempTimerSettings
                             .Tunnel_Off = DiffToTransmit(CSng(dg_table(row_num, COLUMN_OFF)) - db_base_temp)
 
                         Case Relays.SET_TEMPERATURE
-                            ' The set temperature itself goes through DiffToTransmit without any
-                            ' base subtracted.
-                            .Set_Temperature = DiffToTransmit(dg_table(row_num, COLUMN_ON))
+                            .Set_Temperature = TempToTransmit(CSng(dg_table(row_num, COLUMN_ON)))
 
                         Case RELAY1 To RELAY16, RELAY17_IRRIGATION_1 To RELAY63, CURTAIN1_OPEN To CURTAIN2_CLOSE
 
@@ -495,7 +493,7 @@ Public Class TempTimerSettings
                             Select Case col_num
 
                                 Case COLUMN_ON
-                                    If Val(dg_table(row_num, col_num)) > TempToView(m_intSetTemperature) Then
+                                    If Val(dg_table(row_num, col_num)) > m_intSetTemperature Then
                                         dg_table(row_num, col_num) = help_array(row_num, col_num)
                                         MessageBox.Show(Language.Item("PB_Message1"))
                                         Exit Sub
