@@ -90,8 +90,8 @@ Public Class AnimalCountVer13
             Else
                 'The table of the counter uses to show animal Count   
                 'And accumulations 
-                intVal1 = objVal - m_intAccumulateForDay(2)
-                ' The derived row is InitPoultry less m_intAccumulateForDay(2). For example, 8000
+                intVal1 = objVal - m_intMortalitySum
+                ' The derived row is InitPoultry less m_intMortalitySum. For example, 8000
                 ' - 55 gives 7945.
                 dg_table(row_num + 1, col_num) = intVal1
                 help_array(row_num + 1, col_num) = intVal1
