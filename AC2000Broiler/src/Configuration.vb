@@ -377,7 +377,7 @@ Public Class Configuration
         'to display text with variables, sign the variable in the query as . name variable
 
 
-        For index = 0 To m_intTableTotalRows
+        For index = 0 To m_intTableTotalRows - 1
             dg_table(index, 0) = Language.Item("Ac2_Config_Row" & CStr(index))
 
         Next
@@ -510,8 +510,8 @@ Public Class Configuration
 
         Dim index As Int32
         Dim table_row As Integer
-        ' Only the exact text "Yes" stores 1; any other text stores 0.
-        If ((dg_table(0, 1, -1).ToString) = "Yes") Then
+        ' Only the first Yes/No entry stores 1; any other text stores 0.
+        If ((dg_table(0, 1, -1).ToString) = Language.Item("Ac2_Yes_No0").ToString) Then
             m_structConfig.empty_house = CByte("1")
         Else
             m_structConfig.empty_house = CByte("0")
@@ -545,7 +545,7 @@ Public Class Configuration
 
         Dim index As Int32
         Dim table_row As Integer
-        If ((dg_table(0, 1, -1).ToString) = "Yes") Then
+        If ((dg_table(0, 1, -1).ToString) = Language.Item("Ac2_Yes_No0").ToString) Then
             m_structConfig.empty_house = CByte("1")
         Else
             m_structConfig.empty_house = CByte("0")
