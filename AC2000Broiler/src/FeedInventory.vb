@@ -164,7 +164,7 @@ Public Class ManagementFeedInventory
             ' no decimals. For example, 250 added to 1200 gives "1450".
             dg_table(row_num + 1, col_num) = Format(Val(dg_table(row_num, col_num, -1) + Val(dg_table(row_num + 1, col_num, -1))), "0")
             help_array(row_num, col_num) = objVal
-            help_array(row_num + 1, col_num) = objVal
+            help_array(row_num + 1, col_num) = dg_table(row_num + 1, col_num)
         End If
 
     End Sub
