@@ -63,6 +63,8 @@ Public Class HistoryAlarms
                 End If
             Next
         Catch ex As Exception
+            WriteErrorToFile("HistoryAlarms", "CopyDataVer1", m_intControllerID, m_intTableCommandID, ex.ToString())
+            Throw
         End Try
     End Sub
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean
@@ -292,6 +294,7 @@ Public Class HistoryAlarms
                 collect_table(i, 0) = i + 1 + start_number
                 collect_table(i, 1) = CStr(m_structAlarmHistory(i).day)
                 collect_table(i, 2) = Utilities.FromNumToTime(m_structAlarmHistory(i).time)
+                collect_table(i, 4) = CStr(m_structAlarmHistory(i).status)
                 Dim tmp As String = ""
                 collect_table(i, 3) = AlarmLangCollection("Alarm_List_" & (m_structAlarmHistory(i).comm_code And 255))
                 tmp = AlarmLangCollection("Alarm_List_" & (m_structAlarmHistory(i).comm_code And 255))
@@ -314,9 +317,12 @@ Public Class HistoryAlarms
                             Case 5
                                 collect_table(i, 3) = ar(0) & "F" & " " & ar(1)
                         End Select
+                    ElseIf (m_structAlarmHistory(i).comm_code And 255) = 82 Then
+                        If (m_structAlarmHistory(i).comm_code >> 8) = 0 Then
+                            collect_table(i, 3) = ar(0) & " " & ar(1)
+                        End If
                     Else
-                        ' Code 82 has no separate branch here, so its high byte is inserted as a
-                        ' number like any other code.
+                        ' Other codes insert the high byte as a number.
                         collect_table(i, 3) = ar(0) & (m_structAlarmHistory(i).comm_code >> 8).ToString() & " " & ar(1)
                     End If
                 End If
