@@ -203,10 +203,10 @@ Public Class HistoryScales
                     ' With a count from 1 to 100, the stored uniformity is treated as a number of
                     ' birds and turned into a percentage, e.g. uni1 = 24 and cnt1 = 30 give 80.
                     If cnt1 > 0 And cnt1 <= 100 Then
-                        tmp1 = uni1 / cnt1 * 100 'revcount
+                        tmp1 = uni1 / cnt1 * 100 * cnt1 'revcount
                     End If
                     If cnt2 > 0 And cnt2 <= 100 Then
-                        tmp2 = uni2 / cnt2 * 100 'revcount
+                        tmp2 = uni2 / cnt2 * 100 * cnt2 'revcount
                     End If
                     ' When both counts are above 100, this is the count-weighted mean of the two
                     ' stored uniformities.
@@ -422,10 +422,10 @@ Public Class HistoryScales
                     tmp1 = (uni1 * cnt1)
                     tmp2 = (uni2 * cnt2)
                     If cnt1 > 0 And cnt1 <= 100 Then
-                        tmp1 = uni1 / cnt1 * 100 'revcount
+                        tmp1 = uni1 / cnt1 * 100 * cnt1 'revcount
                     End If
                     If cnt2 > 0 And cnt2 <= 100 Then
-                        tmp2 = uni2 / cnt2 * 100 'revcount
+                        tmp2 = uni2 / cnt2 * 100 * cnt2 'revcount
                     End If
                     collect_table(i, 4) = Format((tmp1 + tmp2) / (cnt1 + cnt2), "0")  'revcount
                 End If
