@@ -255,13 +255,18 @@ Public Class HistoryWaterDaily
 
             If collect_last_index <> 0 Then
                 ' The read happens before the delete, so DataTable still holds the snapshot that
-                ' includes the row for collect_last_index. If the table has no rows, Rows(-1)
+                ' includes the row for collect_last_index. If the table has no rows, Rows(-2)
                 ' throws, and the Catch closes the connection and rethrows.
                 m_objCollectDatabase.Read("Select * from tbl_Water")
                 ' The last stored day is deleted so it can be rewritten with the new data.
                 DeleteRowByDay("tbl_Water", collect_last_index)
 
-                m_intTotalFromDB = m_objCollectDatabase.DataTable.Rows(m_objCollectDatabase.DataTable.Rows.Count - 1)(2)
+                ' The running total resumes from the day before the deleted one.
+                If m_objCollectDatabase.DataTable.Rows.Count = 1 Then
+                    m_intTotalFromDB = 0
+                Else
+                    m_intTotalFromDB = m_objCollectDatabase.DataTable.Rows(m_objCollectDatabase.DataTable.Rows.Count - 2)(2)
+                End If
                 If collect_last_index > 0 Then
                     ' This makes the first new row reuse the deleted day. For example, with
                     ' collect_last_index 12, the start is 11 and the first row's day is 11 + 0 + 1
