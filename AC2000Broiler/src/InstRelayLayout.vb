@@ -47,12 +47,12 @@ Public Class InstRelayLayout
         End Get
     End Property
     ''' <summary>
-    ''' A relay counts as present when its function byte is nonzero. Indexes above 28 report False.
+    ''' A relay counts as present when its function byte is nonzero. Indexes beyond the array report False.
     ''' </summary>
     Public ReadOnly Property RelayExist(ByVal index As Integer) As Boolean
         Get
             ' Jumping out of the array
-            If index > 28 Then
+            If index > UBound(m_structP_Relay_Layout) Then
                 Return False
             Else
                 If m_structP_Relay_Layout(index).Func <> 0 Then
@@ -113,6 +113,7 @@ Public Class InstRelayLayout
         Dim bytPointer As Integer = 0
 
         Try
+            m_listIntInstalledRelaysFunc.Clear()
             ' Each relay takes two buffer bytes, Func then Mode, and buffer positions start at 1.
             ' A 56-byte table gives i = 1, 3, ... 55 and fills entries 0 to 27.
             For i = 1 To m_intTotalTableDataSize Step Len(m_structP_Relay_Layout(1))
