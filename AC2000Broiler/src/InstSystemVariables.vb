@@ -356,9 +356,9 @@ Public Class InstSystemVariables
         Next
 
         If Table_Version >= 5 And ACType <> objAC2 Then 'not for starter stage type
-            ' Stops one row short of the last row and has no Try, so any non-numeric cell in rows
-            ' 43 onward throws here.
-            For cnt As Integer = 43 To m_intTableTotalRows - 2
+            ' Stops before row 57, which holds combo text, and has no Try, so any non-numeric cell
+            ' in rows 43 onward throws here.
+            For cnt As Integer = 43 To Math.Min(m_intTableTotalRows - 1, 56)
                 Vars(cnt) = dg_table.Item(cnt, 2)
             Next
         Else
@@ -413,8 +413,6 @@ Public Class InstSystemVariables
             Vars(27) = "3"
         ElseIf dg_table.Item(27, 2) = Language("Ac2_Inst_Var_Combo4") Then
             Vars(27) = "4"
-        Else
-            Vars(23) = "0"
         End If
 
         ' Refreshed from the value just chosen in the combo. If no combo text matched, Vars(27)
@@ -513,8 +511,8 @@ Public Class InstSystemVariables
                         min = 0
                         max = 99.9
                     Case 44
-                        min = DiffToView(0)
-                        max = DiffToView(20)
+                        min = 0
+                        max = 20
                     Case 39
                         ' The limit is 0 to 50 in the controller's unit, narrowed to 0 to 40 when
                         ' SensorTemperatureLimit is 0.
