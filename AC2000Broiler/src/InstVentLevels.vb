@@ -102,6 +102,9 @@ Public Class InstVentLevels
     End Sub
     Private Sub CopyDataVer1(ByVal data_direction As DataDirection)
         Dim i As Integer = 1
+        If (data_direction <> 0) Then
+            m_objVentLevelData.Clear()
+        End If
 
         ' The loop always covers 20 levels, matching MAX_LEVEL.
         For j As Integer = 0 To 19
@@ -118,7 +121,9 @@ Public Class InstVentLevels
                 ElementConverter(conv_buf, Vent_Level.Vent_Off, data_direction, i, IsBigEndian)
                 ElementConverter(conv_buf, Vent_Level.Vent_Diff, data_direction, i, IsBigEndian)
                 ElementConverter(conv_buf, Vent_Level.Vent_speed, data_direction, i, IsBigEndian)
-                m_objVentLevelData.Add(Vent_Level)
+                If (data_direction <> 0) Then
+                    m_objVentLevelData.Add(Vent_Level)
+                End If
             Catch ex As Exception
 
             End Try
@@ -127,6 +132,9 @@ Public Class InstVentLevels
     End Sub
     Private Sub CopyDataVer2(ByVal data_direction As DataDirection)
         Dim i As Integer = 1
+        If (data_direction <> 0) Then
+            m_objVentLevelData.Clear()
+        End If
 
         For j As Integer = 0 To 19
             Try
@@ -139,7 +147,9 @@ Public Class InstVentLevels
                 ElementConverter(conv_buf, Vent_Level.Vent_Off, data_direction, i, IsBigEndian)
                 ElementConverter(conv_buf, Vent_Level.Vent_Diff, data_direction, i, IsBigEndian)
                 ElementConverter(conv_buf, Vent_Level.Vent_speed, data_direction, i, IsBigEndian)
-                m_objVentLevelData.Add(Vent_Level)
+                If (data_direction <> 0) Then
+                    m_objVentLevelData.Add(Vent_Level)
+                End If
             Catch ex As Exception
 
             End Try
@@ -148,6 +158,9 @@ Public Class InstVentLevels
     End Sub
     Private Sub CopyDataVer3(ByVal data_direction As DataDirection)
         Dim i As Integer = 1
+        If (data_direction <> 0) Then
+            m_objVentLevelData.Clear()
+        End If
 
         For j As Integer = 0 To 19
             Try
@@ -161,7 +174,9 @@ Public Class InstVentLevels
                 ElementConverter(conv_buf, Vent_Level.Vent_Diff, data_direction, i, IsBigEndian)
                 ElementConverter(conv_buf, Vent_Level.Vent_speed, data_direction, i, IsBigEndian)
                 ElementConverter(conv_buf, Vent_Level.Vent_speed2, data_direction, i, IsBigEndian)
-                m_objVentLevelData.Add(Vent_Level)
+                If (data_direction <> 0) Then
+                    m_objVentLevelData.Add(Vent_Level)
+                End If
             Catch ex As Exception
 
             End Try
@@ -405,7 +420,7 @@ Public Class InstVentLevels
         Dim max As Object = 0
         Dim value As Object = dg_table(row_num, col_num, -1)
 
-        Dim Vent_Group_Copy As Byte() = New Byte(7) {}
+        Dim Vent_Group_Copy As Byte() = New Byte(m_intTotaFans - 1) {}
         Dim temp As Byte
 
         Try
@@ -432,15 +447,15 @@ Public Class InstVentLevels
                 End If
                 ' The edited cell is recorded as accepted before the row is rearranged.
                 help_array(row_num, col_num) = value
-                For a As Integer = 0 To 7
+                For a As Integer = 0 To m_intTotaFans - 1
                     Vent_Group_Copy(a) = dg_table(row_num, a + 1, -1)
                 Next
 
 
-                ' This pass works on the first eight fan columns and moves nonzero fan numbers
+                ' This pass works on all the fan columns and moves nonzero fan numbers
                 ' ahead of the zeros.
-                For c As Integer = 0 To 7
-                    For a As Integer = 0 To 7 - 1
+                For c As Integer = 0 To m_intTotaFans - 1
+                    For a As Integer = 0 To m_intTotaFans - 2
                         If (Vent_Group_Copy(a) < Vent_Group_Copy(a + 1)) Then
                             temp = Vent_Group_Copy(a)
                             Vent_Group_Copy(a) = Vent_Group_Copy(a + 1)
@@ -450,8 +465,8 @@ Public Class InstVentLevels
                 Next
                 ' This pass sorts only the nonzero entries ascending and keeps the zeros at the
                 ' end, so 0, 3, 1, 0 becomes 1, 3, 0, 0.
-                For c As Integer = 0 To 7
-                    For a As Integer = 0 To 6
+                For c As Integer = 0 To m_intTotaFans - 1
+                    For a As Integer = 0 To m_intTotaFans - 2
                         If (Vent_Group_Copy(a) > Vent_Group_Copy(a + 1)) And (Vent_Group_Copy(a + 1) <> 0) Then
                             temp = Vent_Group_Copy(a)
                             Vent_Group_Copy(a) = Vent_Group_Copy(a + 1)
@@ -461,18 +476,18 @@ Public Class InstVentLevels
                 Next
                 ' A value equal to its right neighbour is removed by shifting the rest left. The
                 ' last slot keeps its old value, and the check below clears it.
-                For a As Integer = 0 To 7 - 1
+                For a As Integer = 0 To m_intTotaFans - 2
                     If (Vent_Group_Copy(a) = Vent_Group_Copy(a + 1)) Then
-                        For b As Integer = a To 7 - 1
+                        For b As Integer = a To m_intTotaFans - 2
                             Vent_Group_Copy(b) = Vent_Group_Copy(b + 1)
                         Next
                     End If
                 Next
-                If (Vent_Group_Copy(7 - 1) = Vent_Group_Copy(7)) Then
-                    Vent_Group_Copy(7) = 0
+                If (Vent_Group_Copy(m_intTotaFans - 2) = Vent_Group_Copy(m_intTotaFans - 1)) Then
+                    Vent_Group_Copy(m_intTotaFans - 1) = 0
                 End If
 
-                For a As Integer = 0 To 7
+                For a As Integer = 0 To m_intTotaFans - 1
                     If (Vent_Group_Copy(a) = 0) Then
                         dg_table(row_num, a + 1, -1) = 0
                     Else
@@ -513,7 +528,7 @@ Public Class InstVentLevels
         Dim max As Object = 0
         Dim value As Object = dg_table(row_num, col_num, -1)
 
-        Dim Vent_Group_Copy As Byte() = New Byte(7) {}
+        Dim Vent_Group_Copy As Byte() = New Byte(m_intTotaFans - 1) {}
         Dim temp As Byte
 
         Try
@@ -537,13 +552,13 @@ Public Class InstVentLevels
                     Exit Sub
                 End If
                 help_array(row_num, col_num) = value
-                For a As Integer = 0 To 7
+                For a As Integer = 0 To m_intTotaFans - 1
                     Vent_Group_Copy(a) = dg_table(row_num, a + 1, -1)
                 Next
 
 
-                For c As Integer = 0 To 7
-                    For a As Integer = 0 To 7 - 1
+                For c As Integer = 0 To m_intTotaFans - 1
+                    For a As Integer = 0 To m_intTotaFans - 2
                         If (Vent_Group_Copy(a) < Vent_Group_Copy(a + 1)) Then
                             temp = Vent_Group_Copy(a)
                             Vent_Group_Copy(a) = Vent_Group_Copy(a + 1)
@@ -551,8 +566,8 @@ Public Class InstVentLevels
                         End If
                     Next
                 Next
-                For c As Integer = 0 To 7
-                    For a As Integer = 0 To 6
+                For c As Integer = 0 To m_intTotaFans - 1
+                    For a As Integer = 0 To m_intTotaFans - 2
                         If (Vent_Group_Copy(a) > Vent_Group_Copy(a + 1)) And (Vent_Group_Copy(a + 1) <> 0) Then
                             temp = Vent_Group_Copy(a)
                             Vent_Group_Copy(a) = Vent_Group_Copy(a + 1)
@@ -560,18 +575,18 @@ Public Class InstVentLevels
                         End If
                     Next
                 Next
-                For a As Integer = 0 To 7 - 1
+                For a As Integer = 0 To m_intTotaFans - 2
                     If (Vent_Group_Copy(a) = Vent_Group_Copy(a + 1)) Then
-                        For b As Integer = a To 7 - 1
+                        For b As Integer = a To m_intTotaFans - 2
                             Vent_Group_Copy(b) = Vent_Group_Copy(b + 1)
                         Next
                     End If
                 Next
-                If (Vent_Group_Copy(7 - 1) = Vent_Group_Copy(7)) Then
-                    Vent_Group_Copy(7) = 0
+                If (Vent_Group_Copy(m_intTotaFans - 2) = Vent_Group_Copy(m_intTotaFans - 1)) Then
+                    Vent_Group_Copy(m_intTotaFans - 1) = 0
                 End If
 
-                For a As Integer = 0 To 7
+                For a As Integer = 0 To m_intTotaFans - 1
                     If (Vent_Group_Copy(a) = 0) Then
                         dg_table(row_num, a + 1, -1) = 0
                     Else
