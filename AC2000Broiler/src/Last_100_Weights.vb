@@ -195,6 +195,8 @@ Public Class Last_100_Weights
                 If m_objWeightPointer(sc) > 100 Then
                     orig_weight_pointer(sc) = m_objWeightPointer(sc) Mod 100
                     new_weight_pointer(sc) = 100 - orig_weight_pointer(sc)
+                Else
+                    new_weight_pointer(sc) = 0
                 End If
                 ' The scale's pointer is overwritten in place with its ring position.
                 If m_objWeightPointer(sc) Mod 100 <> 0 OrElse m_objWeightPointer(sc) > 100 Then
