@@ -30,7 +30,7 @@ Public Class MainScreen
         ''' VBFixedArray(27) means 28 elements, 0 to 27. This field is not part of any copy sequence
         ''' below.
         ''' </summary>
-        <VBFixedArray(27)> Public Outputs() As Byte
+        <VBFixedArray(27)> Public Outputs(27) As Byte
 
     End Class
     Public Class MainScreen_StructForWindChill
@@ -308,12 +308,15 @@ Public Class MainScreen
         ElementConverter(conv_buf, Me.main_screen.cooling, data_direction, n, MyBase.IsBigEndian)
         ElementConverter(conv_buf, Me.main_screen.alarm, data_direction, n, MyBase.IsBigEndian)
         ElementConverter(conv_buf, Me.main_screen.pressure_unit, data_direction, n, MyBase.IsBigEndian)
-        ' The humidity fields are Int16, so each byte goes through the Byte local and is then
-        ' widened into the field.
+        ' The humidity fields are Int16, so each field is narrowed into the Byte local, copied,
+        ' and then widened back into the field.
+        value = CByte(Me.main_screen.humidity And &HFF)
         ElementConverter(conv_buf, value, data_direction, n, MyBase.IsBigEndian)
         Me.main_screen.humidity = value
+        value = CByte(Me.main_screen.humidity_out And &HFF)
         ElementConverter(conv_buf, value, data_direction, n, MyBase.IsBigEndian)
         Me.main_screen.humidity_out = value
+        value = CByte(Me.main_screen.target_humidity And &HFF)
         ElementConverter(conv_buf, value, data_direction, n, MyBase.IsBigEndian)
         Me.main_screen.target_humidity = value
         ElementConverter(conv_buf, Me.main_screen.growth_day, data_direction, n, MyBase.IsBigEndian)
