@@ -689,6 +689,7 @@ Public Class NewMortalityUpdate
                     dg_table(row_num, col_num) = help_array(row_num, col_num)
                     Exit Sub
                 End If
+                nextLine = nextLine - Val(help_array(row_num, col_num))
                 help_array(row_num, col_num) = tmp
                 ' Example: with a total of 12 shown and 5 entered, the row below shows 17.
                 nextLine = nextLine + tmp
