@@ -44,7 +44,7 @@ Partial Public Class ManagementTimeAndGrowth
         ' This table's timer is sent first. The growth day is sent only if that succeeds, and
         ' its result becomes the overall result.
         If MyBase.TransmitData(Primery, Secondery, offset) = False Then Return False
-        Return m_objManagementTimeAndGrowthDay.TransmitData(Primery, Secondery)
+        Return m_objManagementTimeAndGrowthDay.TransmitData(Primery, offset)
 
     End Function
 
