@@ -79,9 +79,9 @@ Public Class ManagementTimeAndGrowthDay
 
         m_objTimeTable.CopyData(DalnoMex.DataDirection.StructToBuffer)
         ' The time table is sent with offset 0, while the growth day uses the offset argument.
-        bolSucceeded = CType(m_objTimeTable, cTable).TransmitData(Primery, 0)
-        If Not bolSucceeded Then
+        If Not CType(m_objTimeTable, cTable).TransmitData(Primery, 0) Then
             strErrMsg += " Failed to transmit time table"
+            bolSucceeded = False
         End If
 
         If Not bolSucceeded Then
