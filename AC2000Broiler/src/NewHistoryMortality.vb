@@ -256,6 +256,10 @@ Public Class NewHistoryMortality
         Dim tempMortality, tempCulled As Short
         For i As Integer = 0 To m_intNofRecordsInBlock - 1
             m_objHistoryRecord = New MortalityHistoryRecordData(2)
+            If m_intCurrentPCIndex = 0 Then
+                Array.Clear(m_intAccumulateForDay, 0, m_intAccumulateForDay.Length)
+                m_intMortalitySum = 0
+            End If
 
             ' The read order must match the record layout: deaths first, then culls.
             Utilities.ElementConverter(conv_buf, tempMortality, data_direction, number_of_columns, IsBigEndian)
