@@ -96,10 +96,10 @@ Public Class NewHistoryWater
             ByVal ReferenceValue As Single, _
             ByVal CurrentValue As Single _
             ) As Single
-      ' A zero reference gives -1, which AddReceivedRecordToDB shows as the "n/a" text. Example:
+      ' A zero reference gives NaN, which AddReceivedRecordToDB shows as the "n/a" text. Example:
       ' 200 then 250 gives (250-200)/200*100 = 25.
       If ReferenceValue = 0 Then
-         Return -1
+         Return Single.NaN
       End If
       Return (CurrentValue - ReferenceValue) / ReferenceValue * 100
    End Function
@@ -141,7 +141,7 @@ Public Class NewHistoryWater
                String.Format("{0:0}", m_objQueueRecord.CalculatedData.Accumulated))
 
       m_objTableRecordToAdd("DiffPercent") = _
-               IIf(m_objQueueRecord.CalculatedData.DiffPercent = -1, Language("Ac2_COMMON_na"), _
+               IIf(Single.IsNaN(m_objQueueRecord.CalculatedData.DiffPercent), Language("Ac2_COMMON_na"), _
                String.Format("{0:0.0}", m_objQueueRecord.CalculatedData.DiffPercent))
 
       m_dtObjTableDB.Rows.Add(m_objTableRecordToAdd)
