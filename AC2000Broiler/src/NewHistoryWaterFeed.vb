@@ -139,7 +139,7 @@ Public Class NewHistoryWaterFeed
         Me.m_objQueueRecord = Me.m_objRecordsQueue.Dequeue()
         Me.m_objTableRecordToAdd = Me.m_dtObjTableDB.NewRow()
         Me.m_objTableRecordToAdd.Item("GrowthDay") = Me.m_objQueueRecord.ControllerData.GrowthDay
-        Me.m_objTableRecordToAdd.Item("RecordIndex") = Me.m_objQueueRecord.CalculatedData.GrowthDay * Me.m_intRecordSize
+        Me.m_objTableRecordToAdd.Item("RecordIndex") = Me.m_objQueueRecord.ControllerData.GrowthDay * Me.m_intRecordSize
         Me.m_intListAddedIndexes.Add(Val(Me.m_objTableRecordToAdd.Item("RecordIndex")))
 
         If Me.m_strTableName = "Water" Then
