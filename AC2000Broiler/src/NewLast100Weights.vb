@@ -80,8 +80,8 @@ Public Class NewLast100Weights
         Dim weights_list As New List(Of Single)
         Dim ind As Byte
         Dim counter As Byte
-        ' The walk starts at the slot before the index and moves back toward slot 0, stopping
-        ' there instead of wrapping to 127. With index 3 and slots 2, 1, 0 holding 1500, 0, 1450,
+        ' The walk starts at the slot before the index and moves back toward slot 0, then
+        ' wraps from there to 127. With index 3 and slots 2, 1, 0 holding 1500, 0, 1450,
         ' the list gets 1.5 and 1.45 before view conversion.
         ind = (m_intScalesIndexes(Scale) - 1)
         counter = 1
@@ -91,7 +91,7 @@ Public Class NewLast100Weights
                 weights_list.Add(WeightToViewNoFormat(WeightsReads(ind And 127) / 1000))
             End If
             If ind = 0 Then
-                Exit Do
+                ind = READ_BUFFER_SIZE
             End If
             ind -= 1
             counter += 1
