@@ -82,7 +82,7 @@ Public Class NewLast_24
 
         m_objTableRecordToAdd = m_dtObjTableDB.NewRow()
         m_objTableRecordToAdd("RecordIndex") = increase(m_intCounter)
-        m_objTableRecordToAdd("Time") = String.Format(CStr(GetTime()), "HH:mm").Substring(0, 5)
+        m_objTableRecordToAdd("Time") = GetTime().ToString("HH:mm")
         m_objTableRecordToAdd("Temperature") = String.Format("{0:0.0}", TempToView(m_objQueueRecord.Temperature, False))
         m_objTableRecordToAdd("Humidity") = String.Format("{0:0}", m_objQueueRecord.Humidity)
         ' Water is a pulse count times the pulse size from LoadRelatedTableData. Until that runs,
