@@ -200,6 +200,11 @@ Public Class NewVerHistoryMortality
             m_objHistoryRecord.UpdateData(MortalityTypesNew.Mortality, StructMember.MortalityAccumulate, value)
             m_intAccumulateForDay(MortalityTypesNew.Mortality) = value
 
+            value = m_objHistoryRecord.MortalityData(MortalityTypesNew.Culled).MortalityForDay
+            value = value + m_intAccumulateForDay(MortalityTypesNew.Culled)
+            m_objHistoryRecord.UpdateData(MortalityTypesNew.Culled, StructMember.MortalityAccumulate, value)
+            m_intAccumulateForDay(MortalityTypesNew.Culled) = value
+
             value = m_objHistoryRecord.MortalityData(MortalityTypesNew.Mortality).MortalityForDay + m_objHistoryRecord.MortalityData(MortalityTypesNew.Culled).MortalityForDay
             m_objHistoryRecord.UpdateData(MortalityTypesNew.Total, StructMember.MortalityForDay, value)
             m_intAccumulateForDay(MortalityTypesNew.Total) = value
