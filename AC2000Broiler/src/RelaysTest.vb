@@ -26,6 +26,8 @@ Public Class RelaysTest
         ' RelayLight. The constructor fails if either icon file is missing under SkinFolder.
         image.Images.Add(m_falgOff)
         image.Images.Add(m_falgOn)
+        m_falgOff.Dispose()
+        m_falgOn.Dispose()
     End Sub
 
     Default Public ReadOnly Property SwitchCardType(ByVal index As Integer) As RelayCardType
@@ -53,7 +55,7 @@ Public Class RelaysTest
     Public ReadOnly Property RelayImage(ByVal index As Integer, _
         ByVal card_num As Integer) As Integer
         Get
-            RelayImage = CInt(Me(index - 1))
+            RelayImage = CInt(Me(index))
         End Get
     End Property
 
