@@ -49,7 +49,7 @@ Public Class TestScales
         dg_display.TheDataGrid.ReadOnly = True
         For col = 0 To 1
             dg_display.ColumnAlignment(col) = DataGridViewContentAlignment.MiddleCenter
-            dg_display.ColumnFormat(col) = "{0.0}"
+            dg_display.ColumnFormat(col) = "{0:0.0}"
 
         Next
 
