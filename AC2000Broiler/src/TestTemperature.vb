@@ -93,7 +93,7 @@ Public Class TestTemperature
         dg_display.ColumnFormat(1) = "{0:0.0}"
         dg_display.ColumnFormat(2) = "{0:0.0}"
 
-        For i As Integer = 0 To 6
+        For i As Integer = 0 To m_intTableTotalRows - 1
             'Row name
 
             dg_display.Item(i, 0) = (i + 1).ToString
