@@ -63,9 +63,9 @@ Public MustInherit Class cHisTable
 
             m_intFirst_day = 1
             ' Past 501 days only the latest days are shown; a growth day of 600 gives a first day
-            ' of 99.
+            ' of 100.
             If m_intGrowthDay > 501 Then
-                m_intFirst_day = m_intGrowthDay - 501
+                m_intFirst_day = m_intGrowthDay - 500
             End If
             Return total_rows
 
