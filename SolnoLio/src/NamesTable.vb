@@ -86,7 +86,7 @@ Public Class NamesTable
                     Return control_number.ToString
                 Else
                     tmp_cmnd = dt.Rows(0).Item(0).ToString
-                    f = tmp_cmnd.Split("@")
+                    f = tmp_cmnd.TrimStart("@"c).Split("@")
                     ' Takes the control_number-th "@" piece and removes "N-" from it. Example:
                     ' "1-A@2-B" with control 2 gives "B". Control 0 gives index -1 and throws.
                     str_controller_name = f(control_number - 1).Replace(control_number & "-", "")
@@ -122,19 +122,25 @@ Public Class NamesTable
                     f = dt.Rows(0).Item(0).ToString
                     ' Example: in "@1-A@2-B@3-C", control 2 gives index1 = 4 + 3 = 7, which is
                     ' just after "@2-".
-                    index1 = f.IndexOf("@" & control_number.ToString & "-") + (control_number.ToString.Length + 2)
-                    ' This search has no dash, so "@3" also matches "@30". In the example index2 =
-                    ' 8.
-                    index2 = f.IndexOf("@" & (control_number + 1).ToString)
-                    ' When no later entry exists, str_temp stays Nothing and is appended as "", so
-                    ' everything after the edited name is dropped. In the example the new string
-                    ' is "@1-A@2-" & name & "@3-C".
-                    If index2 > 0 Then
-                        str_temp = f.Substring(index2)
+                    index1 = f.IndexOf("@" & control_number.ToString & "-")
+                    ' A list stored without a leading "@" holds its first entry at the start, with index1 -1.
+                    If index1 < 0 AndAlso Not f.StartsWith(control_number.ToString & "-") Then
+                        f &= "@" & control_number.ToString & "-" & control_name
+                    Else
+                        index1 += (control_number.ToString.Length + 2)
+                        ' This search has no dash, so "@3" also matches "@30". In the example index2 =
+                        ' 8.
+                        index2 = f.IndexOf("@" & (control_number + 1).ToString)
+                        ' When no later entry exists, str_temp stays Nothing and is appended as "", so
+                        ' everything after the edited name is dropped. In the example the new string
+                        ' is "@1-A@2-" & name & "@3-C".
+                        If index2 > 0 Then
+                            str_temp = f.Substring(index2)
+                        End If
+                        f = f.Substring(0, index1)
+                        f &= control_name
+                        f &= str_temp
                     End If
-                    f = f.Substring(0, index1)
-                    f &= control_name
-                    f &= str_temp
                     sql = "UPDATE FarmList SET " & control_layer.ToString & "_controllers_names = '" & Replace(f, "'", "''") & "'"
                     sql &= " where Master_Index = " & record_index
                     Utilities.Command_on_database(sql, db_file_path)
