@@ -79,12 +79,10 @@ Public Class PlatinumHistoryHeaters
 		struct_size = Utilities.sizeof(m_objHistoryRecord.ControllerData)
 
 		m_strTableName = TableName
-		If DuelHeater Then
-			For i As Integer = 1 To TOTAL_HEATERS
-				m_strListDBTableColumnsNames.Add("Low_" + i.ToString)
-				m_strListDBTableColumnsNames.Add("High_" + i.ToString)
-			Next
-		End If
+		For i As Integer = 1 To TOTAL_HEATERS
+			m_strListDBTableColumnsNames.Add("Low_" + i.ToString)
+			If DuelHeater Then m_strListDBTableColumnsNames.Add("High_" + i.ToString)
+		Next
 		CreateHistoryDBTable()
 		m_intRecordSize = struct_size
 		m_intControllersHistoryBufferSizeInBytes = CInt(80 * m_intRecordSize)
