@@ -140,7 +140,7 @@ Public Class PlatinumScaleHistory : Inherits cPlatinumHistoryBaseClass
         m_objHistoryRecord.GrowthDay = m_intCalcIndexA / m_intRecordSize
         m_intControllerBufferIndex += m_intRecordSize
         m_objHistoryRecord.RecordIndex = m_objHistoryRecord.GrowthDay
-        If m_intTotalNofRecordsToComplete = 0 Then m_intCurrentPCIndex = m_objHistoryRecord.GrowthDay
+        If m_intTotalNofRecordsToComplete = 0 Then m_intCurrentPCIndex = m_objHistoryRecord.GrowthDay * m_intRecordSize
 
     End Sub
     ''' <summary>
@@ -314,7 +314,7 @@ Public Class PlatinumScaleHistory : Inherits cPlatinumHistoryBaseClass
         End If
     End Sub
     ''' <summary>
-    ''' Existing DailyGain columns only reload the last row's value; missing ones are inserted right
+    ''' Existing DailyGain columns only reload the last row's weight; missing ones are inserted right
     ''' after that scale's _CV column and filled from row-to-row weight differences.
     ''' </summary>
     Private Sub CheckAndAddDailyGainColumns()
@@ -323,13 +323,15 @@ Public Class PlatinumScaleHistory : Inherits cPlatinumHistoryBaseClass
         Dim mixed_last_db_row As DataRow
         mixed_last_db_row = m_dtObjTableDB.Rows(m_dtObjTableDB.Rows.Count - 1)
 
-        For m_enumScaleIndexer = 0 To m_enumToScale
+        For m_enumScaleIndexer = 0 To ScalesTypes.Common
+            ' A three-scale table holds no Female2 or Male2 columns.
+            If Not m_dtObjTableDB.Columns.Contains(m_enumScaleIndexer.ToString() & "_Weight") Then Continue For
             If m_dtObjTableDB.Columns.Contains(m_enumScaleIndexer.ToString() & "_DailyGain") Then
-                If mixed_last_db_row(m_enumScaleIndexer.ToString() & "_DailyGain") _
+                If mixed_last_db_row(m_enumScaleIndexer.ToString() & "_Weight") _
                     IsNot DBNull.Value _
                     Then
                     m_ListSngLastDailyGainValue(m_enumScaleIndexer) = _
-                         mixed_last_db_row(m_enumScaleIndexer.ToString() & "_DailyGain")
+                         mixed_last_db_row(m_enumScaleIndexer.ToString() & "_Weight")
 
                 End If
             Else
@@ -430,7 +432,6 @@ Public Class PlatinumScaleHistory : Inherits cPlatinumHistoryBaseClass
                                               ScaleStructMember.StandardDev, scale_data.StandardDev)
                 m_objHistoryRecord.UpdateData(ScalesTypes.Sacel1Female1, _
                                               ScaleStructMember.Weight, scale_data.Weight)
-                m_ListSngLastDailyGainValue(ScalesTypes.Sacel1Female1) = scale_data.Weight
                 AdvancedOffsetsAndGrowthDay()
                 GetRestScaleData()
                 ' Gain must be computed before UpdateLastDailyGain replaces the stored previous
