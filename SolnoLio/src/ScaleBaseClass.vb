@@ -139,7 +139,7 @@ Public Class ScaleBaseClass
 		' The offset argument is replaced here, so the value passed in has no effect.
 		offset = CType(CalculateOffsetAndByteToRead(m_intCurrentControllerIndex, m_intCurrentPCIndex, m_intScaleDataBuffer), UShort)
 		' The record offset is added on top of the scale type's block start.
-		m_intOffset += offset
+		m_intOffset = m_intScaleBufferOffset + offset
 		If MyBase.ReadData(conv_buf,
 					Primary,
 					m_intTableCommandID,
