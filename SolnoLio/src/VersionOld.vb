@@ -131,6 +131,7 @@ Public Class VersionOld
             m_objCollectDatabase.Read("SELECT * FROM tbl_VERSION")
             m_objCollectDatabase.CloseConnection()
         Catch ex As Exception
+            m_objCollectDatabase.CloseConnection()
             Throw
         End Try
     End Sub
