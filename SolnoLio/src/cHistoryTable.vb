@@ -227,7 +227,11 @@ Public MustInherit Class cHistoryTable
             ReDim conv_buf(m_intNofRecordsInBlockSizeInBytes)
 
             If m_boolOfflineMode Then
-                Return m_objOfflineManager.ReadData(conv_buf, m_intControllerID, m_intTableCommandID, m_intNofRecordsInBlockSizeInBytes, Table_Version, m_enumScaleMode)
+                If m_objOfflineManager.ReadData(conv_buf, m_intControllerID, m_intTableCommandID, m_intNofRecordsInBlockSizeInBytes, Table_Version, m_enumScaleMode) = False Then
+                    m_boolReadingInProcess = False
+                    Return False
+                End If
+                Return True
             Else
                 ' Read highitory block
                 If CommunicationMessageAssembly.ReadDBMessage(conv_buf, m_intControllerID, m_intTableCommandID, m_intNofRecordsInBlockSizeInBytes, m_intCurrentPCIndex, Table_Version) = False Then
@@ -244,6 +248,7 @@ Public MustInherit Class cHistoryTable
 
         Catch ex As Exception
             Utilities.WriteErrorToFile("cHistoryTable", "ReadData", CByte(m_intControllerID), m_intTableCommandID, ex.ToString, 0, False, "")
+            m_boolReadingInProcess = False
             Return False
         End Try
     End Function
@@ -293,12 +298,13 @@ Public MustInherit Class cHistoryTable
     End Sub
 
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
-        ' This removes the column from the stored table itself, not from a copy, so later
-        ' RecordIndex-based resumes cannot read it.
-        If m_dtObjTableDB.Columns.Contains("RecordIndex") Then
-            m_dtObjTableDB.Columns.Remove("RecordIndex")
+        ' This removes the column from a copy only, so later RecordIndex-based resumes can
+        ' still read it from the stored table.
+        Dim l_dtCopy As DataTable = m_dtObjTableDB.Copy()
+        If l_dtCopy.Columns.Contains("RecordIndex") Then
+            l_dtCopy.Columns.Remove("RecordIndex")
         End If
-        dg_table.Copy(m_dtObjTableDB.Copy())
+        dg_table.Copy(l_dtCopy)
 
     End Sub
 
@@ -320,11 +326,12 @@ Public MustInherit Class cHistoryTable
 
 
     Public Overrides Function LoadChart(ByRef dg_table As datagridTable, ByVal file_path As String, ByVal form_title As String) As Boolean
-        If m_dtObjTableDB.Columns.Contains("RecordIndex") Then
-            m_dtObjTableDB.Columns.Remove("RecordIndex")
+        Dim l_dtChartTable As DataTable = m_dtObjTableDB.Copy()
+        If l_dtChartTable.Columns.Contains("RecordIndex") Then
+            l_dtChartTable.Columns.Remove("RecordIndex")
         End If
 
-        Dim l_objVelvonoChart As New ZalviNo.Chart(m_dtObjTableDB, My.Application.Info.Title & ", " & Language("COMMON_house") & ":" & m_intControllerID, "", m_strTableLangaugeName, 41, 0)
+        Dim l_objVelvonoChart As New ZalviNo.Chart(l_dtChartTable, My.Application.Info.Title & ", " & Language("COMMON_house") & ":" & m_intControllerID, "", m_strTableLangaugeName, 41, 0)
 
         l_objVelvonoChart.Language = Language
         l_objVelvonoChart.AllowUpdateChart = False
@@ -332,6 +339,7 @@ Public MustInherit Class cHistoryTable
         l_objVelvonoChart.InitializeChart()
         l_objVelvonoChart.ShowChart()
 
+        Return True
     End Function
 
 
@@ -391,8 +399,7 @@ Public MustInherit Class cHistoryTable
         Try
 
             ' A PC index of 0 means no position yet, so reading resumes after the last stored
-            ' RecordIndex. This needs the RecordIndex column, so call it before
-            ' ConvertDataFromStructureToDataTable or LoadChart remove that column.
+            ' RecordIndex. This needs the RecordIndex column in the stored table.
             If m_dtObjTableDB.Rows.Count > 0 And m_intCurrentPCIndex = 0 Then
                 m_intCurrentPCIndex = CLng(m_dtObjTableDB.Rows(m_dtObjTableDB.Rows.Count() - 1).Item("RecordIndex"))
 
@@ -410,6 +417,12 @@ Public MustInherit Class cHistoryTable
             ' and the error is logged below.
             m_intTotalNofRecordsToComplete = m_intCurrentControllerIndex - m_intCurrentPCIndex
 
+            ' A PC index past the controller index counts as nothing to read, so
+            ' AllRecordsReceived returns True.
+            If m_intTotalNofRecordsToComplete < 0 Then
+                m_intTotalNofRecordsToComplete = 0
+            End If
+
             If m_intNofRecordsInBlock = 0 Then
                 m_intNofRecordsInBlockSizeInBytes = CommunicationMessageAssembly.GetNumberOfRecoredsInBlock(m_intRecordSize, m_intNofRecordsInBlock, m_intTotalNofRecordsToComplete)
             End If
@@ -419,12 +432,6 @@ Public MustInherit Class cHistoryTable
             If m_intTotalNofRecordsToComplete * m_intRecordSize <= m_intNofRecordsInBlockSizeInBytes Then
                 m_intNofRecordsInBlockSizeInBytes = m_intTotalNofRecordsToComplete * m_intRecordSize
                 m_intNofRecordsInBlock = m_intTotalNofRecordsToComplete
-            End If
-
-            ' A PC index past the controller index counts as nothing to read, so
-            ' AllRecordsReceived returns True.
-            If m_intTotalNofRecordsToComplete < 0 Then
-                m_intTotalNofRecordsToComplete = 0
             End If
 
             ' Keeps the first nonzero remaining count as the total. Later calls leave it
