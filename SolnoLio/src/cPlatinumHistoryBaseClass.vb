@@ -204,7 +204,7 @@ Public MustInherit Class cPlatinumHistoryBaseClass
 
     Protected Function RoundNumberForDisplay(ByVal value As Single, ByVal Fraction As Integer) As String
         Dim return_value As Double
-        Dim int_value As Long = CLng(value)
+        Dim int_value As Long = CLng(Fix(value))
         If value < 0 Then
             return_value = CDbl(IIf(value < int_value, RoundNumber(value, Fraction), int_value))
         Else
