@@ -848,8 +848,8 @@ Public Class cPlatinumTable
 
     ''' <summary>
     ''' The formatted string is converted back to Single, so the result is rounded to the
-    ''' decimals in FractionFormat. For example, a viewed weight of 10 in LBS gives 10 / 2.2026
-    ''' = 4.5401, returned as 4.54. A weight unit other than KG or LBS, or any other direction,
+    ''' decimals in FractionFormat. For example, a viewed weight of 10 in LBS gives 10 / 2.2046
+    ''' = 4.5360, returned as 4.54. A weight unit other than KG or LBS, or any other direction,
     ''' returns 0.
     ''' </summary>
     Protected Function AirWeightConvertor(ByVal value As Single,
@@ -872,7 +872,7 @@ Public Class cPlatinumTable
 
                     Case WeightUnits.LBS
 
-                        returnValue = String.Format(FractionFormat, weightValue / 2.2026)
+                        returnValue = String.Format(FractionFormat, weightValue / 2.2046)
 
                 End Select
 
@@ -888,7 +888,7 @@ Public Class cPlatinumTable
 
                     Case WeightUnits.LBS
 
-                        returnValue = String.Format(FractionFormat, weightValue * 2.2026)
+                        returnValue = String.Format(FractionFormat, weightValue * 2.2046)
 
                 End Select
 
