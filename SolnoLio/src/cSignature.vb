@@ -59,8 +59,10 @@ Public Class cSignature
 
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
         ' Each read moves m_intIndex forward and reuses m_intSignatureValue. That is why each
-        ' value is converted before the next read overwrites it. Nothing is cleared here, so
-        ' every call appends three more entries.
+        ' value is converted before the next read overwrites it. Both lists are cleared here,
+        ' so each call holds only the three entries it reads.
+        m_listStrSignature.Clear()
+        m_listIntSignature.Clear()
         m_intIndex = 1
         ElementConverterA(conv_buf, m_intSignatureValue, data_direction, m_intIndex)
         ConvertSignatureValueToString(SignatureType.Last)
@@ -74,9 +76,10 @@ Public Class cSignature
         ' A zero argument keeps the value most recently read by CopyData.
         If RequestedSignatureValue > 0 Then m_intSignatureValue = RequestedSignatureValue
         If m_intSignatureValue = 0 Then
-            ' A zero value adds an entry only to the string list, so the two lists can differ
-            ' in length and position. The return value is then the string from the previous
-            ' conversion, which starts as "EMPTY".
+            ' A zero value adds "EMPTY" to the string list and 0 to the number list, so the two
+            ' lists stay aligned. The return value is then "EMPTY".
+            m_strSignature = "EMPTY"
+            m_listIntSignature.Add(m_intSignatureValue)
             m_listStrSignature.Add("EMPTY")
         Else
             m_strSignature = FromDosTimeFormatToTime(CLng(m_intSignatureValue))
