@@ -336,7 +336,7 @@ Public Class cPlatinumLayersTable
     ''' Converts a feed weight between controller and display values, first through
     ''' CapacityToTransmit or CapacityToView and then by weight unit. The result is rounded by
     ''' writing it with FractionFormat and parsing it back. For example, 10 toward transmit in
-    ''' POUND gives 22.026, stored as 22.03. A weight_unit other than KILOGRAM or POUND, or any
+    ''' POUND gives 22.046, stored as 22.05. A weight_unit other than KILOGRAM or POUND, or any
     ''' other direction, returns 0.
     ''' </summary>
     Protected Function AirWeightConvertor(ByVal value As Single, ByVal dataDirection As DataDirection, Optional ByVal FractionFormat As String = "{0:0.00}") As Single
@@ -352,9 +352,9 @@ Public Class cPlatinumLayersTable
                         ' separator written is the one parsed back.
                         Converted_value = CType(String.Format(FractionFormat, (conv_value)), Single)
                     Case WeightUnits.POUND
-                        ' Toward transmit the value is multiplied by 2.2026; toward view it is
+                        ' Toward transmit the value is multiplied by 2.2046; toward view it is
                         ' divided by the same number, so the two directions stay inverse.
-                        Converted_value = CType(String.Format(FractionFormat, (conv_value * 2.2026)), Single)
+                        Converted_value = CType(String.Format(FractionFormat, (conv_value * 2.2046)), Single)
                     Case Else
                 End Select
 
@@ -364,7 +364,7 @@ Public Class cPlatinumLayersTable
                     Case WeightUnits.KILOGRAM
                         Converted_value = CType(String.Format(FractionFormat, (conv_value)), Single)
                     Case WeightUnits.POUND
-                        Converted_value = CType(String.Format(FractionFormat, (conv_value / 2.2026)), Single)
+                        Converted_value = CType(String.Format(FractionFormat, (conv_value / 2.2046)), Single)
                     Case Else
                 End Select
 
@@ -797,7 +797,7 @@ Public Class cPlatinumPigsTable
                     Case WeightUnits.KILOGRAM
                         Converted_value = CType(String.Format(FractionFormat, (conv_value)), Single)
                     Case WeightUnits.POUND
-                        Converted_value = CType(String.Format(FractionFormat, (conv_value * 2.2026)), Single)
+                        Converted_value = CType(String.Format(FractionFormat, (conv_value * 2.2046)), Single)
                     Case Else
                 End Select
 
@@ -807,7 +807,7 @@ Public Class cPlatinumPigsTable
                     Case WeightUnits.KILOGRAM
                         Converted_value = CType(String.Format(FractionFormat, (conv_value)), Single)
                     Case WeightUnits.POUND
-                        Converted_value = CType(String.Format(FractionFormat, (conv_value / 2.2026)), Single)
+                        Converted_value = CType(String.Format(FractionFormat, (conv_value / 2.2046)), Single)
                     Case Else
                 End Select
 
