@@ -193,7 +193,7 @@ Public Class clsControllerMenu
                                             ' recognised language header feeds the n-th name after
                                             ' "key", so the sheet's language columns must follow
                                             ' the LANGUAGE_COLUMNS_NAMES order.
-                                            NewLine(LANGUAGE_COLUMNS_NAMES(intLangCol)) = strFieldsValues(intLanguageColumnsIndex(intLangCol - 1))
+                                            NewLine(LANGUAGE_COLUMNS_NAMES(intLangCol)) = If(intLangCol <= intLangIndex, strFieldsValues(intLanguageColumnsIndex(intLangCol - 1)), "")
                                         Next
                                     Catch ex As Exception
                                         Debug.WriteLine(ex.ToString)
@@ -471,7 +471,7 @@ Public Class clsControllerMenu
                     intHighSideMinor = strHi(MINOR)
                     intHighSideMajor = strHi(MAJOR)
 
-                    Dim bolMajorLowerAndUp As Boolean = VersionParts(0) < strHi(0) And m_listenumAndUp(intCounter) = ControllerUpVersionSupport.Major
+                    Dim bolMajorLowerAndUp As Boolean = CInt(VersionParts(0)) < CInt(strHi(0)) And m_listenumAndUp(intCounter) = ControllerUpVersionSupport.Major
                     If (bolMajorLowerAndUp = True) Then
                         strHi(0) = VersionParts(0)
                     End If
@@ -485,9 +485,9 @@ Public Class clsControllerMenu
 
                         intHighSideMinor = strHi(MINOR) - 1
 
-                        ' Majors strictly between the two versions, or a range whose top falls
+                        ' Majors below the next version's major, or a range whose top falls
                         ' below its start, get minors up to 99.
-                        If (intMajor > VersionParts(MAJOR)) And (intMajor < strHi(MAJOR)) Or (intHighSideMinor < intLowSideMinor) Then
+                        If (intMajor < strHi(MAJOR)) Or (intHighSideMinor < intLowSideMinor) Then
                             intHighSideMinor = 99
                         End If
                         If (intMajor <= strHi(MAJOR) And intMajor > VersionParts(MAJOR)) Then
@@ -538,14 +538,14 @@ Public Class clsControllerMenu
                 End If
 
                 ' Any and-up value except EMPTY and Down lets a newer major pass.
-                If m_intControlerVersion(MAJOR) > m_objListMenuVersions(m_objListMenuVersions.Count - 1).MenuMajor And m_listenumAndUp(m_objListMenuVersions.Count - 1) <> ControllerUpVersionSupport.EMPTY And m_listenumAndUp(m_objListMenuVersions.Count - 1) <> ControllerUpVersionSupport.Down Then
+                If m_intControlerVersion(MAJOR) > m_objListMenuVersions(m_objListMenuVersions.Count - 1).MenuMajor And m_listenumAndUp(m_listenumAndUp.Length - 1) <> ControllerUpVersionSupport.EMPTY And m_listenumAndUp(m_listenumAndUp.Length - 1) <> ControllerUpVersionSupport.Down Then
                     MenuSupportedForVersion = True
 
                     Return
                 End If
 
                 ' This compares minors only, not majors. ALL or Minor lets a higher minor pass.
-                If m_intControlerVersion(MINOR) > m_objListMenuVersions(m_objListMenuVersions.Count - 1).MenuHighsetMinorSupported And (m_listenumAndUp(m_objListMenuVersions.Count - 1) = ControllerUpVersionSupport.ALL Or m_listenumAndUp(m_objListMenuVersions.Count - 1) = ControllerUpVersionSupport.Minor) Then
+                If m_intControlerVersion(MINOR) > m_objListMenuVersions(m_objListMenuVersions.Count - 1).MenuHighsetMinorSupported And (m_listenumAndUp(m_listenumAndUp.Length - 1) = ControllerUpVersionSupport.ALL Or m_listenumAndUp(m_listenumAndUp.Length - 1) = ControllerUpVersionSupport.Minor) Then
                     MenuSupportedForVersion = True
                 Else
                     ' not suspport
