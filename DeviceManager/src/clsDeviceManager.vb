@@ -179,7 +179,7 @@ Public Partial Class clsDeviceManager
         Return (m_objRelaysManager(DeviceID))
     End Function
     Function GetRelayStrStatusByDeviceID(DeviceID As Integer) As String
-        If Me.DeviceGroupExist(DeviceIDParser(DeviceID).GroupID) = False Then
+        If Me.DeviceGroupExist(DeviceIDParser(DeviceID).GroupID) = False OrElse m_objRelaysManager(DeviceID) = IO_STATE.IO_NotConnect Then
             Return "- - -"
         Else
             Return (m_listStrOnOff(m_objRelaysManager(DeviceID)))
