@@ -31,12 +31,12 @@ Public Class Curve
             ReDim conv_buf(m_intTotalTableDataSize)
         End If
 
-        ' l_Value is taken from the curve only when sending. When receiving, ElementConverter
+        ' l_Value is taken from the curve times 1000 only when sending. When receiving, ElementConverter
         ' fills it and it is divided, so device 1234 becomes 1.234.
         For i = 0 To _Curve.Length - 1
             If data_direction = DalnoMex.DataDirection.WindowsToDevice Then
                 ' The Single to Short conversion rounds, and throws OverflowException above 32767.
-                l_Value = _Curve(i)
+                l_Value = _Curve(i) * 1000
             End If
 
             Utilities.ElementConverter(conv_buf, l_Value, data_direction, start_index, IsBigEndian)
@@ -195,18 +195,18 @@ Public Class MaleFemaleCurve
 
     Public Overrides Sub UpdateStruct(ByRef dg_table As DalnoMex.datagridTable, ByRef dg_display As DalnoMex.datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
         For i = 0 To Me.m_intTableTotalRows - 1
-            ' Val returns 0 for text it cannot read. Entries are stored scaled by 1000, the form
-            ' CopyDataVer1 sends, e.g. 1.234 becomes 1234.
-            _Curve(i) = Val(dg_table.Item(i, 1)) * 1000
-            m_objCurveMale.b(i) = Val(dg_table.Item(i, 2)) * 1000
+            ' Val returns 0 for text it cannot read. Entries are stored unscaled, and CopyDataVer1
+            ' scales them by 1000 when sending, e.g. 1.234 becomes 1234.
+            _Curve(i) = Val(dg_table.Item(i, 1))
+            m_objCurveMale.b(i) = Val(dg_table.Item(i, 2))
         Next
     End Sub
     Public Overrides Function TransmitData(ByVal Primery As Byte, ByVal Secondery As Byte, ByVal offset As UInt16) As Boolean
-        ' The female send result is discarded, so only the male send decides the return value.
-        MyBase.TransmitData(Primery, Secondery, offset)
+        ' Both the female and the male send results decide the return value.
+        Dim l_FemaleSent As Boolean = MyBase.TransmitData(Primery, Secondery, offset)
         ' The male buffer is refreshed from its curve right before it is sent.
         m_objCurveMale.CopyData(DalnoMex.DataDirection.WindowsToDevice)
-        Return m_objCurveMale.TransmitData(Primery, Secondery, offset)
+        Return m_objCurveMale.TransmitData(Primery, Secondery, offset) And l_FemaleSent
 
     End Function
 
