@@ -103,6 +103,7 @@ Public Class DailyDataHistoryClass
         m_intTotalNofRecords = CInt(m_intTotalTableDataSize / m_intRecordSize)
 
         m_intOffset = m_intCurrentPCIndex * m_intRecordSize
+        m_intCurrentPCIndex = m_intOffset
 
     End Sub
 
