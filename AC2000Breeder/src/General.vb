@@ -56,6 +56,8 @@ Public Class General
                 ' Bounds 0 to 2 give three weights. A structure cannot initialise array fields
                 ' itself, so this must run before CopyData walks weight.Length.
                 ReDim weight(2)
+                ' Allocates the bounds given by the VBFixedArray attribute, which does not allocate.
+                ReDim Outputs(27)
             End Sub
         End Structure
 
