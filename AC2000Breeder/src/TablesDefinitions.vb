@@ -417,11 +417,11 @@ Public Class NewHistoryEggs
         m_strKeyListLanguageColumnsNames.Clear()
 
         m_strListLanguageColumnsNames.Add(Me.Language("Day"))
-        m_strListLanguageColumnsNames.Add(Me.Language("Female"))
-        m_strListLanguageColumnsNames.Add(Me.Language("Female") & " " & Me.Language("Accumulate"))
+        m_strListLanguageColumnsNames.Add(Me.Language("Eggs"))
+        m_strListLanguageColumnsNames.Add(Me.Language("Eggs") & " " & Me.Language("Accumulate"))
 
-        m_strListLanguageColumnsNames.Add(Me.Language("Male"))
-        m_strListLanguageColumnsNames.Add(Me.Language("Male") & " " & Me.Language("Accumulate"))
+        m_strListLanguageColumnsNames.Add(Me.Language("Hatches"))
+        m_strListLanguageColumnsNames.Add(Me.Language("Hatches") & " " & Me.Language("Accumulate"))
 
 
         m_strKeyListLanguageColumnsNames.Add(m_strTableName, m_strListLanguageColumnsNames)
