@@ -485,9 +485,9 @@ Public Class Configuration
     Private Sub UpdateStructVer2(ByVal dg_table As datagridTable, ByVal dg_display As datagridDisplay)
         Dim i As Integer
 
-        ' Empty house becomes 1 only when the cell text is exactly "Yes". Any other text,
-        ' including a translated word, stores 0.
-        If dg_table(0, 1).ToString = "Yes" Then
+        ' Empty house becomes 1 only when the cell text matches the translated "Ac2_Yes_No0"
+        ' item. Any other text stores 0.
+        If dg_table(0, 1).ToString = Language("Ac2_Yes_No0").ToString Then
             Config_struct.empty_house = "1"
         Else
             Config_struct.empty_house = "0"
@@ -519,7 +519,7 @@ Public Class Configuration
     Private Sub UpdateStructVer3(ByVal dg_table As datagridTable, ByVal dg_display As datagridDisplay)
         Dim i As Integer
 
-        If dg_table(0, 1).ToString = "Yes" Then
+        If dg_table(0, 1).ToString = Language("Ac2_Yes_No0").ToString Then
             Config_struct_NEW.empty_house = "1"
         Else
             Config_struct_NEW.empty_house = "0"
