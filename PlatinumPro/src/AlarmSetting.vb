@@ -264,6 +264,12 @@ Public Class AlarmSetting
     ''' </summary>
     Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
         Dim i As Integer = 0
+        header_rows_list.Clear()
+        combo_rows.Clear()
+        Decimal_rows.Clear()
+        m_intRowIndexForCombo = 0
+        m_intRowIndexForHeader = 0
+        m_intRowIndexForDecimal = 0
         Try
             With dg_table
                 'simple mode
@@ -681,6 +687,7 @@ Public Class AlarmSetting
                 UpdateStructAdvancedMode(dg_table, dg_display, AbortTransmit)
             End If
         Catch ex As Exception
+            AbortTransmit = True
             MessageBox.Show(ex.Message, "AlarmSetting::UpdateStructVer9")
         End Try
     End Sub
