@@ -6,8 +6,8 @@ Public Class AlarmSettingTableVer5Layers
     Inherits cPlatinumProTable
 
     ''' <summary>
-    ''' Holds only displayed records, in buffer order, so its indexes do not match record positions
-    ''' in the controller table.
+    ''' Holds every record, displayed or hidden, in buffer order, so its indexes match record
+    ''' positions in the controller table.
     ''' </summary>
     Protected m_listStructAlarmSetting As New List(Of AlarmSetting_Struct)
 
@@ -26,6 +26,7 @@ Public Class AlarmSettingTableVer5Layers
 
     Private m_listIntTypesCount As New List(Of EnumAlarmSettingTableVer5_Layers)
     Private m_intMaxAlarmsParameter As Integer
+    Private m_listNoGridRow As New List(Of Integer)
 
     Public Structure AlarmSetting_Struct
         Dim Type As EnumAlarmSettingTableVer5_Layers
@@ -84,7 +85,7 @@ Public Class AlarmSettingTableVer5Layers
         Dim lngConvBufStartPointer As Integer = 1
 
         Try
-            ' Any exception ends reading. Records added before it stay in the list, and nothing is
+            ' Any exception ends reading. Records added before it stay in the list, and the error is
             ' logged.
             For i = 0 To m_intMaxAlarmsParameter - 1
                 m_objAlarmSettingParameters = New AlarmSetting_Struct
@@ -97,17 +98,15 @@ Public Class AlarmSettingTableVer5Layers
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.Value, DataDirection.BufferToGrid, lngConvBufStartPointer)
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, DataDirection.BufferToGrid, lngConvBufStartPointer)
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.BufferToGrid, lngConvBufStartPointer)
-                ' Only records with IsDisplay = 1 are kept and hidden records are dropped here.
-                ' Indexes into m_listStructAlarmSetting therefore count displayed records only.
-                If m_objAlarmSettingParameters.IsDisplay = 1 Then
-                    m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
-                End If
+                ' Every record is kept, hidden ones included, so indexes into
+                ' m_listStructAlarmSetting match record positions in the buffer.
+                m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
 
             Next
             lngConvBufStartPointer = 64
 
         Catch ex As Exception
-
+            WriteErrorToFile("NewAlaramSetting", "CopyDataForReceive", m_intControllerID, 0, ex.ToString, 0, False, "", False)
         End Try
 
     End Sub
@@ -118,9 +117,8 @@ Public Class AlarmSettingTableVer5Layers
         Dim lngConvBufStartPointer As Integer = 1
 
         Try
-            ' Only the records kept on receive are written, packed one after another from position
-            ' 1. Hidden records and the original buffer positions of the kept ones are not
-            ' reproduced.
+            ' Every record kept on receive is written one after another from position 1, hidden
+            ' records included, so each returns to its original buffer position.
             For k = 0 To m_listStructAlarmSetting.Count - 1
                 m_objAlarmSettingParameters = m_listStructAlarmSetting(k)
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.Type, DataDirection.GridToBuffer, lngConvBufStartPointer)
@@ -133,7 +131,8 @@ Public Class AlarmSettingTableVer5Layers
             Next
 
         Catch ex As Exception
-
+            WriteErrorToFile("NewAlaramSetting", "CopyDataForTransmit", m_intControllerID, 0, ex.ToString, 0, False, "", False)
+            Throw
         End Try
     End Sub
 
@@ -207,6 +206,7 @@ Public Class AlarmSettingTableVer5Layers
         Dim Decimal_count As Integer = 0
         Dim LongDecimal_count As Integer = 0
         Try
+            m_listNoGridRow.Clear()
 
             With dg_table
                 For u = 0 To CShort(m_listStructAlarmSetting.Count - 1)
@@ -316,6 +316,8 @@ Public Class AlarmSettingTableVer5Layers
                                         .Item(row, 3) = row
                                         define_grid_cell_combo(row, 1, "PerMinOrHour", combo_rows, Nothing, Nothing)
                                     Case Else
+                                        m_listNoGridRow.Add(u)
+                                        Continue For
                                 End Select
                             Case 3
                                 Select Case m_objAlarmSettingParameters.Type
@@ -331,6 +333,8 @@ Public Class AlarmSettingTableVer5Layers
                                                 .Item(row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
                                                 .Item(row, 3) = row
                                             Case Else
+                                                m_listNoGridRow.Add(u)
+                                                Continue For
                                         End Select
                                     Case Else
                                         dg_table.AddRow()
@@ -437,7 +441,7 @@ Public Class AlarmSettingTableVer5Layers
                 ' Each record is located by the row saved during conversion, so
                 ' ConvertDataFromStructureToDataTableLayers must have run on this same list first.
                 m_objAlarmSettingParameters = m_listStructAlarmSetting(e)
-                If m_listStructAlarmSetting(e).IsDisplay = 1 Then
+                If m_listStructAlarmSetting(e).IsDisplay = 1 AndAlso Not m_listNoGridRow.Contains(e) Then
                     ' Title 1 headers have no branch, so their Value stays as received. Each other
                     ' branch reverses its view conversion, for example TempToView with
                     ' TempToTransmit and PsiToView with PsiToTransmit.
