@@ -95,6 +95,7 @@ Public Class AlarmSettingTableVer6
     End Sub
     Protected Overrides Sub CopyDataForReceive()
         Dim startPos As Integer = 1
+        m_listStructAlarmSetting.Clear()
         Try
             For j = 0 To m_intMaxAlarmsParameter - 1
                 m_objAlarmSettingParameters = New AlarmSetting_Struct
@@ -112,6 +113,8 @@ Public Class AlarmSettingTableVer6
             Next
             startPos = 67
         Catch ex As Exception
+            WriteErrorToFile("NewAlaramSetting", "CopyDataForReceive", Me.m_intControllerID, 0, ex.ToString)
+            Throw
 
         End Try
     End Sub
@@ -130,6 +133,8 @@ Public Class AlarmSettingTableVer6
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.FromPlatinumProToController, startPos)
             Next
         Catch ex As Exception
+            WriteErrorToFile("NewAlaramSetting", "CopyDataForTransmit", Me.m_intControllerID, 0, ex.ToString)
+            Throw
 
         End Try
     End Sub
@@ -499,6 +504,34 @@ Public Class AlarmSettingTableVer6
         Return value
     End Function
 
+    Private Function IsRowSkipped(ByVal type As EnumAlarmSettingTableVer6) As Boolean
+        If Me.m_enumPlatinumType <> ControllerType.Platinum_Intech_t AndAlso Me.m_enumPlatinumType <> ControllerType.Platinum_PkPlus Then Return False
+        Select Case type
+            Case EnumAlarmSettingTableVer6.DoubleAlarm_LS_L,
+                 EnumAlarmSettingTableVer6.DoubleAlarm_HS_L,
+                 EnumAlarmSettingTableVer6.Superheat_EXV,
+                 EnumAlarmSettingTableVer6.No_Liq_Stop,
+                 EnumAlarmSettingTableVer6.LeakageDetection,
+                 EnumAlarmSettingTableVer6.REFSetPont,
+                 EnumAlarmSettingTableVer6.DoubleAlarm_LS_T,
+                 EnumAlarmSettingTableVer6.DoubleAlarm_LS_TRF,
+                 EnumAlarmSettingTableVer6.DoubleAlarm_HS_T,
+                 EnumAlarmSettingTableVer6.DoubleAlarm2_HS_TRF,
+                 EnumAlarmSettingTableVer6.Superheat_Evap_temp,
+                 EnumAlarmSettingTableVer6.Evap_Super_Heat_Min,
+                 EnumAlarmSettingTableVer6.Evap_Super_Heat_Max,
+                 EnumAlarmSettingTableVer6.Discharge_superheatA,
+                 EnumAlarmSettingTableVer6.Discharge_superheatB,
+                 EnumAlarmSettingTableVer6.Suction_Temp_Stop,
+                 EnumAlarmSettingTableVer6.PCP_Klixon_Input,
+                 EnumAlarmSettingTableVer6.ExvAlrm,
+                 EnumAlarmSettingTableVer6.LS_Valt_Delay,
+                 EnumAlarmSettingTableVer6.HS_Valt_Delay
+                Return True
+        End Select
+        Return False
+    End Function
+
  
 
     Public Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
@@ -506,7 +539,7 @@ Public Class AlarmSettingTableVer6
         Try
             For irow As Short = 0 To m_listStructAlarmSetting.Count - 1
                 m_objAlarmSettingParameters = m_listStructAlarmSetting(irow)
-                If m_listStructAlarmSetting(irow).IsDisplay = 1 Then 'Change the way the controller is returning the status, and this control - from is_display for diplay to isActive for not show and just for internal indcation 
+                If m_listStructAlarmSetting(irow).IsDisplay = 1 AndAlso Not IsRowSkipped(m_objAlarmSettingParameters.Type) Then 'Change the way the controller is returning the status, and this control - from is_display for diplay to isActive for not show and just for internal indcation 
                     Select Case m_objAlarmSettingParameters.Title
                         Case 0
                             Select Case m_listStructAlarmSetting(irow).Type
@@ -547,6 +580,7 @@ Public Class AlarmSettingTableVer6
                 m_listStructAlarmSetting(irow) = m_objAlarmSettingParameters
             Next
         Catch ex As Exception
+            AbortTransmit = True
             WriteErrorToFile("NewAlaramSetting", "UpdateStruct", Me.m_intControllerID, 0, ex.ToString)
         End Try
 
