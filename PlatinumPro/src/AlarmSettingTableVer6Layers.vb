@@ -5,8 +5,8 @@ Imports System.Windows.Forms
 Public Class AlarmSettingTableVer6Layers
     Inherits cPlatinumProTable
     ''' <summary>
-    ''' Holds only displayed records, in controller order. Index j here is not the controller record
-    ''' index.
+    ''' Holds all records, displayed and hidden, in controller order. Index j here is the controller
+    ''' record index.
     ''' </summary>
     Protected m_listStructAlarmSetting As New List(Of AlarmSetting_Struct)
 
@@ -28,6 +28,7 @@ Public Class AlarmSettingTableVer6Layers
     Private m_intRowIndexForHeader As Integer = 0
     Private m_intRowIndexForDecimal As Integer = 0
     Private m_listIntTypesCount As New List(Of EnumAlarmSettingTableVer6_Layers)
+    Private m_listShownRecords As New List(Of Integer)
     Private m_intMaxAlarmsParameter As Integer
     Private Local_Total_Row As Integer
 
@@ -86,12 +87,9 @@ Public Class AlarmSettingTableVer6Layers
                 Utilities.ElementConverterA(conv_buf, Me.m_objAlarmSettingParameters.Title, DataDirection.FromConvBufToParam, conv_index)
                 Utilities.ElementConverterA(conv_buf, Me.m_objAlarmSettingParameters.IsDisplay, DataDirection.FromConvBufToParam, conv_index)
 
-                ' Only records with IsDisplay = 1 are kept. Hidden records are not in the list and
-                ' are not written back on transmit.
-                If Me.m_objAlarmSettingParameters.IsDisplay = 1 Then
-                    Me.m_listStructAlarmSetting.Add(Me.m_objAlarmSettingParameters)
-
-                End If
+                ' All records are kept so that hidden ones are written back on transmit in their
+                ' own slots. Only records with IsDisplay = 1 get grid rows.
+                Me.m_listStructAlarmSetting.Add(Me.m_objAlarmSettingParameters)
             Next
 
             conv_index = 67
@@ -105,7 +103,7 @@ Public Class AlarmSettingTableVer6Layers
 
         Dim conv_index As Integer = 1
         Try
-            ' Records are written in list order, i.e. only the displayed ones, packed from index
+            ' Records are written in list order, i.e. all records in controller order, from index
             ' 1.
             For i As Integer = 0 To Me.m_listStructAlarmSetting.Count - 1
                 Me.m_objAlarmSettingParameters = Me.m_listStructAlarmSetting.Item(i)
@@ -199,6 +197,7 @@ Public Class AlarmSettingTableVer6Layers
         Dim i As Integer = 0
         Dim lNofDecimal As Integer = 0
         Dim lNofLongDecimal As Integer = 0
+        m_listShownRecords.Clear()
 
         Try
             With dg_table
@@ -207,6 +206,7 @@ Public Class AlarmSettingTableVer6Layers
 
                     m_objAlarmSettingParameters = Me.m_listStructAlarmSetting.Item(j)
                     If (Me.m_listStructAlarmSetting.Item(j).IsDisplay = 1) Then
+                        Dim rowsBefore As Integer = .GetDataTable.Rows.Count
 
                         Select Case m_objAlarmSettingParameters.Title
                             Case 0
@@ -360,17 +360,20 @@ Public Class AlarmSettingTableVer6Layers
                         ' row is a Byte, so a grid row index above 255 throws OverflowException
                         ' here. The catch below then logs it and stops the conversion, leaving the
                         ' later records without rows.
-                        m_objAlarmSettingParameters.row = i
-                        ' AlarmSetting_Struct is a value type, so the stored row must be written
-                        ' back into the list. UpdateStruct reads each value from that row.
-                        Me.m_listStructAlarmSetting.Item(j) = m_objAlarmSettingParameters
-                        i += 1
+                        If .GetDataTable.Rows.Count > rowsBefore Then
+                            m_objAlarmSettingParameters.row = i
+                            ' AlarmSetting_Struct is a value type, so the stored row must be written
+                            ' back into the list. UpdateStruct reads each value from that row.
+                            Me.m_listStructAlarmSetting.Item(j) = m_objAlarmSettingParameters
+                            m_listShownRecords.Add(j)
+                            i += 1
+                        End If
 
                     End If
 
                 Next
 
-                ' i counts displayed records, which is also the number of grid rows.
+                ' i counts the grid rows added.
                 Me.m_intTableTotalRows = i
 
                 Me.UpdateHelpArray(dg_table)
@@ -453,7 +456,7 @@ Public Class AlarmSettingTableVer6Layers
         Try
             For i = 0 To Me.m_listStructAlarmSetting.Count - 1 Step 1
                 Me.m_objAlarmSettingParameters = Me.m_listStructAlarmSetting.Item(i)
-                If (Me.m_listStructAlarmSetting(i).IsDisplay = 1) Then
+                If (Me.m_listStructAlarmSetting(i).IsDisplay = 1) AndAlso m_listShownRecords.Contains(i) Then
                     ' Title 1 header records have no Case here, so they keep the value received
                     ' from the controller.
                     Select Case m_objAlarmSettingParameters.Title
