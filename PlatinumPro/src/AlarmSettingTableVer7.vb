@@ -33,6 +33,7 @@ Public Class AlarmSettingTableVer7
     Dim m_intRowIndexForDecimal As Integer = 0
     Dim m_listIntTypesCount As New List(Of EnumAlarmSettingTableVer7)
     Dim m_intMaxAlarmsParameter As Integer
+    Private m_listShownRecords As New List(Of Integer)
     Private Structure combo_def
         Dim grid_row As Integer
         Dim nof_combo_rows As Integer
@@ -191,6 +192,7 @@ Public Class AlarmSettingTableVer7
         Dim row_number As Integer = 0
         Dim decimal_list_index As Integer = 0
         Dim long_decimal_list_index As Integer = 0
+        m_listShownRecords.Clear()
 
         Try
             With dg_table
@@ -323,7 +325,7 @@ Public Class AlarmSettingTableVer7
                                                 dg_table.AddRow()
                                                 .Item(row_number, 0, -1) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString())
                                                 .Item(row_number, 1, -1) = Language("PP_Yes_No" & m_objAlarmSettingParameters.Value)
-                                                .Item(row_number, 2, -1) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type
+                                                .Item(row_number, 2, -1) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString()
                                                 .Item(row_number, 3, -1) = row_number
                                                 Utilities.define_grid_cell_combo(row_number, 1, "COMBO_NO_YES", combo_rows, Nothing, Nothing)
                                         End Select
@@ -343,7 +345,7 @@ Public Class AlarmSettingTableVer7
                                         dg_table.AddRow()
                                         .Item(row_number, 0, -1) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString())
                                         .Item(row_number, 1, -1) = Language("PP_Yes_No" & m_objAlarmSettingParameters.Value)
-                                        .Item(row_number, 2, -1) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type
+                                        .Item(row_number, 2, -1) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString()
                                         .Item(row_number, 3, -1) = row_number
                                         Utilities.define_grid_cell_combo(row_number, 1, "COMBO_NO_YES", combo_rows, Nothing, Nothing)
                                 End Select
@@ -401,6 +403,14 @@ Public Class AlarmSettingTableVer7
                         ' on the declared order of EnumAlarmSettingTableVer7, so inserting an enum
                         ' member between the bounds changes which records are hidden.
                         Select Case m_listStructAlarmSetting(i).Type
+                            Case EnumAlarmSettingTableVer7.OilReturnControlDelayTime, EnumAlarmSettingTableVer7.OilReturnStabilizingTime
+                                Select Case m_enumPlatinumType
+                                    Case ControllerType.PlatinumProCONUPlus, ControllerType.PlatinumProCONWPlus
+                                        m_objAlarmSettingParameters.row = row_number
+                                        m_listStructAlarmSetting.Item(i) = m_objAlarmSettingParameters
+                                        m_listShownRecords.Add(i)
+                                        row_number = row_number + 1
+                                End Select
                             Case EnumAlarmSettingTableVer7.SPP_Header To EnumAlarmSettingTableVer7.EVIStepMode, EnumAlarmSettingTableVer7.EEV_Header To EnumAlarmSettingTableVer7.OilReturnControlSTime
                                 Select Case m_enumPlatinumType
                                     Case ControllerType.PlatinumProCONU
@@ -411,11 +421,13 @@ Public Class AlarmSettingTableVer7
                                         ' method must run before UpdateStruct.
                                         m_objAlarmSettingParameters.row = row_number
                                         m_listStructAlarmSetting.Item(i) = m_objAlarmSettingParameters
+                                        m_listShownRecords.Add(i)
                                         row_number = row_number + 1
                                 End Select
                             Case Else
                                 m_objAlarmSettingParameters.row = row_number
                                 m_listStructAlarmSetting.Item(i) = m_objAlarmSettingParameters
+                                m_listShownRecords.Add(i)
                                 row_number = row_number + 1
                         End Select
                     End If
@@ -465,7 +477,7 @@ Public Class AlarmSettingTableVer7
                 m_objAlarmSettingParameters = m_listStructAlarmSetting.Item(i)
                 ' Only displayed records are updated. Hidden records and header records (Title 1)
                 ' keep the value they were received with.
-                If m_listStructAlarmSetting(i).IsDisplay = 1 Then
+                If m_listStructAlarmSetting(i).IsDisplay = 1 AndAlso m_listShownRecords.Contains(i) Then
                     ' We need to retrieve the parameter value from the grid based on the table this struct is currently mapped to
                     Select Case m_objAlarmSettingParameters.Title
                         Case 0 ' Data is on first table
