@@ -87,14 +87,13 @@ Partial Public Class AlarmSettingTableVer7Layers
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.Value, DataDirection.IN_Renamed, indx)
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, DataDirection.IN_Renamed, indx)
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.IN_Renamed, indx)
-                ' Only records with IsDisplay = 1 are kept. The list, and everything built from
-                ' it, never contains hidden records.
-                If m_objAlarmSettingParameters.IsDisplay = 1 Then
-                    m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
-                End If
+                ' Every record is kept, including hidden ones, so transmit writes the full table.
+                ' Only records with IsDisplay = 1 are shown in the grid.
+                m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
             Next
             indx = 68
         Catch ex As Exception
+            WriteErrorToFile("NewAlaramSetting", "CopyDataForReceive", CByte(m_intControllerID), 0, ex.ToString)
         End Try
     End Sub
     Protected Overloads Overrides Sub CopyDataForTransmit()
