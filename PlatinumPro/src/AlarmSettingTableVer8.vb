@@ -57,6 +57,7 @@ Public Class AlarmSettingTableVer8
         ' Conversion starts at offset 1 of conv_buf. Receive and transmit must use the same start
         ' and the same field order.
         Dim iLocCurConvertPointer As Integer = 1
+        m_listStructAlarmSetting.Clear()
         Try
             ' An exception during conversion ends the loop with no report. Records already added
             ' stay in the list.
@@ -71,11 +72,9 @@ Public Class AlarmSettingTableVer8
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.Value, DataDirection.Receive, iLocCurConvertPointer)
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, DataDirection.Receive, iLocCurConvertPointer)
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.Receive, iLocCurConvertPointer)
-                ' Only records with IsDisplay = 1 are kept, so the list holds visible parameters
-                ' only. Transmit sends just these, packed in list order.
-                If m_objAlarmSettingParameters.IsDisplay = 1 Then
-                    m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
-                End If
+                ' Every record is kept, hidden ones included, so transmit sends the whole table
+                ' back in list order.
+                m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
             Next
             iLocCurConvertPointer = 71
         Catch ex As Exception
@@ -173,7 +172,7 @@ Public Class AlarmSettingTableVer8
                 ' The counter is a Short, so a list of more than 32767 records overflows here.
                 For i As Short = 0 To m_listStructAlarmSetting.Count - 1
                     m_objAlarmSettingParameters = m_listStructAlarmSetting(i)
-                    ' Always true after CopyDataForReceive, which keeps only displayed records.
+                    ' False for hidden records, which get no row.
                     If m_listStructAlarmSetting(i).IsDisplay = 1 Then
 
                         'set the format for visible table
@@ -424,6 +423,13 @@ Public Class AlarmSettingTableVer8
                                         m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
                                         row_number += 1
                                 End Select
+                            Case EnumAlarmSettingTableVer8.ProductCutStartTime, EnumAlarmSettingTableVer8.BathCutStartTime
+                                Select Case m_enumPlatinumType
+                                    Case DalnoMex.ControllerType.Industrial_New, DalnoMex.ControllerType.Industrial_Old
+                                        m_objAlarmSettingParameters.row = row_number
+                                        m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
+                                        row_number += 1
+                                End Select
                             Case Else
                                 m_objAlarmSettingParameters.row = row_number
                                 m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
@@ -474,11 +480,44 @@ Public Class AlarmSettingTableVer8
         GetRowNumFromGridByName = table_rows(param_index).Item(3)
     End Function
 
+    Private Function IsRowSkipped(ByVal alarm_type As EnumAlarmSettingTableVer8) As Boolean
+        Select Case alarm_type
+            Case EnumAlarmSettingTableVer8.ProductCutStartTime, EnumAlarmSettingTableVer8.BathCutStartTime
+                Select Case m_enumPlatinumType
+                    Case DalnoMex.ControllerType.Industrial_New, DalnoMex.ControllerType.Industrial_Old
+                        Return False
+                End Select
+                Return True
+            Case EnumAlarmSettingTableVer8.PulldowmTimeMin,
+             EnumAlarmSettingTableVer8.OilHeaterMax_VELVONO,
+             EnumAlarmSettingTableVer8.MotorTempMain_VELVONO,
+             EnumAlarmSettingTableVer8.OilTempMain_VELVONO,
+             EnumAlarmSettingTableVer8.PulldowmTimeMax,
+             EnumAlarmSettingTableVer8.MainSignalDifferential_ON_OFF,
+             EnumAlarmSettingTableVer8.MaxPressureDrop,
+             EnumAlarmSettingTableVer8.CondenserTemp_High,
+             EnumAlarmSettingTableVer8.HPSwitchSignal,
+             EnumAlarmSettingTableVer8.AirFlowDrop,
+             EnumAlarmSettingTableVer8.SuctionPressure_Blockage,
+             EnumAlarmSettingTableVer8.LLSV360SignalStartTime,
+             EnumAlarmSettingTableVer8.OilReturnStartTime,
+             EnumAlarmSettingTableVer8.MainRestoreTime1,
+             EnumAlarmSettingTableVer8.MainRestoreTime2,
+             EnumAlarmSettingTableVer8.MainRestoreTime3,
+             EnumAlarmSettingTableVer8.WeekDayScheduleEnd
+                Select Case m_enumPlatinumType
+                    Case DalnoMex.ControllerType.IND85C_New, DalnoMex.ControllerType.IND85C_Old
+                        Return True
+                End Select
+        End Select
+        Return False
+    End Function
+
     Public Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
         Try
             For ii As Short = 0 To m_listStructAlarmSetting.Count - 1
                 m_objAlarmSettingParameters = m_listStructAlarmSetting(ii)
-                If m_listStructAlarmSetting(ii).IsDisplay = 1 Then
+                If m_listStructAlarmSetting(ii).IsDisplay = 1 AndAlso Not IsRowSkipped(m_objAlarmSettingParameters.Type) Then
                     Select Case m_objAlarmSettingParameters.Title
                         Case 0
                             Select Case m_listStructAlarmSetting(ii).Type
