@@ -19,6 +19,7 @@ Public Class AlarmSettingTableVer8Layers
     Private m_intRowIndexForHeader As Integer = 0
     Private m_intRowIndexForDecimal As Integer = 0
     Private m_listIntTypesCount As New List(Of EnumAlarmSettingTableVer8_Layers)
+    Private m_listShownRecords As New List(Of Integer)
     Private m_intMaxAlarmsParameter As Integer
     Private Local_Total_Row As Integer
 
@@ -193,6 +194,7 @@ Public Class AlarmSettingTableVer8Layers
         Dim row_index As Integer = 0
         Dim decimalRowCounter As Integer = 0
         Dim longDecimalRowCounter As Integer = 0
+        m_listShownRecords.Clear()
         Try
             With dg_table
                 For param_index As Short = 0 To m_listStructAlarmSetting.Count - 1
@@ -375,8 +377,12 @@ Public Class AlarmSettingTableVer8Layers
                         ' the edited value.
                         m_objAlarmSettingParameters.row = row_index
                         m_listStructAlarmSetting.Item(param_index) = m_objAlarmSettingParameters
-                        ' row_index advances once per displayed record.
-                        row_index += 1
+                        ' row_index advances once per grid row actually added; UpdateStruct
+                        ' reads back only the records that got one.
+                        If dg_table.GetDataTable.Rows.Count > row_index Then
+                            m_listShownRecords.Add(param_index)
+                            row_index += 1
+                        End If
                     End If
                 Next
             End With
@@ -445,7 +451,7 @@ Public Class AlarmSettingTableVer8Layers
         Try
             For param_index As Short = 0 To m_listStructAlarmSetting.Count - 1
                 m_objAlarmSettingParameters = m_listStructAlarmSetting.Item(param_index)
-                If m_listStructAlarmSetting.Item(param_index).IsDisplay = 1 Then
+                If m_listStructAlarmSetting.Item(param_index).IsDisplay = 1 AndAlso m_listShownRecords.Contains(param_index) Then
                     Select Case m_objAlarmSettingParameters.Title
                         Case 0
                             Select Case m_listStructAlarmSetting.Item(param_index).Type
@@ -494,6 +500,7 @@ Public Class AlarmSettingTableVer8Layers
         Catch ex As Exception
             ' On error, records after the failing one keep their earlier values.
             WriteErrorToFile("NewAlaramSetting", "UpdateStruct", m_intControllerID, 0, ex.ToString)
+            AbortTransmit = True
         End Try
     End Sub
 #End Region
