@@ -30,7 +30,7 @@ Public Class AlarmSettingTableVer9Layers
     End Structure
 
     ''' <summary>
-    ''' Holds only the records received with IsDisplay = 1, in controller order.
+    ''' Holds every record received, in controller order.
     ''' </summary>
     Protected m_listStructAlarmSetting As New List(Of AlarmSetting_Struct)
     Private m_objSysAlarmSetting As Ralsator.Sys_Alarm_Setting
@@ -46,6 +46,7 @@ Public Class AlarmSettingTableVer9Layers
     Private m_intRowIndexForHeader As Integer = 0
     Private m_intRowIndexForDecimal As Integer = 0
     Private m_listIntTypesCount As New List(Of EnumAlarmSettingTableVer9_Layers)
+    Private m_listShownRecords As New List(Of Integer)
     ''' <summary>
     ''' Number of records in the controller table, derived from the table size the controller
     ''' reports.
@@ -91,6 +92,7 @@ Public Class AlarmSettingTableVer9Layers
             ' k is the running offset into conv_buf and is shared by every record, so each field
             ' is read right after the previous one.
             Dim k% = 1
+            m_listStructAlarmSetting.Clear()
             For i As Integer = 0 To m_intMaxAlarmsParameter - 1
                 ' Resetting the record clears row and every field, so nothing carries over from
                 ' the previous record.
@@ -101,12 +103,8 @@ Public Class AlarmSettingTableVer9Layers
                 Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, DataDirection.FromControllerToHost, k)
                 Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.FromControllerToHost, k)
 
-                ' Only records with IsDisplay = 1 are kept, and they are appended to whatever the
-                ' list already holds. List positions therefore differ from controller record
-                ' positions whenever hidden records exist.
-                If m_objAlarmSettingParameters.IsDisplay = 1 Then
-                    m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
-                End If
+                ' Every record is kept, so list positions match controller record positions.
+                m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
             Next
 
             k = 72
@@ -189,6 +187,7 @@ Public Class AlarmSettingTableVer9Layers
         Dim grid_row% = 0
         Dim grid_row_1% = 0
         Dim grid_row_2% = 0
+        m_listShownRecords.Clear()
         Try
             With dg_table
                 ' i is a Short, so more than 32767 records overflow. The exception is caught and
@@ -404,9 +403,12 @@ Public Class AlarmSettingTableVer9Layers
                         ' The grid row is stored in the record so UpdateStruct can read the edited
                         ' value back from the same row. grid_row must equal the index of the row
                         ' that AddRow just created for the .set calls above to land on it.
-                        m_objAlarmSettingParameters.row = grid_row
-                        m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
-                        grid_row += 1
+                        If dg_table.GetDataTable.Rows.Count > grid_row Then
+                            m_objAlarmSettingParameters.row = grid_row
+                            m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
+                            m_listShownRecords.Add(i)
+                            grid_row += 1
+                        End If
                     End If
                 Next
                 ' The total row count is taken from grid_row after the loop, that is, one more
@@ -454,7 +456,7 @@ Public Class AlarmSettingTableVer9Layers
         Try
             For i As Short = 0 To m_listStructAlarmSetting.Count - 1
                 m_objAlarmSettingParameters = m_listStructAlarmSetting(i)
-                If m_listStructAlarmSetting(i).IsDisplay = 1 Then
+                If m_listStructAlarmSetting(i).IsDisplay = 1 AndAlso m_listShownRecords.Contains(i) Then
                     Select Case m_objAlarmSettingParameters.Title
                         Case 0
 
