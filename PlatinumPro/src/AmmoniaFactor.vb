@@ -43,7 +43,7 @@ Public Class AmmoniaFactor
         dg_display.TheDataGrid.ReadOnly = True
         dg_display.ColumnAlignment(0) = DataGridViewContentAlignment.MiddleLeft
         dg_display.ColumnAlignment(1) = DataGridViewContentAlignment.MiddleCenter
-        dg_display.ColumnFormat(1) = "{0:0}"
+        dg_display.ColumnFormat(1) = "{0}"
         dg_display.TheDataGrid.Columns(0).ReadOnly = True
         dg_display.TheDataGrid.Columns(1).ReadOnly = True
         Return True
