@@ -130,7 +130,7 @@ Public Class AmmoniaTreatmentPre
                 MinValue = 0
                 If CheckMinMaxValue(tmpval, MinValue, MaxValue) Then
                     If Val(tmpval) < Val(dg_table(row_num, 2) + Deadband) Then
-                        dg_table(row_num, 2) = tmpval - Deadband
+                        If Val(tmpval) - Deadband < 0 Then dg_table(row_num, 2) = 0 Else dg_table(row_num, 2) = tmpval - Deadband
                         help_array(row_num, 2) = dg_table(row_num, 2)
                     End If
                     ' Start is stored as accepted only after the stop adjustment.
