@@ -110,14 +110,14 @@ Public Class AmmoniaTreatmentSTD
                     MinValue = 0
                 End If
             ' Start allows 0 to 100 and exits early. If stop is not at least 2 below start, it is
-            ' set to start - 2 and stored in help_array too. For example, start 50 with stop 49
-            ' gives stop 48.
+            ' set to start - 2, but not below 0, and stored in help_array too. For example, start
+            ' 50 with stop 49 gives stop 48.
             Case 1
                 MaxValue = 100
                 MinValue = 0
                 If CheckMinMaxValue(tmpval, MinValue, MaxValue) Then
                     If Val(tmpval) < Val(dg_table(row_num, 2) + Deadband) Then
-                        dg_table(row_num, 2) = tmpval - Deadband
+                        dg_table(row_num, 2) = Math.Max(Val(tmpval) - Val(Deadband), 0)
                         help_array(row_num, 2) = dg_table(row_num, 2)
                     End If
                     help_array(row_num, col_num) = tmpval
