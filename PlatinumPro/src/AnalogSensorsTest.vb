@@ -123,6 +123,7 @@ Public Class AnalogSensorsTest
                 ' plain integer format.
                 If m_objDevicesGroupsManager.GetGroupsNamesByChannelNumber(TypeOfIO.Inputs, Lang.heb, CARD_KIND.AnalogCard, _
                                                                            CShort(m_StructAnalogVer2.Absolute_Channel)) <> "" Then
+                    l_objDeviceID = New DeviceID
                     Try
                         l_objDeviceID.DeviceID = m_objDevicesGroupsManager.GetDeviceIDByChannel(TypeOfIO.Inputs, CARD_KIND.AnalogCard, _
                                                                                          CShort(m_StructAnalogVer2.Absolute_Channel))
@@ -343,6 +344,7 @@ Public Class AnalogSensorsTest
         ' EditedCellRow counts from 0 and the keys count from 1, so row 0 maps to key 1. The check
         ' skips the update when the same channel is selected again, so a click that raises both
         ' registered events redraws the lower grid only once.
+        If m_listForGrid2 Is Nothing Then Exit Sub
         If m_intCardChannelNumber <> m_listForGrid2(GridData.EditedCellRow + 1).Absolute_Channel Then
             m_intCardChannelNumber = m_listForGrid2(GridData.EditedCellRow + 1).Absolute_Channel
             ' The card number counts from 0 and is shown plus one, so card 0 appears as "Card: 1".
