@@ -291,6 +291,7 @@ Public Class AugerLayoutMemoryVersion22
                     ' an auger.
                     dg_table.item(row_num, col_num) = Language.Item("PP_NONE")
                     help_array(row_num, col_num) = dg_table.item(row_num, col_num)
+                    m_listOfConnectedAuger.Item(row_num) = String.Empty
                     With m_enumPlatinumType
                         Select Case m_enumPlatinumType
                             Case 1102, 1109, 1113, 1116
