@@ -420,11 +420,12 @@ Public Class BirdCurve
                     m_objDtForDownGrid.Rows(0)(col_num) = String.Format("{0:0.00}", TheGridDt.Rows.Item(0).Item(col_num) + offset)
                 Else
                     Dim i As Integer = 30
-                    ' Walks back from the last row until row i-1 has a day not above the growth
-                    ' day, stopping at row 0. For example, with days 0, 7, 14 and growth day 10,
+                    ' Walks back from the last row, past trailing rows with day zero, until row i-1
+                    ' has a day not above the growth day, stopping at row 0. For example, with
+                    ' days 0, 7, 14 and growth day 10,
                     ' it stops with i-1 pointing at day 7. It expects the grid to hold at least 30
                     ' rows.
-                    While (i > 1 And m_intGrowthDay < TheGridDt.Rows.Item(i - 1).Item(0))
+                    While (i > 1 And (TheGridDt.Rows.Item(i - 1).Item(0) = 0 Or m_intGrowthDay < TheGridDt.Rows.Item(i - 1).Item(0)))
 
                         i -= 1
                     End While
@@ -450,7 +451,7 @@ Public Class BirdCurve
                     m_objDtForDownGrid.Rows(0)(col_num) = String.Format("{0:0.000}", TheGridDt.Rows.Item(0).Item(col_num) + offset)
                 Else
                     Dim i As Integer = 30
-                    While (i > 1 And m_intGrowthDay < TheGridDt.Rows.Item(i - 1).Item(0))
+                    While (i > 1 And (TheGridDt.Rows.Item(i - 1).Item(0) = 0 Or m_intGrowthDay < TheGridDt.Rows.Item(i - 1).Item(0)))
 
                         i -= 1
                     End While
