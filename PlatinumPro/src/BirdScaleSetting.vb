@@ -153,13 +153,13 @@ Partial Public Class BirdScaleSetting
     ''' <remarks></remarks>
     Public Overrides Sub SetRowsAndColsNum()
         ' Layouts: versions 1 to 22 have 6 rows for Sexed (times, high, low, two weights) and 8
-        ' for Mixed (times, then header, high and low for males and for females). Later versions
+        ' for every other mode (times, then header, high and low for males and for females). Later versions
         ' have 4 rows (times, high, low), or 8 for Sexed and Mixed.
         Me.m_intTableTotalColumns = 2
         Select Case Me.m_intMemoryVersion
             Case 1 To 22
                 Me.m_intTableTotalRows = 6
-                If Me.m_enumScaleMode = ScaleMode.Mixed Then
+                If Me.m_enumScaleMode <> ScaleMode.Sexed Then
                     Me.m_intTableTotalRows += 2
                 End If
 
