@@ -11,7 +11,7 @@ Public Class BirdWeightBroiler
     Private m_enumScaleModeBro As ScaleModeBro
     Public Property ScaleModeBro As ScaleModeBro
         Get
-            Return m_objProgramSetup.ScaleModeBro
+            Return m_enumScaleModeBro
         End Get
         Set(ByVal Value As ScaleModeBro)
             m_enumScaleModeBro = Value
