@@ -236,7 +236,7 @@ Public Class ConnectDeviceToDeviceTableBaseClass
         If ChaneDataStruct.mSlaveDeviceNumber = 0 Then
             dg_table.AddData(NONE_STRING, row, SLAVE_DEVICE_SELECT_COLUMN)
         Else
-            dg_table.AddData(m_strSlaveDeviceGroupName, row, SLAVE_DEVICE_SELECT_COLUMN)
+            dg_table.AddData(m_strSlaveDeviceGroupDisplayName, row, SLAVE_DEVICE_SELECT_COLUMN)
         End If
 
         dg_table.AddData(ChaneDataStruct.mSlaveDeviceNumber, row, SLAVE_DEVICE_NUMBER_COLUMN)
@@ -331,6 +331,12 @@ Public Class ConnectDeviceToDeviceTableBaseClass
                     Exit Sub
                 End If
 
+                If CheckMinMaxValue(current_val, min, max) = False Then
+                    ShowMinMaxMsg(Language("PP_Message5"), min, max)
+                    dg_table(row_num, col_num) = help_array(row_num, col_num)
+                    Exit Sub
+                End If
+
                 ' The new number is marked taken, then the row's previous number is released if it
                 ' was non-zero and different. For example, changing a row from 3 to 5 takes 5 out
                 ' of the free set and puts 3 back.
@@ -390,7 +396,7 @@ Public Class ConnectDeviceToDeviceTableBaseClass
             ' later rejection restores it.
             dg_table(row_num, SLAVE_DEVICE_NUMBER_COLUMN) = m_listAvailbleSlaveDevicesNumber(0)
             help_array(row_num, SLAVE_DEVICE_NUMBER_COLUMN) = m_listAvailbleSlaveDevicesNumber(0)
-            help_array(row_num, SLAVE_DEVICE_SELECT_COLUMN) = m_strSlaveDeviceGroupName
+            help_array(row_num, SLAVE_DEVICE_SELECT_COLUMN) = m_strSlaveDeviceGroupDisplayName
             m_listintSelecteSelaveDeviceNumbers.Add(m_listAvailbleSlaveDevicesNumber(0))
             ' col_num + 1 is the number column, so this removes the number just assigned from the
             ' free set.
@@ -402,6 +408,7 @@ Public Class ConnectDeviceToDeviceTableBaseClass
                 m_listintSelecteSelaveDeviceNumbers.Remove(slaveNumber)
                 m_listAvailbleSlaveDevicesNumber.Add(slaveNumber)
                 dg_table(row_num, SLAVE_DEVICE_NUMBER_COLUMN) = 0
+                help_array(row_num, SLAVE_DEVICE_NUMBER_COLUMN) = 0
                 help_array(row_num, col_num) = NONE_STRING
 
             End If
