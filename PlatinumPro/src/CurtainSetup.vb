@@ -402,11 +402,11 @@ Public Class CurtainSetup
             Case 1
                 ValidateSlaveComboSelection(row_num, col_num, dg_table)
                 Exit Sub
-            ' Column 5 is range-checked as wind direction only for version 3 without PP_Platinum.
+            ' Column 5 is range-checked as wind direction only for versions 2 and 3 without PP_Platinum.
             ' In every other case, a row whose master name contains Vent or Attic gets its old
             ' value back, and no range check runs.
             Case 5
-                If Table_Version = 3 And PlatinumType <> PlatinumModels.PP_Platinum Then
+                If (Table_Version = 2 Or Table_Version = 3) And PlatinumType <> PlatinumModels.PP_Platinum Then
                     Exit Select
                 End If
 
@@ -463,7 +463,10 @@ Public Class CurtainSetup
 
                     ' Zero means no device was assigned, so only a real, different previous number
                     ' goes back to the free pool.
-                    If help_array(row_num, col_num) <> 0 And help_array(row_num, col_num) <> new_value Then m_listAvailbleSlaveDevicesNumber.Add(help_array(row_num, col_num))
+                    If help_array(row_num, col_num) <> 0 And help_array(row_num, col_num) <> new_value Then
+                        m_listAvailbleSlaveDevicesNumber.Add(help_array(row_num, col_num))
+                        m_listintSelecteSelaveDeviceNumbers.Remove(help_array(row_num, col_num))
+                    End If
                 End If
             Case 5
                 min = 0
@@ -512,6 +515,7 @@ Public Class CurtainSetup
                 m_listintSelecteSelaveDeviceNumbers.Remove(slave_value)
                 m_listAvailbleSlaveDevicesNumber.Add(slave_value)
                 dg_table(row_num, 2) = 0
+                help_array(row_num, 2) = 0
                 help_array(row_num, col_num) = NONE_STRING
             End If
         End If
