@@ -54,10 +54,10 @@ Public Class Time
         Dim res As Boolean = False
         Me.m_intControllerID = Primery
         ' The time buffer is sent first, then the WeekOfFlock table at offset 0. The result
-        ' reflects only the WeekOfFlock send, so in time-only mode this returns False.
-        MyBase.TransmitData(conv_buf, Primery, CByte(Me.m_intTableCommandID), Me.Table_Version, CUShort(Me.m_intTotalTableDataSize), offset, 2)
+        ' is True only when every send made here succeeds.
+        res = MyBase.TransmitData(conv_buf, Primery, CByte(Me.m_intTableCommandID), Me.Table_Version, CUShort(Me.m_intTotalTableDataSize), offset, 2)
         If Me.m_boolUpdateTimeOnly = False Then
-            res = Me._WeekOfFlock.TransmitData(Primery, CUShort(0))
+            res = Me._WeekOfFlock.TransmitData(Primery, CUShort(0)) And res
         End If
         Return res
     End Function
@@ -91,7 +91,7 @@ Public Class Time
             dg_display.CellPresentation(1, 1) = New DateTimePickerCell
 
 
-            dg_display.TheDataGrid.Rows(2).Cells(1).ReadOnly = True
+            If Me._WeekOfFlock.Version >= 1 Then dg_display.TheDataGrid.Rows(2).Cells(1).ReadOnly = True
 
             grid = dg_display.TheDataGrid
             ' Tag = 1 marks the date cell as calendar-edited. ShowCalendar2 acts only while this
@@ -142,7 +142,7 @@ Public Class Time
 
             dg_table.AddData(Utilities.FromNumToTime(CShort(Me._DeviceTime)), 0, 1)
             dg_table.AddData(String.Format(date_format, dt), 1, 1)
-            dg_table.AddData(Me.Language("PP_Time_Date_Day" & Me._WeekOfFlock.Day_Of_Week), 2, 1)
+            If Me._WeekOfFlock.Version >= 1 Then dg_table.AddData(Me.Language("PP_Time_Date_Day" & Me._WeekOfFlock.Day_Of_Week), 2, 1)
 
 
             ' The help array snapshot is taken after every row holds its displayed value.
@@ -212,7 +212,7 @@ Public Class Time
                     End If
                 Else
                     MyCalendar.Visible = False
-                    RemoveHandler grid.CellEnter, AddressOf ShowCalendar2
+                    RemoveHandler grid.CellClick, AddressOf ShowCalendar2
                 End If
             End If
         Catch ex As Exception
