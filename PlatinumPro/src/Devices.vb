@@ -44,6 +44,7 @@ Public Class FailSave
     Protected Overrides Sub CopyDataForReceive()
         ' Reads one byte per alarm type, in enum order, which must match the order the controller
         ' sends.
+        m_listenumAlarmsTypeFailSaveState.Clear()
         For bytCount As Byte = 0 To AlarmsTypeForFailSave.TotalAlarmsForSaveFail - 1
             ElementConverterA(conv_buf, m_enumFailSaveState, DataDirection.Receive)
             m_listenumAlarmsTypeFailSaveState.Add(m_enumFailSaveState)
@@ -57,7 +58,6 @@ Public Class FailSave
             ' UpdateStruct.
             m_enumFailSaveState = m_listenumAlarmsTypeFailSaveState(bytCount)
             ElementConverterA(conv_buf, m_enumFailSaveState)
-            m_listenumAlarmsTypeFailSaveState.Add(m_enumFailSaveState)
         Next
     End Sub
 
