@@ -134,6 +134,8 @@ Public Class EmergencySetting
 
         Dim objIndex As Integer = 1
 
+        m_listStructRowsData.Clear()
+
         For rowCount As Integer = 1 To m_intTableTotalRows
             ' Reset the shared row so an empty relay does not keep the previous row's DeviceName,
             ' DisplayName or group.
@@ -277,6 +279,7 @@ Public Class EmergencySetting
                     Case RelayGroup.COOL
                         dg_display.TheDataGrid.Rows(rowCount).Cells(OPERATE_COLUMN).ReadOnly = True
                         dg_display.TheDataGrid.Rows(rowCount).Cells(DIFF_COLUMN).ReadOnly = False
+                        dg_display.TheDataGrid.Rows(rowCount).Cells(DAY_COLUMN).ReadOnly = True
                         dg_display.TheDataGrid.Rows(rowCount).Cells(DAY_COLUMN).Style.BackColor = Color.LightGray
                         dg_display.TheDataGrid.Rows(rowCount).Cells(OPERATE_COLUMN).Style.BackColor = Color.LightGray
 
