@@ -389,6 +389,7 @@ Public Class WaterCalibration
         ' the cool pad and fogger values in the buffer.
         m_intMaxWaterMeterInGroup = m_objDevicesGroupsManager.MaxDevicesInGroup("WaterMeter", TypeOfIO.Input)
 
+        m_listWaterCalib.Clear()
         For RowsHolder = 0 To m_intMaxWaterMeterInGroup - 1
             ElementConverterA(conv_buf, tempWaterCalib, data_direction, CopyDataC)
             m_listWaterCalib.Add(tempWaterCalib)
