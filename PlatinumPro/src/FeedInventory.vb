@@ -115,8 +115,8 @@ Public Class FeedInventory : Inherits cPlatinumProTable
             .EventHandler = Nothing
             .PerformActionInUpperLevel = True
             .ActionToPerform = ActionToPerformInUpperLevel.Validation
-            ' Validation of column 1 is handed to the upper level.
-            .ActionColumns = New List(Of Integer)(New Integer() {1})
+            ' Validation of the date column and the silo columns is handed to the upper level.
+            .ActionColumns = New List(Of Integer)(New Integer() {1, 2, 3, 4, 5})
         End With
         TableGridEventListObject.Add(temp_event)
 
@@ -258,7 +258,7 @@ Public Class FeedInventory : Inherits cPlatinumProTable
                 Next
             Next
         Catch ex As Exception
-
+            AbortTransmit = True
         End Try
     End Sub
 
@@ -319,10 +319,10 @@ Public Class FeedInventory : Inherits cPlatinumProTable
     Private Sub UpdateActiveFeedBin()
         m_objDtForDownGrid.Rows(0)(0) = ""
         m_objDtForDownGrid.Rows(0)(1) = Language.Item("PP_Update_Feed")
-        m_objDtForDownGrid.Rows(1)(1) = Language.Item("PP_Active")
 
 
         If Not m_objDevicesGroupsManager.AtLeastOneDeviceInGroupIsConnected("Silo", TypeOfIO.All) Then
+            m_objDtForDownGrid.Rows(1)(1) = Language.Item("PP_Active")
             m_objDtForDownGrid.Rows(1)(0) = ""
         End If
 
@@ -337,7 +337,7 @@ Public Class FeedInventory : Inherits cPlatinumProTable
 
             Else
                 If Not m_objDevicesGroupsManager.AtLeastOneDeviceInGroupIsConnected("Silo", TypeOfIO.All) Then
-                    m_objDtForDownGrid.Rows(1)(m_objActiveFeedBin.ActiveFeedBin) = "V"
+                    m_objDtForDownGrid.Rows(1)(m_objActiveFeedBin.ActiveFeedBin + 1) = "V"
                 End If
             End If
 
