@@ -525,9 +525,9 @@ Public Class FeedMixingFilling
 
 
         For row = 0 To ARRAY_SIZE - 1
+            MixingFilling = m_ListMixingFilling(row)
             With MixingFilling
 
-                MixingFilling = m_ListMixingFilling(row)
                 ' Removing and reinserting at the same index keeps the list at twenty records in
                 ' step order.
                 m_ListMixingFilling.RemoveAt(row)
@@ -535,6 +535,11 @@ Public Class FeedMixingFilling
                 col = 0
 
                 .Time_time = FromTimeToNum(dg_table.Item(row, 1, -1))
+                For t As Integer = 0 To 3
+                    If dg_table.Item(row, 2, -1) = Language("Mixing_Feed_Type" & t) Then
+                        .Time_Type = CType(t, MIXING_FEED_TYPE)
+                    End If
+                Next
                 ' The inter-hopper value comes from the connected count, not from the grid. A
                 ' count of 0 or more than 2 gives 0, 1 gives 1, and 2 gives the step's Time_Type.
                 Select Case m_intTotalAugerHopper
