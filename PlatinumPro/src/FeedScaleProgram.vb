@@ -56,7 +56,7 @@ Public Class FeedScaleProgram
         array_size = 1
 
         Utilities.ElementConverterA(conv_buf, TotalBirds, data_direction, array_size)
-        For i = 0 To ARRAY_SIZE - 1
+        For i = 0 To FeedScaleProgram.ARRAY_SIZE - 1
             Utilities.ElementConverterA(conv_buf, FeedScaleStruct(i).Day, data_direction, array_size)
             Utilities.ElementConverterA(conv_buf, FeedScaleStruct(i).Percent1, data_direction, array_size)
             Utilities.ElementConverterA(conv_buf, FeedScaleStruct(i).Percent2, data_direction, array_size)
@@ -161,8 +161,8 @@ Public Class FeedScaleProgram
                     Exit Sub
                 End If
             Case Else
-                ' Outside version 1, Day skips this check so it can go below zero down to min_val.
-                If (col_num <> 0) AndAlso (Not Utilities.CheckMinus(entered_val) Or Not IsNumeric(entered_val)) Then
+                ' Outside version 1, Day skips the minus check so it can go below zero down to min_val.
+                If Not IsNumeric(entered_val) OrElse ((col_num <> 0) AndAlso Not Utilities.CheckMinus(entered_val)) Then
                     dg_table(row_num, col_num) = help_array(row_num, col_num)
                     Exit Sub
                 End If
@@ -180,9 +180,9 @@ Public Class FeedScaleProgram
                 End Select
                 max_val = 999
 
-                ' A previous Day of 0 means the row was unused. Its first valid Day starts it at
+                ' A previous Day of 0 means the row was unused. Its first valid nonzero Day starts it at
                 ' 100 percent in column 2 (col_num + 2) and 0 in columns 3 to 5.
-                If help_array(row_num, col_num) = 0 Then
+                If help_array(row_num, col_num) = 0 AndAlso entered_val <> 0 Then
                     ' Only here is the range checked before any change. A row already in use gets
                     ' its Day checked only at the final check below.
                     If Not Utilities.CheckMinMaxValue(entered_val, min_val, max_val) Then
