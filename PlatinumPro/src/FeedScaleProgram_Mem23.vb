@@ -276,13 +276,16 @@ Public Class FeedScaleProgram_Mem23
                     Exit Sub
                 End If
             Case Else
-                ' In later versions column 0 skips this check, so Day goes straight to its range
-                ' test and can go down to -7.
+                ' In later versions column 0 skips the minus check, so Day can go down to -7 but
+                ' must still be a number before its range test.
                 If col_num <> 0 Then
                     If Not CheckMinus(val_to_check) Or Not IsNumeric(val_to_check) Then
                         dg_table(row_num, col_num, -1) = help_array(row_num, col_num)
                         Exit Sub
                     End If
+                ElseIf Not IsNumeric(val_to_check) Then
+                    dg_table(row_num, col_num, -1) = help_array(row_num, col_num)
+                    Exit Sub
                 End If
         End Select
 
