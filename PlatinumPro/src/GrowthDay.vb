@@ -328,7 +328,7 @@ Public Class GrowthDay
         Catch ex As Exception
             Utilities.WriteErrorToFile("GrowthDay & Flock", "TransmitData", CByte(m_intControllerID), m_intTableCommandID, ex.ToString)
         End Try
-        Return True
+        Return False
     End Function
 
     Public Overrides Sub UpdateVariables(ByRef VariablesList As List(Of Object))
