@@ -464,7 +464,7 @@ Public Class HK_Curve
                 dg_table(4, 0) = Language("HK_CurveTunnelTemperature")
                 dg_table(5, 0) = Language("HK_CurveLowAlarmTemperature")
                 dg_table(6, 0) = Language("HK_CurveHiAlarmTemperature")
-                dg_table(7, 0) = Language("HK_CurveTunnelTemperature")
+                dg_table(7, 0) = Language("PP_Temp_Curve6")
                 dg_table(9, 0) = Language("HK_CurveTargetPressure")
                 dg_table(11, 0) = Language("MinLevel")
                 dg_table(12, 0) = Language("MaxLevel")
