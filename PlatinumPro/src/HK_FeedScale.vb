@@ -74,7 +74,7 @@ Public Class HK_FeedScale
     ''' </summary>
     Public Overrides Sub SetRowsAndColsNum()
         m_intTableTotalColumns = 2
-        If MemoryVersion >= 20 Then
+        If Table_Version <> 1 Then
             m_intTableTotalRows = 12
         Else
             m_intTableTotalRows = 10
