@@ -70,10 +70,10 @@ Public Class HK_WaterMeter
             dg_table(CInt(i), 0) = m_strListWaterMeter.Item(CInt(i))
             dg_table(CInt(i), 1) = String.Format("{0:0}", m_structHK.WaterMeter(CInt(i)))
 
-            ' The right pair always starts at entry 10, so with 20 meters row 0 shows meters 1 and
+            ' The right pair starts at half the meter count, so with 20 meters row 0 shows meters 1 and
             ' 11.
-            dg_table(CInt(i), 2) = m_strListWaterMeter.Item(CInt(i + 10))
-            dg_table(CInt(i), 3) = String.Format("{0:0}", m_structHK.WaterMeter(CInt(i + 10)))
+            dg_table(CInt(i), 2) = m_strListWaterMeter.Item(CInt(i + (m_strListWaterMeter.Count \ 2)))
+            dg_table(CInt(i), 3) = String.Format("{0:0}", m_structHK.WaterMeter(CInt(i + (m_strListWaterMeter.Count \ 2))))
         Next
     End Sub
 End Class
