@@ -50,7 +50,7 @@ Public Class HistoryScalesBreNew
 
 	Public Sub New()
 		_ShowColumnsHeader = True
-		m_objHistoryRecord = New ScaleHistoryRecordData(ScalesTypes.TotalScales)
+		m_objHistoryRecord = New ScaleHistoryRecordData(ScalesTypes.TotalScales - 1)
 		struct_size = Utilities.Sizeof(m_objHistoryRecord)
 		m_strTableName = "Scale History"
 		select_last_row = True
@@ -270,7 +270,7 @@ Public Class HistoryScalesBreNew
 		m_objChart.InitializeChart()
 
 		m_objChart.ShowChart()
-		m_objChart.SetYAxisType(Dundas.Charting.WinControl.AxisType.Secondary, 1, 5, 9, 13, 17)
+		m_objChart.SetYAxisType(Dundas.Charting.WinControl.AxisType.Secondary, 1, 4, 7, 10, 13, 16)
 
 		Return True
 
