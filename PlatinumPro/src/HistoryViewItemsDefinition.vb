@@ -320,6 +320,7 @@ Public Class HistoryViewItemsDefinition
 		Dim select_state As YES_NO
 
 		Try
+			m_boolSettingChanged = False
 			Dim tempStruct As HistoryViewItemsDefinition_Struct
 			For int_num = 0 To m_listStrHistoryViewItems.Count - 1
 				tempStruct = m_objHistoryViewItemsDefinition(m_listStrHistoryViewItems(int_num))
@@ -333,7 +334,6 @@ Public Class HistoryViewItemsDefinition
 					tempStruct.ItemSelected = YES_NO.NO
 				End If
 
-				' Once set, the changed flag is not cleared here.
 				If (select_state <> tempStruct.ItemSelected) And Not m_boolSettingChanged Then m_boolSettingChanged = True
 			Next
 
@@ -371,6 +371,7 @@ Public Class HistoryViewItemsDefinition
 			End If
 
 		Catch ex As Exception
+			AbortTransmit = True
 		End Try
 
 
