@@ -61,6 +61,7 @@ Public Class HumidityTreatment
         ElementConverterA(conv_buf, m_structHumidityTreatment.Duration, m_enumDataDirection, byte_num)
         ElementConverterA(conv_buf, m_structHumidityTreatment._On, m_enumDataDirection, byte_num)
 
+        m_listStructHumidityTreatment.Clear()
         For v = 0 To m_intTableTotalRows - 1
 
             m_structHumidityTreatment = New HumidityTreatment_Struct
@@ -358,6 +359,7 @@ Public Class HumidityTreatment_STD
         Dim byte_num As Integer = 1
 
         ' This variant has no leading record: rows start at byte_num 1 with three fields each.
+        m_listStructHumidityTreatment.Clear()
         For v = 0 To m_intTableTotalRows - 1
 
             ' Rows must be HumidityTreatment_StructSTD so the CType casts to VentChange
