@@ -287,7 +287,7 @@ Public Class JalberaDrive
                                 minimalTunnel = m_listDtJalberaDriveExhaustFans.Find(Function(x As Integer) x = deviceNum)
                                 If connection_flag = 0 AndAlso minimalTunnel = 0 Then
                                     dg_table.Item(row_num, 2) = deviceNum
-                                    help_array(row_num, col_num) = deviceNum
+                                    help_array(row_num, 2) = deviceNum
                                     Exit For
                                 End If
                             Next
@@ -302,7 +302,7 @@ Public Class JalberaDrive
                                 minimalTunnel = m_listDtJalberaDriveTunnelFans.Find(Function(x As Integer) x = deviceNum)
                                 If connection_flag = 0 AndAlso minimalTunnel = 0 Then
                                     dg_table.Item(row_num, 2) = deviceNum
-                                    help_array(row_num, col_num) = deviceNum
+                                    help_array(row_num, 2) = deviceNum
                                     Exit For
                                 End If
                             Next
