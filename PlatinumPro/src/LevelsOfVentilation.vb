@@ -353,7 +353,7 @@ Public Class LevelsOfVentilation
 
 
         Catch ex As Exception
-
+            Utilities.WriteErrorToFile("LevelOfVentilation", "CopyDataForReceive", m_intControllerID, m_intTableCommandID, ex.ToString, 0, False, "", False)
         End Try
     End Sub
     Protected Overrides Sub CopyDataForTransmit()
@@ -697,8 +697,8 @@ Public Class LevelsOfVentilation
                 m_objTableGridEventListObject(0).ActionColumns.AddRange({datagrid_cell_column, AIR_CAPACITY_COLUMN, WIND_CHILL_COLUMN})
                 m_objTableGridEventListObject(0).ActionRows.AddRange({datagrid_cell_row, datagrid_cell_row, datagrid_cell_row})
                 DirectCast(m_objTableGridEventListObject(0).ActionData, List(Of Object)).AddRange({PutImages(FanCycleState), _
-                                                                                                    m_structLevelCompleteInfo.LevelTotalCapacity, _
-                                                                                                    m_structLevelCompleteInfo.LevelChillRangeMax.ToString & "-" & m_structLevelCompleteInfo.LevelChillRangeMin.ToString})
+                                                                                                    Fix(m_structLevelCompleteInfo.LevelTotalCapacity), _
+                                                                                                    m_structLevelCompleteInfo.LevelChillRangeMin.ToString & "-" & m_structLevelCompleteInfo.LevelChillRangeMax.ToString})
             End If
         Catch ex As Exception
             If OperationFailed Then
@@ -765,12 +765,16 @@ Public Class LevelsOfVentilation
             Dim cycleState = m_structLevelCompleteInfo(currentFanID)
             currentDeviceAirCap = CalculateDeviceAirCapacity(currentFanID)
             m_structLevelCompleteInfo.LevelTotalCapacity += currentDeviceAirCap
-            If ((cycleState = FanCycleState.Rotate) And CLng(currentDeviceAirCap)) Then
+            If cycleState = FanCycleState.Rotate AndAlso CInt(m_objProgramSetup.FanCapacity(currentFanID)) <> 0 Then
                 m_structLevelCompleteInfo.LevelContainsDevicesInRotateMode = True
-                m_structLevelCompleteInfo.LevelTotalRotatesCapacity += currentDeviceAirCap
+                m_structLevelCompleteInfo.LevelTotalRotatesCapacity += CInt(m_objProgramSetup.FanCapacity(currentFanID))
                 m_structLevelCompleteInfo.LevelTotalDeviceInRotateMode += 1
             End If
         Next 'Device as Fan
+        If m_structLevelCompleteInfo.LevelContainsDevicesInRotateMode Then
+            SetLevelTotalCapacityForRotate(m_structLevelCompleteInfo)
+            m_structLevelCompleteInfo.LevelTotalCapacity += m_structLevelCompleteInfo.LevelTotalRotatesCapacity
+        End If
         ' Non-tunnel levels keep their earlier chill range; a freshly received level has 0-0.
         If m_structLevelCompleteInfo.IsTunnelLevel Then
             ' The total capacity is converted to transmit units before the formula, and the result
