@@ -309,8 +309,8 @@ Public Class LevelsOfVentilationNew
                 ' through DiffToTransmit.
                 m_structLevelCompleteInfo.LevelDiffTemperature = DiffToView(m_structLevelCompleteInfo.LevelDiffTemperature)
                 ' LevelIndex is 1-based. With FirstTunnelLevel 5, levels 5 to 30 are tunnel
-                ' levels. With FirstTunnelLevel 0 the test is true for every level.
-                m_structLevelCompleteInfo.IsTunnelLevel = CType(IIf(LevelIndex >= m_objProgramSetup.FirstTunnelLevel, True, False), Boolean)
+                ' levels. With FirstTunnelLevel 0 no level is a tunnel level.
+                m_structLevelCompleteInfo.IsTunnelLevel = CType(IIf(m_objProgramSetup.FirstTunnelLevel > 0 AndAlso LevelIndex >= m_objProgramSetup.FirstTunnelLevel, True, False), Boolean)
                 For fanInd As Integer = 0 To m_listIntDevicesID.Count - 1
                     ElementConverterA(conv_buf, fanDeviceID, DataDirection.Receive, bufIndex)
                     ElementConverterA(conv_buf, cycleState, DataDirection.Receive, bufIndex)
@@ -326,11 +326,11 @@ Public Class LevelsOfVentilationNew
                 m_objListAllLevelsData.Add(m_structLevelCompleteInfo)
             Next
             ' This must come after the read, because the column layout depends on the received
-            ' m_intCycleTime. A failure mid-read is swallowed, which leaves the levels read so far
+            ' m_intCycleTime. A failure mid-read is logged, which leaves the levels read so far
             ' in the list and this call unrun.
             SetRowsAndCols()
         Catch ex As Exception
-
+            DalnoMex.Utilities.WriteErrorToFile("LevelOfVentilation", "CopyDataForReceive", m_intControllerID, m_intTableCommandID, ex.ToString, 0, False, "", False)
         End Try
 
     End Sub
@@ -547,9 +547,11 @@ Public Class LevelsOfVentilationNew
     Public Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
         Dim indx As Integer
         For indx = 0 To m_intTableTotalRows - 1
+            Dim levelRemoved As Boolean = False
             Try
                 m_structLevelCompleteInfo = m_objListAllLevelsData.Item(indx)
                 m_objListAllLevelsData.RemoveAt(indx)
+                levelRemoved = True
                 ' A non-numeric diff keeps the previous stored value, and a DBNull off cell keeps
                 ' the previous off seconds.
                 If IsNumeric(dg_table(indx, DIFF_COLUMN, DataGridPartOfRowIndex.MainColumn)) Then
@@ -566,6 +568,7 @@ Public Class LevelsOfVentilationNew
 
                 m_objListAllLevelsData.Insert(indx, m_structLevelCompleteInfo)
             Catch ex As Exception
+                If levelRemoved Then m_objListAllLevelsData.Insert(indx, m_structLevelCompleteInfo)
                 Throw
             End Try
 
@@ -596,7 +599,7 @@ Public Class LevelsOfVentilationNew
                             If col_num = ON_COLUMN Then
                                 ' On seconds are written to the level at once, while the other
                                 ' columns wait for UpdateStruct.
-                                m_objListAllLevelsData.Item(row_num).LevelOnSeconds = value
+                                m_objListAllLevelsData.Item(row_num).LevelOnSeconds = dg_table(row_num, col_num, DataGridPartOfRowIndex.MainColumn)
                             End If
                     End Select
                 Catch ex As Exception
@@ -729,8 +732,8 @@ Public Class LevelsOfVentilationNew
                 m_objTableGridEventListObject(0).ActionRows.AddRange(
                             New Integer() {cycle_row_indx, cycle_row_indx, cycle_row_indx})
                 m_objTableGridEventListObject(0).ActionData.AddRange(
-                            New Object() {PutImages(FanCycleMode), m_structLevelCompleteInfo.LevelTotalCapacity,
-                            m_structLevelCompleteInfo.LevelChillRangeMax.ToString & "-" & m_structLevelCompleteInfo.LevelChillRangeMin.ToString})
+                            New Object() {PutImages(FanCycleMode), Fix(m_structLevelCompleteInfo.LevelTotalCapacity),
+                            m_structLevelCompleteInfo.LevelChillRangeMin.ToString & "-" & m_structLevelCompleteInfo.LevelChillRangeMax.ToString})
 
             End If
         Catch ex As Exception
