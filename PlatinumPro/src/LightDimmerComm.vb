@@ -35,13 +35,16 @@ Public Class LightDimmerComm
         Dim tmp_data As Integer = 1
         Dim deviceID As Integer
 
+        If data_direction = DataDirection.ReadFromControllerBuffer Then
+            m_listIntLightDimmerID.Clear()
+        End If
+
         For i As Byte = 0 To L_DIMMER_COMM - 1
             If data_direction = DataDirection.WriteToControllerBuffer Then
                 deviceID = m_listIntLightDimmerID(i)
             End If
             Utilities.ElementConverterA(conv_buf, deviceID, data_direction, tmp_data)
-            ' Reads append without clearing, so index i matches channel i only when the list
-            ' starts empty.
+            ' Reads append to the list cleared above, so index i matches channel i.
             If data_direction = DataDirection.ReadFromControllerBuffer Then
                 m_listIntLightDimmerID.Add(deviceID)
             End If
