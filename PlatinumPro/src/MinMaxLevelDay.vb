@@ -306,6 +306,7 @@ Public Class MinMaxLevelDay
                         If Val(holdValue) > Val(dg_table(row_num, 2)) Then
                             dg_table(row_num, 2) = dg_table(row_num, col_num)
                             help_array(row_num, 2) = dg_table(row_num, col_num)
+                            help_array(row_num, col_num) = dg_table(row_num, col_num)
                         Else
                             help_array(row_num, col_num) = dg_table(row_num, col_num)
                         End If
