@@ -255,6 +255,7 @@ Public Class MinMaxLevelWeight
                 max_value = 999
 
                 If Utilities.CheckMinMaxValue(cell_value, min_value, max_value) = True Then
+                    help_array(row_num, col_num) = dg_table(row_num, col_num, -1)
                     ' Day 0 zeroes every other column of the row, both in the grid and in
                     ' help_array.
                     If Val(dg_table(row_num, col_num, -1)) = 0 Then
@@ -295,6 +296,7 @@ Public Class MinMaxLevelWeight
                     If Val(cell_value) > Val(dg_table(row_num, Me.m_intTableTotalColumns - 1, -1)) Then
                         dg_table(row_num, Me.m_intTableTotalColumns - 1, -1) = dg_table(row_num, col_num, -1)
                         help_array(row_num, Me.m_intTableTotalColumns - 1) = dg_table(row_num, col_num, -1)
+                        help_array(row_num, col_num) = dg_table(row_num, col_num, -1)
                         Exit Sub
                     Else
 
