@@ -49,6 +49,7 @@ Public Class NaturalProgram
     Protected m_strListWindRainEffect As New List(Of String)
 
     Private m_structNaturalProgram As NATURAL_PROGRAM
+    Private m_blnUpdateStructFailed As Boolean
 
 
     Public Sub New()
@@ -393,14 +394,17 @@ Public Class NaturalProgram
     End Sub
 
     Public Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
+        m_blnUpdateStructFailed = False
         UpdateStructCondition(dg_table, dg_display)
         UpdateStructOperation(dg_table, dg_display)
+        If m_blnUpdateStructFailed Then AbortTransmit = True
     End Sub
 
      
     Protected Overridable Sub UpdateStructCondition(ByRef dg_table As datagridTable, dg_display As datagridDisplay)
-        ' An exception stops at the failing field and is swallowed. Fields assigned before it keep
-        ' the new values, later ones keep the old struct values, and the caller is not told.
+        ' An exception stops at the failing field. All condition fields then get their old struct
+        ' values back and UpdateStruct asks the caller to abort the transmit.
+        Dim savedConditions As Natural_Condition = m_structNaturalProgram.NATURAL_CONDITIONS
         Try
 
             With dg_table
@@ -421,13 +425,16 @@ Public Class NaturalProgram
             End With
 
         Catch ex As Exception
+            m_structNaturalProgram.NATURAL_CONDITIONS = savedConditions
+            m_blnUpdateStructFailed = True
 
         End Try
     End Sub
 
     Protected Overridable Sub UpdateStructOperation(ByRef dg_table As datagridTable, dg_display As datagridDisplay)
-        ' Same as the condition part: a failure part way leaves the operation fields half updated
-        ' without notice.
+        ' Same as the condition part: a failure part way restores the old operation fields and
+        ' UpdateStruct asks the caller to abort the transmit.
+        Dim savedOperations As Natural_Operation = m_structNaturalProgram.NATURAL_OPERATIONS
         Try
 
             With dg_table
@@ -452,6 +459,8 @@ Public Class NaturalProgram
             End With
 
         Catch ex As Exception
+            m_structNaturalProgram.NATURAL_OPERATIONS = savedOperations
+            m_blnUpdateStructFailed = True
 
         End Try
     End Sub
