@@ -248,8 +248,9 @@ Public Class NestsVer24
 
             m_structRowLayout = New RowLayout(m_listColumnTemplate)
 
-            ' A row that throws is logged and left out of m_listRowsData, and i stays wherever the
-            ' failing read left it. Later lookups by that row number then fail.
+            ' A row that throws is logged and stored with default values, and i moves to the start
+            ' of the next record so later rows are read from their own offsets.
+            Dim intRowStart As Int32 = i
             Try
 
                 DalnoMex.Utilities.ElementConverterA(conv_buf, m_structDeviceData.NestTime, DataDirection.VTDTTransmit, i)
@@ -268,6 +269,16 @@ Public Class NestsVer24
                 m_listRowsData.Add(rowNumber, m_structRowLayout)
             Catch ex As Exception
                 Utilities.WriteErrorToFile("Nest Table", "CopyDataForReceive", CType(m_intControllerID, Byte), m_intTableCommandID, ex.ToString, 0, False, "", False)
+                i = intRowStart + m_intRecordSize
+                m_structRowLayout = New RowLayout(m_listColumnTemplate)
+                m_structRowLayout.AddColumn(COLUMN_TYPE.ROW, rowNumber + 1)
+                m_structRowLayout.AddColumn(COLUMN_TYPE.TO_TIME, Utilities.FromNumToTime(CShort(0)))
+                For Each structTemplate As ColumnTemplate In m_listColumnTemplate.Values
+                    If structTemplate.mColumnType = COLUMN_TYPE.NESTOPEN Then
+                        m_structRowLayout.AddColumn(structTemplate.mDeviceID, CShort(0))
+                    End If
+                Next
+                m_listRowsData(rowNumber) = m_structRowLayout
             End Try
 
         Next
