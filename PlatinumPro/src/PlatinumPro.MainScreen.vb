@@ -132,7 +132,7 @@ Public Class MainScreen
             If Table_Version > 1 Then
                 Return m_structMainScreen.m_objMainScreenStatusAndInfoData.m_WindDir
             Else
-                Return ""
+                Return Nothing
             End If
         End Get
     End Property
@@ -140,12 +140,12 @@ Public Class MainScreen
     Public ReadOnly Property WindSpeed As Single
         Get
             ' m_WindSpeed exists only from the version 2 status class on. A stored -1 means no
-            ' reading and shows a placeholder; any other value shows one decimal after
+            ' reading and is returned as -1; any other value shows one decimal after
             ' WindSpeedView.
             If Table_Version > 1 Then
-                Return IIf(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_WindSpeed = -1, "- - -", String.Format("{0:0.0}", WindSpeedView(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_WindSpeed)))
+                Return IIf(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_WindSpeed = -1, -1, String.Format("{0:0.0}", WindSpeedView(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_WindSpeed)))
             Else
-                Return ""
+                Return Nothing
             End If
         End Get
     End Property
@@ -206,7 +206,7 @@ Public Class MainScreen
             If m_objProgramSetup.PressureUnit() = PressureUnits.Bit Then
                 Return "- - -"
             Else
-                Return PressureToView(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intTargetPressure)
+                Return PressureToView(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intTargetPressure / 100)
             End If
         End Get
     End Property
@@ -291,10 +291,10 @@ Public Class MainScreen
     Public ReadOnly Property SiloValue(Optional DeviceNumber As Short = 1) As String
         Get
 
-            ' Returns "-1" when no silo has been read. Keys start at 1 (see ReadSiloPart), so the
+            ' Returns "-1" when that silo has not been read. Keys start at 1 (see ReadSiloPart), so the
             ' default DeviceNumber of 1 is the first silo. The value is shown as a whole number
             ' after the weight conversion.
-            If m_structMainScreen.m_IntSiloInventory.Count = 0 Then
+            If Not m_structMainScreen.m_IntSiloInventory.ContainsKey(DeviceNumber) Then
 
                 Return "-1"
 
@@ -355,7 +355,11 @@ Public Class MainScreen
                   Where x.DeviceGroupName = DeviceGroupName And x.DeviceNumber = DeviceNumber
 
 
-            Return tmpDeviceValueList.FirstOrDefault().IsActive
+            Dim firstDevice = tmpDeviceValueList.FirstOrDefault()
+            If firstDevice Is Nothing Then
+                Return False
+            End If
+            Return firstDevice.IsActive
 
         End Get
     End Property
@@ -1108,9 +1112,9 @@ Public Class MainScreen
 
         Next
         ' Write error in log file
-        If (m_intRelayIDParserFailorCounter = 10000) Then
-            ' The failure counter persists across polls and is reset only when it reaches exactly
-            ' 10000, so one log entry is written per 10000 failed records.
+        If (m_intRelayIDParserFailorCounter >= 10000) Then
+            ' The failure counter persists across polls and is reset only when it reaches
+            ' 10000 or more, so one log entry is written per 10000 or more failed records.
             WriteErrorToFile("MainScreen", "ReadRelaysPart", m_intControllerID, , "Failed To Parse Relay ID")
             m_intRelayIDParserFailorCounter = 0
         End If
@@ -1187,7 +1191,7 @@ Public Class MainScreen
             End Try
         Next
         ' Write error in log file
-        If (m_intSensorIDParserFailorCounter = 10000) Then
+        If (m_intSensorIDParserFailorCounter >= 10000) Then
             ' Same rule as for relays: one log entry per 10000 failures, with the counter shared
             ' by both sensor layouts.
             WriteErrorToFile("MainScreen", "ReadRelaysPart", m_intControllerID, , "Failed To Parse Relay ID")
@@ -1267,7 +1271,7 @@ Public Class MainScreen
         Next
 
         ' Write error in log file
-        If (m_intSensorIDParserFailorCounter = 10000) Then
+        If (m_intSensorIDParserFailorCounter >= 10000) Then
             WriteErrorToFile("MainScreen", "ReadRelaysPart", m_intControllerID, , "Failed To Parse Relay ID")
             m_intSensorIDParserFailorCounter = 0
         End If
