@@ -637,6 +637,7 @@ Public Class ProgramConfig
         m_intTempReminderFlag = m_objInstallationData.TempReminderFlag
         m_boolFeedArea = m_objInstallationData.FeedArea
         m_boolAdvanecFeed = m_objInstallationData.AdvanceFeed
+        m_boolEnableChill = m_objInstallationData.EnableChill
 
     End Sub
 
@@ -709,6 +710,7 @@ Public Class ProgramConfig
         m_intTempReminderFlag = m_objInstallationData.TempReminderFlag
         m_boolFeedArea = m_objInstallationData.FeedArea
         m_boolAdvanecFeed = m_objInstallationData.AdvanceFeed
+        m_boolEnableChill = m_objInstallationData.EnableChill
         ' The two members below replace m_enumCurveSelector and m_enumScaleMode for this
         ' layout.
         m_enumCurveSelectorBre = m_objInstallationData.CurveSelectorBre
