@@ -147,8 +147,8 @@ Public Class RelayLayoutBase
 
     Public Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
         m_listObjRelayDataForTransmit.Clear()
-        ' Only connected channels are packed, and grid row ch is read for connected channel
-        ' ch.
+        ' Only connected channels are packed, and each is read from the grid row of its own
+        ' channel number.
         For ch = 0 To m_objHelper.NumberOfConnectedChannels - 1
             ' Reset so no field carries over from the previous channel.
             m_structRelayDataForTransmit = Nothing
@@ -159,7 +159,7 @@ Public Class RelayLayoutBase
             m_structRelayDataForTransmit.IsNormalyClose = 0
             ' Any cell text other than "False" or "0" counts as normally closed, e.g. "True"
             ' or "1" sends 1.
-            If dg_table.Item(ch, 3, -1) <> "False" And dg_table.Item(ch, 3, -1) <> "0" Then
+            If dg_table.Item(m_intChannelNumber - 1, 3, -1) <> "False" And dg_table.Item(m_intChannelNumber - 1, 3, -1) <> "0" Then
                 m_structRelayDataForTransmit.IsNormalyClose = 1
             End If
 
