@@ -61,6 +61,7 @@ Public Class Rled : Inherits cPlatinumProTable
 
         m_listIntLightDimmerID.Clear()
         m_listIntLightDimmerIDNew.Clear()
+        m_intAvalableLightDimmers.Clear()
 
         m_listStrRled.Clear()
         ' "NONE" must stay at index 0, because the choice list is read from the start and
@@ -186,7 +187,7 @@ Public Class Rled : Inherits cPlatinumProTable
 
                 Dim i_groupType As String = m_objDevicesGroupsManager.GroupNameForDisplay(m_listIntLightDimmerIDNew(i_row))
                 Dim i_deviceNumber As Int16 = m_objDevicesGroupsManager.DeviceNumber(m_listIntLightDimmerIDNew(i_row))
-                str_temp = i_groupType & " " & CStr(i_deviceNumber)
+                str_temp = i_groupType & " " & CStr(i_deviceNumber + 1)
                 dg_table.AddData(str_temp, i_row, COl_1)
 
                 ' This dictionary was cleared above, so each row is added once.
@@ -231,7 +232,7 @@ Public Class Rled : Inherits cPlatinumProTable
             wizard.IOType = DeviceIOType.Dimmer
 
             ' A taken dimmer is refused, and the cell returns to its last accepted value.
-            If m_intAvalableLightDimmers.Contains(wizard.DeviceID) Then
+            If m_intAvalableLightDimmers.Contains(wizard.DeviceID) AndAlso Not IsDimmerInOtherRow(wizard.DeviceID, row_num) Then
                 m_listIntLightDimmerIDNew.Remove(row_num)
                 m_listIntLightDimmerIDNew.Add(row_num, wizard.DeviceID)
 
@@ -248,6 +249,15 @@ Public Class Rled : Inherits cPlatinumProTable
         help_array(row_num, col_num) = dg_table(row_num, col_num)
 
     End Sub
+
+    Private Function IsDimmerInOtherRow(ByVal device_id As Integer, ByVal row_num As Integer) As Boolean
+        For Each kvp As KeyValuePair(Of Integer, Integer) In m_listIntLightDimmerIDNew
+            If kvp.Key <> row_num AndAlso kvp.Value = device_id Then
+                Return True
+            End If
+        Next
+        Return False
+    End Function
 
 
 End Class
