@@ -49,7 +49,7 @@ Public Class ScaleCalibration
                                 AddOffset = True
                             Case Else
                                 PRO_Controllers = False
-                                AddOffset = True
+                                AddOffset = m_enumPlatinumType <> ControllerType.CP
                         End Select
                 End Select
         End Select
@@ -65,8 +65,8 @@ Public Class ScaleCalibration
                         ' records; any other subtype adds nothing. For example, two subtype-1
                         ' cards and one subtype-104 card give TotalChannel = 14 and a size of 14
                         ' record sizes.
-                        For i As Byte = 0 To CByte(m_objConfigurator.TotalCards(CARD_KIND.AI) - 1)
-                            CardSubType = m_objConfigurator.CardSubType(CARD_KIND.AI, i)
+                        For i As Integer = 0 To m_objConfigurator.TotalCards(CARD_KIND.AI) - 1
+                            CardSubType = m_objConfigurator.CardSubType(CARD_KIND.AI, CByte(i))
                             Select Case CardSubType
                                 Case 1
                                     m_intTotalTableDataSize += m_intRecordSize * 6
@@ -165,7 +165,7 @@ Public Class ScaleCalibration
                 Select Case m_enumPlatinumType
                     Case ControllerType.CP
                         m_intTableTotalColumns = 3
-                        m_intTableTotalRows = m_objConfigurator.TotalCardChannels(CARD_KIND.AI)
+                        m_intTableTotalRows = TotalChannel
                     Case Else
                         Select Case PRO_Controllers
                             Case False
