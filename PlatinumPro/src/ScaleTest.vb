@@ -63,6 +63,7 @@ Public Class ScaleTest
                 If PRO_Controllers Then
                     ' Reset so a repeated InitializeTable does not add the cards' channels again.
                     TotalChannel = 0
+                    m_intTotalTableDataSize = 0
                     For num = 0 To m_objConfigurator.TotalCards(DalnoMex.CARD_KIND.ccScales) - 1
                         SubType = m_objConfigurator.CardSubType(DalnoMex.CARD_KIND.ccScales, num)
                         ' Subtype 1 cards hold 6 channels and subtypes 104/105 hold 2. Any other
@@ -145,7 +146,7 @@ Public Class ScaleTest
                     End If
             End Select
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
     ''' <summary>
