@@ -443,6 +443,9 @@ Public Class Serial
                 ' Finds the dimmer shown in this cell before the edit from its display text in
                 ' help_array.
                 LightDimmerID.DeviceID = (From x In m_strListLightDimmer Where x.Value = help_array(row_num, col_num)).Select(Function(u) u.Key)(0)
+                If LightDimmerID.DeviceID <> m_objDevicesGroupsManager.NONE_DEVICE_ID AndAlso Not m_intAvalableLightDimmers.Contains(LightDimmerID.DeviceID) Then
+                    m_intAvalableLightDimmers.Add(LightDimmerID.DeviceID)
+                End If
                 help_array(row_num, col_num) = ParamName
 
 
@@ -459,9 +462,13 @@ Public Class Serial
                 ' A dimmer is accepted only while it is still in the free list. Otherwise the cell
                 ' reverts to its previous text from help_array.
                 If m_intAvalableLightDimmers.Contains(LightDimmerID.DeviceID) Then
+                    Dim PrevDimmerID As Integer = (From x In m_strListLightDimmer Where x.Value = help_array(row_num, col_num)).Select(Function(u) u.Key)(0)
                     help_array(row_num, col_num) = ParamName
 
                     m_intAvalableLightDimmers.Remove(LightDimmerID.DeviceID)
+                    If PrevDimmerID <> m_objDevicesGroupsManager.NONE_DEVICE_ID AndAlso Not m_intAvalableLightDimmers.Contains(PrevDimmerID) Then
+                        m_intAvalableLightDimmers.Add(PrevDimmerID)
+                    End If
                     m_listIntLightDimmerID(row_num - 3) = LightDimmerID.DeviceID
                 Else
                     dg_table(row_num, col_num) = help_array(row_num, col_num)
@@ -478,6 +485,9 @@ Public Class Serial
 
                 m_dgDisplay.CellPresentation(i + 3, 1) = New System.Windows.Forms.DataGridViewComboBoxCell
                 m_dgDisplay.ComboCellList(i + 3, 1) = m_strListLightDimmer(m_objDevicesGroupsManager.NONE_DEVICE_ID)
+                If m_listIntLightDimmerID(i) <> m_objDevicesGroupsManager.NONE_DEVICE_ID Then
+                    m_dgDisplay.ComboCellList(i + 3, 1) = m_strListLightDimmer(m_listIntLightDimmerID(i))
+                End If
 
                 For k As Byte = 1 To m_intAvalableLightDimmers.Count
 
