@@ -151,6 +151,7 @@ Public Class Sys_Humidity
 
                 ' Position 0 is the "no fan" entry, and existing fans follow. Grid combo positions
                 ' index into this list.
+                m_ListEnumFanCombo.Clear()
                 m_ListEnumFanCombo.Add(0)
 
                 For i As Relays = Relays.TUN_FAN1 To Relays.EXH_FAN10
