@@ -22,6 +22,7 @@ Public Class TempDefinition
             If temp_definition_ver7(i + 1).device > 0 Then
 
                 sensors_of_rel0 = 1
+                sensor_num = ""
                 ' Each column gets a value derived from the sensors mask and sensors_of_rel0,
                 ' which restarts at 1 for every row.
                 For j = 1 To NOF_SENSORS
@@ -33,8 +34,6 @@ Public Class TempDefinition
                 If temp_definition_ver7(i + 1).device = 134 Or temp_definition_ver7(i + 1).device = 135 Then
                     dg_table(i, 0) = Language("Temp_def_" & GetSensorGroup(CType(temp_definition_ver7(i + 1).device, modConsts.Relays), sensor_num))
                 Else
-                    ' sensor_num is shared by all rows and only reset for codes 1 to 174, so other
-                    ' codes carry the previous row's text.
                     dg_table(i, 0) = Language("Temp_def_" & GetSensorGroup(CType(temp_definition_ver7(i + 1).device, modConsts.Relays), sensor_num)) & " " & sensor_num
 
                 End If
