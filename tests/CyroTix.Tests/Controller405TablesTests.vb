@@ -91,4 +91,18 @@ Public Class Controller405TablesTests
         Assert.Equal(CByte(DalnoMex.RelayStatus.ON_Manual), objTable.RelaysData(2))
     End Sub
 
+    <Fact>
+    Public Sub RelaysTestGivesEachRelayTheFunctionOfItsOwnLayoutEntry()
+        ' Relay 1 is heater 1 and relay 2 tunnel fan 1 (65).
+        Dim objPreferences As New TablePreferences
+        objPreferences.RelaysLayout(1) = CShort(1)
+        objPreferences.RelaysLayout(2) = CShort(65)
+        Dim objTable As New Controller_405_Tables.RelaysTest
+        objTable.InitializeTable(objPreferences)
+        objTable.ConvertSettingHexStringToByteBuffer("00" & New String("0"c, 81 * 14 * 2))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        ' Two entries per relay, Low then High: relay 1's first, then relay 2's.
+        Assert.Equal({1S, 1S, 65S, 65S}, objTable.RelaysInfo.Take(4).Select(Function(o) CShort(o.relay_function)).ToArray)
+    End Sub
+
 End Class
