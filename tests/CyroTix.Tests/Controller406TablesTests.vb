@@ -114,4 +114,32 @@ Public Class Controller406TablesTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TempTimerSettingsSendsBackTheSetTemperatureShownInFahrenheit()
+        ' Set temperature 20 C, no stage.
+        Dim objSTD As New Controller_405_Tables.STD
+        objSTD.InitializeTable(New TablePreferences With {.Table_Version = 2})
+        Dim strSTD As String = "00" & DalnoMex.Utilities.BytesToHex(BitConverter.GetBytes(20.0F)) & New String("0"c, 32)
+        objSTD.ConvertSettingHexStringToByteBuffer(strSTD)
+        objSTD.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+
+        Dim objTable As New Controller_406_Tables.TempTimerSettings
+        objTable.InitializeTable(New TablePreferences, New List(Of Object) From {New Ralsator.Setup, objSTD})
+        objTable.TemperatureUnit = DalnoMex.TempUnits.Fahrenheit
+        objTable.TableSize = 12 * 136
+        objTable.ConvertSettingHexStringToByteBuffer("00" & New String("0"c, 12 * 136 * 2))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        objTable.SetRowsAndColsNum()
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Assert.Equal("68.0", CStr(objGrid(0, 1)))
+
+        ' Sent unchanged, the set temperature goes back as 20 C.
+        objTable.UpdateStruct(objGrid, New DalnoMex.datagridDisplay)
+        objSTD.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
+        Assert.Equal(strSTD, objSTD.ConvertTableBufferToHexString)
+    End Sub
+
 End Class
