@@ -54,4 +54,25 @@ Public Class Controller409TablesTests
         Assert.Equal("1", CO2TreatmentRow(4))
     End Sub
 
+    <Fact>
+    Public Sub TempDefinitionShowsEachRowsOwnSensorsAndNumber()
+        ' Record 1: heater 1 on sensor 2; record 2: the attic (270), on sensor 1, has no number.
+        Dim objTable As New Controller_409_Tables.TempDefinition
+        objTable.InitializeTable(New TablePreferences With {.Table_Version = 7})
+        objTable.TableSize = 145 * 6
+        objTable.ConvertSettingHexStringToByteBuffer("00" & New String("0"c, 12) & "0100" & "02000000" & "0E01" & "01000000" & New String("0"c, 142 * 12))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        objTable.SetRowsAndColsNum()
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+
+        Assert.Equal({"0", "1", "0"}, Enumerable.Range(1, 3).Select(Function(c) CStr(objGrid(0, c))).ToArray)
+        Assert.Equal({"1", "0", "0"}, Enumerable.Range(1, 3).Select(Function(c) CStr(objGrid(1, c))).ToArray)
+        ' The labels' group texts are empty here (no language loaded): only the number follows.
+        Assert.Equal(" 1", CStr(objGrid(0, 0)))
+        Assert.Equal(" ", CStr(objGrid(1, 0)))
+    End Sub
+
 End Class
