@@ -236,7 +236,7 @@ Public Class TempTimerSettings
                     Case Relays.SET_TEMPERATURE
                         ' Only the set temperature is sent as an absolute value rather than a
                         ' difference.
-                        u_STD.Set_Temperature = DiffToTransmit(CSng(dg_table(intRowIndex, 1)))
+                        u_STD.Set_Temperature = TempToTransmit(CSng(dg_table(intRowIndex, 1)))
                     Case Relays.VENTILATION_A To Relays.Aux4_Temp, Relays.HEATER_1 To Relays.PH2_NIGTH, _
                         Relays.NE_4_7M3_H_AIR_INLET To Relays.NW_4_7M3_H_AIR_INLET
                         ' Stage 0 writes a flag of 0; any other stage marks the entry as used.
