@@ -111,4 +111,26 @@ Public Class CommunicationTests
         objListener.Stop()
     End Sub
 
+    <Fact>
+    Public Sub ASendAfterAReadOfMoreBlocksShowsItsProgress()
+        Dim objEvents As New DalnoMex.clsEventsManager
+        Dim listProgress As New List(Of Integer())
+        AddHandler objEvents.UpdateProgressBar, Sub(o) listProgress.Add(CType(o, Integer()))
+        Dim objAssembly As Communication.MessageAssembly = Connect(StandIn("controller 6 23 2 22 little"), objEvents).MessageAssembly
+        ' A read of three blocks, then a send of one block of 20 bytes.
+        Dim read(600) As Byte
+        Assert.True(objAssembly.ReadMessage(read, 6, 50, 600, 0, 1, 20))
+        listProgress.Clear()
+        Dim written(20) As Byte
+        Assert.True(objAssembly.TransmitMessage(written, 6, 50, 20, 0, 1))
+        Assert.Equal({0, 20}, listProgress.Last)
+    End Sub
+
+    <Fact>
+    Public Sub AFirstReadWithRecordsLongerThanABlockFailsWithoutThrowing()
+        Dim objAssembly As Communication.MessageAssembly = Connect(StandIn("controller 7 23 2 22 little"), New DalnoMex.clsEventsManager).MessageAssembly
+        Dim read(600) As Byte
+        Assert.False(objAssembly.ReadMessage(read, 7, 50, 600, 0, 1, 300))
+    End Sub
+
 End Class

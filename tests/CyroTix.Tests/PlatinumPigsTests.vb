@@ -43,4 +43,16 @@ Public Class PlatinumPigsTests
         Assert.Equal({"390", "585", "975"}, objRows(10).Skip(1))
     End Sub
 
+    <Fact>
+    Public Sub ScaleLayoutReadWithoutAFeedBinAfterOneWithItReportsNoSilo()
+        ' Channel 2 holds feed bin 1 (3), then every channel is none.
+        Dim objTable As New PlatinumPigs.ScaleLayout
+        objTable.ConvertSettingHexStringToByteBuffer("00" & "00030000")
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Assert.True(objTable.SiloSelected)
+        objTable.ConvertSettingHexStringToByteBuffer("00" & "00000000")
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Assert.False(objTable.SiloSelected)
+    End Sub
+
 End Class
