@@ -91,8 +91,8 @@ Public Class AnimalCount
             Else
                 'The table of the counter uses to show animal Count   
                 'And accumulations 
-                intVal1 = objVal - m_intAccumulateForDay(2)
-                ' Here the updated count subtracts m_intAccumulateForDay(2). For example, 10000 -
+                intVal1 = objVal - m_intMortalitySum
+                ' Here the updated count subtracts m_intMortalitySum. For example, 10000 -
                 ' 120 gives 9880.
                 dg_table(row_num + 1, col_num) = intVal1
                 help_array(row_num + 1, col_num) = intVal1
