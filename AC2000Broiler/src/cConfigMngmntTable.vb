@@ -105,8 +105,8 @@ Public Class PoultryCount
       dg_table(row_num + 1, col_num) = help_array(row_num + 1, col_num)
     Else
       ' The current count follows the new entry. For example, 10000 entered with
-      ' m_intAccumulateForDay(2) of 250 gives 9750.
-      int_mort = answer - m_intAccumulateForDay(2) 'mort.
+      ' m_intMortalitySum of 250 gives 9750.
+      int_mort = answer - m_intMortalitySum 'mort.
       dg_table(row_num + 1, col_num) = int_mort
       help_array(row_num + 1, col_num) = int_mort
       help_array(row_num, col_num) = answer
@@ -214,7 +214,7 @@ Public Class PoultryCountVer13
       dg_table(row_num, col_num) = help_array(row_num, col_num)
       dg_table(row_num + 1, col_num) = help_array(row_num + 1, col_num)
     Else
-      int_mort = answer - m_intAccumulateForDay(2) 'mort.
+      int_mort = answer - m_intMortalitySum 'mort.
       dg_table(row_num + 1, col_num) = int_mort
       help_array(row_num + 1, col_num) = int_mort
       help_array(row_num, col_num) = answer
