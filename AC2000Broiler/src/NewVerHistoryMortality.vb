@@ -293,6 +293,10 @@ Public Class NewVerHistoryMortality
         currentRecordSize = 0
         For recordIndex As Integer = currentRecordSize To m_intNofRecordsInBlock - 1
             m_objHistoryRecord = New MortalityHistoryRecordData(2)
+            If m_intCurrentPCIndex = 0 Then
+                Array.Clear(m_intAccumulateForDay, 0, m_intAccumulateForDay.Length)
+                m_intMortalitySum = 0
+            End If
             DalnoMex.Utilities.ElementConverter(conv_buf, GrowthDay, data_direction, size, IsBigEndian)
             m_objHistoryRecord.GrowthDay = GrowthDay
             ' The reads follow the record layout: growth day, day deaths, day culls, then one more
