@@ -106,13 +106,13 @@ Public Class NewHistoryWaterFeed
     End Property
 
     ''' <summary>
-    ''' Serves both the water and the feed tables. A zero reference returns -1, which
+    ''' Serves both the water and the feed tables. A zero reference returns NaN, which
     ''' AddReceivedRecordToDB shows as the not-available text. Example: reference 200 and current
     ''' 250 give 25.
     ''' </summary>
     Protected Function CalulateWaterDiffData(ByVal ReferenceValue As Single, ByVal CurrentValue As Single) As Single
         If ReferenceValue = 0 Then
-            Return -1
+            Return Single.NaN
         Else
             Return ((CurrentValue - ReferenceValue) / ReferenceValue) * 100
         End If
@@ -151,7 +151,7 @@ Public Class NewHistoryWaterFeed
         ' A value of -1 is shown as the localized not-available text, not as a number.
         Me.m_objTableRecordToAdd.Item("Accumulated") = IIf(Me.m_objQueueRecord.CalculatedData.Accumulated = -1, Me.Language("Ac2_COMMON_na"), String.Format("{0:0}", Me.m_objQueueRecord.CalculatedData.Accumulated))
         ' Formatted with one decimal, so 25 shows as "25.0".
-        Me.m_objTableRecordToAdd.Item("DiffPercent") = IIf(Me.m_objQueueRecord.CalculatedData.DiffPercent = -1, Me.Language("Ac2_COMMON_na"), String.Format("{0:0.0}", Me.m_objQueueRecord.CalculatedData.DiffPercent))
+        Me.m_objTableRecordToAdd.Item("DiffPercent") = IIf(Single.IsNaN(Me.m_objQueueRecord.CalculatedData.DiffPercent), Me.Language("Ac2_COMMON_na"), String.Format("{0:0.0}", Me.m_objQueueRecord.CalculatedData.DiffPercent))
         Me.m_dtObjTableDB.Rows.Add(Me.m_objTableRecordToAdd)
         DisposeObject(Me.m_objQueueRecord)
         DisposeObject(Me.m_objTableRecordToAdd)
