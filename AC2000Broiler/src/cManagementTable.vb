@@ -68,10 +68,11 @@ Public Class MaleFemaleCurve
     For i As Integer = 0 To m_intTableTotalRows - 1
 
       ' Val reads the leading number with a period as the decimal separator, whatever the culture,
-      ' and text that doesn't parse gives 0. For example, "1.250" stores 1250.
-      MyBase.m(i) = Val(dg_table(i, 1)) * 1000
+      ' and text that doesn't parse gives 0. Values are stored unscaled; CopyData scales them by
+      ' 1000 when sending.
+      MyBase.m(i) = Val(dg_table(i, 1))
 
-      m_objCurveMale(i) = Val(dg_table(i, 2)) * 1000
+      m_objCurveMale(i) = Val(dg_table(i, 2))
 
     Next
 
@@ -79,11 +80,11 @@ Public Class MaleFemaleCurve
   End Sub
 
   Public Overrides Function TransmitData(Primery As Byte, offset As UInt16) As Boolean
-    ' The female curve goes first and its result is discarded, so the return value reflects only
-    ' the male transmit. The male structure is refreshed before its own transmit.
-    MyBase.TransmitData(Primery, offset)
+    ' The female curve goes first; both transmits decide the return value. The male structure is
+    ' refreshed before its own transmit.
+    Dim bolFemaleSent As Boolean = MyBase.TransmitData(Primery, offset)
     m_objCurveMale.CopyData(DataDirection.ToStructure)
-    Return m_objCurveMale.TransmitData(Primery, offset)
+    Return m_objCurveMale.TransmitData(Primery, offset) And bolFemaleSent
   End Function
 
 
