@@ -265,6 +265,7 @@ Public MustInherit Class cPlatinumHistoryBaseClass
 
         Catch ex As Exception
             WriteErrorToFile("cHistoryTable", "ReadData", CByte(m_intControllerID), CInt(m_intTableCommandID), ex.ToString)
+            m_boolReadingInProcess = False
             Return False
         End Try
 
