@@ -398,11 +398,11 @@ Public Class cUnits
         ' number.
         If (weight_unit = WeightUnits.Pounds) Then telat = "{0:0.00}"
         If (CompleteNumber) Then telat = "{0:0}"
-        ' Every unit other than Kilogram is treated as pounds at 2.2026 per kilogram.
+        ' Every unit other than Kilogram is treated as pounds at 2.2046 per kilogram.
         If weight_unit = WeightUnits.Kilogram Then
             Return String.Format(telat, weight)
         Else
-            Return String.Format(telat, weight * 2.2026)
+            Return String.Format(telat, weight * 2.2046)
 
         End If
     End Function
@@ -410,23 +410,23 @@ Public Class cUnits
         If (weight_unit = WeightUnits.Kilogram) Then
             Return weight
         Else
-            Return weight * 2.2026
+            Return weight * 2.2046
         End If
     End Function
     Public Function WeightToTransmit(ByVal weight As Single) As Single
         If (weight_unit = WeightUnits.Kilogram) Then
             Return weight
         Else
-            Return weight / 2.2026
+            Return weight / 2.2046
         End If
     End Function
     ''' <summary>
-    ''' The direction follows the current unit: in Kilogram the value is divided by 2.2026,
+    ''' The direction follows the current unit: in Kilogram the value is divided by 2.2046,
     ''' otherwise it is multiplied. Unit is ByRef but never written. The result is a formatted
     ''' string.
     ''' </summary>
     Function Convert_KG_LB(ByRef Unit As Single)
-        Dim const1 As Single = 2.2026
+        Dim const1 As Single = 2.2046
         If (weight_unit = WeightUnits.Kilogram) Then
             Convert_KG_LB = String.Format("{0:0.000}", Unit / const1)
         Else
