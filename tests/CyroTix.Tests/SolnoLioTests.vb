@@ -74,4 +74,62 @@ Public Class SolnoLioTests
         Assert.Equal(listDevice, objMenu6.MenuItemsList("DEVICE", 3))
     End Sub
 
+    <Fact>
+    Public Sub ScaleHistoryReadThroughTheMessageAssemblyShowsTheFirstScaleDailyGain()
+        ' Two 10-byte records of the first scale (CV, uniformity, number of weights, standard
+        ' deviation, then the weight as a Single): 1.2 kg, then 1.5 kg.
+        Dim records(19) As Byte
+        BitConverter.GetBytes(1.2F).CopyTo(records, 6)
+        BitConverter.GetBytes(1.5F).CopyTo(records, 16)
+        Dim objPreferences As New SolnoLio.TablesPreferencesInitiator(Connect("controller 21 23 2 22 little", "table 21 61 " & BitConverter.ToString(records).Replace("-", "")))
+        objPreferences.DeviceID = 21
+        objPreferences.EventManager = New DalnoMex.clsEventsManager
+        objPreferences.LangCollection = New DalnoMex.LanguageCollection
+        Dim objTable As New SolnoLio.PlatinumScaleHistory(61)
+        objTable.RelatedObjects = New List(Of Object)
+        objTable.InitializeTable(objPreferences)
+
+        objTable.CurrentControllerTableIndex = 2
+        objTable.StartReadProcess()
+        Dim objSaver As New Threading.Thread(AddressOf objTable.DequeueData)
+        objSaver.Start()
+        Do
+            Assert.True(objTable.ReadData(21, 0, 0))
+            objTable.ProcessReceivedBlockOfData()
+        Loop Until objTable.DoneReadProcess
+        objSaver.Join()
+
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Dim objRows As System.Data.DataTable = objGrid.GetDataTable
+        Assert.Equal({"1.200", "1.500"}, objRows.Rows.Cast(Of System.Data.DataRow).Select(Function(r) CStr(r("Sacel1Female1_Weight"))))
+        ' Each day's gain is its weight less the day before.
+        Assert.Equal({"1.200", "0.300"}, objRows.Rows.Cast(Of System.Data.DataRow).Select(Function(r) CStr(r("Sacel1Female1_DailyGain"))))
+    End Sub
+
+    <Fact>
+    Public Sub MenuFileWithEnglishOnlyKeepsItemsOfVersionRangesOverSeveralMajors()
+        ' Only the English caption column; the info columns start at column 26 as in the shipped files.
+        Dim strHeader As String = "key,English" & New String(","c, 25) & "MenuID,ParentMenuID,MenuLevel,MenuOrder,OrderForVersion,OrderForMode,ControllerVersion,ControllerMode,IconID,AndUp"
+        Dim strBlank As String = New String(","c, 25)
+        Dim strFile As String = Path.GetTempFileName()
+        File.WriteAllLines(strFile, {strHeader,
+                                     "T_Menu_Item_1,DEVICE" & strBlank & "1,0,1,1,0,0,ALL,ALL,0,",
+                                     "T_Menu_Item_2,Foggers" & strBlank & "2,1,2,1,0,0,2.3;3.5,P;P,0,",
+                                     "T_Menu_Item_3,Heaters" & strBlank & "3,1,2,2,0,0,2.3;4.5,P;ALL,0,EMPTY;ALL"})
+
+        ' 2.50 lies between 2.3 and 3.5.
+        Dim objMenu2 As New SolnoLio.clsControllerMenu(strFile)
+        Assert.True(objMenu2.BuildMenu(DalnoMex.ControllerType.PLATINUM_PLUS, {2, 50, 0}, ""))
+        Assert.Equal({"Foggers", "Heaters"}, objMenu2.MenuItemsList("DEVICE", 1))
+        ' A language the file lacks falls back to English.
+        Assert.Equal({"Foggers", "Heaters"}, objMenu2.MenuItemsList("DEVICE", 3))
+
+        ' The last version of Heaters holds for every later major.
+        Dim objMenu5 As New SolnoLio.clsControllerMenu(strFile)
+        Assert.True(objMenu5.BuildMenu(DalnoMex.ControllerType.PLATINUM_PLUS, {5, 0, 0}, ""))
+        Assert.Equal({"Heaters"}, objMenu5.MenuItemsList("DEVICE", 1))
+    End Sub
+
 End Class
