@@ -48,6 +48,17 @@ Public Class DeviceManagerTests
     End Sub
 
     <Fact>
+    Public Sub RelayTextShowsNoStateForARelayThatIsNotConnected()
+        Dim objManager = NewRelayManager()
+        Dim intID = DeviceIDBuilder(3, 1, enumIOType.Relay).DeviceID
+        Assert.Equal("- - -", objManager.GetRelayStrStatusByDeviceID(intID))
+        objManager.ConnectDeviceToIO(intID, 5, IO_STATE.IO_On)
+        Assert.Equal("ON", objManager.GetRelayStrStatusByDeviceID(intID))
+        objManager.UpdateDeviceRelayState(intID, IO_STATE.IO_NotConnect)
+        Assert.Equal("- - -", objManager.GetRelayStrStatusByDeviceID(intID))
+    End Sub
+
+    <Fact>
     Public Sub DeviceIDBuiltParsesBackIntoItsParts()
         Dim structID = DeviceIDParser(DeviceIDBuilder(7, 300, enumIOType.AnalogOutput).DeviceID)
         Assert.Equal(CByte(7), structID.GroupID)
