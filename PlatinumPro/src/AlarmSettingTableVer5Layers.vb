@@ -83,6 +83,7 @@ Public Class AlarmSettingTableVer5Layers
     End Sub
     Protected Overrides Sub CopyDataForReceive()
         Dim lngConvBufStartPointer As Integer = 1
+        m_listStructAlarmSetting.Clear()
 
         Try
             ' Any exception ends reading. Records added before it stay in the list, and the error is
