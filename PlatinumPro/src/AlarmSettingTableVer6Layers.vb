@@ -73,6 +73,7 @@ Public Class AlarmSettingTableVer6Layers
     Protected Overrides Sub CopyDataForReceive()
 
         Dim conv_index As Integer = 1
+        m_listStructAlarmSetting.Clear()
         ' If a conversion throws, the loop stops and the records added so far stay in the list.
         Try
             For i As Integer = 0 To m_intMaxAlarmsParameter - 1
