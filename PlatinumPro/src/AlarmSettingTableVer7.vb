@@ -83,6 +83,7 @@ Public Class AlarmSettingTableVer7
     End Sub
     Protected Overrides Sub CopyDataForReceive()
         Dim st_index As Integer = 1
+        m_listStructAlarmSetting.Clear()
         Try
             ' Any exception ends decoding silently, and the records decoded up to that point stay
             ' in the list.
