@@ -74,6 +74,7 @@ Partial Public Class AlarmSettingTableVer7Layers
     Protected Overloads Overrides Sub CopyDataForReceive()
         ' The records start at buffer offset 1, not 0.
         Dim indx As Integer = 1
+        m_listStructAlarmSetting.Clear()
         Try
             For i As Integer = 0 To m_intMaxAlarmsParameter - 1
                 ' A fresh structure per record, so no field carries over from the previous record.
