@@ -83,6 +83,7 @@ Public Class AlarmSettingTableVer8Layers
     Protected Overrides Sub CopyDataForReceive()
         Dim pointer As Integer
         pointer = 1
+        m_listStructAlarmSetting.Clear()
         Try
             For i As Integer = 0 To m_intMaxAlarmsParameter - 1
 
