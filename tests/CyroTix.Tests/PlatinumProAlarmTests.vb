@@ -47,12 +47,13 @@ Public Class PlatinumProAlarmTests
         Assert.Equal(1, objGrid.GetDataTable.Rows.Count)
         Assert.Equal("30", CStr(objGrid(0, 1)))
 
-        ' The delay edited to 45 goes out alone, in the record layout it came in.
+        ' The delay edited to 45 goes out in the record layout it came in; the hidden reminder goes
+        ' back unchanged in its own slot.
         objGrid(0, 1) = 45
         objTable.UpdateStruct(objGrid, New DalnoMex.datagridDisplay)
         objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, 66))
         objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
-        Assert.Equal("00" & "01000000" & "00000000" & "00003442" & "0000" & "0100" & New String("0"c, 32), objTable.ConvertTableBufferToHexString)
+        Assert.Equal("00" & "01000000" & "00000000" & "00003442" & "0000" & "0100" & strHidden, objTable.ConvertTableBufferToHexString)
     End Sub
 
     ''' <summary>
