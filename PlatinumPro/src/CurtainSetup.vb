@@ -501,7 +501,7 @@ Public Class CurtainSetup
                 Else
                     dg_table(row_num, 2) = m_listAvailbleSlaveDevicesNumber(0)
                     help_array(row_num, 2) = m_listAvailbleSlaveDevicesNumber(0)
-                    help_array(row_num, 1) = m_strSlaveDeviceGroupName
+                    help_array(row_num, 1) = m_strSlaveDeviceGroupDisplayName
                     m_listintSelecteSelaveDeviceNumbers.Add(m_listAvailbleSlaveDevicesNumber(0))
                     ' col_num + 1 is column 2 here, so this removes the number just assigned from
                     ' the free pool.
