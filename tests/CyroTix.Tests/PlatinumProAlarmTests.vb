@@ -56,6 +56,33 @@ Public Class PlatinumProAlarmTests
         Assert.Equal("00" & "01000000" & "00000000" & "00003442" & "0000" & "0100" & strHidden, objTable.ConvertTableBufferToHexString)
     End Sub
 
+    <Fact>
+    Public Sub AlarmSettingVer9LayersSendsHiddenAndRowlessRecordsBackInTheirSlots()
+        ' A hidden reminder (5), a shown choice of a type that gets no row (7), then the shown
+        ' global delay (30).
+        Dim strHidden As String = "02000000" & "00000000" & "0000A040" & "0000" & "0000"
+        Dim strNoRow As String = "01000000" & "00000000" & "0000E040" & "0200" & "0100"
+        Dim strShown As String = "01000000" & "00000000" & "0000F041" & "0000" & "0100"
+        Dim objTable As New PlatinumPro.AlarmSettingTableVer9Layers
+        objTable.InitializeTable(New AlarmPreferences)
+        objTable.TableSize = 48
+        objTable.ConvertSettingHexStringToByteBuffer("00" & strHidden & strNoRow & strShown)
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Assert.Equal(1, objGrid.GetDataTable.Rows.Count)
+        Assert.Equal("30", CStr(objGrid(0, 1)))
+
+        objGrid(0, 1) = 45
+        objTable.UpdateStruct(objGrid, New DalnoMex.datagridDisplay)
+        objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, 98))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
+        Assert.Equal("00" & strHidden & strNoRow & "01000000" & "00000000" & "00003442" & "0000" & "0100", objTable.ConvertTableBufferToHexString)
+    End Sub
+
     ''' <summary>
     ''' Reads the current house's main screen block by block until it is shown, and gives its values.
     ''' </summary>
