@@ -100,6 +100,24 @@ Public Class PlatinumProTests
         Assert.Equal("001E000000C03F00008040", objTable.ConvertTableBufferToHexString.Replace(" ", "").Substring(0, 22).ToUpper)
     End Sub
 
+    <Fact>
+    Public Sub FailSaveShowsTheStatesOfTheLatestRead()
+        Dim objTable As New PlatinumPro.FailSave
+        objTable.InitializeTable(New PlatinumProAlarmTests.AlarmPreferences)
+        objTable.ConvertSettingHexStringToByteBuffer("00" & "010000000000")
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        ' Read again: high temperature off, AUX on.
+        objTable.ConvertSettingHexStringToByteBuffer("00" & "000000000001")
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Assert.Equal("0", CStr(objGrid(0, 1)))
+        Assert.Equal("1", CStr(objGrid(5, 1)))
+    End Sub
+
     Private Function Configurator(ByVal strFolder As String, ByVal strProgram As String) As ControllerConfiguration.clsControllerConfiguratorManager
         Dim objInfo As New DalnoMex.ControllerInfo With {.ControllerID = 3}
         Return New ControllerConfiguration.clsControllerConfiguratorManager(strFolder, "Farm", objInfo, "S1", strProgram, "M1")
