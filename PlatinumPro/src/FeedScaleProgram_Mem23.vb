@@ -296,9 +296,9 @@ Public Class FeedScaleProgram_Mem23
                 min_val = -7
                 max_val = 999
 
-                ' A row whose last accepted day was 0 gets a valid new day with auger 1 at 100 and
+                ' A row whose last accepted day was 0 gets a valid nonzero day with auger 1 at 100 and
                 ' the others at 0, so the four percentages start out summing to 100.
-                If help_array(row_num, col_num) = 0 Then
+                If help_array(row_num, col_num) = 0 AndAlso val_to_check <> 0 Then
                     'If not valid
                     If Not CheckMinMaxValue(val_to_check, min_val, max_val) Then
                         ShowMinMaxMsg(Language("PB_Message5"), min_val, max_val)
