@@ -333,7 +333,7 @@ Public Class LevelsOfVentilation
                 m_structLevelCompleteInfo.LevelDiffTemperature = DiffToView(m_structLevelCompleteInfo.LevelDiffTemperature)
                 ' Must be set before SetLevelDevicesData, which computes the chill range only for
                 ' tunnel levels.
-                m_structLevelCompleteInfo.IsTunnelLevel = IIf(Level_Index >= m_objProgramSetup.FirstTunnelLevel, True, False)
+                m_structLevelCompleteInfo.IsTunnelLevel = IIf(m_objProgramSetup.FirstTunnelLevel > 0 AndAlso Level_Index >= m_objProgramSetup.FirstTunnelLevel, True, False)
 
                 For deviceIndex As Integer = 0 To (m_listIntDevicesID.Count - 1)
                     ' The state is stored by the ID read from the buffer, so pair order is free,
