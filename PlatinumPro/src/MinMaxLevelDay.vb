@@ -257,7 +257,6 @@ Public Class MinMaxLevelDay
                                 dg_table(row_num, r) = 0
                                 help_array(row_num, r) = 0
                             Next r
-                            help_array(row_num, col_num) = dg_table(row_num, col_num)
                         ElseIf row_num = 0 Then
                             ' Row 0 has no earlier row to copy from. It gets level 1 only when its
                             ' stored day was 0, that is, when the row is just being activated.
@@ -294,6 +293,7 @@ Public Class MinMaxLevelDay
                                 End If
                             End If
                         End If
+                        help_array(row_num, col_num) = dg_table(row_num, col_num)
                     Else
                         Utilities.ShowMinMaxMsg(Language("PB_Message5"), min, max)
                         dg_table(row_num, col_num) = help_array(row_num, col_num)
@@ -345,7 +345,6 @@ Public Class MinMaxLevelDay
                                 dg_table(row_num, r) = 0
                                 help_array(row_num, r) = 0
                             Next r
-                            help_array(row_num, col_num) = dg_table(row_num, col_num)
                         ElseIf row_num = 0 Then
                             If help_array(row_num, col_num) = 0 Then
                                 For r = 1 To 3
@@ -382,6 +381,7 @@ Public Class MinMaxLevelDay
                                 End If
                             End If
                         End If
+                        help_array(row_num, col_num) = dg_table(row_num, col_num)
                     Else
                         Utilities.ShowMinMaxMsg(Language("PB_Message5"), min, max)
                         dg_table(row_num, col_num) = help_array(row_num, col_num)
