@@ -52,4 +52,50 @@ Public Class PlatinumProSetPointTests
         Assert.Equal(25, CDbl(objGrid(3, 1)))
     End Sub
 
+    ' 1000 birds, then 20 records of day, percent 1 to 4 and feed per bird: day 1 (100%, 0.125),
+    ' 18 unused records and day 21 (60/40%, 0.15) last.
+    Private Const FEED_SCALE_READ As String = "00" & "E8030000" & "01000000" & "0000C842" & "00000000" & "00000000" & "00000000" & "0000003E"
+    Private Const FEED_SCALE_LAST As String = "15000000" & "00007042" & "00002042" & "00000000" & "00000000" & "9A99193E"
+
+    <Fact>
+    Public Sub FeedScaleProgramShowsAndSendsEveryDayOfTheProgram()
+        Dim objTable As New PlatinumPro.FeedScaleProgram
+        Dim strRead As String = FEED_SCALE_READ & New String("0"c, 18 * 48) & FEED_SCALE_LAST
+        objTable.InitializeTable(New FoggersPreferences)
+        objTable.ConvertSettingHexStringToByteBuffer(strRead)
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Assert.Equal({21, 60, 40}, {CInt(objGrid(19, 0)), CInt(objGrid(19, 2)), CInt(objGrid(19, 3))})
+
+        ' Sent back unedited, every record goes out as it came.
+        objTable.UpdateStruct(objGrid, New DalnoMex.datagridDisplay)
+        objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, strRead.Length))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
+        Assert.Equal(strRead, objTable.ConvertTableBufferToHexString)
+    End Sub
+
+    Public Class FeedScalePreferences
+        Public Table_Version As Integer = 2
+        Public MemoryVersion As Short = 19
+        Public LangCollection As New DalnoMex.LanguageCollection
+    End Class
+
+    <Fact>
+    Public Sub TheFeedScaleOfALaterTableVersionShowsAllTwelveRowsOnAnOlderMemory()
+        Dim objTable As New PlatinumPro.HK_FeedScale
+        objTable.InitializeTable(New FeedScalePreferences)
+        objTable.ConvertSettingHexStringToByteBuffer("00" & "0000CC41" & "000000" & "01000000" & "0100")
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Assert.Equal(12, objGrid.GetDataTable.Rows.Count)
+    End Sub
+
 End Class
