@@ -381,7 +381,10 @@ Public Class frmMain
         If SetTableObj Is Nothing OrElse mySite.current_node Is Nothing Then Exit Sub
         dgvTable.EndEdit()
         dgvDownGrid.EndEdit()
-        SetTableObj.UpdateStruct(m_objTableGrid, m_objTableDisplay)
+        ' A table that refuses its edits (or finds none) sets AbortTransmit, and nothing is sent.
+        Dim blnAbortTransmit As Boolean
+        SetTableObj.UpdateStruct(m_objTableGrid, m_objTableDisplay, blnAbortTransmit)
+        If blnAbortTransmit Then Exit Sub
         SetTableObj.CopyData(DataDirection.ViewToTransmit)
         ' A table whose copy cleared its lower grid for its next UpdateDownGrid (Feed Inventory's set
         ' points) has that refresh, as when it showed.

@@ -156,4 +156,24 @@ Public Class PlatinumMenuValuesTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub SetOfAGrowthDayLeftUnchangedSendsNothing()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(148)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "MANAGEMENT", "Growth Day And Flock")
+            ' The controller's day moves on to 30 while the table shows 21; a Set of the table left
+            ' unchanged is refused by the table (AbortTransmit) and sends no 21 back.
+            Controller.Program.LoadSettingsLine("table 148 11 1E00")
+            objMain.btnSet.PerformClick()
+            PlatinumMenuTablesTests.OpenMenu(objMain, "MANAGEMENT", "Growth Day And Flock")
+            Assert.EndsWith("|30", Row(objMain, 0))
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
 End Class
