@@ -200,6 +200,11 @@ Public Class NewVerHistoryMortality
             m_objHistoryRecord.UpdateData(MortalityTypesNew.Mortality, StructMember.MortalityAccumulate, value)
             m_intAccumulateForDay(MortalityTypesNew.Mortality) = value
 
+            value = m_objHistoryRecord.MortalityData(MortalityTypesNew.Culled).MortalityForDay
+            value = value + m_intAccumulateForDay(MortalityTypesNew.Culled)
+            m_objHistoryRecord.UpdateData(MortalityTypesNew.Culled, StructMember.MortalityAccumulate, value)
+            m_intAccumulateForDay(MortalityTypesNew.Culled) = value
+
             value = m_objHistoryRecord.MortalityData(MortalityTypesNew.Mortality).MortalityForDay + m_objHistoryRecord.MortalityData(MortalityTypesNew.Culled).MortalityForDay
             m_objHistoryRecord.UpdateData(MortalityTypesNew.Total, StructMember.MortalityForDay, value)
             m_intAccumulateForDay(MortalityTypesNew.Total) = value
@@ -288,6 +293,10 @@ Public Class NewVerHistoryMortality
         currentRecordSize = 0
         For recordIndex As Integer = currentRecordSize To m_intNofRecordsInBlock - 1
             m_objHistoryRecord = New MortalityHistoryRecordData(2)
+            If m_intCurrentPCIndex = 0 Then
+                Array.Clear(m_intAccumulateForDay, 0, m_intAccumulateForDay.Length)
+                m_intMortalitySum = 0
+            End If
             DalnoMex.Utilities.ElementConverter(conv_buf, GrowthDay, data_direction, size, IsBigEndian)
             m_objHistoryRecord.GrowthDay = GrowthDay
             ' The reads follow the record layout: growth day, day deaths, day culls, then one more

@@ -257,7 +257,6 @@ Public Class MinMaxLevelDay
                                 dg_table(row_num, r) = 0
                                 help_array(row_num, r) = 0
                             Next r
-                            help_array(row_num, col_num) = dg_table(row_num, col_num)
                         ElseIf row_num = 0 Then
                             ' Row 0 has no earlier row to copy from. It gets level 1 only when its
                             ' stored day was 0, that is, when the row is just being activated.
@@ -294,6 +293,7 @@ Public Class MinMaxLevelDay
                                 End If
                             End If
                         End If
+                        help_array(row_num, col_num) = dg_table(row_num, col_num)
                     Else
                         Utilities.ShowMinMaxMsg(Language("PB_Message5"), min, max)
                         dg_table(row_num, col_num) = help_array(row_num, col_num)
@@ -306,6 +306,7 @@ Public Class MinMaxLevelDay
                         If Val(holdValue) > Val(dg_table(row_num, 2)) Then
                             dg_table(row_num, 2) = dg_table(row_num, col_num)
                             help_array(row_num, 2) = dg_table(row_num, col_num)
+                            help_array(row_num, col_num) = dg_table(row_num, col_num)
                         Else
                             help_array(row_num, col_num) = dg_table(row_num, col_num)
                         End If
@@ -344,7 +345,6 @@ Public Class MinMaxLevelDay
                                 dg_table(row_num, r) = 0
                                 help_array(row_num, r) = 0
                             Next r
-                            help_array(row_num, col_num) = dg_table(row_num, col_num)
                         ElseIf row_num = 0 Then
                             If help_array(row_num, col_num) = 0 Then
                                 For r = 1 To 3
@@ -381,6 +381,7 @@ Public Class MinMaxLevelDay
                                 End If
                             End If
                         End If
+                        help_array(row_num, col_num) = dg_table(row_num, col_num)
                     Else
                         Utilities.ShowMinMaxMsg(Language("PB_Message5"), min, max)
                         dg_table(row_num, col_num) = help_array(row_num, col_num)
