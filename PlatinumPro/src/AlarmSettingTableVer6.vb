@@ -205,7 +205,7 @@ Public Class AlarmSettingTableVer6
     End Sub
 
     ''' <summary>
-    ''' Rule: row must advance exactly once for each AddRow. The second Select below lists every
+    ''' Rule: row must advance exactly once for each AddRow. IsRowSkipped lists every
     ''' type that the first Select skips on Platinum_Intech_t and Platinum_PkPlus, so both lists
     ''' must be changed together or later rows land on the wrong grid line.
     ''' </summary>
@@ -247,7 +247,7 @@ Public Class AlarmSettingTableVer6
                                          EnumAlarmSettingTableVer6.Discharge_superheatB,
                                          EnumAlarmSettingTableVer6.Suction_Temp_Stop
                                         ' These types get no row on Platinum_Intech_t or
-                                        ' Platinum_PkPlus. The second Select below skips the row
+                                        ' Platinum_PkPlus. IsRowSkipped skips the row
                                         ' advance for the same types.
                                         If Me.m_enumPlatinumType = ControllerType.Platinum_Intech_t Then Exit Select
                                         If Me.m_enumPlatinumType = ControllerType.Platinum_PkPlus Then Exit Select
@@ -418,48 +418,20 @@ Public Class AlarmSettingTableVer6
                                 dg_table(row, 3) = row
 
                         End Select
-                        Select Case m_listStructAlarmSetting(i).Type
-                            Case EnumAlarmSettingTableVer6.DoubleAlarm_LS_L,
-                                 EnumAlarmSettingTableVer6.DoubleAlarm_HS_L,
-                                 EnumAlarmSettingTableVer6.Superheat_EXV,
-                                 EnumAlarmSettingTableVer6.No_Liq_Stop,
-                                 EnumAlarmSettingTableVer6.LeakageDetection,
-                                 EnumAlarmSettingTableVer6.REFSetPont,
-                                 EnumAlarmSettingTableVer6.DoubleAlarm_LS_T,
-                                 EnumAlarmSettingTableVer6.DoubleAlarm_LS_TRF,
-                                 EnumAlarmSettingTableVer6.DoubleAlarm_HS_T,
-                                 EnumAlarmSettingTableVer6.DoubleAlarm2_HS_TRF,
-                                 EnumAlarmSettingTableVer6.Superheat_Evap_temp,
-                                 EnumAlarmSettingTableVer6.Evap_Super_Heat_Min,
-                                 EnumAlarmSettingTableVer6.Evap_Super_Heat_Max,
-                                 EnumAlarmSettingTableVer6.Discharge_superheatA,
-                                 EnumAlarmSettingTableVer6.Discharge_superheatB,
-                                 EnumAlarmSettingTableVer6.Suction_Temp_Stop,
-                                 EnumAlarmSettingTableVer6.PCP_Klixon_Input,
-                                 EnumAlarmSettingTableVer6.ExvAlrm,
-                                 EnumAlarmSettingTableVer6.LS_Valt_Delay,
-                                 EnumAlarmSettingTableVer6.HS_Valt_Delay
-
-                                If Me.m_enumPlatinumType = ControllerType.Platinum_Intech_t Then Exit Select
-                                If Me.m_enumPlatinumType = ControllerType.Platinum_PkPlus Then Exit Select
-                                ' The structure is a value type, so setting row on the copy does
-                                ' nothing to the list until the copy is written back on the next
-                                ' line.
-                                m_objAlarmSettingParameters.row = row
-                                m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
-                                row += 1
-                            Case Else
-                                m_objAlarmSettingParameters.row = row
-                                m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
-                                row += 1
-
-                        End Select
+                        If Not IsRowSkipped(m_listStructAlarmSetting(i).Type) Then
+                            ' The structure is a value type, so setting row on the copy does
+                            ' nothing to the list until the copy is written back on the next
+                            ' line.
+                            m_objAlarmSettingParameters.row = row
+                            m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
+                            row += 1
+                        End If
 
                     End If
                 Next
             End With
 
-            ' m_intTableTotalRows counts the rows advanced in the second Select.
+            ' m_intTableTotalRows counts the rows advanced above.
             m_intTableTotalRows = row
             UpdateHelpArray(dg_table)
         Catch ex As Exception
@@ -504,6 +476,9 @@ Public Class AlarmSettingTableVer6
         Return value
     End Function
 
+    ''' <summary>
+    ''' The types that get no grid row, so no row number, on this controller model.
+    ''' </summary>
     Private Function IsRowSkipped(ByVal type As EnumAlarmSettingTableVer6) As Boolean
         If Me.m_enumPlatinumType <> ControllerType.Platinum_Intech_t AndAlso Me.m_enumPlatinumType <> ControllerType.Platinum_PkPlus Then Return False
         Select Case type

@@ -385,56 +385,17 @@ Public Class AlarmSettingTableVer8
                                 .Item(row_number, 3, -1) = row_number
                         End Select
                         'adding row for VELVONO
-                        Select Case m_listStructAlarmSetting(i).Type
-                            ' This list must match the types that add no row for IND85C models in
-                            ' the Select above. If a type skips AddRow but is not listed here,
-                            ' row_number runs ahead of the rows actually added, and later rows are
-                            ' written to the wrong index.
-                            Case EnumAlarmSettingTableVer8.PulldowmTimeMin,
-                             EnumAlarmSettingTableVer8.OilHeaterMax_VELVONO,
-                             EnumAlarmSettingTableVer8.MotorTempMain_VELVONO,
-                             EnumAlarmSettingTableVer8.OilTempMain_VELVONO,
-                             EnumAlarmSettingTableVer8.PulldowmTimeMax,
-                             EnumAlarmSettingTableVer8.MainSignalDifferential_ON_OFF,
-                             EnumAlarmSettingTableVer8.MaxPressureDrop,
-                             EnumAlarmSettingTableVer8.CondenserTemp_High,
-                             EnumAlarmSettingTableVer8.HPSwitchSignal,
-                             EnumAlarmSettingTableVer8.AirFlowDrop,
-                             EnumAlarmSettingTableVer8.MainSignalDifferential_ON_OFF_Sub_Header,
-                             EnumAlarmSettingTableVer8.MainSignalDifferential_ON_OFF_Sub_Header_For_PLATINUM_LINE_WIT,
-                             EnumAlarmSettingTableVer8.MotorSafety_Sub_header,
-                             EnumAlarmSettingTableVer8.SuctionPressure_Blockage,
-                             EnumAlarmSettingTableVer8.LLSV360SignalStartTime,
-                             EnumAlarmSettingTableVer8.OilReturnStartTime,
-                             EnumAlarmSettingTableVer8.MainRestoreTime1,
-                             EnumAlarmSettingTableVer8.MainRestoreTime2,
-                             EnumAlarmSettingTableVer8.MainRestoreTime3,
-                             EnumAlarmSettingTableVer8.WeekDayScheduleEnd
-                                Select Case m_enumPlatinumType
-                                    Case DalnoMex.ControllerType.IND85C_New, DalnoMex.ControllerType.IND85C_Old
-                                    Case Else
-                                        ' row is a Byte, so a visible row number above 255 throws
-                                        ' here. The catch at the end of this method then logs it,
-                                        ' and no later rows get row numbers.
-                                        m_objAlarmSettingParameters.row = row_number
-                                        ' List(Of AlarmSetting_Struct) returns a copy, so the new
-                                        ' row must be stored back. Without this, UpdateStruct
-                                        ' would read every record from row 0.
-                                        m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
-                                        row_number += 1
-                                End Select
-                            Case EnumAlarmSettingTableVer8.ProductCutStartTime, EnumAlarmSettingTableVer8.BathCutStartTime
-                                Select Case m_enumPlatinumType
-                                    Case DalnoMex.ControllerType.Industrial_New, DalnoMex.ControllerType.Industrial_Old
-                                        m_objAlarmSettingParameters.row = row_number
-                                        m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
-                                        row_number += 1
-                                End Select
-                            Case Else
-                                m_objAlarmSettingParameters.row = row_number
-                                m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
-                                row_number += 1
-                        End Select
+                        If Not IsRowSkipped(m_listStructAlarmSetting(i).Type) Then
+                            ' row is a Byte, so a visible row number above 255 throws
+                            ' here. The catch at the end of this method then logs it,
+                            ' and no later rows get row numbers.
+                            m_objAlarmSettingParameters.row = row_number
+                            ' List(Of AlarmSetting_Struct) returns a copy, so the new
+                            ' row must be stored back. Without this, UpdateStruct
+                            ' would read every record from row 0.
+                            m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
+                            row_number += 1
+                        End If
                     End If
                 Next
             End With
@@ -480,6 +441,12 @@ Public Class AlarmSettingTableVer8
         GetRowNumFromGridByName = table_rows(param_index).Item(3)
     End Function
 
+    ''' <summary>
+    ''' The types that get no grid row, so no row number, on this controller model. The IND85C list
+    ''' must match the types that add no row for IND85C models in ConvertDataFromStructureToDataTable;
+    ''' if a type skips AddRow but is not listed here, row_number runs ahead of the rows actually
+    ''' added, and later rows are written to the wrong index.
+    ''' </summary>
     Private Function IsRowSkipped(ByVal alarm_type As EnumAlarmSettingTableVer8) As Boolean
         Select Case alarm_type
             Case EnumAlarmSettingTableVer8.ProductCutStartTime, EnumAlarmSettingTableVer8.BathCutStartTime
@@ -498,6 +465,9 @@ Public Class AlarmSettingTableVer8
              EnumAlarmSettingTableVer8.CondenserTemp_High,
              EnumAlarmSettingTableVer8.HPSwitchSignal,
              EnumAlarmSettingTableVer8.AirFlowDrop,
+             EnumAlarmSettingTableVer8.MainSignalDifferential_ON_OFF_Sub_Header,
+             EnumAlarmSettingTableVer8.MainSignalDifferential_ON_OFF_Sub_Header_For_PLATINUM_LINE_WIT,
+             EnumAlarmSettingTableVer8.MotorSafety_Sub_header,
              EnumAlarmSettingTableVer8.SuctionPressure_Blockage,
              EnumAlarmSettingTableVer8.LLSV360SignalStartTime,
              EnumAlarmSettingTableVer8.OilReturnStartTime,
