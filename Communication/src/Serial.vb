@@ -114,7 +114,8 @@ Public Class Serial
     Protected Overrides Function ReceiveExpectedByteComplete(ByVal ExpectedNumberOfByte As Integer) As Boolean
         Dim intNumberOfBytes As Integer
 
-        intNumberOfBytes = Device.BytesToRead
+        ' Bytes already moved into m_objFifo by the DataReceived handler, as in Modem.
+        intNumberOfBytes = m_objFifo.Count
 
         If intNumberOfBytes < ExpectedNumberOfByte Then
             Return False
@@ -234,7 +235,7 @@ Public Class Serial
 
 
     Public Overrides Function DoneReceiveMessage(ByVal MessageSize As Integer) As Boolean
-        Return m_objFifo.Count >= MessageSize
+        Return ReceiveExpectedByteComplete(MessageSize)
     End Function
 
     Public Overrides Function BytesToRead() As Integer
