@@ -28,9 +28,9 @@ Public Class Setup
     Protected m_intTunnelRow As Byte = 9
     Protected m_intHistoryResolutionRow As Byte = 10
     ''' <summary>
-    ''' Only the version 3 FLORA_PLUS and BRE_PP6_16 paths below use this row. InitializeTable sets
-    ''' it to 11 for those layouts, so the default of 10 is never shown alongside history
-    ''' resolution.
+    ''' Only the version 3 AC_PP, AC_PUR, FLORA_PLUS and BRE_PP6_16 paths below use this row.
+    ''' InitializeTable sets it to 11 for those layouts, so the default of 10 is never shown
+    ''' alongside history resolution.
     ''' </summary>
     Protected m_intFeedArea As Byte = 10
     ''' <summary>
@@ -661,7 +661,7 @@ Public Class Setup
 
             ' Unlike the P_PLUS case, this layout has a growing-zones row, so that combo is added
             ' too.
-            Case ControllerType.TARGET_WEA_PLUS, ControllerType.TARGET_AC_PLUS, ControllerType.TARGET_AC_PP, ControllerType.TARGET_AC_PUR
+            Case ControllerType.TARGET_WEA_PLUS, ControllerType.TARGET_AC_PLUS
 
                 dg_display.TheDataGrid.Columns(0).ReadOnly = True
 
@@ -750,7 +750,7 @@ Public Class Setup
 
             ' Feed area is a Yes/No choice with values 0 and 1, on the row InitializeTable sets to
             ' 11 for these types.
-            Case ControllerType.TARGET_BRE_PP6_16, ControllerType.TARGET_FLORA_PLUS
+            Case ControllerType.TARGET_BRE_PP6_16, ControllerType.TARGET_FLORA_PLUS, ControllerType.TARGET_AC_PP, ControllerType.TARGET_AC_PUR
 
                 dg_display.TheDataGrid.Columns(0).ReadOnly = True
 
@@ -899,8 +899,10 @@ Public Class Setup
                             Else
                                 m_intTableTotalRows = 12
                             End If
-                        Else
+                        ElseIf ((Me.PlatinumType = ControllerType.TARGET_3G_ITALY) Or (Me.PlatinumType = ControllerType.TARGET_3G)) Then
                             m_intTableTotalRows = 11
+                        Else
+                            m_intTableTotalRows = 12
                         End If
                     ' Feed area on row 11 and history resolution on row 12 give 13 rows.
                     Case ControllerType.TARGET_BRE_PP6_16, ControllerType.TARGET_FLORA_PLUS, ControllerType.TARGET_AC_PP, ControllerType.TARGET_AC_PUR
@@ -1087,7 +1089,7 @@ Public Class Setup
                 dg_table.AddData(Language("PP_Yes_No" & CInt(m_objProgramSetup.MinimumVentilation)), m_intMinimumVentRow, 1)
                 dg_table.AddData(Language("PP_Yes_No" & CInt(m_objProgramSetup.TunnelVentilation)), m_intTunnelRow, 1)
                 dg_table.AddData(Language("PP_Install_Setup_His_Res" & CInt(m_objProgramSetup.HistoryResolution)), m_intHistoryResolutionRow, 1)
-            Case ControllerType.TARGET_WEA_PLUS, ControllerType.TARGET_AC_PLUS, ControllerType.TARGET_AC_PUR
+            Case ControllerType.TARGET_WEA_PLUS, ControllerType.TARGET_AC_PLUS
                 For i = 0 To m_strListParamLanguage_ALL.Count - 1
                     dg_table.AddData(Language(m_strListParamLanguage_ALL(i)), i, 0)
                 Next
@@ -1105,7 +1107,7 @@ Public Class Setup
                 dg_table.AddData(Language("PP_Yes_No" & CInt(m_objProgramSetup.TunnelVentilation)), m_intTunnelRow, 1)
                 dg_table.AddData(Language("PP_Install_Setup_His_Res" & CInt(m_objProgramSetup.HistoryResolution)), m_intHistoryResolutionRow, 1)
             ' The 13-label list covers the feed-area row at 11; FeedArea is shown as Yes/No.
-            Case ControllerType.TARGET_FLORA_PLUS, ControllerType.TARGET_BRE_PP6_16
+            Case ControllerType.TARGET_FLORA_PLUS, ControllerType.TARGET_BRE_PP6_16, ControllerType.TARGET_AC_PP, ControllerType.TARGET_AC_PUR
                 'FLORA Need to have column feed area
 
                 For i = 0 To m_strListParamLanguage_BRE_PP6_16.Count - 1
@@ -1127,7 +1129,7 @@ Public Class Setup
                 ' 12.
                 dg_table.AddData(Language("PP_Yes_No" & CInt(m_objProgramSetup.FeedArea)), m_intFeedArea, 1)
                 dg_table.AddData(Language("PP_Install_Setup_His_Res" & CInt(m_objProgramSetup.HistoryResolution)), m_intHistoryResolutionRow, 1)
-            Case ControllerType.TARGET_3G
+            Case ControllerType.TARGET_3G, ControllerType.TARGET_3G_ITALY
                 For i = 0 To m_strListParamLanguage_3G.Count - 1
                     dg_table.AddData(Language(m_strListParamLanguage_3G(i)), i, 0)
                 Next
@@ -1206,9 +1208,21 @@ Public Class Setup
 
     Public Sub UpdateStructVer_2(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
         Select Case Me.PlatinumType
-            ' No fields are taken from the grid for this type. CopyDataForTransmit then packs the
-            ' values m_objProgramSetup already holds.
-            Case ControllerType.TARGET_P_PLUS
+            ' This layout has no growing-zones row, so GrowingZone keeps its loaded value and is
+            ' still packed by CopyDataForTransmitVer_2.
+            Case ControllerType.TARGET_P_PLUS, ControllerType.TARGET_PC_PLUS
+                m_objProgramSetup.TemperatureUnit = dg_display.Item(m_intTemperatureUnitRow, 1)
+                m_objProgramSetup.PressureUnit = dg_display.Item(m_intStaticPressureUnitRow, 1)
+
+                m_objProgramSetup.MinimumVentilation = dg_display.Item(m_intMinimumVentRow, 1)
+                m_objProgramSetup.NaturalVentilation = dg_display.Item(m_intNaturalVentilationRow, 1)
+                m_objProgramSetup.TunnelVentilation = dg_display.Item(m_intTunnelRow, 1)
+
+                m_objProgramSetup.HistoryResolution = dg_display.Item(m_intHistoryResolutionRow, 1)
+                m_objProgramSetup.LengthUnit = dg_display.Item(m_intLengthUnitRow, 1)
+                m_objProgramSetup.CapacityUnit = dg_display.Item(m_intFanAirCapacityUnitRow, 1)
+                m_objProgramSetup.WeightUnit = dg_display.Item(m_intWeightUnitRow, 1)
+                m_objProgramSetup.SpeedUnit = dg_display.Item(m_intWindSpeedRow, 1)
 
             Case ControllerType.TARGET_WEA_PLUS, ControllerType.TARGET_AC_PLUS, ControllerType.TARGET_PIG_PLUS, ControllerType.TARGET_AC_PP, ControllerType.TARGET_AC_PUR
                 If m_intMemoryVersion >= 17 Then
@@ -1291,6 +1305,7 @@ Public Class Setup
                     If ((Me.PlatinumType = ControllerType.TARGET_AC_PUR) Or (Me.PlatinumType = ControllerType.TARGET_WEA_PLUS)) Then
                         m_objProgramSetup.TemperatureUnit = dg_display.Item(m_intTemperatureUnitRow, 1)
                         m_objProgramSetup.PressureUnit = dg_display.Item(m_intStaticPressureUnitRow, 1)
+                        m_objProgramSetup.GrowingZone = dg_table(m_intGrowingZonesRow, 1)
 
                         m_objProgramSetup.MinimumVentilation = dg_display.Item(m_intMinimumVentRow, 1)
                         m_objProgramSetup.NaturalVentilation = dg_display.Item(m_intNaturalVentilationRow, 1)
@@ -1339,7 +1354,7 @@ Public Class Setup
 
             ' These types alone read FeedArea back from the grid. The other version 3 types pack
             ' FeedArea as loaded.
-            Case ControllerType.TARGET_FLORA_PLUS, ControllerType.TARGET_BRE_PP6_16
+            Case ControllerType.TARGET_FLORA_PLUS, ControllerType.TARGET_BRE_PP6_16, ControllerType.TARGET_AC_PP, ControllerType.TARGET_AC_PUR
                 m_objProgramSetup.TemperatureUnit = dg_display.Item(m_intTemperatureUnitRow, 1)
                 m_objProgramSetup.PressureUnit = dg_display.Item(m_intStaticPressureUnitRow, 1)
 
