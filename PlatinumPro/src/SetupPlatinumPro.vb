@@ -62,11 +62,11 @@ Public Class SetupBroiler
                 ' so the value must lie within the offered range.
                 dg_table.AddData(Language.Item("PP_Yes_No" & CByte(m_objProgramSetup.NaturalVentilation)), m_intNaturalVentilationRow, 1)
             Case 2, 3
-                ' These four types get no value in the row. ANREX_12_6 and ANREX_12_Cap_XLcap
-                ' get yes/no text, and all other types get NaturalVent text.
+                ' These four types get no value in the row. ANREX_12_6, ANREX_12_Cap_XLcap,
+                ' ANREX_Rotem15 and RTP_Laying_Cap get yes/no text, and all other types get NaturalVent text.
                 If MyBase.PlatinumType = ControllerType.RTP_Laying_Line_6 Or MyBase.PlatinumType = ControllerType.RTP_Laying_Cap_XLcap Or MyBase.PlatinumType = ControllerType.ANREX_12_Cap Or MyBase.PlatinumType = ControllerType.ANREX_12_Cap_XL Then
                     Exit Select
-                ElseIf MyBase.PlatinumType = ControllerType.ANREX_12_6 Or MyBase.PlatinumType = ControllerType.ANREX_12_Cap_XLcap Then
+                ElseIf MyBase.PlatinumType = ControllerType.ANREX_12_6 Or MyBase.PlatinumType = ControllerType.ANREX_12_Cap_XLcap Or MyBase.PlatinumType = ControllerType.ANREX_Rotem15 Or MyBase.PlatinumType = ControllerType.RTP_Laying_Cap Then
 
                     dg_table.AddData(Language.Item("PP_Yes_No" & CByte(m_objProgramSetup.NaturalVentilation)), m_intNaturalVentilationRow, 1)
                 Else
