@@ -107,6 +107,8 @@ Public Class SpeedFanLevels
             m_listObjFansData.Clear()
             m_listPressureList.Clear()
             m_listObjFansCode.Clear()
+            m_intTableTotalColumns -= m_listStrColumnsHeaders.Count
+            m_listStrColumnsHeaders.Clear()
             If m_enumTableVersion >= 3 AndAlso m_objConfigurator.CardExist(CARD_KIND.VirtualCard) Then
                 For j = 1 To 30
                     ElementConverterA(conv_buf, pressValue, DataDirection.FromConvBuf, RecordPointer)
@@ -152,7 +154,7 @@ Public Class SpeedFanLevels
         Dim pressValue As Byte
         Dim recodFanCode As Object
         Try
-            If m_objConfigurator.CardExist(CARD_KIND.VirtualCard) Then
+            If m_enumTableVersion >= 3 AndAlso m_objConfigurator.CardExist(CARD_KIND.VirtualCard) Then
                 For i = 0 To 29
                     ' Text not in m_strFanPressEnum gives -1, and CByte then throws
                     ' OverflowException, so every pressure cell must hold one of the listed
