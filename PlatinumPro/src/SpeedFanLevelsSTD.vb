@@ -61,6 +61,7 @@ Public Class SpeedFanLevelsSTD
             ' The record count comes from the device groups, not from the received data. The
             ' converter moves index past each field, so the order of the calls below sets the
             ' record layout.
+            m_listObjSpeedFanLevels.Clear()
             For i = 0 To m_intTotalSpeedFan - 1
                 m_objSpeedFanLevels = New SpeedLevelSTDStruct
                 Utilities.ElementConverterA(conv_buf, TmpInt, DataDirection.copy_from_converted, index)
@@ -221,6 +222,7 @@ Public Class SpeedFanLevelsSTD
                 min_valid = CInt(0)
                 max_valid = CInt(100)
                 If (Utilities.CheckMinMaxValue(value, min_valid, max_valid)) Then
+                    help_array(row_num, col_num) = value
                     ' A minimum above the current maximum pushes the maximum up to the same value.
                     ' For example, setting min 60 with max 40 makes max 60. help_array is updated
                     ' too, so a later rejected edit of the maximum restores 60.
