@@ -121,9 +121,9 @@ Public Class HK_StirFanBase
 
         For i As Byte = 0 To m_objDevicesGroupsManager.GroupDevicesIDs("VarStirFan", TypeOfIO.OUTPUT, True).Count - 1
             If m_objDevicesGroupsManager.GroupDevicesIDs("VarStirFan", TypeOfIO.OUTPUT, True).Contains(m_objDevicesGroupsManager.GroupDevicesIDs("VarStirFan", TypeOfIO.OUTPUT, True).Item(i)) Then
-                ExistIdx = Utilities.RelayIndex(m_intVarFanList.ToArray, i)
+                ExistIdx = Utilities.RelayIndex(m_intVarFanList.ToArray, m_objDevicesGroupsManager.GroupDevicesIDs("VarStirFan", TypeOfIO.OUTPUT, True).Item(i))
                 m_listIntExistVarFanIndexInLevelArray.Add(ExistIdx)
-                m_listEnumExistVarSpeed.Add(i)
+                m_listEnumExistVarSpeed.Add(m_objDevicesGroupsManager.GroupDevicesIDs("VarStirFan", TypeOfIO.OUTPUT, True).Item(i))
                 m_ListIntExistVarSpeedFanColumnsIdx.Add(ExistColIndx)
                 ExistColIndx += 1 ' Addressing the next column..
             End If
@@ -196,8 +196,9 @@ Public Class HK_StirFanBase
             For VarStirIdx = 0 To m_intNofInstalledVarFan - 1
                 FanColumnsIdx = m_ListIntExistVarSpeedFanColumnsIdx(VarStirIdx)
                 If RowIdx = 0 And m_boolFirstLoad Then
-                    ' Arithmetic binds before &, so an entry of 9 gives "V1".
-                    dg_display.TheDataGrid.Columns(FanColumnsIdx).HeaderText = "V" & m_listEnumExistVarSpeed(VarStirIdx) - 9 + 1
+                    ' The entry is the fan's device ID; DeviceNumber is one-based, so the group's
+                    ' first fan shows as "V1".
+                    dg_display.TheDataGrid.Columns(FanColumnsIdx).HeaderText = "V" & m_objDevicesGroupsManager.DeviceNumber(m_listEnumExistVarSpeed(VarStirIdx))
                     dg_display.ColumnFormat(FanColumnsIdx) = "{0:0}"
                     dg_display.ColumnAlignment(FanColumnsIdx) = System.Windows.Forms.DataGridViewContentAlignment.MiddleCenter
                 End If
