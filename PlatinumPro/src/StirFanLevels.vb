@@ -306,6 +306,7 @@ Public Class StirFanLevels
         If Me.m_enumTableVersion >= TableVersion.TABLE_VERSION_2 Then intMaxFanNumber = CType(Me.m_intTotalStirFan + Me.m_intTotalStirFanAnalog, Byte)
 
         ' Restarts keys at 1 so they match grid columns.
+        Me.m_listStructStirDeviceData.Clear()
         Me.m_intColumnCounter = 1
 
         Try
