@@ -226,7 +226,7 @@ Public Class Sys_ByWeightMinMaxLevel
     Public Sub ConvertDataFromStructureToDataTableVer1(ByRef dg_table As DalnoMex.datagridTable)
 
 
-        For i As Integer = 1 To m_listStrParamsNames.Count - 1
+        For i As Integer = 1 To Math.Min(m_listStrParamsNames.Count - 1, m_intTableTotalRows)
             dg_table(i - 1, 0) = Language(m_listStrParamsNames(i))
         Next
 
@@ -268,7 +268,7 @@ Public Class Sys_ByWeightMinMaxLevel
     Public Sub ConvertDataFromStructureToDataTableVer3(ByRef dg_table As DalnoMex.datagridTable)
 
 
-        For i As Integer = 1 To m_listStrParamsNamesVer3.Count - 1
+        For i As Integer = 1 To Math.Min(m_listStrParamsNamesVer3.Count - 1, m_intTableTotalRows)
             dg_table(i - 1, 0) = Language(m_listStrParamsNamesVer3(i))
         Next
 
