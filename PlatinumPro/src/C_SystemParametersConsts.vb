@@ -17,7 +17,7 @@ Partial Public Class SystemParameters
     Private Const PP_WaterAndFeed_QUANTITY As Integer = 1
 
     ''' <summary>
-    ''' Humidity treatment codes: 0 and 1 show the PP_TreatmentBy texts, higher codes name the fan
+    ''' Humidity treatment codes: 0 shows the PP_TreatmentBy0 text and 1 the PP_Level text, higher codes name the fan
     ''' group whose text the selected entry contains.
     ''' </summary>
     Protected Enum TreatmentBy As Byte

@@ -203,10 +203,12 @@ Public Class Sys_Humidity
         ' whatever ValueValidation last stored for row 2, which UpdateStruct then relies on.
         If data_direction = DataDirection.FromTableToBuffer Then
             Select Case (CType(m_structHumidty, HumidityTreatment_ExtVer2).Humidity_Treatment)
-                Case 0, 1
-                    ' For codes 0 and 1 the text comes from a language key built from the code
-                    ' itself, for example code 0 gives "PP_TreatmentBy0".
+                Case 0
+                    ' For code 0 the text comes from a language key built from the code itself,
+                    ' which gives "PP_TreatmentBy0". Code 1 uses the "PP_Level" entry.
                     m_strSelectedDevice = Language("PP_TreatmentBy" & CType(m_structHumidty, HumidityTreatment_ExtVer2).Humidity_Treatment)
+                Case 1
+                    m_strSelectedDevice = Language("PP_Level")
                 Case Else
                     ' The device number is shown one-based, the same way the combo text is built
                     ' in InitializeTable, so the rebuilt text matches a combo entry.
@@ -234,8 +236,10 @@ Public Class Sys_Humidity
         FanId.DeviceID = CType(m_structHumidty, HumidityTreatment_ExtVer2).Fan
         If data_direction = DataDirection.FromTableToBuffer Then
             Select Case (CType(m_structHumidty, HumidityTreatment_ExtVer2).Humidity_Treatment)
-                Case 0, 1
+                Case 0
                     m_strSelectedDevice = Language("PP_TreatmentBy" & CType(m_structHumidty, HumidityTreatment_ExtVer2).Humidity_Treatment)
+                Case 1
+                    m_strSelectedDevice = Language("PP_Level")
                 Case Else
                     m_strSelectedDevice = m_objDevicesGroupsManager.GroupNameForDisplay(FanId.DeviceID) & (FanId.DeviceNumber + 1)
             End Select
