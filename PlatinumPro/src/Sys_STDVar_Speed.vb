@@ -74,7 +74,7 @@ Public Class Sys_STDVar_Speed
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
         dg_table(0, 0) = Language("Sys_SpeedFan_struct.MV_Off")
         Select Case Table_Version
-            Case 1
+            Case 1, 2
                 dg_table(1, 0) = Language("Sys_SpeedFan_struct.MV_Day")
             Case Else
                 dg_table(1, 0) = Language("Sys_SpeedFan_struct.MV_Day_New")
@@ -122,10 +122,11 @@ Public Class Sys_STDVar_Speed
                 min = DiffToView(-20)
                 max = DiffToView(0)
             Case 1
-                ' This range follows MemoryVersion, not Table_Version.
+                ' This range follows MemoryVersion. The one-byte field of table versions 1 and 2
+                ' caps it at 255.
                 If MemoryVersion >= 24 Then
-                    min = -7
-                    max = 999
+                    min = 0
+                    max = If(Table_Version = 1 OrElse Table_Version = 2, 255, 999)
                 Else
                     min = 0
                     max = 255
