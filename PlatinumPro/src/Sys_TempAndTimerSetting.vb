@@ -58,6 +58,8 @@ Public Class Sys_TempAndTimerSetting
                             m_objSysStirFan = _RelatedObjects(i)
                         Case "Sys_VentAndCurtainLevels"
                             m_objSysVentAndCurtainLevels = _RelatedObjects(i)
+                        Case "Sys_RadiantHeaters"
+                            m_objSysRadiantHeaters = _RelatedObjects(i)
                     End Select
                 Next
             Case 17
@@ -174,6 +176,19 @@ Public Class Sys_TempAndTimerSetting
                 If Not m_objSysVentAndCurtainLevelsNew.TransmitData(Primery, offset) Then Return False
                 If Not m_objSysSTD_Curtain.TransmitData(Primery, offset) Then Return False
                 Return m_objSysTemperatureCurve.TransmitData(Primery, offset)
+            Case 18 To 23
+                m_objSysRadiantHeaters.CopyData(DalnoMex.DataDirection.FromGridToStruct)
+                m_objSysVentilationLevels.CopyData(DalnoMex.DataDirection.FromGridToStruct)
+                m_objSysStirFan.CopyData(DalnoMex.DataDirection.FromGridToStruct)
+                m_objSysTemperatureCurve.CopyData(DalnoMex.DataDirection.FromGridToStruct)
+                m_objSysVentAndCurtainLevelsTableVer5.CopyData(DalnoMex.DataDirection.FromGridToStruct)
+                m_objSysSTD_Curtain.CopyData(DalnoMex.DataDirection.FromGridToStruct)
+                If Not m_objSysRadiantHeaters.TransmitData(Primery, offset) Then Return False
+                If Not m_objSysVentilationLevels.TransmitData(Primery, offset) Then Return False
+                If Not m_objSysStirFan.TransmitData(Primery, offset) Then Return False
+                If Not m_objSysVentAndCurtainLevelsTableVer5.TransmitData(Primery, offset) Then Return False
+                If Not m_objSysSTD_Curtain.TransmitData(Primery, offset) Then Return False
+                Return m_objSysTemperatureCurve.TransmitData(Primery, offset)
             Case Else
                 m_objSysRadiantHeaters.CopyData(DalnoMex.DataDirection.FromGridToStruct)
                 m_objSysVentilationLevels.CopyData(DalnoMex.DataDirection.FromGridToStruct)
@@ -218,9 +233,6 @@ Public Class Sys_TempAndTimerSetting
                 For i = 0 To m_listFans.Count - 1
                     dg_display.ComboCellList(17, 1) = m_listFans(m_listFans.Keys(i))
                 Next
-
-                dg_display.CellPresentation(7, 1) = New DataGridViewComboBoxCell
-                dg_display.CellPresentation(17, 1) = New DataGridViewComboBoxCell
 
                 dg_display.SetRowAsHeader(0, 0)
                 ' "{0:0}" rounds to a whole number, and "{0:0.0}" shows one decimal, so 21.46
@@ -389,7 +401,7 @@ Public Class Sys_TempAndTimerSetting
     End Sub
 
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As DalnoMex.datagridTable)
-        If MyBase.MemoryVersion >= 17 Then 'P71
+        If MyBase.MemoryVersion >= 1 Then 'P71
 
             dg_table((0), 0) = Language("Sys_Param_Temp_And_Timer_Header")
             dg_table((1), 0) = Language("Sys_TempCurve_Struct.Min_Tun_Fan_On")
