@@ -103,6 +103,8 @@ Public Class Sys_TemperatureCurve   'page : 1 , Command : 101 ;
                 m_objSysCycleHeater.CopyData(DalnoMex.DataDirection.MemType2TxBuffer)
                 If Not m_objSysCycleHeater.TransmitData(Primery, offset) Then Return False
             End If
+        Else
+            Return False
         End If
         Return True
     End Function
@@ -160,10 +162,10 @@ Public Class Sys_TemperatureCurve   'page : 1 , Command : 101 ;
             dg_display.ComboCellList(6, 1) = Language.Item("PP_Min_Vent_Combo0")
             dg_display.ComboCellList(6, 1) = Language.Item("PP_Min_Vent_Combo1")
             dg_display.ComboCellList(6, 1) = Language.Item("PP_Min_Vent_Combo2")
-            ' Memory versions 6 and 8 have their own branches. Every version not listed, including
-            ' 0 and anything above 10, uses the last branch.
+            ' Memory versions 6 and 8 have their own branches. Every version not listed, that is
+            ' anything above 10, uses the last branch.
             Select Case m_intMemoryVersion
-                Case 1 To 5, 7, 9 To 10
+                Case 0 To 5, 7, 9 To 10
                     Select Case m_enumPlatinumType
                         Case DalnoMex.ControllerType.Platinum10, DalnoMex.ControllerType.Platinum8
                             dg_display.SetRowAsHeader(7, 0)
