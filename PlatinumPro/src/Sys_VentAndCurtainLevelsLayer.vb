@@ -116,7 +116,7 @@ Public Class Sys_VentAndCurtainLevelsLayer
 
         Select Case m_intMemoryVersion
             Case 1 To 10
-                m_structZoneInletSet.numStepsToCalib = CType(GetValueFromGridByName(dg_table, "m_structZoneInletSet.NumStepsToCalib"), Byte)
+                m_structZoneInletSet.numStepsToCalib = CType(GetValueFromGridByName(dg_table, "m_structZoneInletSet.numStepsToCalib"), Byte)
 
         End Select
 
