@@ -75,7 +75,7 @@ Public Class Sys_WaterAndFeed
    Public Overrides ReadOnly Property DownGridProperties As GridProperties
       Get
          ' Refreshes the properties from the current table on each read, except in daily mode.
-         If m_enumCycleDays <> CycleDays.Daily Then
+         If m_enumCycleMode <> FeedCycleModes.DAILY Then
             m_objDownGridProperties.TotalColumns = m_objDtForDownGrid.Columns.Count
             m_objDownGridProperties.TotalRows = m_objDtForDownGrid.Rows.Count
             m_objDownGridProperties.Data = m_objDtForDownGrid
@@ -291,6 +291,7 @@ Public Class Sys_WaterAndFeed
       m_objGridProperties.Data = dt
       Me.UpdateHelpArray(dt)
       m_objGridProperties.IsReadOnly = False
+      m_objMoreGridData.Clear()
       m_objMoreGridData.Add(m_objGridProperties)
 
    End Sub
