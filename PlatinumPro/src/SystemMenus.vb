@@ -195,7 +195,7 @@ Public Class EmergencyStatus
                 dg_table.AddData(Language("PP_na"), 4, 1)
             Else  'if there is only one emargency card ---2--- not POSSIBLE
                 If emerg.temp(1) = 100 Then
-                    dg_table.AddData(Language("PP_H_Event0"), 1, 1)
+                    dg_table.AddData(Language("PP_na"), 1, 1)
                 Else
                     dg_table.AddData(TempToView(emerg.temp(1), False), 1, 1)
                 End If
