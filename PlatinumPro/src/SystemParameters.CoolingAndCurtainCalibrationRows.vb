@@ -27,7 +27,7 @@ Partial Public Class SystemParameters
                 Case 1
                     dg_table.AddRow()
                     .m_struct_cell(row_num, 0) = Me.Language.Item("Sys_CoolPad_Struct.Cool_Temp_Hyst")
-                    .m_struct_cell(row_num, 1) = Me.DiffToView(Me.m_objSys_CoolPad.CoolHumHyst)
+                    .m_struct_cell(row_num, 1) = Me.DiffToView(Me.m_objSys_CoolPad.CoolTempHyst)
                     .m_struct_cell(row_num, 2) = "Sys_CoolPad_Struct.Cool_Temp_Hyst"
                     ' This insert must stay before the increase in column 3 so it records this
                     ' row's number and not the next one's.
