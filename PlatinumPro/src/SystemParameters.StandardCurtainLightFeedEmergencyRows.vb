@@ -222,7 +222,7 @@ Partial Public Class SystemParameters
                 .Data(row_num, 1) = m_strListActiveFeeder(m_objActiveSilo.ActiveFeedBin)
                 .Data(row_num, 2) = "Sys_FeedInv_Struct.Active_Silo"
                 .Data(row_num, 3) = row_num
-                .Data(row_num, 3) = Utilities.increase(row_num)
+                Utilities.define_grid_cell_combo(Utilities.increase(row_num), m_intNumberOfSilos, "PP_ActiveFeedBin", combo_rows)
             End If
         End With
     End Sub
