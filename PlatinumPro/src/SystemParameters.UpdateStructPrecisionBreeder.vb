@@ -11,8 +11,8 @@ Partial Public Class SystemParameters
    ''' <summary>
    ''' Copies the values entered in the system-parameters grid into the controller's parameter
    ''' structures, in section order. Any exception ends the copy where it happened: fields set
-   ''' before it hold the new values and later fields keep their old ones, and the caller is not
-   ''' told.
+   ''' before it hold the new values and later fields keep their old ones, and the exception is
+   ''' passed on to the caller.
    ''' </summary>
    Protected Overridable Sub UpdateStructPrecisionBreeder(ByRef dg_table As datagridTable, ByVal dg_display As datagridDisplay)
       Try
@@ -288,9 +288,10 @@ Partial Public Class SystemParameters
             End If
          End If
       Catch ex As Exception
-         ' The error is only logged, with the controller and table command ids. The Sub then
-         ' returns normally, so a caller cannot tell a partial copy from a full one.
+         ' The error is logged, with the controller and table command ids. It is then thrown
+         ' again, so a caller can tell a partial copy from a full one.
          WriteErrorToFile("", "", m_intControllerID, m_intTableCommandID, ex.ToString)
+         Throw
       End Try
    End Sub
 
