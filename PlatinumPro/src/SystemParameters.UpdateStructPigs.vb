@@ -307,9 +307,10 @@ Partial Public Class SystemParameters
             m_objSys_Alarm_Setting.AlarmMode = dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_Alarm_Setting_Struct.Advanced"), 1)
         Catch ex As Exception
             ' The full exception text is logged with the controller ID and the table command ID.
-            ' The exception is not rethrown, so the caller cannot tell that the copy stopped part
+            ' The exception is then rethrown, so the caller can tell that the copy stopped part
             ' way.
             WriteErrorToFile(, , m_intControllerID, CInt(m_intTableCommandID), ex.ToString)
+            Throw
         End Try
 
     End Sub
