@@ -276,6 +276,7 @@ Partial Public Class SystemParameters
     End Function
 
     Public Overrides Function TransmitData(ByVal Primery As Byte, ByVal offset As UInt16) As Boolean
+        Dim boolAllSent As Boolean = True
         m_boolUpdateSilo = False
         ' Every related object must be a cTable. The cast happens outside the Try, so a non-table
         ' object ends the whole send with an exception.
@@ -295,13 +296,15 @@ Partial Public Class SystemParameters
                 End If
 
             Catch ex As Exception
-
+                WriteErrorToFile("SystemParameters", "TransmitData", Primery, 0, "Failed To Transmit table: " & l_ObjTable.GetType.Name & " - " & ex.Message)
+                boolAllSent = False
             End Try
 
         Next
 
-        ' True is returned even when some tables failed. Failures appear only in the error file.
-        Return True
+        ' A table that threw makes the result False. A table whose own send failed appears only
+        ' in the error file.
+        Return boolAllSent
     End Function
 
 End Class
