@@ -303,9 +303,10 @@ Public Class Sys_NippleFlushing
         Next
 
         ' Reading the Days for flushing
+        Dim bytDay As Byte
         For i = 1 To 7
-            ' Convert.ToByte throws for cell text that is not a whole number from 0 to 255.
-            Me.m_structNippleFlush.Day(i - 1) = Convert.ToByte(Me.m_objDtForDownGrid.Rows(0)(i))
+            ' Cell text that is not a whole number from 0 to 255 is skipped, and its Day byte keeps its previous value.
+            If Byte.TryParse(Convert.ToString(Me.m_objDtForDownGrid.Rows(0)(i)), bytDay) Then Me.m_structNippleFlush.Day(i - 1) = bytDay
         Next
     End Sub
 #End Region
