@@ -58,13 +58,15 @@ Public Class TempDefinitionBase
       
         Dim index As Integer
         Dim Temp As Byte
+        m_listStructTempDefinition.Clear()
         For i = 1 To m_intTableTotalRows
 
             ' Clears the previous row's sensor list, which the structure copy still references;
             ' without this each row would keep appending to one shared list.
             m_structTempDefinition = Nothing
-            ' A row that fails to convert is left out of the list, so the list can hold fewer rows
-            ' than m_intTableTotalRows.
+            ' A row that fails to convert is kept with its missing sensor bytes set to 0, and reading
+            ' continues at the start of the next record.
+            Dim intRowStart As Integer = item_index_s
             Try
 
                 ElementConverterA(conv_buf, m_structTempDefinition.DeviceId, DataDirection.FromController, item_index_s)
@@ -82,7 +84,14 @@ Public Class TempDefinitionBase
                 m_listStructTempDefinition.Add(m_structTempDefinition)
 
             Catch ex As Exception
-
+                item_index_s = intRowStart + m_intRecordSize
+                If m_structTempDefinition.TemperatureSensors Is Nothing Then
+                    m_structTempDefinition.TemperatureSensors = New List(Of Byte)
+                End If
+                While m_structTempDefinition.TemperatureSensors.Count < m_objDevicesGroupsManager.MaxDevicesInGroup("Temperature", TypeOfIO.EIO)
+                    m_structTempDefinition.TemperatureSensors.Add(0)
+                End While
+                m_listStructTempDefinition.Add(m_structTempDefinition)
 
             End Try
 
