@@ -693,9 +693,9 @@ Public Class TempTimerSetting
                             dg_table.Item(row_num, col_num) = help_array(row_num, col_num)
                         Else
                             ' When ON reaches OFF minus the gap, OFF is pushed up to ON plus the
-                            ' gap. With OFF 20.0 and a new ON of 20.5, 20.5 >= 20.3, so OFF
+                            ' gap. With OFF 20.0 and a new ON of 20.5, 20.5 >= 19.7, so OFF
                             ' becomes 20.8.
-                            If (Val(dg_table.Item(row_num, col_num)) >= (Val(dg_table.Item(row_num, COULMNS_NAME.OFF)) + DiffStatic)) Then
+                            If ((Val(dg_table.Item(row_num, col_num)) + DiffStatic) >= Val(dg_table.Item(row_num, COULMNS_NAME.OFF))) Then
                                 dg_table.Item(row_num, COULMNS_NAME.OFF) = Val(sentence) + DiffStatic
                                 help_array(row_num, COULMNS_NAME.OFF) = dg_table.Item(row_num, COULMNS_NAME.OFF)
                             End If
