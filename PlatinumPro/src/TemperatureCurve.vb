@@ -300,7 +300,7 @@ Public Class TemperatureCurve
                         If Table_Version() >= 2 And (m_enumPlatinumType = enumPlatinumType.ePlatinumPro Or m_enumPlatinumType = enumPlatinumType.eBoilerRoom) Then
                             Select Case Me.m_objDevicesGroupsManager.NumberOfDevicesConnectedInGroup("FloorHeat", DalnoMex.TypeOfIO.eOutput)
                                 Case 1
-                                    dg_table.AddData(TempToView(m_objTemperatureCurve.floorVarHeat1), i, HI_ALARM_COL + 1)
+                                    dg_table.AddData(TempToView(If(Me.m_objDevicesGroupsManager.ConnectedDeviceNumber("FloorHeat") = 1, m_objTemperatureCurve.floorVarHeat1, m_objTemperatureCurve.floorVarHeat2)), i, HI_ALARM_COL + 1)
                                 Case 2
                                     dg_table.AddData(TempToView(m_objTemperatureCurve.floorVarHeat1), i, HI_ALARM_COL + 1)
                                     dg_table.AddData(TempToView(m_objTemperatureCurve.floorVarHeat2), i, HI_ALARM_COL + 2)
@@ -330,7 +330,7 @@ Public Class TemperatureCurve
                         If (m_enumPlatinumType = enumPlatinumType.ePlatinumPro Or m_enumPlatinumType = enumPlatinumType.eBoilerRoom) Then
                             Select Case Me.m_objDevicesGroupsManager.NumberOfDevicesConnectedInGroup("FloorHeat", DalnoMex.TypeOfIO.eOutput)
                                 Case 1
-                                    dg_table.AddData(TempToView(m_objTemperatureCurve.floorVarHeat1), i, TUN_HI_COL + 1)
+                                    dg_table.AddData(TempToView(If(Me.m_objDevicesGroupsManager.ConnectedDeviceNumber("FloorHeat") = 1, m_objTemperatureCurve.floorVarHeat1, m_objTemperatureCurve.floorVarHeat2)), i, TUN_HI_COL + 1)
                                 Case 2
                                     dg_table.AddData(TempToView(m_objTemperatureCurve.floorVarHeat1), i, TUN_HI_COL + 1)
                                     dg_table.AddData(TempToView(m_objTemperatureCurve.floorVarHeat2), i, TUN_HI_COL + 2)
