@@ -111,11 +111,13 @@ Public Class VentAndCurtainLevelsBro
     Protected Overrides Sub SetDevicesColumnIndex()
         Dim column_index As Byte = 1
         Dim AddingToIndex As Byte
+        Dim AtticAddingToIndex As Byte = 0
         Dim DeviceGroupKeyName As String = ""
 
         For Each VentStructure As VentAndCurtain In m_listStructVentAndCurtain
             If VentStructure.VentType = Utilities.NOT_CONNECTED_IO Then
-                column_index = 1
+                column_index = 1 + m_intNumberOfCurtains + m_intNumberOfAttic
+                DeviceGroupKeyName = ""
             Else
                 DeviceGroupKeyName = m_objDevicesGroupsManager.GroupKeyName(VentStructure.VentType)
             End If
@@ -131,7 +133,8 @@ Public Class VentAndCurtainLevelsBro
 
 
                 Case "AtticOpen"
-                    column_index = 1 + m_intNumberOfCurtains
+                    column_index = 1 + m_intNumberOfCurtains + AtticAddingToIndex
+                    AtticAddingToIndex += 1
                 Case "InletOpen"
                     column_index = 1 + m_intNumberOfCurtains + m_intNumberOfAttic
 
