@@ -207,6 +207,7 @@ Public Class VentAndCurtainLevelsLayer
     Protected Overridable Sub SetDevicesColumnIndex()
         Dim column_index As Byte = 1
         Dim AddingToIndex As Byte
+        Dim AtticAddingToIndex As Byte = 0
         Dim DeviceGroupKeyName As String = ""
 
         For Each VentStructure As VentAndCurtain In m_listStructVentAndCurtain
@@ -223,7 +224,8 @@ Public Class VentAndCurtainLevelsLayer
                     column_index = 2 + AddingToIndex
                     AddingToIndex += 1
                 Case "AtticOpen"
-                    column_index = 1 + m_intNumberOfZoneInlet
+                    column_index = 1 + m_intNumberOfZoneInlet + AtticAddingToIndex
+                    AtticAddingToIndex += 1
                 Case "InletOpen"
                     column_index = 1 + m_intNumberOfZoneInlet + m_intNumberOfAttic
                 Case "TunnelOpen"
@@ -362,7 +364,7 @@ Public Class VentAndCurtainLevelsLayer
                 help_array(row_num, col_num) = dg_table(row_num, col_num)
                 'update all the columns with the same valuse as the target line (the first and last
                 If m_objProgramSetup.ZoneInletOpMode = ZoneInletOperationMode.ZONE_INLET_OP_APART And col_num = 1 Then
-                    For iCounter As Byte = 1 To m_intNumberOfZoneInlet - 1
+                    For iCounter As Integer = 1 To m_intNumberOfZoneInlet - 1
                         dg_table(row_num, col_num + iCounter) = l_userValueEntered
                         help_array(row_num, col_num + iCounter) = dg_table(row_num, col_num + iCounter)
                     Next
