@@ -198,7 +198,7 @@ Public Class WaterAndFeedBreeder
                 Next
             Next
         Catch ex As Exception
-
+            Return False
         End Try
 
         dg_display.TheDataGrid.Visible = True
@@ -333,7 +333,7 @@ Public Class WaterAndFeedBreeder
 
             Next
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
@@ -344,7 +344,7 @@ Public Class WaterAndFeedBreeder
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
         Dim iColIndex As Integer
 
-        For iRowIndex As Integer = 0 To m_listRowsData.Count - 1
+        For iRowIndex As Integer = 0 To TOTAL_ROWS - 1
             Try
                 m_structRowLayout = m_listRowsData(iRowIndex)
                 For iColIndex = 0 To m_structRowLayout.mRowColumnsData.Count - 1
