@@ -96,11 +96,13 @@ Inherits PlatinumPro.WaterFeedLightBaseClassVer24
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
         ' AdvanceFeed drops the auger group from both the column list and the count below, so the
         ' columns and the record size agree.
+        m_listStrTableDevicesGroupBreeder.RemoveAll(Function(s) s = "Water" OrElse s = "Feed" OrElse s = "Auger")
         If Not m_objProgramSetup.AdvanceFeed Then
             m_listStrTableDevicesGroupBreeder.AddRange(New String() {"Water", "Feed", "Auger"})
         Else
             m_listStrTableDevicesGroupBreeder.AddRange(New String() {"Water", "Feed"})
         End If
+        m_strDayTimeColumnsHeadersBreeder.Clear()
         m_strDayTimeColumnsHeadersBreeder.AddRange(New String() {Language("PP_FromTime"), Language("PP_ToTime")})
         m_intTotalWater = m_objDevicesGroupsManager.NumberOfDevicesConnectedInGroup("Water", TypeOfIO.RELAY)
         m_intTotalFeeder = m_objDevicesGroupsManager.NumberOfDevicesConnectedInGroup("Feed", TypeOfIO.RELAY)
@@ -120,6 +122,7 @@ Inherits PlatinumPro.WaterFeedLightBaseClassVer24
         m_listRowsData.Clear()
         ' Cleared so a repeated initialisation does not keep the previous rows.
         m_listStruct_DeviceData.Clear()
+        m_listColumnTemplate.Clear()
 
         CreateColumnsTemplates()
     End Sub
@@ -194,10 +197,12 @@ Inherits PlatinumPro.WaterFeedLightBaseClassVer24
     ''' </summary>
     Protected Overrides Sub CopyDataForReceive()
         Dim _RowCounter As Integer
+        Dim _RowStart As Integer
         m_intIndex = 1
         _RowCounter = 0
 
         Do
+            _RowStart = m_intIndex
             m_structRowLayout = New RowLayout(m_listColumnTemplate)
             ' A row that fails is not added, but the loop moves on, so m_listRowsData can lack
             ' that key.
@@ -215,7 +220,7 @@ Inherits PlatinumPro.WaterFeedLightBaseClassVer24
                 Next
                 m_listRowsData.Add(_RowCounter, m_structRowLayout)
             Catch ex As Exception
-
+                m_intIndex = _RowStart + m_intRecordSize
             End Try
             _RowCounter += 1
         Loop While _RowCounter <= TOTAL_ROWS - 1
@@ -245,7 +250,8 @@ Inherits PlatinumPro.WaterFeedLightBaseClassVer24
                 Next
             Next
         Catch ex As Exception
-
+            dg_display.TheDataGrid.Visible = True
+            Return False
         End Try
         ' Shown even when filling stopped partway.
         dg_display.TheDataGrid.Visible = True
@@ -333,9 +339,9 @@ Inherits PlatinumPro.WaterFeedLightBaseClassVer24
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
         Dim _columnCounter As Integer
         Dim _rowCounter As Integer
-        ' Rows are looked up by keys 0 to Count - 1. A row that fails is left out of dg_table, and
+        ' Rows are looked up by their keys. A row that fails is left out of dg_table, and
         ' the loop continues.
-        For _rowCounter = 0 To m_listRowsData.Count - 1
+        For Each _rowCounter In m_listRowsData.Keys
             Try
                 m_structRowLayout = m_listRowsData.Item(CShort(_rowCounter))
                 For _columnCounter = 0 To m_structRowLayout.mRowColumnsData.Count - 1
