@@ -97,8 +97,10 @@ Partial Public Class WaterAndFeedNew
                 m_listStrTableDevicesGroup.Insert(m_intIndex, "Auger")
                 m_listenumTableDevicesGroup.Insert(m_intIndex, COLUMN_TYPE.Auger)
             End If
-            m_listenumTableGroupsTypeOfIO.Insert(m_intIndex, TypeOfIO.Hardware_Index)
-            m_listenumTableGroupsCardsKind.Insert(m_intIndex, CARD_KIND.FeederCard)
+            If m_listStrTableDevicesGroup.Count > m_listenumTableGroupsTypeOfIO.Count Then
+                m_listenumTableGroupsTypeOfIO.Insert(m_intIndex, TypeOfIO.Hardware_Index)
+                m_listenumTableGroupsCardsKind.Insert(m_intIndex, CARD_KIND.FeederCard)
+            End If
         End If
 
         ' Must match the 50 records used for m_intTotalTableDataSize above.
