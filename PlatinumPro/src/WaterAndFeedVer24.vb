@@ -77,17 +77,21 @@ Inherits PlatinumPro.WaterFeedLightBaseClassVer24
                         If Not m_objProgramSetup.FeedScaleFlag Then
                             m_listStrTableDevicesGroup.Insert(m_intIndex, "Auger")
                             m_listenumTableDevicesGroup.Insert(m_intIndex, PlatinumPro.WaterFeedLightBaseClassVer24.COLUMN_TYPE.AUGER)
+                            m_listenumTableGroupsTypeOfIO.Insert(m_intIndex, TypeOfIO.RELAY)
+                            m_listenumTableGroupsCardsKind.Insert(m_intIndex, CARD_KIND.AUGER)      'Q2.1
                         End If
                     Case Else
                         m_listStrTableDevicesGroup.Insert(m_intIndex, "Auger")
                         m_listenumTableDevicesGroup.Insert(m_intIndex, PlatinumPro.WaterFeedLightBaseClassVer24.COLUMN_TYPE.AUGER)
+                        m_listenumTableGroupsTypeOfIO.Insert(m_intIndex, TypeOfIO.RELAY)
+                        m_listenumTableGroupsCardsKind.Insert(m_intIndex, CARD_KIND.AUGER)      'Q2.1
                 End Select
             Else
                 m_listStrTableDevicesGroup.Insert(m_intIndex, "Auger")
                 m_listenumTableDevicesGroup.Insert(m_intIndex, PlatinumPro.WaterFeedLightBaseClassVer24.COLUMN_TYPE.AUGER)
+                m_listenumTableGroupsTypeOfIO.Insert(m_intIndex, TypeOfIO.RELAY)
+                m_listenumTableGroupsCardsKind.Insert(m_intIndex, CARD_KIND.AUGER)      'Q2.1
             End If
-            m_listenumTableGroupsTypeOfIO.Insert(m_intIndex, TypeOfIO.RELAY)
-            m_listenumTableGroupsCardsKind.Insert(m_intIndex, CARD_KIND.AUGER)      'Q2.1
         End If
 
         m_intTableTotalRows = 50
