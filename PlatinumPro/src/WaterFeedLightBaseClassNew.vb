@@ -533,7 +533,9 @@ Public Class WaterFeedLightBaseClassNew
         ' subclasses changes which columns are read.
         If Me.GetType().Name <> "LightForFeedDaysNew" And Me.GetType().Name <> "LightForNoFeedDaysNew" And Me.GetType().Name <> "WaterAndFeedNew" Then
 
-            m_structDeviceData.EndTime = FromTimeToNum(CType(m_structRowLayout.GetColumsData("TO_TIME", m_intEndTimeColumn), String))
+            If m_objProgramSetup.FeedByQuantity = 1 AndAlso m_structRowLayout IsNot Nothing Then
+                m_structDeviceData.EndTime = FromTimeToNum(CType(m_structRowLayout.GetColumsData("TO_TIME", m_intEndTimeColumn), String))
+            End If
             startindex = CType(startindex + 1, Short)
 
         End If
