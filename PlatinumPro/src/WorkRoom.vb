@@ -189,9 +189,9 @@ Public Class WorkRoom
                         End If
                     End If
             End Select
-            ' Only the edited value is range-checked. On failure both cells keep their previous
-            ' values, because the adjusted partner has not yet been written.
-            If Not CheckMinMaxValue(tmpval, MinValue, MaxValue) Then
+            ' The edited value and the adjusted partner are range-checked. On failure both cells
+            ' keep their previous values, because the adjusted partner has not yet been written.
+            If Not CheckMinMaxValue(tmpval, MinValue, MaxValue) OrElse Not CheckMinMaxValue(chk_on, MinValue, MaxValue) OrElse Not CheckMinMaxValue(chk_off, MinValue, MaxValue) Then
                 ShowMinMaxMsg(Language("PP_Message5"), MinValue, MaxValue)
                 dg_table(row_num, col_num) = help_array(row_num, col_num)
                 Exit Sub
