@@ -135,7 +135,11 @@ Public MustInherit Class cPlatinumProDevicesTableBaseClass
         If CardKind = CARD_KIND.SCALE And m_intMemoryVersion >= 23 And PRO_Controllers Then
             m_intCardChannelNumber = ScaleCardSublist(GridData.EditedCellRow).Channel
         Else
-            m_intCardChannelNumber = help_array(GridData.EditedCellRow, 0)
+            If IsNumeric(help_array(GridData.EditedCellRow, 0)) Then
+                m_intCardChannelNumber = help_array(GridData.EditedCellRow, 0)
+            Else
+                m_intCardChannelNumber = GridData.EditedCellRow + 1
+            End If
         End If
 
         ' The card lookup depends on the memory version. Versions 0 to 7 ask for a slot number,
@@ -272,7 +276,7 @@ Public MustInherit Class cPlatinumProDevicesTableBaseClass
             ' The padding is the free width measured in "K" widths and rounded by CInt. For
             ' example, a 400 px grid, 250 px of text and a 10 px "K" give 15 spaces. Only relay
             ' cards get padding.
-            strTotalPadding = New String(" "c, CInt((m_intDownGridWidth - intLenOfCard) / intBigKPadding))
+            strTotalPadding = New String(" "c, Math.Max(0, CInt((m_intDownGridWidth - intLenOfCard) / intBigKPadding)))
 
         End If
         ' An alignment of 1 has no effect on non-empty strings, so the line is the relay type,
@@ -712,9 +716,9 @@ Public MustInherit Class cPlatinumProDevicesTableBaseClass
     ''' <remarks></remarks>
     Protected Sub SpecailDeviceValidate(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
         Dim new_val_to_assign As Short, group_name As String = ""
-        ' Column 0 holds the channel label. For PRO RSU rows that label is per card, so it is
-        ' replaced by row+1 below.
-        Dim card_num As Short = dg_table.Data(row_num, 0)
+        ' Column 0 holds the channel label, and row+1 is used where the label is not a number.
+        ' For PRO scale rows that label is per card, so it is replaced by row+1 below.
+        Dim card_num As Short = If(IsNumeric(dg_table.Data(row_num, 0)), dg_table.Data(row_num, 0), row_num + 1)
         If Not IsDBNull(dg_table.Data(row_num, 2)) Then
 
             ' A non-numeric device number reverts to the last accepted value.
@@ -747,9 +751,7 @@ Public MustInherit Class cPlatinumProDevicesTableBaseClass
             Exit Sub
         End If
         If CardKind = CARD_KIND.SCALE And m_intMemoryVersion >= 23 And PRO_Controllers Then
-            If ScaleCardSublist(row_num).SubType = 104 Then
-                card_num = row_num + 1
-            End If
+            card_num = row_num + 1
         End If
 
         Select Case col_num
