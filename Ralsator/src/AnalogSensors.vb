@@ -189,10 +189,12 @@ Public Class AnalogSensors
         ' Row i shows element i + 1, so element 0 never appears in the grid.
         For i As Integer = 0 To m_intTableTotalRows - 1
             dg_table.AddData(i + 1, i, 0)
-            If (Me._NofAnalogInputCards = 2 And Me.analog_sensors(i + 1) >= 10 And Me.analog_sensors(i + 1) > 0) Then j = 0
-            ' The stored code is used as a position in the combined 30-entry list. A code above 29
-            ' has no entry and raises an exception.
-            dg_table.AddData(m_strListSensorsNames.Item(Me.analog_sensors(i + 1) + 1).ToString, i, 1)
+            j = Me.analog_sensors(i + 1)
+            If Me._NofAnalogInputCards = 2 And j >= 10 Then j -= 9
+            If Me._NofAnalogInputCards = 2 And i > m_intTableTotalRows / 2 - 1 Then j += CARD_1_SENORS.Length
+            ' The stored code is mapped to a position in the combined 30-entry list. A position above
+            ' 29 has no entry and raises an exception.
+            dg_table.AddData(m_strListSensorsNames.Item(j + 1).ToString, i, 1)
             j = 0
         Next
 
@@ -234,12 +236,12 @@ Public Class AnalogSensors
     End Sub
 
     ''' <summary>
-    ''' Returns the first ARRAY_SIZE elements as strings.
+    ''' Returns every element as a string; CopyData sends the same elements.
     ''' </summary>
     Public Function ToArray() As String()
-        Dim arr_to_return(ARRAY_SIZE - 1) As String
+        Dim arr_to_return(analog_sensors.Length - 1) As String
 
-        For i = 0 To ARRAY_SIZE - 1
+        For i = 0 To analog_sensors.Length - 1
             arr_to_return(i) = analog_sensors(i)
         Next
         Return arr_to_return
