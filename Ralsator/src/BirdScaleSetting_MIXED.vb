@@ -155,10 +155,10 @@ Public Class BirdScaleSetting_MIXED
             _ScaleTimes.EndTime = DalnoMex.Utilities.FromTimeToNum(dg_table(1, 1))
             ' The ranges are Byte, so a value outside 0 to 255 throws here. The times assigned
             ' above stay updated.
-            scale_mixed.Female_Range(0) = dg_display(2, 1)
-            scale_mixed.Female_Range(1) = dg_display(3, 1)
-            scale_mixed.Male_Range(0) = dg_display(4, 1)
-            scale_mixed.Male_Range(1) = dg_display(5, 1)
+            scale_mixed.Female_Range(0) = dg_table(2, 1)
+            scale_mixed.Female_Range(1) = dg_table(3, 1)
+            scale_mixed.Male_Range(0) = dg_table(4, 1)
+            scale_mixed.Male_Range(1) = dg_table(5, 1)
         Catch ex As Exception
             MessageBox.Show(ex.Message, "BirdScaleSetting_MIXED::UpdateStructVer5")
         End Try
