@@ -155,8 +155,8 @@ Public Class BirdScaleSetting_SEXED
         Try
             _ScaleTimes.BeginTime = DalnoMex.Utilities.FromTimeToNum(dg_table(0, 1))
             _ScaleTimes.EndTime = DalnoMex.Utilities.FromTimeToNum(dg_table(1, 1))
-            scale_sexed.Range(0) = dg_display(2, 1)
-            scale_sexed.Range(1) = dg_display(3, 1)
+            scale_sexed.Range(0) = dg_table(2, 1)
+            scale_sexed.Range(1) = dg_table(3, 1)
             _ReferenceWeight.ReferenceWeight(1) = WeightToTransmit(dg_table(4, 1))
             _ReferenceWeight.ReferenceWeight(2) = WeightToTransmit(dg_table(5, 1))
 
