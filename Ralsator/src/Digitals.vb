@@ -11,9 +11,9 @@ Public Class DigitalSensors
     Default Public ReadOnly Property Sensor(ByVal index As Integer) As Object
         Get
             If (index >= 1 And index <= 8) Then
-                ' Sensor n maps to element n - 1, while grid row n - 1 shows element n. An index
+                ' Sensor n maps to element n, the element grid row n - 1 shows. An index
                 ' outside 1 to 8 shows a message and returns 0 instead of throwing.
-                Return digital_sensors(index - 1)
+                Return digital_sensors(index)
             Else
                 MessageBox.Show("No sensor " & index)
                 Return 0
@@ -81,9 +81,9 @@ Public Class DigitalSensors
         dg_display.ColumnPresentation(1) = New DataGridViewComboBoxCell
 
         For i = 0 To m_intTableTotalRows - 1
-            ' Every row offers the same list, codes None to 13, each looked up as
+            ' Every row offers the same list, codes None to last_code, each looked up as
             ' "DigitalSensorsCodes_" plus the enum name.
-            For index = DigitalSensorsCodes.None To 13
+            For index = DigitalSensorsCodes.None To last_code
                 dg_display.ComboCellList(i, 1) = Language("DigitalSensorsCodes_" & index.ToString)
             Next
         Next
