@@ -64,8 +64,11 @@ Public Class EmergencySetting
             ElementConverter(conv_buf, emerg_set(j).Diff, data_direction, k + 4)
             j = j + 1
         Next
-        ' Switch card item 7 sets the slot-6 flag and item 8 the slot-7 flag. Each call appends to
-        ' the slot list, which only New clears.
+        ' Switch card item 7 sets the slot-6 flag and item 8 the slot-7 flag. Each call rebuilds
+        ' the slot list and both flags from the current cards.
+        m_intArrayEmergencyCardSlotLocation.Clear()
+        m_boolEmergencyCardExistOnSlot6 = False
+        m_boolEmergencyCardExistOnSlot7 = False
         If _SwitchCards(7) = DalnoMex.RelayCardType.BoosterCard_Emer_2DIFF Then
             m_intArrayEmergencyCardSlotLocation.Add(7)
             m_boolEmergencyCardExistOnSlot6 = True
