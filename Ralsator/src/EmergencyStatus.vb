@@ -150,7 +150,7 @@ Public Class EmergencyStatus
                 End If
             Next
         Else
-            Dim second_relay As Boolean = m_intArrayEmergencyCardSlotLocation.Count = 1 And m_intArrayEmergencyCardSlotLocation(0) Mod 2 <> 0
+            Dim second_relay As Boolean = m_intArrayEmergencyCardSlotLocation.Count = 1 AndAlso m_intArrayEmergencyCardSlotLocation(0) Mod 2 <> 0
             If second_relay Then
                 If emerg.temp(0) = 100.0 Then
                     dg_table.AddData(Language("PP_na"), 0, 1)
@@ -168,7 +168,7 @@ Public Class EmergencyStatus
                 dg_table.AddData(Language("PP_na"), 4, 1)
             Else
                 If emerg.temp(1) = 100.0 Then
-                    dg_table.AddData(Language("PP_H_Event0"), 1, 1)
+                    dg_table.AddData(Language("PP_na"), 1, 1)
                 Else
                     dg_table.AddData(TempToView(emerg.temp(1), False), 1, 1)
                 End If
