@@ -117,9 +117,11 @@ Public Class FanAirCapacity
                 Next
             End If
             ' With no fan relays, the grid refuses to open and shows a message instead. The
-            ' flag is never cleared here.
+            ' flag is cleared again once fan relays are found.
             If m_intTableTotalRows = 0 Then
                 do_not_open = True
+            Else
+                do_not_open = False
             End If
         End If
 
