@@ -74,6 +74,7 @@ Public Class FeedInventory
                 Next
             Next
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "FeedInventory::CopyData")
         End Try
         ' getting data
 
