@@ -103,17 +103,16 @@ Public Class GlobalSetting
             m_objDtForDownGrid = DownGridData.Data
         End If
 
-        ' Starts from the stored mask of the current cycle and subtracts 2^(n-1) for day column n
-        ' where the test holds.
-        Dim weight_power As Int16 = weight_Days(selected_weight_cycle)
+        ' Starts from 0 and adds 2^(n-1) for each ticked day column n.
+        Dim weight_power As Int16 = 0
         Dim weight_checker As Integer
 
         ' Column 0 holds the row label, so day columns run from 1 to Weight_Cycle + 1 in the only
         ' row.
         For cell_num As Int16 = 1 To global_setting.Weight_Cycle + 1
             weight_checker = m_objDtForDownGrid.Rows(0).Item(cell_num)
-            If Not weight_checker Then
-                weight_power = weight_power - 2 ^ (cell_num - 1)
+            If Not weight_checker = 0 Then
+                weight_power = weight_power + 2 ^ (cell_num - 1)
                 ' The mask is not allowed to go below 0.
                 If weight_power < 0 Then
                     weight_power = 0
