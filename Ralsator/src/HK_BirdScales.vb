@@ -123,7 +123,7 @@ Public Class HK_BirdScales
             dg_table(i + 1, 1) = String.Format(format, WeightToViewNoFormat(BirdAverage(i) / 1000))
 
             If i < 2 Then
-                dg_table(i + 1, 3) = String.Format("{0:0.000}", WeightToViewNoFormat(BirdLast(i) / 1000))
+                dg_table(i + 1, 3) = String.Format(format, WeightToViewNoFormat(BirdLast(i) / 1000))
             Else
                 dg_table(i + 1, 3) = String.Format(format, WeightToViewNoFormat(BirdLast(i) / 1000))
             End If
