@@ -226,6 +226,8 @@ Public Class HistoryViewItemsDefinition
         Dim offset As Integer = 1
         m_boolReadingInProcess = False
         m_objHistoryViewSelectedItems.Clear()
+        m_strHistoryViewSelectedItemsNames.Clear()
+        m_strHistoryViewSelectedItemsLanguageNames.Clear()
         m_objHistoryViewItemsDefinition.Clear()
         Try
 
@@ -296,7 +298,7 @@ Public Class HistoryViewItemsDefinition
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As DalnoMex.datagridTable)
         ' The enum value is both the grid row and the DB column index, so grid rows and DB columns
         ' must follow the same enum order.
-        For i = HISTORY_VIEW_ITEMS.GROWTH_DAY To HISTORY_VIEW_ITEMS.LEVEL
+        For i = HISTORY_VIEW_ITEMS.GROWTH_DAY To CType(m_strListDBTableColumnsNames.Count - 1, HISTORY_VIEW_ITEMS)
             dg_table((CType(i, Integer)), HISTORY_COLUMNS.HISTORY_COL) = Language("HistoryViewItem_" & i.ToString)
             ' Row 0 stores selections as YES/NO text; it is parsed back and shown as a checkbox.
             dg_table(i, HISTORY_COLUMNS.SELECT_COL) = IIf(System.Enum.Parse(GetType(DalnoMex.YES_NO), m_dtObjTableDB.Rows(0)(i)) = DalnoMex.YES_NO.YES, True, False)
@@ -320,11 +322,10 @@ Public Class HistoryViewItemsDefinition
         msg_caption = Language("Menu_Item_57")
 
         Try
-            For i = HISTORY_VIEW_ITEMS.GROWTH_DAY To HISTORY_VIEW_ITEMS.LEVEL
+            m_boolSettingChanged = False
+            For i = HISTORY_VIEW_ITEMS.GROWTH_DAY To CType(m_strListDBTableColumnsNames.Count - 1, HISTORY_VIEW_ITEMS)
                 _Struct = m_objHistoryViewItemsDefinition.Item(i)
                 old_value = _Struct.ItemSelected
-                ' Remove then Add writes the updated copy back under the same key.
-                m_objHistoryViewItemsDefinition.Remove(i)
                 ' Checkbox cells are compared by their text, "True" or "False".
                 If dg_table(CType(i, Integer), HISTORY_COLUMNS.SELECT_COL).ToString = "True" Then
                     _Struct.ItemSelected = DalnoMex.YES_NO.YES
@@ -334,6 +335,8 @@ Public Class HistoryViewItemsDefinition
                 If old_value <> _Struct.ItemSelected And m_boolSettingChanged = False Then
                     m_boolSettingChanged = True
                 End If
+                ' Remove then Add writes the updated copy back under the same key.
+                m_objHistoryViewItemsDefinition.Remove(i)
                 m_objHistoryViewItemsDefinition.Add(i, _Struct)
             Next
 
@@ -351,7 +354,7 @@ Public Class HistoryViewItemsDefinition
                 AbortTransmit = True
             End If
         Catch ex As Exception
-
+            AbortTransmit = True
         End Try
 
     End Sub
@@ -378,6 +381,9 @@ Public Class HistoryViewItemsDefinition
     ''' </summary>
     Private Sub ConvertDBToDataStructure()
         m_objHistoryViewItemsDefinition.Clear()
+        m_objHistoryViewSelectedItems.Clear()
+        m_strHistoryViewSelectedItemsNames.Clear()
+        m_strHistoryViewSelectedItemsLanguageNames.Clear()
         For i = 0 To m_dtObjTableDB.Columns.Count - 1
             m_objHistoryRecord = New HistoryViewItemsDefinition_Struct
             m_objHistoryRecord.ItemType = System.Enum.Parse(GetType(HISTORY_VIEW_ITEMS), m_dtObjTableDB.Columns(i).ColumnName)
@@ -387,6 +393,7 @@ Public Class HistoryViewItemsDefinition
             ' An item counts as selected when its numeric value is 1.
             If CInt(m_objHistoryRecord.ItemSelected) = 1 Then
                 m_strHistoryViewSelectedItemsNames.Add(m_objHistoryRecord.ItemType.ToString)
+                m_strHistoryViewSelectedItemsLanguageNames.Add(Language("HistoryViewItem_" & m_objHistoryRecord.ItemType.ToString))
                 m_objHistoryViewSelectedItems.Add(CType(m_objHistoryRecord, HistoryViewItemsDefinition_Struct))
             End If
         Next
