@@ -129,7 +129,7 @@ Public Class InputChannel
         dg_display.ColumnAlignment(1) = DataGridViewContentAlignment.MiddleCenter
         dg_display.ColumnAlignment(2) = DataGridViewContentAlignment.MiddleCenter
 
-        For i As Integer = 0 To ARRAY_SIZE
+        For i As Integer = 0 To 4
             dg_display.CellPresentation(i, 1) = New DataGridViewCheckBoxCell
 
         Next
