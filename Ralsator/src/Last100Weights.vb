@@ -26,8 +26,8 @@ Public Class Last100Weights
     Private _WeightPointer As WeightPointer
 
     ''' <summary>
-    ''' Set only when a pointer exceeds the buffer length and never cleared here, so a nonzero value
-    ''' carries over into later refreshes of the same table.
+    ''' Set only when a pointer exceeds the buffer length. Version 1 clears it for a channel whose
+    ''' pointer does not; version 9 never clears it, so a nonzero value carries over there.
     ''' </summary>
     Private new_weight_pointer(3) As Integer
     Private m_strListColumnHeaderText As New List(Of String)
@@ -66,7 +66,7 @@ Public Class Last100Weights
                 m_strListColumnHeaderText.AddRange(New String() {Language.Item("PP_Count") & " 1", Language.Item("PP_Female") & " 1", Language.Item("PP_Male") & " 1", Language.Item("PP_Count") & " 2", Language.Item("PP_Female") & " 2", Language.Item("PP_Male") & " 2"})
             End If
         Else
-            If (Table_Version = 9) Then
+            If (Table_Version <> 1) Then
                 m_intRecordSize = 4
                 m_strListColumnHeaderText.Clear()
                 m_strListColumnHeaderText.AddRange(New String() {Language.Item("PP_Count") & " 1", Language.Item("PP_Time") & " 1", Language.Item("PP_Scale") & " 1", Language.Item("PP_Count") & " 2", Language.Item("PP_Time") & " 2", Language.Item("PP_Scale") & " 2"})
@@ -208,10 +208,12 @@ Public Class Last100Weights
                 If (_WeightPointer(i) > 100) Then
                     index_of_max_force(i) = _WeightPointer(i) Mod 100
                     new_weight_pointer(i) = 100 - index_of_max_force(i)
+                Else
+                    new_weight_pointer(i) = 0
                 End If
                 ' The reduced pointer is written back into _WeightPointer. If SetRowsAndColsNum
                 ' runs after this, it sees the position inside the buffer, not the running count.
-                If (_WeightPointer(i) Mod 100 <> 0) Then _WeightPointer(i) = _WeightPointer(i) Mod 100
+                If (_WeightPointer(i) > 100) Then _WeightPointer(i) = (_WeightPointer(i) - 1) Mod 100 + 1
                 scales_start_buf(i) = _WeightPointer(i) - 1
             Next i
             end_of_wc_pointer = scales_start_buf.Length - (1 + first_scale)
@@ -309,7 +311,7 @@ Public Class Last100Weights
                     If (_WeightPointer(w) > MAX_NOF_WEIGHTS512) Then
                         new_weight_pointer(w) = MAX_NOF_WEIGHTS512 - (_WeightPointer(w) Mod MAX_NOF_WEIGHTS512)
                     End If
-                    If (_WeightPointer(w) Mod MAX_NOF_WEIGHTS512 <> 0) Then _WeightPointer(w) = _WeightPointer(w) Mod MAX_NOF_WEIGHTS512
+                    If (_WeightPointer(w) > MAX_NOF_WEIGHTS512) Then _WeightPointer(w) = (_WeightPointer(w) - 1) Mod MAX_NOF_WEIGHTS512 + 1
                     i = _WeightPointer(w) - 1
 
                     ' Row j shows slot pointer-1-j, newest first. Example with 512 slots: a
@@ -350,7 +352,7 @@ Public Class Last100Weights
                     If (_WeightPointer(w) > MAX_NOF_WEIGHTS512) Then
                         new_weight_pointer(w) = MAX_NOF_WEIGHTS512 - (_WeightPointer(w) Mod MAX_NOF_WEIGHTS512)
                     End If
-                    If (_WeightPointer(w) Mod MAX_NOF_WEIGHTS512 <> 0) Then _WeightPointer(w) = _WeightPointer(w) Mod MAX_NOF_WEIGHTS512
+                    If (_WeightPointer(w) > MAX_NOF_WEIGHTS512) Then _WeightPointer(w) = (_WeightPointer(w) - 1) Mod MAX_NOF_WEIGHTS512 + 1
 
                     i = _WeightPointer(w) - 1
                     For j = 0 To i
@@ -387,7 +389,7 @@ Public Class Last100Weights
                 If (_WeightPointer(FEMALE_1) > MAX_NOF_WEIGHTS512) Then
                     new_weight_pointer(FEMALE_1) = MAX_NOF_WEIGHTS512 - (_WeightPointer(FEMALE_1) Mod MAX_NOF_WEIGHTS512)
                 End If
-                If (_WeightPointer(FEMALE_1) Mod MAX_NOF_WEIGHTS512 <> 0) Then _WeightPointer(FEMALE_1) = _WeightPointer(FEMALE_1) Mod MAX_NOF_WEIGHTS512
+                If (_WeightPointer(FEMALE_1) > MAX_NOF_WEIGHTS512) Then _WeightPointer(FEMALE_1) = (_WeightPointer(FEMALE_1) - 1) Mod MAX_NOF_WEIGHTS512 + 1
 
                 i = _WeightPointer(FEMALE_1) - 1
                 For j = 0 To i
@@ -420,7 +422,7 @@ Public Class Last100Weights
                 If (_WeightPointer(MALE_1) > MAX_NOF_WEIGHTS512) Then
                     new_weight_pointer(MALE_1) = MAX_NOF_WEIGHTS512 - (_WeightPointer(MALE_1) Mod MAX_NOF_WEIGHTS512)
                 End If
-                If (_WeightPointer(MALE_1) Mod MAX_NOF_WEIGHTS512 <> 0) Then _WeightPointer(MALE_1) = _WeightPointer(MALE_1) Mod MAX_NOF_WEIGHTS512
+                If (_WeightPointer(MALE_1) > MAX_NOF_WEIGHTS512) Then _WeightPointer(MALE_1) = (_WeightPointer(MALE_1) - 1) Mod MAX_NOF_WEIGHTS512 + 1
 
                 i = _WeightPointer(MALE_1) - 1
                 For j = 0 To i
