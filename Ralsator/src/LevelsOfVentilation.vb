@@ -181,7 +181,7 @@ Public Class LevelsOfVentilation
                 m_structLevelCompleteInfo = New LevelData_Struct(Me.m_listEnumExhausts.Count + m_listEnumTunnels.Count)
             Else
                 m_structLevelCompleteInfo = Me.m_objListAllLevelsData.Item(j - 1)
-                helparray32 = m_structLevelCompleteInfo.LevelDiffTemperature
+                helparray32 = Me.DiffToTransmit(m_structLevelCompleteInfo.LevelDiffTemperature)
             End If
 
             ' These five calls follow the field order of each level record: on (Int16, 2 bytes),
@@ -407,7 +407,7 @@ Public Class LevelsOfVentilation
             ' START_EXH_COL.
             AIR_CAPACITY_COLUMN -= 1
             WIND_CHILL_COLUMN -= 1
-            seperator1 -= 1
+            seperator1 = START_EXH_COL - 1
         End If
 
 
@@ -459,9 +459,9 @@ Public Class LevelsOfVentilation
                 ' removed and reinserted at the same index.
                 m_objListAllLevelsData.RemoveAt(i)
 
-                ' CopyData writes LevelDiffTemperature to the record without conversion, so it is
-                ' stored here in transmit units.
-                If IsNumeric(dg_table.Item(i, Me.DIFF_COLUMN)) Then m_structLevelCompleteInfo.LevelDiffTemperature = Me.DiffToTransmit(CSng(dg_table.Item(i, Me.DIFF_COLUMN)))
+                ' LevelDiffTemperature is kept in view units; CopyData converts it when writing
+                ' the record.
+                If IsNumeric(dg_table.Item(i, Me.DIFF_COLUMN)) Then m_structLevelCompleteInfo.LevelDiffTemperature = CSng(dg_table.Item(i, Me.DIFF_COLUMN))
                 If Not Me.m_boolByWeightLevelControl Then
                     m_structLevelCompleteInfo.LevelOnSeconds = dg_table.Item(i, Me.ON_COLUMN)
                     ' An empty Off cell leaves the stored off seconds unchanged.
@@ -683,7 +683,7 @@ Public Class LevelsOfVentilation
 
                     m_objTableGridEventListObject(0).ActionColumns.AddRange(New Integer() {col, AIR_CAPACITY_COLUMN, WIND_CHILL_COLUMN})
                     m_objTableGridEventListObject(0).ActionRows.AddRange(New Integer() {row, row, row})
-                    m_objTableGridEventListObject(0).ActionData.AddRange(New Object() {PutImages(FanMode), m_structLevelCompleteInfo.LevelTotalCapacity, m_structLevelCompleteInfo.LevelChillRangeMax.ToString + "-" + m_structLevelCompleteInfo.LevelChillRangeMin.ToString})
+                    m_objTableGridEventListObject(0).ActionData.AddRange(New Object() {PutImages(FanMode), m_structLevelCompleteInfo.LevelTotalCapacity, m_structLevelCompleteInfo.LevelChillRangeMin.ToString + "-" + m_structLevelCompleteInfo.LevelChillRangeMax.ToString})
 
                 End If
 
