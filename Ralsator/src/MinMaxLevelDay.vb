@@ -229,6 +229,7 @@ Public Class MinMaxLevelDay
                     my_min = 0
                     my_max = 999
                     If DalnoMex.Utilities.CheckMinMaxValue(my_val, my_min, my_max) Then
+                        help_array(row_num, col_num) = dg_table.Item(row_num, col_num)
                         ' Day 0 marks an unused row, so its levels are zeroed in both the grid and
                         ' help_array.
                         If Val(dg_table.Item(row_num, col_num)) = 0 Then
@@ -283,6 +284,7 @@ Public Class MinMaxLevelDay
                         If Val(my_val) > Val(dg_table.Item(row_num, 2)) Then
                             dg_table.Item(row_num, 2) = dg_table.Item(row_num, col_num)
                             help_array(row_num, 2) = dg_table.Item(row_num, col_num)
+                            help_array(row_num, col_num) = dg_table.Item(row_num, col_num)
                         Else
                             help_array(row_num, col_num) = dg_table.Item(row_num, col_num)
                         End If
@@ -320,6 +322,7 @@ Public Class MinMaxLevelDay
                     my_min = 0
                     my_max = 999
                     If DalnoMex.Utilities.CheckMinMaxValue(my_val, my_min, my_max) Then
+                        help_array(row_num, col_num) = dg_table.Item(row_num, col_num)
                         If Val(dg_table.Item(row_num, col_num)) = 0 Then
                             For j = 1 To 3
                                 dg_table.Item(row_num, j) = 0
@@ -367,6 +370,11 @@ Public Class MinMaxLevelDay
                         If Val(my_val) > Val(dg_table.Item(row_num, 2)) Then
                             dg_table.Item(row_num, 2) = dg_table.Item(row_num, col_num)
                             help_array(row_num, 2) = dg_table.Item(row_num, col_num)
+                            If Val(my_val) > Val(dg_table.Item(row_num, 3)) Then
+                                dg_table.Item(row_num, 3) = dg_table.Item(row_num, col_num)
+                                help_array(row_num, 3) = dg_table.Item(row_num, col_num)
+                            End If
+                            help_array(row_num, col_num) = dg_table.Item(row_num, col_num)
                         Else
                             help_array(row_num, col_num) = dg_table.Item(row_num, col_num)
                         End If
