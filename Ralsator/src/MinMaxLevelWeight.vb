@@ -154,6 +154,7 @@ Public Class MinMaxLevelWeight
                         If Val(val) > Val(dg_table.Item(row_num, 4)) Then
                             dg_table.Item(row_num, 4) = dg_table.Item(row_num, col_num)
                             help_array(row_num, 4) = dg_table.Item(row_num, col_num)
+                            help_array(row_num, col_num) = dg_table.Item(row_num, col_num)
                         Else
                             help_array(row_num, col_num) = dg_table.Item(row_num, col_num)
                         End If
