@@ -101,7 +101,7 @@ Public Class PCI_Info
         End If
 
 
-        For i = j To Me.m_intTableTotalRows
+        For i = j To Me.m_intTableTotalRows - 1
             dg_table.AddData(Language("PP_Test_Hardware" & (j - 1)), DalnoMex.increase(j), 0)
         Next i
 
