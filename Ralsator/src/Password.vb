@@ -34,11 +34,11 @@ Public Class AlarmReset
     ' Copy data from buffer to the DB and vice versa
     Public Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)
         If data_direction = DalnoMex.DataDirection.FromBufferToStructure Then   'Copy data From the EXTERNAL CONTROLLER -> 'Structure'
-            ' The reset value uses index 1 of conv_buf; index 0 is not touched here.
-            conv_buf(1) = alarm_reset
+            'No data needs to be updated
 
         Else                                                                     'Copy data From 'Structure' -> EXTERNAL CONTROLLER
-            'No data needs to be updated
+            ' The reset value uses index 1 of conv_buf; index 0 is not touched here.
+            conv_buf(1) = alarm_reset
         End If
     End Sub
 
@@ -456,7 +456,7 @@ Public Class Password
                         End If
                     End If
                 Case 0
-                    If dg_table(row_num, col_num) = 0 Then
+                    If dg_table(row_num, col_num).ToString <> NO_PASSROWD AndAlso dg_table(row_num, col_num) = 0 Then
                         dg_table(row_num, col_num) = NO_PASSROWD
                     End If
             End Select
