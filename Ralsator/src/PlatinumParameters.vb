@@ -71,7 +71,7 @@ Public Class HumidityFactor
 
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean
 
-        dg_display.TheDataGrid.ReadOnly = True
+        dg_display.TheDataGrid.ReadOnly = False
 
         For i As Integer = 0 To m_intTableTotalColumns - 1
 
@@ -88,7 +88,7 @@ Public Class HumidityFactor
 
         dg_display.TheDataGrid.Columns(0).ReadOnly = True
         dg_display.TheDataGrid.Columns(1).ReadOnly = True
-        dg_display.TheDataGrid.Columns(2).ReadOnly = True
+        dg_display.TheDataGrid.Columns(2).ReadOnly = False
 
         For i As Integer = 0 To m_arrayIntHumidityFactor.Length - 1
             ' Factor cells of sensors that do not exist are greyed out.
