@@ -383,7 +383,7 @@ Public Class RelayLayout
                             ' or more is not checked for duplicates.
                             If Val(dg_table(row_num, col_num, -1)) <> 0 And Val(dg_table(row_num, col_num, -1)) < 173 Then
 
-                                For index = 1 To 79
+                                For index = 1 To 80
                                     ' Compares numerically against every row in the loop's range
                                     ' except the edited one. A match restores the previous value
                                     ' and exits before help_array is updated.
@@ -402,7 +402,7 @@ Public Class RelayLayout
 
                             If Val(dg_table(row_num, col_num, -1)) <> 0 And Val(dg_table(row_num, col_num, -1)) < 173 Then
 
-                                For index = 1 To 79
+                                For index = 1 To 80
                                     If Val(dg_table(row_num, col_num, -1)) = Val(dg_table(index - 1, col_num, -1)) And index - 1 <> row_num Then
                                         dg_table(row_num, col_num, -1) = help_array(row_num, col_num).ToString
                                         Exit Sub
@@ -443,7 +443,7 @@ Public Class RelayLayout
 
                             If Val(dg_table(row_num, col_num, -1)) <> 0 And Val(dg_table(row_num, col_num, -1)) < 173 Then
 
-                                For index = 1 To 79
+                                For index = 1 To 80
                                     If Val(dg_table(row_num, col_num, -1)) = Val(dg_table(index - 1, col_num, -1)) And index - 1 <> row_num Then
                                         dg_table(row_num, col_num, -1) = help_array(row_num, col_num).ToString
                                         Exit Sub
@@ -458,7 +458,7 @@ Public Class RelayLayout
 
                             If Val(dg_table(row_num, col_num, -1)) <> 0 And Val(dg_table(row_num, col_num, -1)) < 173 Then
 
-                                For index = 1 To 79
+                                For index = 1 To 80
                                     If Val(dg_table(row_num, col_num, -1)) = Val(dg_table(index - 1, col_num, -1)) And index - 1 <> row_num Then
                                         dg_table(row_num, col_num, -1) = help_array(row_num, col_num).ToString
                                         Exit Sub
@@ -475,7 +475,7 @@ Public Class RelayLayout
 
                         If Val(dg_table(row_num, col_num, -1)) <> 0 And Val(dg_table(row_num, col_num, -1)) < 173 Then
 
-                            For index = 1 To 79
+                            For index = 1 To 80
                                 If Val(dg_table(row_num, col_num, -1)) = Val(dg_table(index - 1, col_num, -1)) And index - 1 <> row_num Then
                                     dg_table(row_num, col_num, -1) = help_array(row_num, col_num).ToString
                                     Exit Sub
