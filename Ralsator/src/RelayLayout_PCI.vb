@@ -235,8 +235,8 @@ Public Class RelayLayout_PCI
     End Sub
     ''' <summary>
     ''' Each card covers 5 relays. The first card that exists sets the range from its location:
-    ''' location 3 gives relays 11 to 15. Every later card that exists adds 5 to max, whatever its
-    ''' own location, so with locations 3 and 4 the second card is tested against 11 to 20.
+    ''' location 3 gives relays 11 to 15. Every later card that exists sets the range from its own
+    ''' location, so with locations 3 and 4 the second card is tested against 16 to 20.
     ''' </summary>
     Protected Function GetCardTypeByRelayNumber(ByVal switch_number As Integer) As String
 
@@ -252,7 +252,8 @@ Public Class RelayLayout_PCI
                             min = (.card_location(i) * 5) - 4
                             max = .card_location(i) * 5
                         Else
-                            max = max + 5
+                            min = (.card_location(i) * 5) - 4
+                            max = .card_location(i) * 5
                         End If
                         If DalnoMex.Utilities.CheckMinMaxValue(switch_number, min, max) Then
                             Return Language("RelayCardTypeNames_" & .type.ToString)
@@ -350,10 +351,10 @@ Public Class RelayLayout_PCI
     Private Sub UpdateStructVer8(ByVal dg_table As DalnoMex.datagridTable, ByVal dg_display As DalnoMex.datagridDisplay)
 
         Dim arrBits(2) As Byte      'To hold all three bits value (00010100)
-        P_Relay_Layout(0).Func = 10
+        P_Relay_Layout_Ver8(0).Func = 10
 
         For intRowIndex As Integer = 0 To m_intTableTotalRows - 1
-            P_Relay_Layout(intRowIndex + 1).Func = dg_display.Item(intRowIndex, 1)
+            P_Relay_Layout_Ver8(intRowIndex + 1).Func = dg_display.Item(intRowIndex, 1)
             If m_enumVentMode = DalnoMex.VentMode.Volume Then
                 ' The checkbox value is compared with the text "True". Any other value counts as
                 ' unchecked.
@@ -373,7 +374,7 @@ Public Class RelayLayout_PCI
                     arrBits(2) = 0 '00
                 End If
                 ' For example, unit and ventilation checked gives 1 + 0 + 4 = 5.
-                P_Relay_Layout(intRowIndex + 1).Mode = arrBits(0) + arrBits(1) * 2 + arrBits(2) * 4
+                P_Relay_Layout_Ver8(intRowIndex + 1).Mode = arrBits(0) + arrBits(1) * 2 + arrBits(2) * 4
             End If
         Next intRowIndex
 
@@ -398,6 +399,12 @@ Public Class RelayLayout_PCI
         Dim arr_to_return(161) As String
         Dim value_index As Integer = 0
         For i = 0 To 80
+            If Me.Table_Version = 8 Then
+                arr_to_return(value_index) = P_Relay_Layout_Ver8(i).Func
+                arr_to_return(value_index + 1) = P_Relay_Layout_Ver8(i).Mode
+                value_index += 2
+                Continue For
+            End If
             arr_to_return(value_index) = P_Relay_Layout(i).Func
             value_index += 1
             arr_to_return(value_index) = P_Relay_Layout(i).Mode
