@@ -414,10 +414,8 @@ Public Class RelaysTest
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Overrides Function ReadRelatedTables() As Boolean
-        ' The base result is not checked; this always reports True.
-        MyBase.ReadRelatedTables(True)
-
-        Return True
+        ' The base result is reported to the caller.
+        Return MyBase.ReadRelatedTables(True)
     End Function
     ''' <summary>
     ''' Reads data from related table
