@@ -344,8 +344,10 @@ Public Class VentsModeForReceiveOnce
         ' The one byte buffer is reused for each field, in the order minimum, natural, tunnel.
         Utilities.ElementConverterA(conv_buf, val_buff, data_direction, element_pos)
         m_enumMinimumVentilation = val_buff
+        install_setup.MinimumVent = val_buff
         Utilities.ElementConverterA(conv_buf, val_buff, data_direction, element_pos)
         m_enumNaturalVentilation = val_buff
+        install_setup.C_Natural = val_buff
         Utilities.ElementConverterA(conv_buf, val_buff, data_direction, element_pos)
         install_setup.C_Tunnel = val_buff
     End Sub
