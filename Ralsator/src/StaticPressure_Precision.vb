@@ -432,7 +432,7 @@ Public Class StaticPressure_Precision
 
     Public Overrides Sub ValueValidation(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
 
-        If Me.Table_Version = 1 Then
+        If Me.Table_Version = 1 Or Me.Table_Version = 4 Then
             ValueValidationVer1(row_num, col_num, dg_table)
         ElseIf Me.Table_Version >= 2 Then
             ValueValidationVer2(row_num, col_num, dg_table)
