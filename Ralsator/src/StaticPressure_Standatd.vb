@@ -213,7 +213,7 @@ Public Class StaticPressure_Standatd : Inherits cPlatinumTable
                 Case DalnoMex.PressureUnits.inch_Hg
                     dg_display.CellFormat(Decimal_rows(i), 1) = "{0:0.00}"
             End Select
-            If dg_display(Decimal_rows(i), 3).ToString.Contains("Attic") Then
+            If dg_display(Decimal_rows(i), 2).ToString.Contains("Attic") Then
                 dg_display.CellFormat(Decimal_rows(i), 1) = "{0:0.000}"
             End If
         Next
