@@ -246,6 +246,7 @@ Public Class StirFanLevels
             Next index
             UpdateHelpArray(dg_table)
         Catch ex As Exception
+            Throw
         End Try
 
     End Sub
