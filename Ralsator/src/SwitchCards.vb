@@ -84,6 +84,7 @@ Public Class SwitchCards
         'check if the emergency card location is available for usage
         'if the emergency slot is reserved but a relay card is not installed there, a wrong message if errors is / were displayed in LCD 
         'slots 7 and 8 are optional locations for installation of emergency shutdown card. Card locations 9 to 16 are for switch cards only.
+        m_intArrayEmergencyCardSlotLocation.Clear()
         If switch_cards(6) <> DalnoMex.RelayCardType.NA Then
             m_intArrayEmergencyCardSlotLocation.Add(7)
         End If
