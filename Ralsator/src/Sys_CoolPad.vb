@@ -125,9 +125,9 @@ Partial Public Class Sys_CoolPad
             ' The addition happens before the concatenation, so i = 0 gives "PP_Set_Points49", not
             ' "PP_Set_Points049".
             dg_table(i, 0) = Language("PP_Set_Points" & i + 49)
-            ' The last row's key is shifted by one. In Negative mode row 4 reads PP_Set_Points54,
+            ' In Negative mode the last row's key is shifted by one, so row 4 reads PP_Set_Points54,
             ' the same key version 5 uses for its min level row.
-            If i = m_intTableTotalRows - 1 Then dg_table(i, 0) = Language("PP_Set_Points" & i + 50)
+            If m_enumVentMode = DalnoMex.VentMode.Negative AndAlso i = m_intTableTotalRows - 1 Then dg_table(i, 0) = Language("PP_Set_Points" & i + 50)
         Next
         ' Temperature hysteresis goes through DiffToView here and DiffToTransmit on the way back.
         ' Flush time is stored as a number and shown as a time.
