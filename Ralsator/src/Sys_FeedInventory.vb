@@ -150,7 +150,7 @@ Public Class Sys_FeedInventory
         If Not m_boolSiloSelected Then
             dg_display.CellPresentation(m_intNumberOfSilos, 1) = New DataGridViewComboBoxCell
             For i = 0 To m_strListActiveFeeder.Count - 1
-                dg_display.CellFormat(i, 1) = "{0:0}"
+                dg_display.CellFormat(m_intNumberOfSilos, 1) = "{0:0}"
                 dg_display.ComboCellList(m_intNumberOfSilos, 1) = m_strListActiveFeeder(i)
             Next
         End If
