@@ -255,10 +255,11 @@ Public Class Sys_NippleFlushing
             If IsNumeric(dg_display.TheDataGrid(i, 1).Value) Then m_structNippleFlush.Order(i - 1) = CByte(dg_display.TheDataGrid(i, 1).Value)
         Next
 
+        Dim dayVal As Byte
         For i = 1 To 7
             ' Day values come from the lower-grid table, not from dg_table. ValueValidation does
-            ' not check them.
-            m_structNippleFlush.Day(i - 1) = Convert.ToByte(m_objDtForDownGrid.Rows(0)(i))
+            ' not check them. A value that is not a byte keeps the previous Day entry.
+            If Byte.TryParse(Convert.ToString(m_objDtForDownGrid.Rows(0)(i)), dayVal) Then m_structNippleFlush.Day(i - 1) = dayVal
         Next
 
     End Sub
