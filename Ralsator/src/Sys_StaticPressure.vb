@@ -322,8 +322,8 @@ Public Class Sys_StaticPressure
         dg_table(1, 1) = Language.Item("PP_Yes_No" & m_objStaticPressureData.Tunnel_press)
         dg_table(2, 1) = Language.Item("PP_Yes_No" & m_objStaticPressureData.TransitionTunnel)
         dg_table(3, 1) = Language.Item("PP_Min_Vent_Press_Combo" & m_objStaticPressureData.SideVent)
-        dg_table(4, 1) = DiffToView(m_objStaticPressureData.Pressure_Low_Temp)
-        dg_table(5, 1) = DiffToView(m_objStaticPressureData.Pressure_Hi_Temp)
+        dg_table(4, 1) = TempToView(m_objStaticPressureData.Pressure_Low_Temp, False)
+        dg_table(5, 1) = TempToView(m_objStaticPressureData.Pressure_Hi_Temp, False)
         dg_table(6, 1) = m_objStaticPressureData.PressEmergencyDelay
         dg_table(7, 1) = m_objStaticPressureData.EmergecyOpen
         dg_table(8, 1) = m_objStaticPressureData.Min_Level_Low_Press
