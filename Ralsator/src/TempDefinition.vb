@@ -244,6 +244,7 @@ Public Class TempDefinition
         End If
         ' Only codes 1 to 168 get a number suffix. It runs from the first digit in the enum
         ' member name, with "low" and "_op" stripped and the text lowercased.
+        sensor_num = ""
         If sensor > 0 And sensor <= 168 Then
             i = sensor.ToString.IndexOfAny(Charage)
             If i > -1 Then
