@@ -63,13 +63,13 @@ Public Class TempTimerSettings
         End If
     End Sub
     Public Overrides Function TransmitData(Primery As Byte, Secondery As Byte, offset As UShort) As Boolean
-        ' When STD is present the returned value is that of the STD transmission alone.
+        ' When STD is present the returned value is true only if both transmissions succeed.
         Dim result As Boolean = MyBase.TransmitData(Primery, Secondery, offset)
         If (_STD IsNot Nothing) Then
             ' Set temperature, tunnel and natural-vent values edited here live in STD, so its
             ' structure is packed into its buffer and sent after this table.
             _STD.CopyData(DataDirection.TO_TABLE)
-            result = _STD.TransmitData(Primery, Secondery, 0)
+            result = _STD.TransmitData(Primery, Secondery, 0) And result
         End If
         Return result
     End Function
@@ -220,7 +220,7 @@ Public Class TempTimerSettings
         Do While not_done
 
             not_done = False
-            For i As Integer = 1 To index - 2
+            For i As Integer = 1 To index - 1
                 If P_Set(i - 1).P_On < P_Set(i).P_On Or P_Set(i - 1).P_On = 0 Then
                     If Not P_Set(i).P_On = 0 Then
                         Sett = P_Set(i - 1)
@@ -430,7 +430,7 @@ Public Class TempTimerSettings
                         ' set temperature is refused with a message. An On too close to Off pushes
                         ' Off up, e.g. On 24.0 gives Off 24.3.
                         Case 0
-                            If Val(dg_table(row_num, col_num)) > TempToView(m_intSetTemperature) Then
+                            If Val(dg_table(row_num, col_num)) > m_intSetTemperature Then
                                 dg_table(row_num, col_num) = help_array(row_num, col_num)
                                 MessageBox.Show(Language("PB_Message1"))
                                 Exit Sub
