@@ -55,6 +55,8 @@ Public Class TempCalibrationVersion3
         Dim element_count As Integer
         Dim arr_size As Integer
         Dim i As Integer = 1
+        _factorsData.Clear()
+        _tempratureData.Clear()
         arr_size = ARRAY_SIZE
         ' With two cards ARRAY_SIZE is 18, so this gives nine per card. With one card it stays 9.
         If _NofAnalogInputCards = 2 Then arr_size /= 2
@@ -123,6 +125,7 @@ Public Class TempCalibrationVersion3
                 ' This is cleared first so that a sensor reporting again becomes editable on a
                 ' later refresh.
                 dg_display.TheDataGrid.Rows.Item(row).Cells(2).ReadOnly = False
+                dg_display.TheDataGrid.Rows.Item(row).Cells(2).Style.BackColor = Color.Empty
                 ' A reading of 10000 marks a missing sensor, so its factor cell is locked and
                 ' greyed.
                 If _tempratureData(n)(data) = 10000 Then
@@ -290,6 +293,7 @@ Public Class TempCalibrationVersion6
 
         For row = 0 To ARRAY_SIZE - 1
             dg_display.TheDataGrid.Rows.Item(row).Cells(2).ReadOnly = False
+            dg_display.TheDataGrid.Rows.Item(row).Cells(2).Style.BackColor = Color.Empty
             ' The same 10000 missing-sensor rule as in the readings column.
             If m_intArrayTemperatureSensors(row) = 10000 Then
                 dg_display.TheDataGrid.Rows.Item(row).Cells(2).ReadOnly = True
