@@ -121,6 +121,7 @@ Public Class TestVersion
     Private Sub CopyDataVer1(ByVal data_direction As DataDirection)
         Dim dataindex As Integer = 1
         Utilities.ElementConverter(conv_buf, ver1.com, data_direction, dataindex, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, ver1.dummy, data_direction, dataindex, IsBigEndian)
         Utilities.ElementConverter(conv_buf, ver1.software, data_direction, dataindex, IsBigEndian)
     End Sub
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean
