@@ -80,11 +80,11 @@ Public Class TimerSettings
         Dim i As Integer
 
         For i = 0 To m_intTableTotalRows - 1
-            ' Column 1 holds Off and column 2 holds P_On. UpdateStructVer1 reads the same columns,
+            ' Column 1 holds P_On and column 2 holds Off. UpdateStructVer1 reads the same columns,
             ' so both must change together.
             dg_table.AddData(i + 1, i, 0)
-            dg_table.AddData(timer_set(i + 1).Off, i, 1)
-            dg_table.AddData(timer_set(i + 1).P_On, i, 2)
+            dg_table.AddData(timer_set(i + 1).P_On, i, 1)
+            dg_table.AddData(timer_set(i + 1).Off, i, 2)
         Next
 
         UpdateHelpArray(dg_table)
@@ -99,8 +99,8 @@ Public Class TimerSettings
         Dim i As Integer
         For i = 0 To m_intTableTotalRows - 1
             ' Column 0 is skipped because it is only the row number.
-            timer_set(i + 1).Off = dg_table(i, 1)
-            timer_set(i + 1).P_On = dg_table(i, 2)
+            timer_set(i + 1).P_On = dg_table(i, 1)
+            timer_set(i + 1).Off = dg_table(i, 2)
         Next
 
     End Sub
