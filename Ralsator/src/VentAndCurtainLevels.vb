@@ -170,7 +170,7 @@ Public Class VentAndCurtainLevels
                 ''if curtain setup is tunnel and side vent is in vent
                 If _Setup.Tunnel = 0 And _Sys_StaticPressure.SideVent = SIDE_VENT.Vent Then
                     _MinPosTunnelColumnNumber = -1
-                    _MinPosVentColumnNumber = 1
+                    _MinPosVentColumnNumber = -1
                     m_intTableTotalColumns -= 1
                 End If
 
