@@ -231,13 +231,13 @@ Partial Public Class WaterAndFeed
         For i As Integer = 1 To 80
             Select Case CShort(_RelaysLayout(i))
                 Case 140, 141
-                    water_relay(increase(water_num)) = 1
+                    water_relay(CShort(_RelaysLayout(i)) - 140) = 1
                     m_intTableTotalColumns += 1
                 Case 142, 143
-                    feed_relay(increase(feed_num)) = 1
+                    feed_relay(CShort(_RelaysLayout(i)) - 142) = 1
                     m_intTableTotalColumns += 1
                 Case 148, 149
-                    auger_relay(increase(auger_num)) = 1
+                    auger_relay(CShort(_RelaysLayout(i)) - 148) = 1
                     m_intTableTotalColumns += 1
             End Select
         Next
