@@ -160,7 +160,7 @@ Public MustInherit Class cHisTable
 
             ' An offset equal to the growth day would leave no days to read, so step back one and
             ' re-read the latest day.
-            If _Offset = growth_day_for_collect Then
+            If _Offset = growth_day_for_collect AndAlso _Offset > 0 Then
                 _Offset -= 1
             End If
 
@@ -310,6 +310,7 @@ Public MustInherit Class cHisTable
                 End If
                 grid.DataSource = m_objCollectDatabase.DataTable
             Else
+                grid.DataSource = Nothing
                 grid.Rows.Clear()
                 grid.Columns.Clear()
 
