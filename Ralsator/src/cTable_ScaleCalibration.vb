@@ -246,9 +246,9 @@ Public Class ScaleCalibration
             ' decimals.
             If m_objScaleLayout(row_index) <= Installed_Scales.EWES Then frmt = "{0:0}" Else frmt = "{0:0.000}"
             Dim tmp As Object = scale_calibration.Scale_Factor(row_index)
-            ' The pound view divides the stored factor by 2.2026, so 4.4052 shows as 2.000. The
+            ' The pound view divides the stored factor by 2.2046, so 4.4092 shows as 2.000. The
             ' stored value is not changed.
-            If WeightUnit = WeightUnits.lb Then tmp = tmp / 2.2026
+            If WeightUnit = WeightUnits.lb Then tmp = tmp / 2.2046
             dg_table(row_index, 2) = String.Format(frmt, tmp)
             dg_table(row_index, 3) = scale_calibration.Scale_Offset(row_index)
         Next
@@ -268,10 +268,18 @@ Public Class ScaleCalibration
     End Sub
 
     Private Sub UpdateStructVer3(ByVal dg_table As DalnoMex.datagridTable, ByVal dg_display As DalnoMex.datagridDisplay)
-        ' Only the offset column is copied back. Factors keep the values last read by CopyData,
-        ' even if a factor cell was edited.
+        ' The offset column is copied back. A factor is copied back only when its cell differs
+        ' from the value shown for the stored factor, so unedited factors keep full precision.
         For row_index As Integer = 0 To m_intTableTotalRows - 1
             scale_calibration.Scale_Offset(row_index) = dg_table(row_index, 3)
+            Dim frmt As String = If(m_objScaleLayout(row_index) <= Installed_Scales.EWES, "{0:0}", "{0:0.000}")
+            Dim shown As Object = scale_calibration.Scale_Factor(row_index)
+            If WeightUnit = WeightUnits.lb Then shown = shown / 2.2046
+            If dg_table(row_index, 2).ToString <> String.Format(frmt, shown) Then
+                Dim new_factor As Single = CSng(dg_table(row_index, 2))
+                If WeightUnit = WeightUnits.lb Then new_factor = CSng(new_factor * 2.2046)
+                scale_calibration.Scale_Factor(row_index) = new_factor
+            End If
         Next
     End Sub
 
