@@ -42,8 +42,9 @@ Public Class AlarmStatus
 
     Private Sub CopyDataVer1(ByVal data_direction As DalnoMex.DataDirection)
         ' Converts all 122 elements in order, so the loop bound must match the array size.
+        Dim index As Integer = 1
         For i = 1 To 122
-            ElementConverter(conv_buf, alarm_status(i - 1), data_direction, 1, Me.IsBigEndian)
+            ElementConverter(conv_buf, alarm_status(i - 1), data_direction, index, Me.IsBigEndian)
         Next
     End Sub
 
