@@ -247,9 +247,10 @@ Public Class BirdCurve
     Public Overrides Sub ValueValidation(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
         If Me.Table_Version = 1 Then
             Call ValueValidationVer1(row_num, col_num, dg_table)
-            ' A day edit moves the interpolation point, so the down grid is recomputed for column
-            ' 1 as well.
+            ' A day edit moves the interpolation point, so the down grid is recomputed for columns
+            ' 1 and 2 as well.
             If col_num = 0 Then
+                UpdateDownGrid(2, dg_table.GetDataTable)
                 col_num = 1
             End If
             UpdateDownGrid(col_num, dg_table.GetDataTable)
@@ -335,7 +336,7 @@ Public Class BirdCurve
                     ' after the growth day. i counts rows from 1, so row i-1 is that row and row i
                     ' is the next one.
                     i = 30
-                    While i > 1 And m_intGrowthDay < TheGridDt.Rows(i - 1)(0)
+                    While i > 1 And (m_intGrowthDay < TheGridDt.Rows(i - 1)(0) Or TheGridDt.Rows(i - 1)(0) = 0)
                         i = i - 1
                     End While
                     m_objDtForDownGrid.Rows(0)(col_num) = String.Format("{0:0.00}", TheGridDt.Rows(i - 1)(col_num))
@@ -351,8 +352,8 @@ Public Class BirdCurve
                                                (TheGridDt.Rows(i)(0) - TheGridDt.Rows(i - 1)(0)))
                         End If
                     End If
-                    While m_objDtForDownGrid.Rows(0)(col_num) = 1 And i >= 0
-                        m_objDtForDownGrid.Rows(0)(col_num) = String.Format("{0:0.00}", TheGridDt.Rows(i)(col_num))
+                    While m_objDtForDownGrid.Rows(0)(col_num) = 0 And i > 0
+                        m_objDtForDownGrid.Rows(0)(col_num) = String.Format("{0:0.00}", TheGridDt.Rows(i - 1)(col_num))
                         i = i - 1
                     End While
                 End If
@@ -361,7 +362,7 @@ Public Class BirdCurve
                     m_objDtForDownGrid.Rows(0)(col_num) = String.Format("{0:0.000}", TheGridDt.Rows(0)(col_num))
                 Else
                     i = 30
-                    While i > 1 And m_intGrowthDay < TheGridDt.Rows(i - 1)(0)
+                    While i > 1 And (m_intGrowthDay < TheGridDt.Rows(i - 1)(0) Or TheGridDt.Rows(i - 1)(0) = 0)
                         i = i - 1
                     End While
                     m_objDtForDownGrid.Rows(0)(col_num) = String.Format("{0:0.000}", TheGridDt.Rows(i - 1)(col_num))
@@ -370,8 +371,8 @@ Public Class BirdCurve
                             m_objDtForDownGrid.Rows(0)(col_num) = String.Format("{0:0.000}", m_objDtForDownGrid.Rows(0)(col_num) + (TheGridDt.Rows(i)(col_num) - TheGridDt.Rows(i - 1)(col_num)) * (m_intGrowthDay + m_objTime.GetTime / 1440 - TheGridDt.Rows(i - 1)(0)) / (TheGridDt.Rows(i)(0) - TheGridDt.Rows(i - 1)(0)))
                         End If
                     End If
-                    While m_objDtForDownGrid.Rows(0)(col_num) = 1 And i >= 0
-                        m_objDtForDownGrid.Rows(0)(col_num) = String.Format("{0:0.000}", TheGridDt.Rows(i)(col_num))
+                    While m_objDtForDownGrid.Rows(0)(col_num) = 0 And i > 0
+                        m_objDtForDownGrid.Rows(0)(col_num) = String.Format("{0:0.000}", TheGridDt.Rows(i - 1)(col_num))
                         i = i - 1
                     End While
                 End If
