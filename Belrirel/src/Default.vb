@@ -362,7 +362,7 @@ Public Class HistoryMortality
         Dim col_name As String
         Dim ppe_table As New DataGridView
 
-        col_name = CStr(Language("Menu_5_5P") + " ")
+        col_name = CStr(Language("Menu_5_6P") + " ")
 
         Try
             ' start_col is the first new column, taken before the three total columns are added.
