@@ -22,13 +22,13 @@ Public Class DigitalSensors
     End Sub
 
     ''' <summary>
-    ''' Sensor(n) for n from 1 to 8 reads element n - 1. Other values show a message and return
+    ''' Sensor(n) for n from 1 to 8 reads element n. Other values show a message and return
     ''' 0.
     ''' </summary>
     Default Public ReadOnly Property Sensor(ByVal index As Integer) As Object
         Get
             If index >= 1 And index <= 8 Then
-                Return digital_sensors(index - 1)
+                Return digital_sensors(index)
             Else
                 MessageBox.Show("No sensor " & index)
                 Return 0
