@@ -195,14 +195,15 @@ Inherits ScaleHistory
 
             'Read data from DB
             '------------------
+            Dim dtbl_scale As DataTable = m_objCollectDatabase.DataTable
             m_objCollectDatabase.OpenConnection("")
-            ' Each query's table is taken from DataTable right after its own Read, before the next
-            ' Read.
-            m_objCollectDatabase.Read("SELECT * FROM tbl_FEED")
-            Dim dtbl_feed As DataTable = m_objCollectDatabase.DataTable
+            ' Read(query) refills the one DataTable, which ReadFromDB left holding tbl_SCALE, so the
+            ' feed and mortality queries each read into a table of their own.
+            Dim dtbl_feed As New DataTable
+            m_objCollectDatabase.Read("SELECT * FROM tbl_FEED", dtbl_feed)
             m_objCollectDatabase.OpenConnection("")
-            m_objCollectDatabase.Read("SELECT * FROM tbl_MORTALITY")
-            Dim dtbl_mortality As DataTable = m_objCollectDatabase.DataTable
+            Dim dtbl_mortality As New DataTable
+            m_objCollectDatabase.Read("SELECT * FROM tbl_MORTALITY", dtbl_mortality)
             m_objCollectDatabase.CloseConnection()
 
             'Clean table
@@ -217,36 +218,36 @@ Inherits ScaleHistory
             ' One grid row per row of the collected table. Feed and mortality rows are read at the
             ' same positions, so each needs at least that many rows, or the indexing throws and
             ' the error is passed up.
-            For i = 0 To m_objCollectDatabase.DataTable.Rows.Count - 1
+            For i = 0 To dtbl_scale.Rows.Count - 1
                 grid.Rows.Add()
             Next
 
             ' List one column only
             Dim Temp_long_feed(grid.Rows.Count) As Long
 
-            For i = 0 To m_objCollectDatabase.DataTable.Rows.Count - 1
-                grid.Item(0, i).Value = m_objCollectDatabase.DataTable.Rows(i).Item(0).ToString.Trim
+            For i = 0 To dtbl_scale.Rows.Count - 1
+                grid.Item(0, i).Value = dtbl_scale.Rows(i).Item(0).ToString.Trim
 
             Next
 
             '----------------------------------
             'write scale data
             If m_enumScaleMode = ScaleMode.Unsorted Then
-                For i = 0 To m_objCollectDatabase.DataTable.Rows.Count - 1
+                For i = 0 To dtbl_scale.Rows.Count - 1
                     ' Unsorted mode averages source columns 1 and 6. Otherwise it averages columns
                     ' 1, 6, 11 and 16, skipping zeros.
-                    grid.Item(1, i).Value = Me.WeightToView(Scale_Math_FC(CSng(m_objCollectDatabase.DataTable.Rows(i).Item(1).ToString.Trim), CSng(m_objCollectDatabase.DataTable.Rows(i).Item(6).ToString.Trim), 0, 0), False)
+                    grid.Item(1, i).Value = Me.WeightToView(Scale_Math_FC(CSng(dtbl_scale.Rows(i).Item(1).ToString.Trim), CSng(dtbl_scale.Rows(i).Item(6).ToString.Trim), 0, 0), False)
                 Next
             Else
-                For i = 0 To m_objCollectDatabase.DataTable.Rows.Count - 1
-                    grid.Item(1, i).Value = Me.WeightToView(Scale_Math_FC(CSng(m_objCollectDatabase.DataTable.Rows(i).Item(1).ToString.Trim), CSng(m_objCollectDatabase.DataTable.Rows(i).Item(6).ToString.Trim), CSng(m_objCollectDatabase.DataTable.Rows(i).Item(11).ToString.Trim), CSng(m_objCollectDatabase.DataTable.Rows(i).Item(16).ToString.Trim)), False)
+                For i = 0 To dtbl_scale.Rows.Count - 1
+                    grid.Item(1, i).Value = Me.WeightToView(Scale_Math_FC(CSng(dtbl_scale.Rows(i).Item(1).ToString.Trim), CSng(dtbl_scale.Rows(i).Item(6).ToString.Trim), CSng(dtbl_scale.Rows(i).Item(11).ToString.Trim), CSng(dtbl_scale.Rows(i).Item(16).ToString.Trim)), False)
                 Next
             End If
 
             '----------------------------------
 
             'write feed data
-            For i = 1 To m_objCollectDatabase.DataTable.Rows.Count
+            For i = 1 To dtbl_scale.Rows.Count
                 ' Daily feed is formatted to a whole number first, so the running total sums the
                 ' rounded values.
                 grid.Item(2, i - 1).Value = String.Format("{0:0}", Me.WeightToViewNoFormat(CSng(dtbl_feed.Rows(i - 1).Item(1).ToString.Trim)))
@@ -260,7 +261,7 @@ Inherits ScaleHistory
             '----------------------------------
             'Feed Conversion
 
-            For i = 0 To m_objCollectDatabase.DataTable.Rows.Count - 1
+            For i = 0 To dtbl_scale.Rows.Count - 1
                 If Val(grid.Item(1, i).Value) = 0 Then    'no data 
                     grid.Item(3, i).Value = Language("PP_na")
                 Else
