@@ -282,11 +282,12 @@ Partial Public Class FeedInventory
         End Try
     End Sub
     ''' <summary>
-    ''' Sets the flag only when one of scale slots 0 to 3 is a feed bin scale. Nothing in this class
-    ''' sets it back to False after construction.
+    ''' Sets the flag only when one of scale slots 0 to 3 is a feed bin scale. It is cleared first
+    ''' on each call.
     ''' </summary>
     Private Sub UpdateFeedBinScaleSelected()
         Dim i As Integer
+        m_boolFeedBinSelect = False
         For i = 0 To 3
             If m_objScaleLayout(i) = ScaleType.Feed_Bin_Scale Or m_objScaleLayout(i) = ScaleType.Actual_Feed_Bin_Scale Then
                 m_boolFeedBinSelect = True
@@ -297,6 +298,8 @@ Partial Public Class FeedInventory
     Private Sub UpdateActiveFeedBin()
         m_objDtForDownGrid.Rows(0).Item(0) = Language.Item("PPE_Feed_Inv4")
         m_objDtForDownGrid.Rows(1).Item(0) = ""
+        m_objDtForDownGrid.Rows(1).Item(1) = ""
+        m_objDtForDownGrid.Rows(1).Item(2) = ""
         ' The Active markers in row 1 are written only when no feed bin scale is selected.
         If m_boolFeedBinSelect = False Then
             If m_objSys_FeedInv.ActiveFeedBin = ActiveFeedBin.BothFeedBinInactive Then
