@@ -115,6 +115,7 @@ Public Class HistoryAlarms
         Dim icount As Integer
         Dim ByteLen As Integer = 3
         Try
+            m_listAlarmsStruct.Clear()
             For icount = 0 To m_intControllerCurrentIndex - 1
                 ' Resetting the structure clears every field before the next record is converted.
                 ' Add stores a copy of the structure, so reusing the field does not alter entries
