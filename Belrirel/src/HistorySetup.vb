@@ -36,7 +36,7 @@ Public Class HistorySetup
     Public ReadOnly Property NumOfNonActive() As Integer
         Get
             Dim num_of_inactive As Integer = 0
-            For i As Integer = 0 To 59
+            For i As Integer = 0 To history_setup.Length - 1
                 If (history_setup(i).Active = 0) Then
                     num_of_inactive += 1
                 End If
@@ -254,7 +254,7 @@ Public Class HistorySetup
         End If
     End Function
     ''' <summary>
-    ''' Writes one row per entry 0 to 59 in index order, which EditReadDB relies on. The connection
+    ''' Writes one row per entry, from 0 to the last, in index order, which EditReadDB relies on. The connection
     ''' is closed before an error is rethrown.
     ''' </summary>
     Public Overrides Sub UpdateDB()
@@ -264,7 +264,7 @@ Public Class HistorySetup
 
             m_objCollectDatabase.CreateTable("tbl_HISTORY_SETUP", {"_Active"})
 
-            For i = 0 To 59
+            For i = 0 To history_setup.Length - 1
 
                 m_objCollectDatabase.InsertIntoDB("tbl_HISTORY_SETUP", history_setup(i).Active)
 
@@ -284,18 +284,19 @@ Public Class HistorySetup
             m_objCollectDatabase.Read("SELECT * FROM tbl_HISTORY_SETUP")
             m_objCollectDatabase.CloseConnection()
         Catch ez As Exception
+            m_objCollectDatabase.CloseConnection()
             Throw
         End Try
     End Sub
 
     ''' <summary>
-    ''' ReadFromDB must have filled DataTable first; row j is taken as entry j, so fewer than 60
-    ''' rows throws.
+    ''' ReadFromDB must have filled DataTable first; row j is taken as entry j, so fewer rows than
+    ''' entries throws.
     ''' </summary>
     Public Overrides Sub EditReadDB()
         Dim j As Integer
         Try
-            For j = 0 To 59
+            For j = 0 To history_setup.Length - 1
 
                 history_setup(j).Active = m_objCollectDatabase.DataTable.Rows.Item(j).Item("_Active")
 
