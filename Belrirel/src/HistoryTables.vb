@@ -77,6 +77,7 @@ Public Class HistoryTableOfEvents
 
         Try
 
+            m_listEventsStruct.Clear()
             For i = 0 To m_intControllerCurrentIndex - 1
 
                 m_objEventsStruct = New HistoryEvent_Struct
@@ -255,7 +256,7 @@ Public Class HistoryTableOfEvents
                 ' index 15 and offset 10 request 5 records + 2 bytes.
                 _BytesToRead = CUShort((m_intControllerCurrentIndex - offset) * struct_size + Len(m_intControllerCurrentIndex))
             Else
-                _BytesToRead = 250 * struct_size + Len(m_intControllerCurrentIndex)
+                _BytesToRead = 999 * struct_size + Len(m_intControllerCurrentIndex)
             End If
 
             Return _BytesToRead
