@@ -180,6 +180,7 @@ Public Class HistoryView
             m_intTableTotalColumns = m_objHistorySetup.NumOfActive 'm_intTableTotalColumns prev num of total columns
 
             size = m_intTableTotalColumns
+            rows = 0
             If m_objHistoryPointer.Item <= 10000 Then
                 num_of_events = m_objHistoryPointer.Item * 2
                 ' An empty history gets one placeholder row. rows = -1 then makes
@@ -712,7 +713,7 @@ Public Class HistoryView
             ReDim temp_array(0 To length - 1)
 
             'FIND GARBAGE'S FIRST PLACE
-            For i = 0 To array.Length - 1
+            For i = 0 To array.Length - 1 - garbage_len
                 If array(i) = 0 Then
                     'FOUND AT 'i' CHECK IF TOTAL ZEROS IN LEN 'garbage_len' BEGINS WITH 'i'
                     For j = i To i + garbage_len - 1
@@ -1007,7 +1008,7 @@ Public Class HistoryView
                                 grid(col, i).Value = num(pointer)
                                 pointer += 1
                                 col += 1
-                            Case 3 To 48
+                            Case 3 To 48, 60 To 62
                                 ' A raw 1000 is the temperature no-reading marker here.
                                 If (num(pointer) = 1000) Then
                                     grid(col, i).Value = "- - -"
@@ -1028,7 +1029,7 @@ Public Class HistoryView
                                 If (num(pointer) = -10) Then
                                     grid(col, i).Value = "---"
                                 Else
-                                    grid(col, i).Value = String.Format("{0:0}", num(pointer))
+                                    grid(col, i).Value = String.Format("{0:0.0}", WindSpeedView(num(pointer) / 10))
                                 End If
                                 col += 1
                                 pointer += 1
