@@ -331,7 +331,7 @@ Public Class HistoryWater
     End Sub
 
     Private Sub ArrangeUpdatedGrid(ByRef grid As DataGridView)
-        Dim today, yesterday As Integer
+        Dim today, yesterday As Single
         Dim today_col2 As Single
         Try
             ' Each pass fills row i - 1 and compares it with row i - 2. Only the last pass uses
@@ -369,7 +369,7 @@ Public Class HistoryWater
                     ElseIf (grid.Rows.Count = i) And (grid.Item(3, i - 1).Value <> 0) Then
                         today = (grid.Item(3, i - 1).Value * 1440 / today_col2)
                         yesterday = (today / grid.Item(3, i - 1 - 1).Value) * 100
-                        grid.Item(4, i - 1).Value = yesterday - (100)
+                        grid.Item(4, i - 1).Value = String.Format("{0:0}", yesterday - (100))
                     ElseIf grid.Rows.Count < i Then
                         grid.Item(4, i - 1).Value = "N/A"
                     Else
@@ -381,8 +381,8 @@ Public Class HistoryWater
                     ElseIf (grid.Rows.Count = i) And (grid.Item(5, i - 1).Value <> 0) Then
                         today = (grid.Item(5, i - 1).Value * 1440 / today_col2)
                         yesterday = (today / grid.Item(5, i - 1 - 1).Value) * 100
-                        grid.Item(6, i - 1).Value = yesterday - (100)
-                    ElseIf m_intGrowthDay < i Then
+                        grid.Item(6, i - 1).Value = String.Format("{0:0}", yesterday - (100))
+                    ElseIf grid.Rows.Count < i Then
                         grid.Item(6, i - 1).Value = "N/A"
                     Else
                         grid.Item(6, i - 1).Value = String.Format("{0:0}", ((CSng(grid.Item(5, i - 1).Value) - CSng(grid.Item(5, i - 1 - 1).Value)) / CSng(grid.Item(5, i - 1 - 1).Value)) * 100)
@@ -403,7 +403,7 @@ Public Class HistoryWater
             For i As Integer = 0 To m_objCollectDatabase.DataTable.Columns.Count - 1
                 grid.Columns(i).HeaderText = Language.Item("PP_His_Water" & i)
                 grid.Columns(i).Width = 80
-                grid.ColumnHeadersHeight += 30
+                grid.ColumnHeadersHeight = 30 * (i + 1)
             Next
             ' The last column takes header index 8 instead of its position.
             grid.Columns(m_objCollectDatabase.DataTable.Columns.Count - 1).HeaderText = Language.Item("PP_His_Water" & 8)
