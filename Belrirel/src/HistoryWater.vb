@@ -429,7 +429,7 @@ Public Class MinMaxAvrageHistoryClass
             ' copy data
             total_columns = (from_grid.Columns.Count - 1) + shift
 
-            For i = shift To total_columns
+            For i = shift + 1 To total_columns
 
                 ' to_grid must already have at least as many rows as from_grid.
                 total_rows = from_grid.Rows.Count - 1
