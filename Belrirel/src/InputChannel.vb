@@ -31,7 +31,7 @@ Public Class InputChannel
                     m_objPandP = CType(_RelatedObjects(i), PlugAndPlay)
                 Case "PressureTest"
                     m_objPressureTest = CType(_RelatedObjects(i), PressureTest)
-                Case "PressureCard"
+                Case "PressureCard", "PressureCardFailedFlag"
                     m_objPressureCard = CType(_RelatedObjects(i), PressureCardFailedFlag)
                 Case "RelayCards"
                     m_objRelayCard = CType(_RelatedObjects(i), RelayCards)
