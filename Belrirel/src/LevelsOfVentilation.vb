@@ -247,6 +247,8 @@ Public Class LevelsOfVentilation
             dg_display.TheDataGrid.Columns(OFF_COLUMN).Frozen = True
         End If
         'Fill the given cell with the true data and adjust the cell caption to the language used
+        m_structVentPanelProperties.ShowTunnelHelper = False
+        m_structVentPanelProperties.ShowNaturalHelper = False
         dummy = START_EXH_COL
         ' Every level holds the same device order, so the first level supplies the headers. The
         ' list must already be filled by CopyData.
@@ -264,8 +266,6 @@ Public Class LevelsOfVentilation
                 dg_display.TheDataGrid.Rows(i).Cells(dummy) = PutImages(LevelData.DeviceFanModes(j))
                 dg_display.TheDataGrid.Rows(i).Cells(AIR_CAPACITY_COLUMN).Value = LevelData.LevelTotalCapacity
                 dg_display.TheDataGrid.Rows(i).Cells(WIND_CHILL_COLUMN).Value = LevelData.LevelChillRangeMin.ToString + "-" + LevelData.LevelChillRangeMax.ToString
-                m_structVentPanelProperties.ShowTunnelHelper = False
-                m_structVentPanelProperties.ShowNaturalHelper = False
 
                 If LevelData.IsTunnelLevel Then
                     dg_display.TheDataGrid.Rows(i).HeaderCell.Style.BackColor = Color.LightSalmon
@@ -329,6 +329,9 @@ Public Class LevelsOfVentilation
     Public Overrides Sub SetRowsAndColsNum()
         m_intTableTotalRows = MAX_LEVEL
         m_intTableTotalColumns = 4  '2 labels, 2 diff+ON , variable number
+        START_EXH_COL = 4
+        AIR_CAPACITY_COLUMN = START_EXH_COL
+        WIND_CHILL_COLUMN = START_EXH_COL + 1
         'Because the off time can be configured thoe the changeover parameter we must check this value before each grid display
         If m_objSysVentilationLevels.CycleTimeSec > 0 Then
             m_intTableTotalColumns = m_intTableTotalColumns - 1
@@ -341,8 +344,8 @@ Public Class LevelsOfVentilation
 
             seperator1 = START_EXH_COL - 1
             seperator2 = seperator1 + m_listEnumExhausts.Count
-            AIR_CAPACITY_COLUMN = AIR_CAPACITY_COLUMN + (m_listEnumExhausts.Count - 1)
-            WIND_CHILL_COLUMN = WIND_CHILL_COLUMN + (m_listEnumExhausts.Count - 1)
+            AIR_CAPACITY_COLUMN = AIR_CAPACITY_COLUMN + m_listEnumExhausts.Count
+            WIND_CHILL_COLUMN = WIND_CHILL_COLUMN + m_listEnumExhausts.Count
         End If
         If Not m_listEnumTunnels.Count = 0 Then
             ' When tunnels are present, the second divider sits after at most ten exhaust columns.
@@ -554,7 +557,7 @@ Public Class LevelsOfVentilation
                 ' The entry is removed here and inserted back at RowNum once edited, so the row
                 ' order is kept.
                 LevelConfig = m_objListAllLevelsData(RowNum)
-                If LevelConfig.DeviceID(ExhNum) > Relays.TUN_DAMPER And LevelConfig.DeviceID(ExhNum) <= Relays.TUN_DAMPER Then
+                If LevelConfig.DeviceID(ExhNum) >= Relays.TUN_DAMPER And LevelConfig.DeviceID(ExhNum) <= Relays.TUN_DAMPER Then
                     Exit Sub
                 End If
                 m_objListAllLevelsData.RemoveAt(RowNum)
@@ -580,7 +583,7 @@ Public Class LevelsOfVentilation
                 ' the capacity and the chill range.
                 m_objTableGridEventListObject(0).ActionColumns.AddRange({columnIndex, AIR_CAPACITY_COLUMN, WIND_CHILL_COLUMN})
                 m_objTableGridEventListObject(0).ActionRows.AddRange({RowNum, RowNum, RowNum})
-                m_objTableGridEventListObject(0).ActionData.AddRange({PutImages(CurrentFanMode), LevelConfig.LevelTotalCapacity, LevelConfig.LevelChillRangeMax.ToString & "-" & LevelConfig.LevelChillRangeMin.ToString})
+                m_objTableGridEventListObject(0).ActionData.AddRange({PutImages(CurrentFanMode), LevelConfig.LevelTotalCapacity, LevelConfig.LevelChillRangeMin.ToString & "-" & LevelConfig.LevelChillRangeMax.ToString})
 
             End If
 
@@ -699,10 +702,11 @@ Public Class LevelsOfVentilation
         Next
 
         If LevelCompleteInfo.LevelContainsDevicesInRotateMode Then
+            LevelCompleteInfo.LevelTotalCapacity -= LevelCompleteInfo.LevelTotalRotatesCapacity
             SetLevelTotalCapacityForRotate(LevelCompleteInfo)
         End If
-        ' Rotating devices are counted twice: once at full capacity in their own
-        ' DevicesAirCapacity, and again here through the averaged rotate share.
+        ' Rotating devices are counted once, through the averaged rotate share, in place of
+        ' their full capacities.
         LevelCompleteInfo.LevelTotalCapacity = LevelCompleteInfo.LevelTotalCapacity + LevelCompleteInfo.LevelTotalRotatesCapacity
 
         ' Only tunnel levels get a chill range. Other levels keep the values they were created
@@ -733,7 +737,7 @@ Public Class LevelsOfVentilation
             OnOffCapacity = symetricalPartOfCap * (LevelCompleteInfo.LevelOnSeconds / m_objSysVentilationLevels.CycleTimeSec)
         End If
         ' This replaces the sum of rotating capacities with one averaged, time-scaled share. The
-        ' caller adds it on top of the per-device capacities.
+        ' caller adds it on top of the non-rotating per-device capacities.
         LevelCompleteInfo.LevelTotalRotatesCapacity = OnOffCapacity
     End Sub
 
