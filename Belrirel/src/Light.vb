@@ -133,15 +133,19 @@ Public Class Light
         m_intTableTotalRows = 50
         m_intTableTotalColumns = 2
         For k As Integer = 1 To 40
-            ' Each of the 40 relay positions holding a light ramp adds a column. The same ramp at
-            ' two positions is therefore counted twice while its flag is set once.
+            ' Each of the 40 relay positions holding a light ramp sets its flag. Relay columns are
+            ' counted from the flags afterwards, so the same ramp at two positions adds one column.
             Select Case m_objRelayLayout(k)
                 Case modConsts.Relays.light_ramp_1, modConsts.Relays.light_ramp_2
                     ' Subtracting 129 gives index 0 or 1 only while light_ramp_1 and light_ramp_2
                     ' equal 129 and 130.
                     Light_Relay(m_objRelayLayout(k) - 129) = 1
-                    m_intTableTotalColumns += 1
             End Select
+        Next
+        For k As Integer = 0 To 1
+            If Light_Relay(k) = 1 Then
+                m_intTableTotalColumns += 1
+            End If
         Next
         For k As Integer = 1 To 8
             ' An analog output set to 5 or 6 enables dimmer 0 or 1. Dimmer columns are counted
