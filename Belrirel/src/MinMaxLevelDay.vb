@@ -194,6 +194,7 @@ Public Class MinMaxLevelDay
                     max_val = 999
 
                     If CheckMinMaxValue(value, min_val, max_val) = True Then
+                        help_array(row_num, col_num) = dg_table(row_num, col_num)
                         ' A zero day marks the row as unused, so its levels are zeroed.
                         ' LoadChart stops charting at the first such row.
                         If Val(dg_table(row_num, col_num)) = 0 Then
@@ -244,6 +245,7 @@ Public Class MinMaxLevelDay
                         If Val(value) > Val(dg_table(row_num, 2)) Then
                             dg_table(row_num, 2) = dg_table(row_num, col_num)
                             help_array(row_num, 2) = dg_table(row_num, col_num)
+                            help_array(row_num, col_num) = dg_table(row_num, col_num)
                         Else
                             help_array(row_num, col_num) = dg_table(row_num, col_num)
                         End If
@@ -284,6 +286,7 @@ Public Class MinMaxLevelDay
                     max_val = 999
 
                     If CheckMinMaxValue(value, min_val, max_val) = True Then
+                        help_array(row_num, col_num) = dg_table(row_num, col_num)
                         If Val(dg_table(row_num, col_num)) = 0 Then
                             For y = 1 To 3
                                 dg_table(row_num, y) = 0
@@ -330,6 +333,7 @@ Public Class MinMaxLevelDay
                         If Val(value) > Val(dg_table(row_num, 2)) Then
                             dg_table(row_num, 2) = dg_table(row_num, col_num)
                             help_array(row_num, 2) = dg_table(row_num, col_num)
+                            help_array(row_num, col_num) = dg_table(row_num, col_num)
                         Else
                             help_array(row_num, col_num) = dg_table(row_num, col_num)
                         End If
@@ -347,6 +351,10 @@ Public Class MinMaxLevelDay
                             help_array(row_num, col_num) = dg_table(row_num, col_num)
                         Else
                             help_array(row_num, col_num) = dg_table(row_num, col_num)
+                        End If
+                        If Val(dg_table(row_num, col_num)) > Val(dg_table(row_num, 3)) Then
+                            dg_table(row_num, 3) = dg_table(row_num, col_num)
+                            help_array(row_num, 3) = dg_table(row_num, col_num)
                         End If
                     Else
                         ShowMinMaxMsg(Language("PPE_Message3"), min_val, max_val)
