@@ -251,6 +251,7 @@ Public Class MinMaxLevelWeight
                     max_value = 999
 
                     If Utilities.CheckMinMaxValue(value, min_value, max_value) Then
+                        help_array(row_num, col_num) = value
                         ' Day 0 marks the row as unused, so every value column is zeroed. A
                         ' nonzero day overwrites the row's values: 1s for the first row,
                         ' otherwise a copy of the nearest earlier row with a positive column
@@ -301,8 +302,8 @@ Public Class MinMaxLevelWeight
                     min_value = 1
                     max_value = 99.9
 
-                    If Val(value) < min_max_level(row_num).Cfm_Lb(0) Then
-                        min_max_level(row_num).Cfm_Lb(0) = CSng(Val(value))
+                    If Utilities.CheckMinMaxValue(value, min_value, max_value) AndAlso Min_Max_Transmit(CSng(Val(value))) < min_max_level(row_num + 1).Cfm_Lb(0) Then
+                        min_max_level(row_num + 1).Cfm_Lb(0) = Min_Max_Transmit(CSng(Val(value)))
                     End If
 
                 Case 2
@@ -316,6 +317,7 @@ Public Class MinMaxLevelWeight
                     max_value = 999
 
                     If Utilities.CheckMinMaxValue(value, min_value, max_value) Then
+                        help_array(row_num, col_num) = value
                         If Val(dg_table(row_num, col_num)) = 0 Then
                             For i = 1 To 3
                                 dg_table(row_num, i) = 0
@@ -365,6 +367,7 @@ Public Class MinMaxLevelWeight
                         If Val(value) > Val(dg_table(row_num, 2)) Then
                             dg_table(row_num, 2) = dg_table(row_num, col_num)
                             help_array(row_num, 2) = dg_table(row_num, col_num)
+                            help_array(row_num, col_num) = dg_table(row_num, col_num)
                         Else
                             help_array(row_num, col_num) = dg_table(row_num, col_num)
                         End If
