@@ -471,7 +471,7 @@ Public Class EmergencyStatus
                 dg_table.AddData(Language.Item("PP_na"), 4, 1)
             ElseIf (m_objSwitchCards(7) <> RelayCardType.BI_2_8_25_IN_3) And (m_objSwitchCards(8) = RelayCardType.BI_2_8_25_IN_3) Then
                 If emerg.temp(1) = 100 Then
-                    dg_table.AddData(Language.Item("PP_H_Event0"), 1, 1)
+                    dg_table.AddData(Language.Item("PP_na"), 1, 1)
                 Else
                     dg_table.AddData((TempToView(emerg.temp(1), False)), 1, 1)
                 End If
