@@ -191,6 +191,7 @@ Public Class NaturalCurtain
                             help_array(row_num, 5) = dg_table(row_num - 1, 5)
                             help_array(row_num, 6) = dg_table(row_num - 1, 6)
                         End If
+                        help_array(row_num, col_num) = entered_value
                     Else
                         ShowMinMaxMsg(CStr(Language("PPE_Message3")), start_min_val, start_max_val)
                         dg_table(row_num, col_num) = help_array(row_num, col_num)
