@@ -117,7 +117,7 @@ Public Class NewHistoryView
         End If
         ' When nothing has been read yet and the controller has already wrapped, the whole buffer
         ' is read. For example, 20000 / 10 gives 2000 records.
-        If m_intCurrentControllerIndex > m_intControllersHistoryBufferSizeInBytes And
+        If m_intCurrentControllerIndex >= m_intControllersHistoryBufferSizeInBytes And
             m_intCurrentPCIndex = 0 Then        'This is the very first time that there is wrap around in the controller index
 
             WriteLoggerFile("HistoryView", "CalcTotalRecordsToRead", _
@@ -139,7 +139,7 @@ Public Class NewHistoryView
                 m_intTotalNofRecordsToComplete = m_intControllersHistoryBufferSizeInBytes / m_intRecordSize
 
 
-            ElseIf (m_intCurrentControllerIndex Mod m_intControllersHistoryBufferSizeInBytes) - m_intCurrentPCIndex < 0 Then     'Case where there is just 1 sample in the PC table
+            ElseIf (m_intCurrentControllerIndex Mod m_intControllersHistoryBufferSizeInBytes) - (m_intCurrentPCIndex Mod m_intControllersHistoryBufferSizeInBytes) < 0 Then     'Case where there is just 1 sample in the PC table
                 strCalc2 = String _
                            .Format("(m_intCurrentControllerIndex Mod m_intControllersHistoryBufferSizeInBytes)={0}, m_intCurrentPCIndex={1}, THE RESULT: {2}", (m_intCurrentControllerIndex Mod m_intControllersHistoryBufferSizeInBytes),
                                     m_intCurrentPCIndex,
@@ -148,8 +148,8 @@ Public Class NewHistoryView
                 m_intTotalNofRecordsToComplete = (m_intCurrentControllerIndex Mod m_intControllersHistoryBufferSizeInBytes) / m_intRecordSize
                 strCalc2 &= vbCrLf & vbTab & vbTab & String.Format("Number of rows from the start of the buffer to the current position of the controller index: {0}", m_intTotalNofRecordsToComplete)
 
-                If m_intControllersHistoryBufferSizeInBytes > m_intCurrentPCIndex Then
-                    m_intTotalNofRecordsToComplete += (m_intControllersHistoryBufferSizeInBytes - m_intCurrentPCIndex) / m_intRecordSize
+                If m_intControllersHistoryBufferSizeInBytes > (m_intCurrentPCIndex Mod m_intControllersHistoryBufferSizeInBytes) Then
+                    m_intTotalNofRecordsToComplete += (m_intControllersHistoryBufferSizeInBytes - (m_intCurrentPCIndex Mod m_intControllersHistoryBufferSizeInBytes)) / m_intRecordSize
                     strCalc2 &= vbCrLf & vbTab & vbTab & String.Format("Number of rows from the current PC index to the END the controller buffer: {0}", (((m_intControllersHistoryBufferSizeInBytes - m_intCurrentPCIndex) / m_intRecordSize)))
                 End If
                 WriteLoggerFile("HistoryView", "CalcTotalRecordsToRead",
@@ -157,7 +157,7 @@ Public Class NewHistoryView
             Else
                 WriteLoggerFile("HistoryView", "CalcTotalRecordsToRead",
                                 m_intControllerID, 0, "CASE: (m_intCurrentControllerIndex Mod m_intControllersHistoryBufferSizeInBytes) - m_intCurrentPCIndex >=  0==> ", 0, True, False, "", True, False)
-                m_intTotalNofRecordsToComplete = ((m_intCurrentControllerIndex Mod m_intControllersHistoryBufferSizeInBytes) - m_intCurrentPCIndex) / m_intRecordSize
+                m_intTotalNofRecordsToComplete = ((m_intCurrentControllerIndex Mod m_intControllersHistoryBufferSizeInBytes) - (m_intCurrentPCIndex Mod m_intControllersHistoryBufferSizeInBytes)) / m_intRecordSize
 
             End If
         End If
@@ -289,6 +289,7 @@ Public Class NewHistoryView
     End Sub
     Private Function CalcRecordIndex() As Long
         If m_intCalcIndex < m_intControllersHistoryBufferSizeInBytes Then
+            m_intLastIndex = m_intCalcIndex
             Return m_intCalcIndex
         Else
             Dim restIndex As Long = 0
