@@ -125,15 +125,15 @@ Public Class ScaleCalibration
                 If Me.WeightUnit = WeightUnits.kg Then 'kg
                     dg_table(i, 2, -1) = String.Format("{0:0.000}", Scale_Calib(i).Scale_Calibration)
                 Else
-                    ' Non-kg display divides by 2.2026. A stored 100 shows as 45.401 here and as
+                    ' Non-kg display divides by 2.2046. A stored 100 shows as 45.360 here and as
                     ' 45 in the whole-number branch.
-                    dg_table(i, 2, -1) = String.Format("{0:0.000}", Scale_Calib(i).Scale_Calibration / 2.2026)
+                    dg_table(i, 2, -1) = String.Format("{0:0.000}", Scale_Calib(i).Scale_Calibration / 2.2046)
                 End If
             Else                                                'lbs-1lb | kg-0.5kg
                 If Me.WeightUnit = WeightUnits.kg Then 'kg
                     dg_table(i, 2, -1) = String.Format("{0:0}", Scale_Calib(i).Scale_Calibration)
                 Else
-                    dg_table(i, 2, -1) = String.Format("{0:0}", Scale_Calib(i).Scale_Calibration / 2.2026)
+                    dg_table(i, 2, -1) = String.Format("{0:0}", Scale_Calib(i).Scale_Calibration / 2.2046)
                 End If
             End If
             ' The offset is shown as stored, with no unit conversion.
