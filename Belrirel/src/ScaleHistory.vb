@@ -467,6 +467,7 @@ Public Class ScaleHistory
 #Region "READ MIXED"
     Private Function ReadData_MIXED() As Boolean
         Dim result As Boolean = False
+        Dim all_read As Boolean = True
         Dim scale_device As Sexed_Devices = Sexed_Devices.Scale_1
         _Offset = _Offset * struct_size
         For scale_device = Sexed_Devices.Scale_1 To Mixed_Devices.Male_2
@@ -484,14 +485,16 @@ Public Class ScaleHistory
                 If SaveControllerBuffer() Then
                     SaveBufferToXml(conv_buf, m_intTableCommandID, m_intTotalTableDataSize, DataDirection.BufferToStruct.ToString(), "HistoryScale_MIXED_" & CStr(scale_device))
                 End If
+            Else
+                all_read = False
             End If
-            ' Unlike the sexed read, a failed device does not stop the loop. The returned result
-            ' is that of the last device read.
+            ' Unlike the sexed read, a failed device does not stop the loop. The function returns
+            ' True only if every device was read.
             _Offset += DEVICE_SIZE_IN_BUFFER
 
         Next
 
-        Return result
+        Return all_read
     End Function
 
     Private Sub CopyData_Ver1_MIXED(ByVal data_direction As DataDirection)
@@ -535,7 +538,7 @@ Public Class ScaleHistory
         ReDim conv_buf(ln)
 
         ' ptr is not reset per device, so all devices are written back to back in one buffer.
-        For scale_device = Mixed_Devices.Female_1 To Sexed_Devices.Scale_2
+        For scale_device = Mixed_Devices.Female_1 To Mixed_Devices.Male_2
             For i As Integer = 0 To _scaleMixedHistoryData.GetNumberOfItemsInList(scale_device) - 1
                 _scaleMixedHistoryData.GetItem(i, h_his, scale_device)
                 ElementConverterA(conv_buf, h_his.C_V, DataDirection.StructToBuffer, ptr)
