@@ -330,13 +330,15 @@ Public Class Last100Weights
                         ' This stores how many older slots follow the newest pass, e.g. 237 gives
                         ' 100 - 37 = 63. Elsewhere the value is only tested against zero.
                         new_weight_pointer(j) = 100 - (m_objWeightPointer.Item(j) Mod 100)
+                    Else
+                        new_weight_pointer(j) = 0
                     End If
 
-                    If m_objWeightPointer.Item(j) Mod 100 <> 0 Then
+                    If m_objWeightPointer.Item(j) > 100 Then
                         ' This overwrites the counter in the shared WeightPointer with its
                         ' remainder, so later readers of that object see 37 rather than 237. A
-                        ' multiple of 100 is left as it is.
-                        m_objWeightPointer.Item(j) = m_objWeightPointer.Item(j) Mod 100
+                        ' multiple of 100 above 100 becomes 100.
+                        m_objWeightPointer.Item(j) = ((m_objWeightPointer.Item(j) - 1) Mod 100) + 1
                     End If
 
                     ' Slot counter - 1 holds the newest weighing, so rows run from there down to
@@ -382,10 +384,12 @@ Public Class Last100Weights
 
                     If m_objWeightPointer.Item(k) > 100 Then
                         new_weight_pointer(k) = 100 - (m_objWeightPointer.Item(k) Mod 100)
+                    Else
+                        new_weight_pointer(k) = 0
                     End If
 
-                    If m_objWeightPointer.Item(k) Mod 100 <> 0 Then
-                        m_objWeightPointer.Item(k) = m_objWeightPointer.Item(k) Mod 100
+                    If m_objWeightPointer.Item(k) > 100 Then
+                        m_objWeightPointer.Item(k) = ((m_objWeightPointer.Item(k) - 1) Mod 100) + 1
                     End If
 
                     Last_indx = m_objWeightPointer.Item(k) - 1
@@ -425,10 +429,12 @@ Public Class Last100Weights
                 ' in column 0 and weights in column 1.
                 If m_objWeightPointer.Item(0) > 100 Then
                     new_weight_pointer(0) = 100 - (m_objWeightPointer.Item(0) Mod 100)
+                Else
+                    new_weight_pointer(0) = 0
                 End If
 
-                If m_objWeightPointer.Item(0) Mod 100 <> 0 Then
-                    m_objWeightPointer.Item(0) = m_objWeightPointer.Item(0) Mod 100
+                If m_objWeightPointer.Item(0) > 100 Then
+                    m_objWeightPointer.Item(0) = ((m_objWeightPointer.Item(0) - 1) Mod 100) + 1
                 End If
 
                 Last_indx = m_objWeightPointer.Item(0) - 1
@@ -462,10 +468,12 @@ Public Class Last100Weights
                 ' Scale 1 uses column 2 for row numbers and column 3 for weights.
                 If m_objWeightPointer.Item(1) > 100 Then
                     new_weight_pointer(1) = 100 - (m_objWeightPointer.Item(1) Mod 100)
+                Else
+                    new_weight_pointer(1) = 0
                 End If
 
-                If m_objWeightPointer.Item(1) Mod 100 <> 0 Then
-                    m_objWeightPointer.Item(1) = m_objWeightPointer.Item(1) Mod 100
+                If m_objWeightPointer.Item(1) > 100 Then
+                    m_objWeightPointer.Item(1) = ((m_objWeightPointer.Item(1) - 1) Mod 100) + 1
                 End If
 
                 Last_indx = m_objWeightPointer.Item(1) - 1
