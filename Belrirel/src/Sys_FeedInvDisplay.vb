@@ -50,8 +50,8 @@ Public Class Sys_FeedInvDisplay
     End Function
 
     Public Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)
-        Me.m_objSys_FeedInv.CopyData(DalnoMex.DataDirection.StructTOConvBuffer)
-        Me.m_objFeedCon.CopyData(DalnoMex.DataDirection.StructTOConvBuffer)
+        Me.m_objSys_FeedInv.CopyData(data_direction)
+        Me.m_objFeedCon.CopyData(data_direction)
     End Sub
 
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As DalnoMex.datagridDisplay) As Boolean
