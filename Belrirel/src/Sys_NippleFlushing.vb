@@ -255,10 +255,11 @@ Public Overrides Sub InitializeTable(TablePreferncesSet As Object, Optional Rela
             If IsNumeric(dg_display.TheDataGrid(ii, 1).Value) Then m_objNippleFlush.nipple_flush.Order(ii - 1) = dg_display.TheDataGrid(ii, 1).Value
         Next ii
 
+        Dim day_val As Byte
         For ii = 1 To 7
-            ' Needs the lower grid row built by UpdateDownGrid. Convert.ToByte throws on text that
-            ' is not a number from 0 to 255.
-            m_objNippleFlush.nipple_flush.Day_N(ii - 1) = Convert.ToByte(m_objDtForDownGrid.Rows(0).Item(ii))
+            ' Needs the lower grid row built by UpdateDownGrid. Text that is not a whole number
+            ' from 0 to 255 is skipped and keeps the stored day value.
+            If Byte.TryParse(Convert.ToString(m_objDtForDownGrid.Rows(0).Item(ii)), day_val) Then m_objNippleFlush.nipple_flush.Day_N(ii - 1) = day_val
         Next
 
     End Sub
