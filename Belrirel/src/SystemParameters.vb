@@ -278,7 +278,7 @@ Public Class SystemParameters
 
 
             .Item(pointer, 0) = Language("Sys_TempCurve_Struct.High_Heater_Diff")
-            .Item(pointer, 1) = m_structSystemParameters.temp_curve.High_Heater_Diff
+            .Item(pointer, 1) = DiffToView(m_structSystemParameters.temp_curve.High_Heater_Diff)
             .Item(pointer, 2) = "Sys_TempCurve_Struct.High_Heater_Diff"
             Decimal_rows.Insert(increase(decimal_pointer), pointer)
             .Item(pointer, 3) = increase(pointer)
@@ -370,26 +370,28 @@ Public Class SystemParameters
             .Item(pointer, 3) = increase(pointer)
 
             .Item(pointer, 0) = Language("Sys_Humidity_struct.Out_T_Heater_Diff")
-            .Item(pointer, 1) = m_structSystemParameters.humidity.Out_T_Heater_Diff
+            .Item(pointer, 1) = DiffToView(m_structSystemParameters.humidity.Out_T_Heater_Diff)
             .Item(pointer, 2) = "Sys_Humidity_struct.Out_T_Heater_Diff"
             Decimal_rows.Insert(increase(decimal_pointer), pointer)
             .Item(pointer, 3) = increase(pointer)
 
             .Item(pointer, 0) = Language("Sys_Humidity_struct.Stop_Heater_Diff")
-            .Item(pointer, 1) = m_structSystemParameters.humidity.Stop_Heater_Diff
+            .Item(pointer, 1) = DiffToView(m_structSystemParameters.humidity.Stop_Heater_Diff)
             .Item(pointer, 2) = "Sys_Humidity_struct.Stop_Heater_Diff"
             Decimal_rows.Insert(increase(decimal_pointer), pointer)
             .Item(pointer, 3) = increase(pointer)
 
-            header_rows_list.Insert(increase(header_pointer), pointer)
-            .Item(pointer, 0) = Language("Sys_Param_CO2_Header")
-            .Item(increase(pointer), 1) = ""
+            If m_boolDisplayCO2 = True Then
+                header_rows_list.Insert(increase(header_pointer), pointer)
+                .Item(pointer, 0) = Language("Sys_Param_CO2_Header")
+                .Item(increase(pointer), 1) = ""
 
-            .Item(pointer, 0) = Language("Sys_CO2Level_Struct.CO2TreatmentBelowHeat")
-            .Item(pointer, 1) = Language("PPE_Combo_Yes_No" & m_intCO2TreatmentBelowHeat)
-            .Item(pointer, 2) = "Sys_CO2Level_Struct.CO2TreatmentBelowHeat"
-            .Item(pointer, 3) = pointer
-            define_grid_cell_combo(increase(pointer), 1, "PPE_Combo_Yes_No", combo_rows, Nothing)
+                .Item(pointer, 0) = Language("Sys_CO2Level_Struct.CO2TreatmentBelowHeat")
+                .Item(pointer, 1) = Language("PPE_Combo_Yes_No" & m_intCO2TreatmentBelowHeat)
+                .Item(pointer, 2) = "Sys_CO2Level_Struct.CO2TreatmentBelowHeat"
+                .Item(pointer, 3) = pointer
+                define_grid_cell_combo(increase(pointer), 1, "PPE_Combo_Yes_No", combo_rows, Nothing)
+            End If
 
             header_rows_list.Insert(increase(header_pointer), pointer)
             .Item(pointer, 0) = Language("Sys_Param_Pressuer_Header")
@@ -749,7 +751,7 @@ Public Class SystemParameters
             m_structSystemParameters.humidity.Out_T_Heater_Diff = DiffToTransmit(GetValueFromGridByName(dg_table, "Sys_Humidity_struct.Out_T_Heater_Diff"))
             m_structSystemParameters.humidity.Stop_Heater_Diff = DiffToTransmit(GetValueFromGridByName(dg_table, "Sys_Humidity_struct.Stop_Heater_Diff"))
 
-            m_structSystemParameters.min_max_level.Temp_Choice = dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_CO2Level_Struct.CO2TreatmentBelowHeat"), 1)
+            If m_boolDisplayCO2 = True Then m_structSystemParameters.min_max_level.Temp_Choice = dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_CO2Level_Struct.CO2TreatmentBelowHeat"), 1)
             m_structSystemParameters.min_max_level.Soft_Diff = DiffToTransmit(GetValueFromGridByName(dg_table, "Sys_MinMaxLevel_Struct.Soft_Diff"))
             m_structSystemParameters.min_max_level.Temp_Choice = dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_MinMaxLevel_Struct.Temp_Choice"), 1)
             m_structSystemParameters.min_max_level.High_Level_Delay = GetValueFromGridByName(dg_table, "Sys_MinMaxLevel_Struct.High_Level_Delay")
@@ -810,10 +812,12 @@ Public Class SystemParameters
             m_structSystemParameters.light.Sunset = GetValueFromGridByName(dg_table, "Sys_Light_Struct.Sunset")
 
             ' Silo weight
-            m_objFeedCon(1) = WeightToTransmit(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin1"))
-            ' Bin weights are written into FeedCon by index, 1 and 2, and not into this table's
-            ' structure. They reach the controller through FeedCon's own transmit in TransmitData.
-            m_objFeedCon(2) = WeightToTransmit(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin2"))
+            If m_objFeedCon Is Nothing = False Then
+                m_objFeedCon(1) = WeightToTransmit(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin1"))
+                ' Bin weights are written into FeedCon by index, 1 and 2, and not into this table's
+                ' structure. They reach the controller through FeedCon's own transmit in TransmitData.
+                m_objFeedCon(2) = WeightToTransmit(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin2"))
+            End If
             m_structSystemParameters.feed.Active_Silo = dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_FeedInv_Struct.Active_Silo"), 1)
 
             m_structSystemParameters.emergency.Back_High_Diff = DiffToTransmit(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.Back_High_Diff"))
