@@ -61,7 +61,7 @@ Public Class HK_BirdScales
         m_intControllerID = Primery
         curr_secondery = Secondery
         m_objHotKeyFlag.flag = 1
-        m_objHotKeyFlag.ReadData(Primery, Secondery, offset)
+        If Not m_objHotKeyFlag.ReadData(Primery, Secondery, offset) Then Return False
         ' Copies the structure, now holding flag = 1, into the byte buffer before TransmitData, so
         ' the value set above is what gets sent.
         m_objHotKeyFlag.CopyData(DataDirection.StructureToByteArray)
