@@ -105,10 +105,10 @@ Public Class VersionsDisplay
                          "  r" & String.Format("{0:00}", CInt(m_objVer.VerSoftRevision)), 0, 1)
         dg_table.AddData(CInt(m_objVer.VerCommMajor) & "." & String.Format("{0:00}", CInt(m_objVer.VerCommMinor)) & _
                          "  r" & String.Format("{0:00}", CInt(m_objVer.VerCommRevision)) & "  " & Language("PPE_New_Version7"), 1, 1)
-        ' VB's / divides in floating point and CInt rounds halves to even, so 90 minutes shows 2
-        ' hours and 150 minutes also shows 2.
+        ' VB's / divides in floating point and Fix drops the fraction, so 90 minutes shows 1
+        ' hour and 150 minutes shows 2.
         dg_table.AddData(CInt(m_objDayRunTime.Item) & "-" & Language("PPE_Days") & "  ,  " & _
-                            CInt(m_objMinuteRunTime.Item / 60) & "-" & Language("PPE_Hours"), 6, 1)
+                            CInt(Fix(m_objMinuteRunTime.Item / 60)) & "-" & Language("PPE_Hours"), 6, 1)
     End Sub
 
     Public Overrides Sub UpdateStruct(ByRef dg_table As DalnoMex.datagridTable, ByRef dg_display As DalnoMex.datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
