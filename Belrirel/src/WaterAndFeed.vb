@@ -173,8 +173,8 @@ Public Class WaterAndFeed
     End Sub
     Private Sub SetRowsAndColsNumVer6()
         ' Rows are fixed at 50. Each of the 40 relay positions holding a water, feed or auger
-        ' output adds a column, so one output assigned at two positions is counted twice while its
-        ' flag is set once.
+        ' output sets its flag, and the column count is then taken from the flags, so one output
+        ' assigned at two positions adds one column.
         m_intTableTotalRows = 50
         m_intTableTotalColumns = 2
         For k As Integer = 1 To 40
@@ -192,6 +192,7 @@ Public Class WaterAndFeed
                     m_intTableTotalColumns += 1
             End Select
         Next
+        m_intTableTotalColumns = 2 + CInt(water_relay(0)) + water_relay(1) + feed_relay(0) + feed_relay(1) + auger_relay(0) + auger_relay(1)
     End Sub
 
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As DalnoMex.datagridTable)
