@@ -60,6 +60,9 @@ Public Class clsHotKeysManager
    Public ReadOnly Property HotKeys(Optional ByVal index As Integer = -1) As String
        Get
            Dim rv As Hot_Keys
+           If index = -1 Then
+               Return ""
+           End If
            Return Val([Enum].GetValues(rv.GetType)(index)).ToString
        End Get
    End Property
@@ -106,10 +109,15 @@ Public Class clsHotKeysManager
        Try
            WriteLoggerFile("clsHotKeyManager", "RemoveHotKey", 0, 0, "Hot key to remove --> Number:" + CInt(m_objHotKeyToClosePreference.m_intHotKeyNumber).ToString + ", " + "HouseID:" + CInt(m_objHotKeyToClosePreference.m_intHouseID).ToString, , , , , , False)
            index = TableIndex(CStr(m_objHotKeyToClosePreference.m_objTable), m_objHotKeyToClosePreference.m_intHouseID, CByte(m_objHotKeyToClosePreference.m_intHotKeyNumber))
-           Dim hotKey As HotKeyTablePreference = m_listHotKeysPreference(index)
-           m_listHotKeysPreference.RemoveAt(index)
            m_objHotKeyToClosePreference.m_intHotKeyNumber = -1
-           RaiseHotKeyEvent(HotKeysEvents.HotKeyRemoved, hotKey.m_intHotKeyNumber, hotKey.m_intHouseID)
+           If index > -1 Then
+               Dim hotKey As HotKeyTablePreference = m_listHotKeysPreference(index)
+               m_listHotKeysPreference.RemoveAt(index)
+               RaiseHotKeyEvent(HotKeysEvents.HotKeyRemoved, hotKey.m_intHotKeyNumber, hotKey.m_intHouseID)
+               If index <= m_intCurrentHotKeyIndex Then
+                   m_intCurrentHotKeyIndex -= 1
+               End If
+           End If
 
        Catch ex As Exception
            WriteErrorToFile("clsHotKeyManager", "RemoveHotKey", 0, 0, ex.ToString())
@@ -225,6 +233,8 @@ Public Class clsHotKeysManager
                    hotKeyPref.m_objTable.CopyData(DataDirection.FromTableToCollection)
                    hotKeyPref.m_objTable.SetRowsAndColsNum()
                    m_HotKeyTableState = HotKeysStatus.READ_DONE
+               Else
+                   m_HotKeyTableState = HotKeysStatus.READ_FAILED
                End If
            Else
                ' Hot key table read failed
@@ -248,6 +258,7 @@ Public Class clsHotKeysManager
            Return False
        Else
            AddTableToList(HotKeyTable, HouseID, HotKeyNumber)
+           Return True
        End If
    End Function
 
