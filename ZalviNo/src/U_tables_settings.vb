@@ -100,9 +100,10 @@ Class cXml
             ' ObjType must match obj, and the serialized types need public fields, as in the
             ' structures above.
             Dim Serializer As New XmlSerializer(ObjType)
-            Dim writer As New System.IO.StreamWriter(file_name)
-            Serializer.Serialize(writer, obj)
-            writer.Close()
+            Using writer As New System.IO.StreamWriter(file_name)
+                Serializer.Serialize(writer, obj)
+                writer.Close()
+            End Using
         Catch ex As Exception
             DalnoMex.Utilities.WriteErrorToFile("cXML", "SerializeObjectToXMLFile", 0, 0, ex.ToString, 0, False, "")
         End Try
@@ -117,9 +118,10 @@ Class cXml
             Dim Serializer As New XmlSerializer(ObjType)
             ' FileMode.Open throws if the file is missing, so obj keeps its old value and the
             ' error is only logged.
-            Dim fs As New FileStream(file_name, FileMode.Open)
-            obj = Serializer.Deserialize(fs)
-            fs.Close()
+            Using fs As New FileStream(file_name, FileMode.Open)
+                obj = Serializer.Deserialize(fs)
+                fs.Close()
+            End Using
         Catch ex As Exception
             Utilities.WriteErrorToFile("cXML", "DeserializeXMLFileToObject", 0, 0, ex.ToString, 0, False, "")
         End Try
