@@ -106,7 +106,7 @@ Friend Class frmProperties
                 chart_form.Chart.Titles(0).ShadowOffset = 2        ' Set ShadowOffset
             End If
         Else
-            If chart_form.Chart.Titles(0) IsNot Nothing Then
+            If chart_form.Chart.Titles.Count > 0 Then
                 chart_form.Chart.Titles.Clear()
             End If
         End If
