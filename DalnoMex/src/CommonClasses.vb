@@ -256,7 +256,7 @@ Public Class MyCol
         Catch ex As Exception
             MessageBox.Show("{Add}Error in Language file !" & vbCrLf & "(key: " & Key & "  item: " & Item.ToString & ")", My.Application.Info.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
             WriteErrorToFile("MyCol", "Add", 0, 0, "key: " & Key & "  item: " & Item.ToString & vbTab & ex.ToString, 0, False, "")
-            Return True
+            Return False
         End Try
 
 
@@ -264,8 +264,19 @@ Public Class MyCol
     Public Function update(ByVal Item As Object, ByVal Key As String) As Boolean
         Try
 
-            ' Only Key_Col receives the key; Item is used only in the error text.
-            Key_Col.Add(Key, Key)
+            ' An existing key keeps its position in both collections; a new key is appended.
+            If Col.Contains(Key) Then
+                Dim pos As Integer = CInt(GetIndex(Key))
+                Col.Remove(Key)
+                If pos > Col.Count Then
+                    Col.Add(Item, Key)
+                Else
+                    Col.Add(Item, Key, pos)
+                End If
+            Else
+                Col.Add(Item, Key)
+                Key_Col.Add(Key, Key)
+            End If
             Return True
         Catch ex As Exception
             MessageBox.Show("{Update}Error in Language file !" & vbCrLf & "(key: " & Key & "  item: " & Item.ToString & ")", My.Application.Info.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -367,9 +378,9 @@ Public Class LanguageCollection
                 If index > Col.Count Then
                     Col.Add(tmpStruct, tmpStruct.key)
                 Else
-                    ' Re-adds the copy under its own key with After:=index-1 to aim at its old
+                    ' Re-adds the copy under its own key with Before:=index to aim at its old
                     ' position. The last entry is appended instead.
-                    Col.Add(tmpStruct, tmpStruct.key, , index - 1)
+                    Col.Add(tmpStruct, tmpStruct.key, index)
                 End If
             Next
         End Set
