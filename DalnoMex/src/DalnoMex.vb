@@ -612,7 +612,7 @@ Public Class cProgramConfigData
 
     Public Property EnableChill() As YES_NO
         Get
-            Return m_stuctConfigData.m_enumEnableChill
+            Return If(m_stuctConfigData.m_enumEnableChill, YES_NO.YES, CType(0, YES_NO))
         End Get
         Set(value As YES_NO)
             m_stuctConfigData.m_enumEnableChill = value
