@@ -21,7 +21,7 @@ Public Class DateTimePickerCell
         Me.datagrid = datagrid
         Me.datatable = datatable
         ' ReDim takes an upper bound, so these arrays hold Rows.Count + 1 and Columns.Count + 1
-        ' slots. The smaller of the two limits how many CreatePicker calls fit.
+        ' slots. CreatePicker grows them when more calls arrive.
         ReDim comboCellRow(datatable.Rows.Count)
         ReDim comboCellColumn(datatable.Columns.Count)
     End Sub
@@ -33,6 +33,8 @@ Public Class DateTimePickerCell
 
         ' Tags run "c0", "c1" and so on, which is the form comboInControls searches for.
         combo.Tag = "c" + combocount.ToString
+        If combocount > UBound(comboCellRow) Then ReDim Preserve comboCellRow(combocount)
+        If combocount > UBound(comboCellColumn) Then ReDim Preserve comboCellColumn(combocount)
         comboCellRow(combocount) = row
         comboCellColumn(combocount) = column
         combocount += 1
@@ -52,7 +54,7 @@ Public Class DateTimePickerCell
         combo.Refresh()
         combo.Show()
         If CellX(row, column) > 0 Then
-            combo.Size = New Size(datagrid.Columns.Item(column).Width, CellY(row, column))
+            combo.Size = New Size(datagrid.Columns.Item(column).Width, datagrid.Rows(row).Height)
             combo.Location = New Point(CellX(row, column) + datagrid.RowHeadersWidth, CellY(row, column))
         End If
         ' The cell starts left of the visible area. The width collapses to CellX of the next
