@@ -178,9 +178,13 @@ Partial Public Class Utilities
         FilesInArchive = FileDirectory.GetFiles("*.xml")
         If IO.File.Exists(My.Application.Info.DirectoryPath & "\CyroTix_History\EfficeincyDB.xml") Then
             ' The archive number is the count of .xml files already there plus one. With 3 files
-            ' the copy is EfficeincyDB_4.xml. CopyFile does not overwrite, so it throws if that
-            ' name already exists.
-            My.Computer.FileSystem.CopyFile(My.Application.Info.DirectoryPath & "\CyroTix_History\EfficeincyDB.xml", mellemex_path & "\EfficeincyDB_" & (FilesInArchive.Length + 1).ToString & ".xml")
+            ' the copy is EfficeincyDB_4.xml. If that name already exists, the number is raised
+            ' until a free name is found.
+            Dim archive_index As Integer = FilesInArchive.Length + 1
+            While IO.File.Exists(mellemex_path & "\EfficeincyDB_" & archive_index.ToString & ".xml")
+                archive_index = archive_index + 1
+            End While
+            My.Computer.FileSystem.CopyFile(My.Application.Info.DirectoryPath & "\CyroTix_History\EfficeincyDB.xml", mellemex_path & "\EfficeincyDB_" & archive_index.ToString & ".xml")
         End If
     End Sub
 
@@ -362,8 +366,12 @@ Partial Public Class Utilities
         Dim Delimiter As String = ","
         Dim file_encoding As Encoding = Encoding.Default
         Dim sr As FileStream
-        ' The file must exist. FileMode.Open throws before the FileExists check further down is
-        ' reached.
+        ' A missing file shows the message and returns an empty collection before the file is
+        ' opened.
+        If Not My.Computer.FileSystem.FileExists(file_path) Then
+            MessageBox.Show("Could not find a language file.")
+            Return new_Language
+        End If
         sr = New FileStream(file_path, FileMode.Open, FileAccess.Read)
         If sr.CanSeek Then
             Dim start_buffer(4) As Byte
