@@ -44,7 +44,7 @@ Partial Public Class Utilities
             con.Close()
         Catch ex As Exception
             WriteErrorToFile("Functions", "CheckField", 0, ERRORS_TYPES_TO_ERROR_TABLE.VB_Common_APPS_ERROR, "The table were:" & table_name & ControlChars.NewLine & "error: " & ex.ToString(), 0, False, "")
-            Return True
+            Return False
         Finally
             If con.State = ADODB.ObjectStateEnum.adStateOpen Then con.Close()
         End Try
@@ -71,7 +71,7 @@ Partial Public Class Utilities
             Next
             For i As Integer = 0 To ColumnsName.Length - 1
                 ' Result restarts at False for every name, so the loop stops at the first missing
-                ' column. An empty ColumnsName list gives True. Exceptions also give True.
+                ' column. An empty ColumnsName list gives True. Exceptions give False.
                 Result = False
                 For k As Integer = 0 To currentTable.Columns.Count - 1
 
@@ -92,7 +92,7 @@ Partial Public Class Utilities
             con.Close()
         Catch ex As Exception
             WriteErrorToFile("Functions", "CheckField", 0, ERRORS_TYPES_TO_ERROR_TABLE.VB_Common_APPS_ERROR, "The table were:" & table_name & ControlChars.NewLine & "error: " & ex.ToString(), 0, False, "")
-            Return True
+            Return False
         Finally
             If con.State = ADODB.ObjectStateEnum.adStateOpen Then con.Close()
         End Try
@@ -137,9 +137,9 @@ Partial Public Class Utilities
             con.Open(connStr)
             ADOXDataBase.ActiveConnection = con
 
-            ' The upper bound is Tables.Count, so the array has Count+1 slots. With 3 tables it
-            ' holds 4 entries. It takes every entry ADOX lists, whatever its type.
-            Dim ReturnList(ADOXDataBase.Tables.Count) As String
+            ' The upper bound is Tables.Count - 1, so the array has Count slots. With 3 tables it
+            ' holds 3 entries. It takes every entry ADOX lists, whatever its type.
+            Dim ReturnList(ADOXDataBase.Tables.Count - 1) As String
             Dim ind As Integer = 0
             Dim Mycatalog As ADOX.Table
             For Each Mycatalog In ADOXDataBase.Tables
@@ -178,7 +178,7 @@ Partial Public Class Utilities
                 cmd.ExecuteNonQuery()
             End If
 
-            cmd.CommandText = "DROP TABLE " & table_name
+            cmd.CommandText = "DROP TABLE [" & table_name & "]"
             cmd.Connection = conn
             cmd.ExecuteNonQuery()
             conn.Close()
@@ -237,6 +237,7 @@ Partial Public Class Utilities
             da.Fill(ds, table_name)
             conn.Close()
         Catch ex As Exception
+            WriteErrorToFile("Functions", "Select_from_database", 0, ERRORS_TYPES_TO_ERROR_TABLE.VB_Common_APPS_ERROR, "The Query were:" & Select_Query & ControlChars.NewLine & "error: " & ex.ToString(), 0, False, "")
         Finally
             If conn.State = ConnectionState.Open Then conn.Close()
         End Try
@@ -339,6 +340,7 @@ Partial Public Class Utilities
                         Dim dele() As System.Delegate = de.GetInvocationList()
                         For Each d As System.Delegate In dele
                             RemoveHandler CType(eventSource, System.Windows.Forms.DataGridView).CellClick, CType(d, System.Windows.Forms.DataGridViewCellEventHandler)
+                            count += 1
                         Next
                         Return count
                     End If
@@ -498,9 +500,8 @@ Partial Public Class Utilities
         Try
             i_prev = from_string.Length
             ' Only " " is trimmed, not tabs. "ab  " has length 4, stops at 2 and gives "ab". For
-            ' an all-space or empty string the index reaches 0, Mid throws, and the input is
-            ' returned unchanged.
-            Do While (Mid(from_string, i_prev, 1)) = " "
+            ' an all-space or empty string the index stops at 0 and "" is returned.
+            Do While i_prev > 0 AndAlso (Mid(from_string, i_prev, 1)) = " "
                 i_prev = i_prev - 1
             Loop
             Return Mid(from_string, 1, i_prev)
