@@ -32,7 +32,7 @@ Partial Public Class Utilities
             objReader.Close()
             ' An existing file whose first line has three or fewer fields is treated as having no
             ' header. It is deleted and rebuilt with one.
-            If str.Split(list_sep).Length <= 3 Then '<-------------in case not proper header 
+            If str Is Nothing OrElse str.Split(list_sep).Length <= 3 Then '<-------------in case not proper header 
                 My.Computer.FileSystem.DeleteFile(file_full_name)
                 first_time = True
             End If
@@ -93,8 +93,9 @@ Partial Public Class Utilities
 
         ' CSVCollectFileExist deletes an existing alarm file on every path here, so each
         ' AlarmsOnly call writes a fresh alarm list and nothing builds up across calls. The header
-        ' row is written only when the check returns False.
-        If AlarmsOnly And Not CSVCollectFileExist(AlarmsFileName, True) Then 'INCASE IT IS THE FIRST TIME
+        ' row is therefore written on every AlarmsOnly call.
+        If AlarmsOnly Then 'INCASE IT IS THE FIRST TIME
+            CSVCollectFileExist(AlarmsFileName, True)
             data = header1
         End If
 
@@ -176,8 +177,8 @@ Partial Public Class Utilities
     ''' </summary>
     Public Shared Shadows Function CheckFolderCharacter(ByVal ch As Char, ByVal msg As String, ByVal con As Control, ByRef tool_tip As ToolTip) As Boolean
         Select Case ch
-            Case "\", "/", "*", "?", Chr(34), "<", ">", "|"
-                msg &= "       \ / : ? " & Chr(34) & " < > | "
+            Case "\", "/", ":", "*", "?", Chr(34), "<", ">", "|"
+                msg &= "       \ / : * ? " & Chr(34) & " < > | "
                 tool_tip.Active = True
                 tool_tip.Show(msg, con, 5, con.Height + 5, 10000)
                 Return True
@@ -414,7 +415,7 @@ Partial Public Class Utilities
             SizeField = Len(obj)
             Return SizeField.ToString
         ElseIf objType.GetFields.Length > 0 Then
-            Dim Fields() As System.Reflection.FieldInfo = objType.GetFields
+            Dim Fields() As System.Reflection.FieldInfo = objType.GetFields(System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Instance)
             For Each fld As System.Reflection.MemberInfo In Fields
                 If fld.GetType.IsPrimitive Then
                     [sizeof] = Len(fld)
