@@ -40,7 +40,7 @@ Partial Public Class Utilities
                 End If
             End If
 
-            If Not LastReturnedFields.Contains(ReturnedFields) Then
+            If Not ("," & LastReturnedFields).Contains("," & ReturnedFields) Then
                 LastReturnedFields &= ReturnedFields
                 Return return_value
             End If
@@ -60,8 +60,8 @@ Partial Public Class Utilities
         Dim val As Object
         For Each fld As FieldInfo In objRecord.GetType.GetFields
             If fld.FieldType.IsPrimitive Then
-                If NestedTypeName <> "" Then NestedTypeName &= "_"
-                FieldName = NestedTypeName & fld.Name
+                FieldName = fld.Name
+                If NestedTypeName <> "" Then FieldName = NestedTypeName & "_" & fld.Name
                 If FieldName <> "GrowthDay" And FieldName <> "RecordIndex" And FieldName.ToLower <> "day" And Not FieldName.ToLower.Contains("day") Then
                     col = New DataColumn(FieldName, Type.GetType("System.String"))
                 Else
@@ -81,8 +81,8 @@ Partial Public Class Utilities
                 Else
                     'string
                     For i As Integer = 0 To CType(val, Array).Length - 1
-                        If NestedTypeName <> "" Then NestedTypeName &= "_"
-                        FieldName = NestedTypeName & fld.Name & "_" & (i + 1).ToString
+                        FieldName = fld.Name & "_" & (i + 1).ToString
+                        If NestedTypeName <> "" Then FieldName = NestedTypeName & "_" & FieldName
                         col = New DataColumn(FieldName, Type.GetType("System.String"))
                         EmptyDataTable.Columns.Add(col)
                     Next
@@ -206,7 +206,7 @@ Partial Public Class Utilities
     ''' to minor to revision but never replaces the caller's list. The result looks like "05_02_11".
     ''' </summary>
     Public Shared Function GetLastVersionInVersionRange(ByVal version_major As Byte, ByVal version_minor As Byte, ByVal version_revision As Byte, ByVal controller_exist_versions_tables As List(Of String)) As String
-        Dim major As Short, search_next_rev As Boolean = False, last_version As String
+        Dim major As Short, minor As Short, search_next_rev As Boolean = False, last_version As String
 
         major = GetLastVersionPart(VersionPart.ControllerMajor, version_major, controller_exist_versions_tables)
         ' When the major part fell back to an older one, minor and revision come from the last
@@ -214,7 +214,9 @@ Partial Public Class Utilities
         If major <> version_major Then search_next_rev = True
         version_major = major
 
-        version_minor = GetLastVersionPart(VersionPart.ControllerMinor, version_minor, controller_exist_versions_tables, search_next_rev)
+        minor = GetLastVersionPart(VersionPart.ControllerMinor, version_minor, controller_exist_versions_tables, search_next_rev)
+        If minor <> version_minor Then search_next_rev = True
+        version_minor = minor
         version_revision = GetLastVersionPart(VersionPart.ControllerRevision, version_revision, controller_exist_versions_tables, search_next_rev)
 
         last_version = String.Format("{0:00}", version_major) & "_" & String.Format("{0:00}", version_minor) & "_" & String.Format("{0:00}", version_revision)
@@ -282,7 +284,7 @@ Partial Public Class Utilities
 
     End Sub
     Public Shared Function GetGegionalDateFormat() As String
-        Dim a As New Globalization.DateTimeFormatInfo
+        Dim a As Globalization.DateTimeFormatInfo = Globalization.CultureInfo.CurrentCulture.DateTimeFormat
 
         If a.ShortDatePattern.ToLower.Contains("m/d") Then
             Return "MM/dd/yyyy"
