@@ -61,7 +61,7 @@ Partial Public Class Utilities
                     Hours1 = OldValue
                     bError = True
                 End If
-                If Minutes1 > 5 Then
+                If Minutes1 > 9 Then
                     Minutes1 = OldValue
                     bError = True
                 End If
