@@ -18,7 +18,7 @@ Partial Public Class Utilities
         ' HH:MM:SS. A length of 0 or over 8 is an error.
         Select Case Len(Value)
             Case 1
-                Value = "00:00:" & String.Format(Value, "00")
+                Value = "00:00:" & String.Format("{0:00}", CInt(Value))
             Case 2 'SS
                 If InStr(Value, ":") Then
                     ParamerError = True
@@ -29,7 +29,7 @@ Partial Public Class Utilities
                         Value = OldValue
                         ParamerError = True
                     End If
-                    Value = "00:00:" & String.Format(Value, "00")
+                    Value = "00:00:" & String.Format("{0:00}", CInt(Value))
                 End If
             Case 3
                 If InStr(Value, ":") Then
@@ -45,7 +45,7 @@ Partial Public Class Utilities
                         Min = OldValue
                         ParamerError = True
                     End If
-                    Value = "00:" & String.Format(Hr, "00") & ":" & String.Format(Min, "00")
+                    Value = "00:" & String.Format("{0:00}", CInt(Hr)) & ":" & String.Format("{0:00}", CInt(Min))
                 End If
             Case 4
                 If InStr(Value, ":") Then
@@ -61,7 +61,7 @@ Partial Public Class Utilities
                         Min = OldValue
                         ParamerError = True
                     End If
-                    Value = "00:" & String.Format(Hr, "00") & ":" & String.Format(Min, "00")
+                    Value = "00:" & String.Format("{0:00}", CInt(Hr)) & ":" & String.Format("{0:00}", CInt(Min))
                 End If
             Case 5
                 ' InStr returns 0 when there is no colon, so a nonzero position counts as True.
@@ -78,7 +78,7 @@ Partial Public Class Utilities
                         Min = "00"
                         ParamerError = True
                     End If
-                    Value = "00:" & String.Format(Hr, "00") & ":" & String.Format(Min, "00")
+                    Value = "00:" & String.Format("{0:00}", CInt(Hr)) & ":" & String.Format("{0:00}", CInt(Min))
                 Else
                     If InStr(Value, ":") Then
                         ParamerError = True
@@ -94,7 +94,7 @@ Partial Public Class Utilities
                             Sec = "00"
                             ParamerError = True
                         End If
-                        Value = String.Format(Hr, "00") & ":" & String.Format(Min, "00") & ":" & String.Format(Sec, "00")
+                        Value = String.Format("{0:00}", CInt(Hr)) & ":" & String.Format("{0:00}", CInt(Min)) & ":" & String.Format("{0:00}", CInt(Sec))
                     End If
                 End If
             Case 6
@@ -116,7 +116,7 @@ Partial Public Class Utilities
                         Sec = "00"
                         ParamerError = True
                     End If
-                    Value = String.Format(Hr, "00") & ":" & String.Format(Min, "00") & ":" & String.Format(Sec, "00")
+                    Value = String.Format("{0:00}", CInt(Hr)) & ":" & String.Format("{0:00}", CInt(Min)) & ":" & String.Format("{0:00}", CInt(Sec))
                 End If
             Case 7
                 If InStr(Value, ":") And Mid(Value, 2, 1) = ":" Then ' H:MM:SS
@@ -131,13 +131,13 @@ Partial Public Class Utilities
                         Sec = "00"
                         ParamerError = True
                     End If
-                    Value = String.Format(Hr, "00") & ":" & String.Format(Min, "00") & ":" & String.Format(Sec, "00")
+                    Value = String.Format("{0:00}", CInt(Hr)) & ":" & String.Format("{0:00}", CInt(Min)) & ":" & String.Format("{0:00}", CInt(Sec))
                 Else
                     If InStr(Value, ":") Then
                         ParamerError = True
                     Else
                         Hr = Left(Value, 1)
-                        Min = Mid(2, 2)
+                        Min = Mid(Value, 2, 2)
                         Sec = Right(Value, 2)
                         If Hr > 23 Then
                             Hr = "00"
@@ -151,7 +151,7 @@ Partial Public Class Utilities
                             Sec = "00"
                             ParamerError = True
                         End If
-                        Value = String.Format(Hr, "00") & ":" & String.Format(Min, "00") & ":" & String.Format(Sec, "00")
+                        Value = String.Format("{0:00}", CInt(Hr)) & ":" & String.Format("{0:00}", CInt(Min)) & ":" & String.Format("{0:00}", CInt(Sec))
                     End If
                 End If
             Case 8
@@ -171,9 +171,11 @@ Partial Public Class Utilities
                         Sec = "00"
                         ParamerError = True
                     End If
-                    Value = String.Format(Hr, "00") & ":" & String.Format(Min, "00") & ":" & String.Format(Sec, "00")
+                    Value = String.Format("{0:00}", CInt(Hr)) & ":" & String.Format("{0:00}", CInt(Min)) & ":" & String.Format("{0:00}", CInt(Sec))
                 Else
                     If InStr(Value, ":") Then
+                        ParamerError = True
+                    Else
                         ParamerError = True
                     End If
                 End If
@@ -201,16 +203,18 @@ FINI:
 
     Public Shared Function curr_time_in_mili() As Long
         Dim millisec As Integer
-        millisec = Now.Millisecond
+        Dim t As Date = Now
+        millisec = t.Millisecond
         ' Gives milliseconds since midnight, from 0 to 86,399,999, which fits in an Integer. For
         ' example, 01:02:03.004 gives 3,600,000 + 120,000 + 3,000 + 4 = 3,723,004.
-        Return millisec + (Now.Second * 1000) + (Now.Minute * 1000 * 60) + (Now.Hour * 1000 * 60 * 60)
+        Return millisec + (t.Second * 1000) + (t.Minute * 1000 * 60) + (t.Hour * 1000 * 60 * 60)
     End Function
 
     Public Shared Function curr_time_mili_resolution() As String
         ' Parts are not zero-padded, and a colon comes before the milliseconds. For example,
         ' 09:05:03.007 gives "9:5:3:7", so the stamps do not sort as text.
-        Return CStr(Now.Hour) & ":" & CStr(Now.Minute) & ":" & CStr(Now.Second) & ":" & CStr(Now.Millisecond)
+        Dim t As Date = Now
+        Return CStr(t.Hour) & ":" & CStr(t.Minute) & ":" & CStr(t.Second) & ":" & CStr(t.Millisecond)
     End Function
 #End Region
 
