@@ -72,7 +72,7 @@ Partial Public Class Utilities
                 Select Case referenceTime
                     Case REFERENCE_TIME.LAST_COLLECTION_TIME
                         res = Nothing
-                        If Not IsNothing(selectTime) Then
+                        If selectTime <> Nothing Then
                             res = DateAdd(DateInterval.Second, collec_time, selectTime)
                         End If
 
