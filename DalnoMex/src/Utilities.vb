@@ -48,7 +48,7 @@ Partial Public Class Utilities
                     Utilities.DEMO_Data.ReadXml(modConsts.LogsFolder & "ControllerBuffer.xml")
                     ' If the archive copy throws, the data is already read but the function
                     ' returns False, and DemoSiteInfo is skipped for this call.
-                    My.Computer.FileSystem.CopyFile(modConsts.LogsFolder & "ControllerBuffer.xml", modConsts.LogsFolder & "Archive\ControllerBuffer_" & Format(Now, "MM_dd_yy_hh_mm_ss") & ".xml")
+                    My.Computer.FileSystem.CopyFile(modConsts.LogsFolder & "ControllerBuffer.xml", modConsts.LogsFolder & "Archive\ControllerBuffer_" & Format(Now, "MM_dd_yy_HH_mm_ss") & ".xml")
                 End If
 
                 ' Tables("SiteInfo") gives Nothing when that table is absent, including when no
@@ -299,8 +299,11 @@ Partial Public Class Utilities
         ' count of 3 give "T (7)_3".
         If DEMO_Data.Tables.Contains(dt.TableName) And Not createOfflineFile Then
             'Fixing the save history only one time bug
-            dt.TableName &= "_" & History_cnt.ToString
-            History_cnt += CType(1, UInt32)
+            Dim baseName As String = dt.TableName
+            Do
+                dt.TableName = baseName & "_" & History_cnt.ToString
+                History_cnt += CType(1, UInt32)
+            Loop While DEMO_Data.Tables.Contains(dt.TableName)
         ElseIf DEMO_Data.Tables.Contains(dt.TableName) And createOfflineFile Then
             For Each ta As DataTable In DEMO_Data.Tables
                 If ta.TableName = dt.TableName Then
@@ -309,6 +312,8 @@ Partial Public Class Utilities
                     End If
                 End If
             Next
+            ' The name is already held for another house or type, and only one table per command is kept.
+            Exit Sub
 
         End If
 
@@ -367,13 +372,14 @@ Partial Public Class Utilities
         ' Passes False so the file is written once, at the end of this method. fileWrited receives
         ' rowAdded, which is True when this number, type and version were not yet in SiteInfo.
         WriteControllerInfoForDemo(controller_info, False, fileWrited)
-        ' The duplicate check runs only for controllers already listed in SiteInfo.
-        If Not fileWrited Then
+        ' The duplicate check runs for every controller, since all versions share one table name.
+        If DEMO_Data.Tables.Contains(dt.TableName) Then
             If DEMO_Data.Tables.Contains(dt.TableName) Then
                 If DEMO_Data.Tables.Contains(dt.TableName) Then
                     For Each ta As DataTable In DEMO_Data.Tables
                         If ta.TableName = dt.TableName Then
                             If ta.Rows(0)(0) = controller_info.ControllerData.ControllerID And ta.Rows(0)(1) = controller_info.ControllerData.ControllerType Then
+                                If fileWrited Then DEMO_Data.WriteXml(modConsts.LogsFolder & "ControllerBuffer.xml")
                                 Exit Sub
                             End If
                         End If
