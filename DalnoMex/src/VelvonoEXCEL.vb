@@ -57,6 +57,7 @@ Public Class VelvonoExcel
                 Utilities.WriteErrorToFile("VelvonoEXCEL", "CreateWorkbookFromDataSet", 0, 0, "Failed on AddSharedString:" & vbNewLine & ex.ToString(), 0, False, "", False)
                 Return False
             End Try
+            Try
             For iTableIndex As Integer = 0 To InputDataset.Tables.Count - 1
                 ' The table is copied so that removing RecordIndex leaves the caller's data set
                 ' unchanged.
@@ -72,7 +73,7 @@ Public Class VelvonoExcel
                 ' Empty tables produce no sheet.
                 If (SameDataTable.Rows.Count > 0) Then
                     If AddWorksheet(spreadsheet, TabelsHeader(iTableIndex)) Then
-                        worksheet = spreadsheet.WorkbookPart.WorksheetParts.ElementAtOrDefault(iTableIndex).Worksheet
+                        worksheet = CType(spreadsheet.WorkbookPart.GetPartById(spreadsheet.WorkbookPart.Workbook.Sheets.Elements(Of Sheet)().Last().Id.Value), WorksheetPart).Worksheet
                         If Not worksheet Is Nothing Then
                             For iColumnIndex As Integer = 0 To SameDataTable.Columns.Count - 1
                                 Try
@@ -105,6 +106,9 @@ Public Class VelvonoExcel
             ' logged as failures.
             spreadsheet.Close()
             Return True
+            Finally
+                spreadsheet.Dispose()
+            End Try
         Else
             Return False
         End If
@@ -271,10 +275,10 @@ Public Class VelvonoExcel
         Dim shareStringPart As SharedStringTable = spreadsheet.WorkbookPart.SharedStringTablePart.SharedStringTable
         Dim found As Boolean = False
         Dim cc As Integer = 0
-        ' Option Compare Text makes this = ignore case, so strings that differ only in case
-        ' resolve to the same shared entry and the first stored spelling is shown.
+        ' An ordinal comparison is used, so strings that differ only in case keep separate
+        ' shared entries.
         For Each item As SharedStringItem In shareStringPart.Elements(Of SharedStringItem)()
-            If item.InnerText = stringItem Then
+            If String.Equals(item.InnerText, stringItem, StringComparison.Ordinal) Then
                 found = True
                 Exit For
             End If
@@ -310,9 +314,9 @@ Public Class VelvonoExcel
     ''' <remarks></remarks>
     Public Shared Function AddSharedString(spreadsheet As SpreadsheetDocument, stringItem As String, Optional save As Boolean = True) As Boolean
         Dim shareStringPart As SharedStringTable = spreadsheet.WorkbookPart.SharedStringTablePart.SharedStringTable
-        ' The same case-insensitive match as IndexOfSharedString, so this never adds a second
-        ' entry differing only in case.
-        If shareStringPart.Where(Function(item) item.InnerText = stringItem).Select(Function(item) item).Count = 0 Then
+        ' The same ordinal match as IndexOfSharedString, so this never adds a second
+        ' identical entry.
+        If shareStringPart.Where(Function(item) String.Equals(item.InnerText, stringItem, StringComparison.Ordinal)).Select(Function(item) item).Count = 0 Then
             shareStringPart.AppendChild(New SharedStringItem(New Spreadsheet.Text(stringItem)))
             ' Passing save = False lets a caller add many strings and save the table once, as
             ' AddSharedStrings does.
@@ -548,6 +552,8 @@ Public Class VelvonoExcel
                                             Else
                                                 iXoffset = iXoffset + 1
                                                 iYoffset = 0
+                                                strValueOfCell = sExcelColArray(iXoffset).ToString & sExcelColArray(iYoffset)
+                                                iYoffset = iYoffset + 1
                                             End If
                                         End If
                                     Else
@@ -556,7 +562,7 @@ Public Class VelvonoExcel
                                     Try
                                         theValue = GetCellValue(rowMine, strValueOfCell, iRowIndex, stringTable.SharedStringTable)
                                     Catch ex As Exception
-
+                                        theValue = ""
                                     End Try
                                     dr(iColumnIndex) = theValue
                                 Next
@@ -572,6 +578,7 @@ Public Class VelvonoExcel
                 End If
             Next
         End Using
+        Return True
     End Function
 
     ''' <summary>
@@ -605,11 +612,13 @@ Public Class VelvonoExcel
                     strValueOfCell = ExcelColums(iXoffset).ToString & ExcelColums(iYoffset)
                     iYoffset = iYoffset + 1
                 ElseIf iYoffset > ExcelColums.Count - 1 Then
-                    If iXoffset > ExcelColums.Count - 1 Then
+                    If iXoffset >= ExcelColums.Count - 1 Then
                         bLoop = False
                     Else
                         iXoffset = iXoffset + 1
                         iYoffset = 0
+                        strValueOfCell = ExcelColums(iXoffset).ToString & ExcelColums(iYoffset)
+                        iYoffset = iYoffset + 1
                     End If
                 End If
             Else
@@ -627,6 +636,7 @@ Public Class VelvonoExcel
                 Try
                     dt.Columns.Add(value)
                 Catch ex As Exception
+                    dt.Columns.Add()
                 End Try
                 iColumnIndex = iColumnIndex + 1
             Else
