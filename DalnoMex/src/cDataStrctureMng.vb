@@ -161,7 +161,7 @@ Public Class cDataStrctureMng
             If obj.GetType().GetFields().Length > 0 Then
 
                 funcResult = New Collection
-                Dim myFields() As Reflection.FieldInfo = objType.GetFields
+                Dim myFields() As Reflection.FieldInfo = objType.GetFields(BindingFlags.Public Or BindingFlags.Instance)
                 Dim Field As MemberInfo
 
                 Dim index_para As Integer
@@ -200,7 +200,11 @@ Public Class cDataStrctureMng
                                     ' Nested numeric values are stored as the String returned by
                                     ' Format, while top-level fields keep their raw value. Readers
                                     ' of val must allow for both.
-                                    param_data.val = Format(param_data.val, param_data.format)
+                                    If InStr(param_data.format, "{") > 0 Then
+                                        param_data.val = String.Format(param_data.format, param_data.val)
+                                    Else
+                                        param_data.val = Format(param_data.val, param_data.format)
+                                    End If
                                 End If
 
                                 funcResult.Add(param_data, param_data.name)
@@ -382,13 +386,20 @@ Public Class cDataStrctureMng
                         dt.Rows(row)(col(i)) = GetParamFieldContent(selected_field(i), p)
                     Next
 
+                    row = row + 1
+
                 Else
 
                     For Each item In p
                         For j = 0 To col.Length - 1
-                            ' Each array element is a Collection, and item(1) is its first record
+                            ' Items of a nested structure are paramData themselves. Items of an
+                            ' array element are Collections holding their record at position 1,
                             ' because Collection indexing starts at 1.
-                            dt.Rows(row)(col(j)) = GetParamFieldContent(selected_field(j), item(1))
+                            If Not (item.GetType.Name = "paramData") Then
+                                dt.Rows(row)(col(j)) = GetParamFieldContent(selected_field(j), item(1))
+                            Else
+                                dt.Rows(row)(col(j)) = GetParamFieldContent(selected_field(j), item)
+                            End If
                         Next
 
 
@@ -546,10 +557,10 @@ Public Class cDataStrctureMng
         Else
 
             For Each p In src_data
-                value_to_search = p.name
+                If Not p.GetType.Name = "Collection" Then value_to_search = p.name
                 ' is_value_exist compares against value_to_search, so the field must be set before
                 ' Exists is called. The match ignores case.
-                If selected_members.Exists(AddressOf is_value_exist) Then
+                If p.GetType.Name = "Collection" OrElse selected_members.Exists(AddressOf is_value_exist) Then
                     If Not p.GetType.Name = "Collection" Then
 
                         For j = 0 To col.Length - 1
@@ -734,6 +745,7 @@ Public Class cDataStrctureMng
         ' param_path is passed twice. One copy is consumed segment by segment to walk down; the
         ' other stays whole as the leaf key.
         SetParam(param_path, param_path, DataStructure_Container, value, ContainerIndex, ParamIndex)
+        Return True
 
     End Function
 
@@ -1093,6 +1105,8 @@ Public Class cDataStrctureMng
         target.val = src.val
         target.MinVal = src.MinVal
         target.MaxVal = src.MaxVal
+        target.type = src.type
+        target.index = src.index
 
     End Sub
 
