@@ -97,7 +97,7 @@ Public Class cVelvonoMessageBox
         End If
         Dim result As DialogResult
         ' Blocks until the box closes; the timer keeps ticking meanwhile.
-        result = MessageBox.Show(text, caption, buttons, icon, defaultButton)
+        result = MessageBox.Show(text, caption, buttons, icon, defaultButton, options)
         Return result
     End Function
 
