@@ -417,7 +417,7 @@ Partial Public Class Utilities
     ''' </summary>
     Public Shared Sub SerializeObjectToXMLFile(ByVal ObjType As System.Type, ByVal obj As Object, ByVal file_name As String)
         Dim xmlSerial As System.Xml.Serialization.XmlSerializer
-        Dim swWriter As System.IO.StreamWriter
+        Dim swWriter As System.IO.StreamWriter = Nothing
 
         Try
             xmlSerial = New System.Xml.Serialization.XmlSerializer(ObjType)
@@ -428,6 +428,8 @@ Partial Public Class Utilities
         Catch ex As Exception
             WriteErrorToFile("clsXml", "SerializeObjectToXMLFile", _
                             0, 0, "In Saving " & file_name & " in " & ex.ToString, 0, False, "")
+        Finally
+            If swWriter IsNot Nothing Then swWriter.Close()
         End Try
     End Sub
 
@@ -437,12 +439,12 @@ Partial Public Class Utilities
     ''' </summary>
     Public Shared Function DeserializeXMLFileToObject(ByVal ObjType As System.Type, ByRef obj As Object, ByVal file_name As String) As Boolean
         Dim xmlSerial As System.Xml.Serialization.XmlSerializer
-        Dim fsReadFile As System.IO.FileStream
+        Dim fsReadFile As System.IO.FileStream = Nothing
 
         Try
             xmlSerial = New System.Xml.Serialization.XmlSerializer(ObjType)
             fsReadFile = New System.IO.FileStream(file_name & ".xml", _
-            System.IO.FileMode.Open)
+            System.IO.FileMode.Open, System.IO.FileAccess.Read)
             obj = xmlSerial.Deserialize(fsReadFile)
             fsReadFile.Close()
             Return True
@@ -454,6 +456,8 @@ Partial Public Class Utilities
             WriteErrorToFile("clsXml", "DeserializeXMLFileToObject", _
                            0, 0, "In Reading " & file_name & " in " & error_message, 0, False, "")
             Return False
+        Finally
+            If fsReadFile IsNot Nothing Then fsReadFile.Close()
         End Try
     End Function
 #End Region
