@@ -122,6 +122,7 @@ Public Class clsDeviceTablesUIHelper
             ' back into the group's available list.
             shrAvailableNumber = m_listStructRow(Channel).DeviceID.DeviceNumber + 1
             m_listGroupsData(str_GroupName).GroupAvialableNumbersForConnect.Add(shrAvailableNumber)
+            m_listIntNumbersSelected(str_GroupName).Remove(shrAvailableNumber)
             ' Keeps the pool ascending, so that index 0 is always the lowest free number.
             m_listGroupsData(str_GroupName).GroupAvialableNumbersForConnect.Sort()
             m_listIntUnAssignChannels.Add(Channel, m_listStructRow(Channel).RowNumber)
@@ -168,7 +169,7 @@ Public Class clsDeviceTablesUIHelper
                 Else
                     'IF CHANNEL IN USE AND GROUP IS NOT THE SAME THEN WE WANT TO CHANGE GROUP NAME 
                     'AND CHANGE DEVICE NUMBER
-                    m_listStructRow.Remove(RequestedChannel)
+                    UnAssignChannel(RequestedChannel)
                 End If
             End If
             GroupDeviceNumber = GetGroupNextAvailableDeviceNumber(KeyGroupName)
@@ -297,7 +298,7 @@ Public Class clsDeviceTablesUIHelper
         ' The current display language is tried first, then English. The first match in dictionary
         ' order wins, and "" is returned when nothing matches.
         Dim objProject As GroupDataForDisplay = (From x As GroupDataForDisplay In m_listGroupsData.Values
-                                       Where x.GroupLangaugeNames(m_enumLanguageForDisplay) = GroupDisplayName).FirstOrDefault()
+                                       Where x.GroupLangaugeNames.Count > m_enumLanguageForDisplay AndAlso x.GroupLangaugeNames(m_enumLanguageForDisplay) = GroupDisplayName).FirstOrDefault()
         If IsNothing(objProject) Then
             objProject = (From x As GroupDataForDisplay In m_listGroupsData.Values
                                        Where x.GroupLangaugeNames(Lang.ENG) = GroupDisplayName).FirstOrDefault()
