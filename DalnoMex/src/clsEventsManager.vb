@@ -223,6 +223,9 @@ Public Class clsEventsManager
             Case Events.ShowAlarm
                 RaiseEvent ShowAlarm()
 
+            Case Events.RequestToDisconnect
+                RaiseEvent RequestToDisconnect()
+
             ' Case ranges are inclusive, so the START and END markers match as well.
             Case Events.COMMUNICATION_EVENTS_START To Events.COMMUNICATION_EVENTS_END
                 Me.RaiseCommunicationEvents(RequestedEvent, EventParam)
