@@ -314,7 +314,7 @@ Public Class datagridDisplay
                         Try
                             ' Add throws on a column already registered, so an existing sample
                             ' text is kept. Otherwise the single space stays until ComboCellList
-                            ' stores a value wider than the first one measured.
+                            ' stores a value.
                             m_strArraySpecialColumnsText.Add(colnum, " ")
                         Catch ex As Exception
 
@@ -478,7 +478,7 @@ Public Class datagridDisplay
 
                 ' The first value measured for a column only records its width. A later value
                 ' replaces the sample text and width when it is wider, or when the sample text is
-                ' empty.
+                ' empty or blank.
                 If Not m_intMaxCellWidthInPixel.Keys.Contains(colnum) Then
                     m_intMaxCellWidthInPixel.Add(colnum, m_intCellValueWidthInPixel)
                 End If
@@ -489,7 +489,7 @@ Public Class datagridDisplay
                 ' Otherwise the lookup throws and the setter ends before any item is added to the
                 ' list.
                 If m_intMaxCellWidthInPixel.Item(colnum) < m_intCellValueWidthInPixel Or _
-                    m_strArraySpecialColumnsText.Item(colnum) = "" Then
+                    m_strArraySpecialColumnsText.Item(colnum).Trim() = "" Then
                     m_strArraySpecialColumnsText.Item(colnum) = value
                     m_intMaxCellWidthInPixel.Item(colnum) = m_intCellValueWidthInPixel
                 End If
@@ -673,8 +673,9 @@ Public Class datagridDisplay
         ' Needs the caption label, which only the first Initialize overload or TheCaption sets.
         ' MeasureString adds a little padding, and the Single width is rounded to the nearest
         ' integer on return.
-        Dim grhDC As Graphics = m_lableObjGridHeader.CreateGraphics
-        m_objSize = grhDC.MeasureString(TheString, TheStringFont)
+        Using grhDC As Graphics = m_lableObjGridHeader.CreateGraphics
+            m_objSize = grhDC.MeasureString(TheString, TheStringFont)
+        End Using
         Return m_objSize.Width
 
     End Function
