@@ -17,6 +17,7 @@ Public Class object_comparer
     End Sub
     Dim x_val, y_val As Object
     Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.Generic.IComparer(Of Object).Compare
+        Dim x_val As Object = Nothing, y_val As Object = Nothing
         If y Is Nothing And x Is Nothing Then
             Return 0
         End If
