@@ -70,6 +70,7 @@ Partial Public Class cControl_PlatinumPro
 
 
         Catch ex As Exception
+            Utilities.WriteErrorToFile("PlatinumPro", "SetLanguageForDevices", m_intControllerNumber, 0, ex.ToString())
         End Try
 
     End Sub
