@@ -400,7 +400,9 @@ Partial Public Class cControl_PlatinumPro
             ' left it.
             If activeAlarms.MaxActiveAlarms > 0 Then
 
-                activeAlarms.ReadData(m_intControllerNumber, 0)
+                If Not activeAlarms.ReadData(m_intControllerNumber, 0) Then
+                    Return Nothing
+                End If
                 activeAlarms.CopyData(DataDirection.FromArrayToFields)
             End If
 
@@ -744,7 +746,7 @@ Partial Public Class cControl_PlatinumPro
                 Next
             End If
             Me.m_objRelaysCardInfo = Nothing
-            Me.ListRelaySwitchCardType = Nothing
+            Me.m_intListRelaySwitchCardType = Nothing
         End Sub
 #End Region
     End Class
