@@ -230,8 +230,8 @@ Partial Public Class cControl_PlatinumPro
         TempIndex = -1
         Try
             Dim TempMemoryVer As Integer = attributesList(attributesList.Count - 1)
-            For MemoryVersion As Integer = TempMemoryVer To 1 Step -1
-                Dim listItems As List(Of XElement) = objXMLDOc.Elements("MemoryVersion").Where(Function(x) (x.Attribute("number").ToString.Contains(NewMemoryVersion))).Elements("Controller_Type").Where(Function(x) (x.Attribute("name").ToString.Contains(ControllerInfo.strControllerType))).Elements.ToList
+            For MemoryVersion As Integer = NewMemoryVersion To 1 Step -1
+                Dim listItems As List(Of XElement) = objXMLDOc.Elements("MemoryVersion").Where(Function(x) (CInt(x.Attribute("number").Value) = MemoryVersion)).Elements("Controller_Type").Where(Function(x) (x.Attribute("name").ToString.Contains(ControllerInfo.strControllerType))).Elements.ToList
                 items = listItems.Select(Function(o) o.Value).OfType(Of String)
 
                 If items IsNot Nothing Then
@@ -239,7 +239,7 @@ Partial Public Class cControl_PlatinumPro
                         ' The total_temperature_sensors attribute is a comma list of "type=count"
                         ' entries; the entry naming this controller type supplies the sensor
                         ' count. Example: an entry "TYPE=36" yields 36.
-                        Attribute = objXMLDOc.Elements("MemoryVersion").Where(Function(x) (x.Attribute("number").ToString.Contains(NewMemoryVersion))).Elements("Controller_Type").Where(Function(x) (x.Attribute("name").ToString.Contains(ControllerInfo.strControllerType))).Attributes("total_temperature_sensors")(0).Value.Split(",").ToList.FirstOrDefault(Function(att) att.ToString.Contains(ControllerInfo.strControllerType))
+                        Attribute = objXMLDOc.Elements("MemoryVersion").Where(Function(x) (CInt(x.Attribute("number").Value) = MemoryVersion)).Elements("Controller_Type").Where(Function(x) (x.Attribute("name").ToString.Contains(ControllerInfo.strControllerType))).Attributes("total_temperature_sensors")(0).Value.Split(",").ToList.FirstOrDefault(Function(att) att.ToString.Contains(ControllerInfo.strControllerType))
                         If Attribute <> "" Then
                             TempIndex = Attribute.Substring(Attribute.IndexOf("=") + 1)
                         End If
@@ -282,7 +282,7 @@ Partial Public Class cControl_PlatinumPro
         If m_objTablesConfigurator.HistoryViewItems.Count > 0 Then
             ' Per-sensor temperature columns go right after HOUSE_TEMP_MAX.
             CurrentIndex = m_objTablesConfigurator.HistoryViewItems.IndexOf("HOUSE_TEMP_MAX") + 1
-            If CurrentIndex = -1 Then Exit Sub
+            If CurrentIndex = 0 Then Exit Sub
 
             ' Each sensor adds MIN, AVG and MAX in that order. Example: TempIndex 2 adds
             ' TEMP_1_MIN through TEMP_2_MAX, six columns.
@@ -327,6 +327,7 @@ Partial Public Class cControl_PlatinumPro
     Public Overrides Sub SetReferenceToHistoryCommand(ByRef _TableObj As SolnoLio.cTable, ByRef RequestedTableKey As String)
         _TableObj = Me.m_objTablesFactory.CreateTable(m_strSelectedMenu, RequestedTableKey)
         modGlobals.TableObj = _TableObj
+        If _TableObj Is Nothing Then Exit Sub
         ' The preferences name the table being set up (a collect leaves its last table's name there).
         m_objTablesConfigurator.TableName = _TableObj.TableName
         ' So does its caption, which titles its chart (a hot key leaves its own there).
@@ -357,8 +358,8 @@ Partial Public Class cControl_PlatinumPro
         g_frmMainForm.btnSet.Enabled = False
         ' The current controller table index must be set before the read starts.
         CType(_TableObj, SolnoLio.cHistoryTable).CurrentControllerTableIndex = Me.m_intRequestedControlleHistoryTableCurrentIndex
-        CType(_TableObj, SolnoLio.cHistoryTable).StartReadProcess()
         CType(_TableObj, SolnoLio.cHistoryTable).LogReadHistory = m_boolLogReadHistory
+        CType(_TableObj, SolnoLio.cHistoryTable).StartReadProcess()
         InitializeRequestedTableObject(_TableObj, m_strRequestedTableMultiLanguageName)
         PrepareToShowTable()
         If TypeOf _TableObj Is HistoryView Then CType(_TableObj, HistoryView).LoadRelatedTableData()
