@@ -421,7 +421,7 @@ Public Class HistoryWater
         MyBase.Collect_CopyGridToFullGrid(from_grid, to_grid)
         Dim temp_grid As DataGridView = New DataGridView
         Dim time_text As String
-        time_text = Language.Item("Menu_5_3P") + " "
+        time_text = Language.Item("Menu_5_4P") + " "
         Try
             ' The count is taken before adding, so the three new columns sit at total_col,
             ' total_col + 1 and total_col + 2. to_grid needs at least as many rows as from_grid.
