@@ -583,7 +583,7 @@ Public Class HistoryFeed
         Dim strFrontName As String
 
         ' The prefix goes only on the first added header.
-        strFrontName = Language("Menu_5_4P") + " "
+        strFrontName = Language("Menu_5_5P") + " "
 
         Try
 
