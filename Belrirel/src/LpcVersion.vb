@@ -39,8 +39,9 @@ Public Class LpcVersion
     End Sub
 
     Private Sub CopyDataVer1(ByVal data_direction As DalnoMex.DataDirection)
+        Dim index As Integer = 1
         For i = 0 To 7
-            ElementConverter(conv_buf, lpc(i), data_direction, 1, Me.IsBigEndian)
+            ElementConverter(conv_buf, lpc(i), data_direction, index, Me.IsBigEndian)
         Next
     End Sub
 
