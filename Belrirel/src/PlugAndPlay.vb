@@ -83,21 +83,21 @@ Public Class PlugAndPlay
     ''' elements in all.
     ''' </summary>
     Private Sub CopyDataVer5(ByVal data_direction As DalnoMex.DataDirection)
-
-        ElementConverter(conv_buf, m_objPlugAndPlay_Struct.alarm, data_direction, 1, Me.IsBigEndian)
+        Dim index As Integer = 1
+        ElementConverter(conv_buf, m_objPlugAndPlay_Struct.alarm, data_direction, index, Me.IsBigEndian)
 
         For cnt = 0 To m_objPlugAndPlay_Struct.slot.Length - 1
-            ElementConverter(conv_buf, m_objPlugAndPlay_Struct.slot(cnt), data_direction, 1, Me.IsBigEndian)
+            ElementConverter(conv_buf, m_objPlugAndPlay_Struct.slot(cnt), data_direction, index, Me.IsBigEndian)
         Next cnt
         For cnt = 0 To m_objPlugAndPlay_Struct.analog_in.Length - 1
-            ElementConverter(conv_buf, m_objPlugAndPlay_Struct.analog_in(cnt), data_direction, 1, Me.IsBigEndian)
+            ElementConverter(conv_buf, m_objPlugAndPlay_Struct.analog_in(cnt), data_direction, index, Me.IsBigEndian)
         Next cnt
         For cnt = 0 To m_objPlugAndPlay_Struct.digital.Length - 1
-            ElementConverter(conv_buf, m_objPlugAndPlay_Struct.digital(cnt), data_direction, 1, Me.IsBigEndian)
+            ElementConverter(conv_buf, m_objPlugAndPlay_Struct.digital(cnt), data_direction, index, Me.IsBigEndian)
         Next cnt
 
-        ElementConverter(conv_buf, m_objPlugAndPlay_Struct.analog_out, data_direction, 1, Me.IsBigEndian)
-        ElementConverter(conv_buf, m_objPlugAndPlay_Struct.scale, data_direction, 1, Me.IsBigEndian)
+        ElementConverter(conv_buf, m_objPlugAndPlay_Struct.analog_out, data_direction, index, Me.IsBigEndian)
+        ElementConverter(conv_buf, m_objPlugAndPlay_Struct.scale, data_direction, index, Me.IsBigEndian)
 
 
     End Sub
@@ -106,21 +106,21 @@ Public Class PlugAndPlay
     ''' 1 digital, 5 slots, 2 analog inputs, analog out, then scale: 11 elements.
     ''' </summary>
     Private Sub CopyDataVer6(ByVal data_direction As DalnoMex.DataDirection)
-
-        ElementConverter(conv_buf, m_objPlugAndPlay_Struct.alarm, data_direction, 1, Me.IsBigEndian)
+        Dim index As Integer = 1
+        ElementConverter(conv_buf, m_objPlugAndPlay_Struct.alarm, data_direction, index, Me.IsBigEndian)
 
         For cnt = 0 To m_objPlugAndPlay_Struct.digital.Length - 1
-            ElementConverter(conv_buf, m_objPlugAndPlay_Struct.digital(cnt), data_direction, 1, Me.IsBigEndian)
+            ElementConverter(conv_buf, m_objPlugAndPlay_Struct.digital(cnt), data_direction, index, Me.IsBigEndian)
         Next cnt
         For cnt = 0 To m_objPlugAndPlay_Struct.slot.Length - 1
-            ElementConverter(conv_buf, m_objPlugAndPlay_Struct.slot(cnt), data_direction, 1, Me.IsBigEndian)
+            ElementConverter(conv_buf, m_objPlugAndPlay_Struct.slot(cnt), data_direction, index, Me.IsBigEndian)
         Next cnt
         For cnt = 0 To m_objPlugAndPlay_Struct.analog_in.Length - 1
-            ElementConverter(conv_buf, m_objPlugAndPlay_Struct.analog_in(cnt), data_direction, 1, Me.IsBigEndian)
+            ElementConverter(conv_buf, m_objPlugAndPlay_Struct.analog_in(cnt), data_direction, index, Me.IsBigEndian)
         Next cnt
 
-        ElementConverter(conv_buf, m_objPlugAndPlay_Struct.analog_out, data_direction, 1, Me.IsBigEndian)
-        ElementConverter(conv_buf, m_objPlugAndPlay_Struct.scale, data_direction, 1, Me.IsBigEndian)
+        ElementConverter(conv_buf, m_objPlugAndPlay_Struct.analog_out, data_direction, index, Me.IsBigEndian)
+        ElementConverter(conv_buf, m_objPlugAndPlay_Struct.scale, data_direction, index, Me.IsBigEndian)
 
 
     End Sub
