@@ -97,4 +97,19 @@ Public Class BelrirelTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub AlarmStatusReadsEachStatusFromItsOwnByte()
+        ' A pad byte, then the 122 statuses: status n holds n Mod 3 (1, 2, 0, 1, 2, ...).
+        Dim strBuffer As String = "00" & String.Concat(Enumerable.Range(1, 122).Select(Function(n) (n Mod 3).ToString("X2")))
+        Dim objTable As New Belrirel.AlarmStatus
+        objTable.InitializeTable(New TablePreferences With {.TableSize = 122})
+        objTable.ConvertSettingHexStringToByteBuffer(strBuffer)
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Assert.Equal({1, 2, 0, 2}, {CInt(objTable(1)), CInt(objTable(2)), CInt(objTable(3)), CInt(objTable(122))})
+
+        objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, strBuffer.Length))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
+        Assert.Equal(strBuffer, objTable.ConvertTableBufferToHexString)
+    End Sub
+
 End Class
