@@ -50,7 +50,7 @@ Public Class HK_NaturalStatus
         ' The order matters: the flag is set, read, copied and transmitted before the hot keys are
         ' read. If the transmit fails, False is returned and the hot keys are not read.
         Me.m_objHotKeyFlag.flag = 1
-        Me.m_objHotKeyFlag.ReadData(Primery, Secondery, offset)
+        If Not Me.m_objHotKeyFlag.ReadData(Primery, Secondery, offset) Then Return False
         Me.m_objHotKeyFlag.CopyData(DataDirection.DATA_TO_CONTROLLER)
         ' The transmit always uses offset 0, whatever offset was passed in.
         If Not Me.m_objHotKeyFlag.TransmitData(Primery, Secondery, 0) Then Return False
