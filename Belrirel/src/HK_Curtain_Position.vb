@@ -71,7 +71,7 @@ Public Class HK_Curtain_Position
         curr_secondery = Secondery
 
         m_objHotKeyFlag.flag = 1
-        m_objHotKeyFlag.ReadData(Primery, Secondery, offset)
+        If m_objHotKeyFlag.ReadData(Primery, Secondery, offset) = False Then Return False
         m_objHotKeyFlag.CopyData(DataDirection.FromStructureToGrid)
         If m_objHotKeyFlag.TransmitData(Primery, Secondery, 0) = False Then Return False
 
