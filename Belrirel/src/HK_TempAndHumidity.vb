@@ -48,7 +48,7 @@ Public Class HK_TempAndHumidity
         ' The flag table is transmitted before any other table is read. If that transmission
         ' fails, nothing else is requested.
         m_objHotKeyFlag.flag = 1
-        m_objHotKeyFlag.ReadData(Primery, Secondery, offset)
+        If m_objHotKeyFlag.ReadData(Primery, Secondery, offset) = False Then Return False
         m_objHotKeyFlag.CopyData(DalnoMex.DataDirection.FromByteArrayToStructure)
         If m_objHotKeyFlag.TransmitData(Primery, Secondery) = False Then
             Return False
