@@ -1,0 +1,84 @@
+Public Class BelrirelTablesTests
+
+    ''' <summary>
+    ''' Builds the grid of a system parameters table read from an all-zero buffer of the given
+    ''' size, but for the bytes given at their place in the data (0-based, after the pad byte).
+    ''' </summary>
+    Private Function ShowSystemParameters(ByVal intSize As Integer, ByVal intUnit As DalnoMex.TempUnits, ByVal intAt As Integer, ByVal bytData As Byte()) As DalnoMex.datagridTable
+        Dim bytBuffer(intSize) As Byte
+        Array.Copy(bytData, 0, bytBuffer, 1 + intAt, bytData.Length)
+        Dim objTable As New Belrirel.SystemParameters
+        objTable.InitializeTable(New BelrirelTests.TablePreferences With {.Table_Version = 6, .TableSize = intSize}, New List(Of Object) From {New Belrirel.FeedCon})
+        objTable.TemperatureUnit = intUnit
+        objTable.FeedInventory = New Single() {0, 0}
+        objTable.ConvertSettingHexStringToByteBuffer(DalnoMex.Utilities.BytesToHex(bytBuffer))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Return objGrid
+    End Function
+
+    <Fact>
+    Public Sub SystemParametersWithoutTheCO2ByteShowsEveryRow()
+        ' A 161-byte table has no CO2 byte: its 101 rows end with the twelfth curtain mode.
+        Dim objGrid As DalnoMex.datagridTable = ShowSystemParameters(161, DalnoMex.TempUnits.C, 0, New Byte() {})
+        Assert.Equal(101, objGrid.GetDataTable.Rows.Count)
+        Assert.Equal("Sys_CurtainsSetup_Struct.mode12", CStr(objGrid(100, 2)))
+        Assert.Null(DalnoMex.Utilities.GetRowNumFromGridByName(objGrid, "Sys_CO2Level_Struct.CO2TreatmentBelowHeat"))
+    End Sub
+
+    <Fact>
+    Public Sub SystemParametersShowsTheHeaterDifferencesInTheTemperatureUnit()
+        ' A high heater difference of 2.0 (data bytes 22 to 25) is shown in Fahrenheit as 3.6, as
+        ' the other differences are, and as it is read back.
+        Dim objGrid As DalnoMex.datagridTable = ShowSystemParameters(162, DalnoMex.TempUnits.Fahrenheit, 22, BitConverter.GetBytes(2.0F))
+        Assert.Equal("3.6", CStr(DalnoMex.Utilities.GetValueFromGridByName(objGrid, "Sys_TempCurve_Struct.High_Heater_Diff")))
+    End Sub
+
+    <Fact>
+    Public Sub LastWeightsOfAScaleCountedTwiceRoundShowItsHundredSlots()
+        ' MODE_M (mixed); scale 0 has counted 200 weighings, so its ring was filled exactly twice.
+        Dim objMode As New Belrirel.ScaleGeneralSetting
+        objMode.InitializeTable(New BelrirelTests.TablePreferences With {.Table_Version = 6, .TableSize = 5})
+        objMode.ConvertSettingHexStringToByteBuffer("00" & "0100000000")
+        objMode.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objPointer As New Belrirel.WeightPointer
+        objPointer.InitializeTable(New BelrirelTests.TablePreferences With {.TableSize = 16})
+        objPointer.ConvertSettingHexStringToByteBuffer("00" & DalnoMex.Utilities.BytesToHex(BitConverter.GetBytes(200)) & New String("0"c, 24))
+        objPointer.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+
+        ' Slot 0 of scale 0 holds 1.000, slot 99 (the newest) 1.500.
+        Dim bytWeights(800) As Byte
+        Array.Copy(BitConverter.GetBytes(CShort(1000)), 0, bytWeights, 1, 2)
+        Array.Copy(BitConverter.GetBytes(CShort(1500)), 0, bytWeights, 1 + 99 * 2, 2)
+        Dim objTable As New Belrirel.Last100Weights
+        objTable.InitializeTable(New BelrirelTests.TablePreferences With {.TableSize = 800}, New List(Of Object) From {objMode, objPointer})
+        objTable.ConvertSettingHexStringToByteBuffer(DalnoMex.Utilities.BytesToHex(bytWeights))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+
+        ' A failure to fill the grid shows a modal box: close this thread's message box as soon as it shows.
+        Dim objTimer As New System.Windows.Forms.Timer With {.Interval = 200}
+        AddHandler objTimer.Tick, Sub()
+                                      For Each objForm As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
+                                          If Not objForm.InvokeRequired AndAlso objForm.GetType.Name.Contains("MessageBox") Then objForm.Close()
+                                      Next
+                                  End Sub
+        objTimer.Start()
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        objTimer.Stop()
+
+        ' Newest first: row 0 shows slot 99, row 99 slot 0.
+        Assert.Equal(100, objGrid.GetDataTable.Rows.Count)
+        Assert.Equal(1.5, CDbl(objGrid(0, 1)))
+        Assert.Equal(100, CInt(objGrid(99, 0)))
+        Assert.Equal(1.0, CDbl(objGrid(99, 1)))
+    End Sub
+
+End Class
