@@ -1,0 +1,34 @@
+Public Class RalsatorTablesTests
+
+    ''' <summary>
+    ''' The table preferences fields the tables take by name.
+    ''' </summary>
+    Public Class TablePreferences
+        Public Table_Version As Integer = 1
+        Public LangCollection As New DalnoMex.LanguageCollection
+        Public HumiditySensorsStatus As DalnoMex.EXIST_STATUS() = {DalnoMex.EXIST_STATUS.EXIST, DalnoMex.EXIST_STATUS.EXIST}
+    End Class
+
+    Private Function FilledGrid(ByVal objTable As SolnoLio.cTable) As DalnoMex.datagridTable
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Return objGrid
+    End Function
+
+    <Fact>
+    Public Sub TimerSettingsShowsEachTimersOnTimeUnderTheOnHeader()
+        ' Record 0, then timer 1: on 10 s, off 20 s (two Shorts, on first).
+        Dim objTable As New Ralsator.TimerSettings
+        objTable.Table_Version = 1
+        objTable.TableSize = 20
+        objTable.ConvertSettingHexStringToByteBuffer("00" & "00000000" & "0A001400" & New String("0"c, 24))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As DalnoMex.datagridTable = FilledGrid(objTable)
+        ' Column 1 is headed PP_OnSec and column 2 PP_OffSec.
+        Assert.Equal({"1", "10", "20"}, objGrid.GetDataTable.Rows(0).ItemArray.Select(Function(o) CStr(o)).ToArray)
+    End Sub
+
+End Class
