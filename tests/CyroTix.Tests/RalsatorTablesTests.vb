@@ -31,4 +31,18 @@ Public Class RalsatorTablesTests
         Assert.Equal({"1", "10", "20"}, objGrid.GetDataTable.Rows(0).ItemArray.Select(Function(o) CStr(o)).ToArray)
     End Sub
 
+    <Fact>
+    Public Sub PCIInfoShowsTheCardsOfAHouseWithOneAnalogInputCard()
+        ' Analog input card 1 in slot 1, no other card.
+        Dim objTable As New Ralsator.PCI_Info
+        objTable.Table_Version = 1
+        objTable.LangCollection = New DalnoMex.LanguageCollection
+        objTable.ConvertSettingHexStringToByteBuffer("00" & "01" & New String("0"c, 48))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As DalnoMex.datagridTable = FilledGrid(objTable)
+        ' Eleven rows: the card labels and states, then the counts of the four switched card types.
+        Assert.Equal(11, objGrid.GetDataTable.Rows.Count)
+        Assert.Equal({"0", "0"}, {CStr(objGrid(10, 1)), CStr(objGrid(10, 2))})
+    End Sub
+
 End Class
