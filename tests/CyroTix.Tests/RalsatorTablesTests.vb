@@ -45,4 +45,26 @@ Public Class RalsatorTablesTests
         Assert.Equal({"0", "0"}, {CStr(objGrid(10, 1)), CStr(objGrid(10, 2))})
     End Sub
 
+    <Fact>
+    Public Sub HumidityFactorLetsTheFactorOfAnExistingSensorBeEdited()
+        Dim objPreferences As New TablePreferences
+        Dim objReading As New Ralsator.HumidityReading
+        objReading.InitializeTable(objPreferences)
+        Dim objTable As New Ralsator.HumidityFactor
+        objTable.InitializeTable(objPreferences, New List(Of Object) From {objReading})
+        Dim objGrid As DalnoMex.datagridTable = FilledGrid(objTable)
+        Using objForm As New System.Windows.Forms.Form
+            Dim objView As New System.Windows.Forms.DataGridView
+            objForm.Controls.Add(objView)
+            objView.DataSource = objGrid.GetDataTable
+            objForm.Show()
+            Dim objDisplay As New DalnoMex.datagridDisplay
+            objDisplay.Initialize(objView)
+            Assert.True(objTable.PrepareGridForDisplay(objDisplay))
+            ' The factor (column 2) of the inside sensor can be edited; its reading can't.
+            Assert.False(objView(2, 0).ReadOnly)
+            Assert.True(objView(1, 0).ReadOnly)
+        End Using
+    End Sub
+
 End Class
