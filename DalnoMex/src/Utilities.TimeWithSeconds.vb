@@ -41,7 +41,7 @@ Partial Public Class Utilities
                         Hr = OldValue
                         ParamerError = True
                     End If
-                    If Min > 5 Then
+                    If Min > 9 Then
                         Min = OldValue
                         ParamerError = True
                     End If
