@@ -56,4 +56,64 @@ Public Class DalnoMexTests
         Assert.Equal({"Day", "Temp"}, back.Columns.Cast(Of Data.DataColumn).Select(Function(col) col.ColumnName).ToArray())
         Assert.Equal({"1", "31.5", "2", "30"}, back.Rows.Cast(Of Data.DataRow).SelectMany(Function(r) r.ItemArray.Cast(Of String)).ToArray())
     End Sub
+
+    ''' <summary>
+    ''' A sheet wider than 52 columns (AZ) reads back every column, and texts that differ only in
+    ''' case keep their own spelling.
+    ''' </summary>
+    <Fact>
+    Public Sub AWideSheetReadsBackEveryColumnAndSpelling()
+        Dim dir = Path.Combine(Path.GetTempPath(), "velvono_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(dir, "EXCEL_Files"))
+        Dim headers = Enumerable.Range(1, 60).Select(Function(i) "H" & i).ToArray()
+        Dim values = Enumerable.Range(1, 60).Select(Function(i) "v" & i).ToArray()
+        values(1) = "Open"
+        values(2) = "OPEN"
+        Dim db As New cVelvonoDB(dir, "House1.RDB")
+        db.CreateDBFile()
+        db.OpenConnection()
+        db.CreateTable("TabelsColumnsLanguages", "TableName", "Headers")
+        db.CreateTable("HouseGeneralInfo", Enumerable.Range(0, 13).Select(Function(i) "F" & i).ToArray())
+        db.InsertIntoDB("TabelsColumnsLanguages", "History View", String.Join(",", headers))
+        db.InsertIntoDB("HouseGeneralInfo", Enumerable.Range(0, 12).Select(Function(i) "").Concat({"History View"}).ToArray())
+        db.CloseConnection()
+
+        Dim src As New Data.DataSet
+        Dim t = src.Tables.Add("History View")
+        t.Columns.Add("RecordIndex")
+        For Each strHeader In headers
+            t.Columns.Add(strHeader)
+        Next
+        t.Rows.Add({"1"}.Concat(values).ToArray())
+        Dim file = Path.Combine(dir, "EXCEL_Files", "House1.xlsx")
+        Assert.True(VelvonoExcel.CreateWorkbookFromDataSet(file, src))
+
+        Dim ds As Data.DataSet = Nothing
+        Assert.True(VelvonoExcel.GetExcelAsDataSet(file, ds))
+        Dim back = ds.Tables("History View")
+        Assert.Equal(headers, back.Columns.Cast(Of Data.DataColumn).Select(Function(col) col.ColumnName).ToArray())
+        Assert.Equal(values, back.Rows(0).ItemArray.Cast(Of String).ToArray())
+    End Sub
+
+    ''' <summary>
+    ''' A channel moved to another group frees its device number in the old group, so another
+    ''' channel of that group can take it.
+    ''' </summary>
+    <Fact>
+    Public Sub ANumberFreedByAGroupChangeCanBeChosenAgain()
+        Dim dicGroups As New Dictionary(Of String, GroupDataForDisplay)
+        For Each strGroup In {"Fan", "Heater"}
+            Dim objGroup As New GroupDataForDisplay With {.GroupKeyName = strGroup.ToUpper, .GroupID = CByte(dicGroups.Count + 1), .GroupMaxDevices = 3}
+            objGroup.GroupLangaugeNames.AddRange({strGroup.ToUpper, strGroup})
+            objGroup.GroupAvialableNumbersForConnect.AddRange({1S, 2S, 3S})
+            dicGroups.Add(objGroup.GroupKeyName, objGroup)
+        Next
+        Dim objHelper As New clsDeviceTablesUIHelper(dicGroups, DeviceIOType.Output, Lang.ENGLISH, 0, 1, 4, New List(Of Integer))
+        Assert.Equal(1S, objHelper.AssignChannelAndGetNextDeviceNumber(1, "Fan", 0))
+        Assert.Equal(2S, objHelper.AssignChannelAndGetNextDeviceNumber(2, "Fan", 1))
+        Assert.Equal(1S, objHelper.AssignChannelAndGetNextDeviceNumber(1, "Heater", 0))
+        ' Fan 1 is free again: channel 2 takes it.
+        Assert.Equal(-1S, objHelper.ReplaceChannelDeviceNumber(2, "1"))
+        Assert.Equal(1S, objHelper.SelectedDeviceNumberByChannel(2))
+    End Sub
 End Class
