@@ -118,7 +118,7 @@ Class cXml
             Dim Serializer As New XmlSerializer(ObjType)
             ' FileMode.Open throws if the file is missing, so obj keeps its old value and the
             ' error is only logged.
-            Using fs As New FileStream(file_name, FileMode.Open)
+            Using fs As New FileStream(file_name, FileMode.Open, FileAccess.Read)
                 obj = Serializer.Deserialize(fs)
                 fs.Close()
             End Using
