@@ -118,9 +118,7 @@ Partial Public Class SystemParameters : Inherits cPlatinumProTable
           .Item(row_num, 1) = m_strListActiveFeeder(CInt(m_objActiveSilo.ActiveFeedBin))
           .Item(row_num, 2) = "Sys_FeedInv_Struct.Active_Silo"
           .Item(row_num, 3) = row_num
-          ' Unlike the branch for memory below version 5, this row is not added to combo_rows. The
-          ' second write to column 3 is the one that moves row_num on.
-          .Item(row_num, 3) = increase(row_num)
+          define_grid_cell_combo(increase(row_num), m_intNumberOfSilos, "PP_ActiveFeedBin", combo_rows)
         End If
       End If
 
