@@ -194,7 +194,7 @@ Partial Public Class SystemParameters
                 .Item(row_num, 1) = m_strListActiveFeeder(m_objActiveSilo.ActiveFeedBin)
                 .Item(row_num, 2) = "Sys_FeedInv_Struct.Active_Silo"
                 .Item(row_num, 3) = row_num
-                .Item(row_num, 3) = increase(row_num)
+                define_grid_cell_combo(increase(row_num), m_intNumberOfSilos, "PP_ActiveFeedBin", combo_rows)
             End If
 
         End With
