@@ -147,9 +147,10 @@ Public Class WaterAndFeedBreeder
         m_intIndex = 1
         For iRowIndex As Integer = 0 To TOTAL_ROWS - 1
             m_structRowLayout = New RowLayout(m_listColumnTemplate)
+            Dim intRowStart As Integer = m_intIndex
 
             ' If a conversion throws, that row is skipped and m_listRowsData has no entry for its
-            ' index.
+            ' index. The next row is read from the start of its own record.
             Try
 
                 ElementConverterA(conv_buf, m_structDeviceData.StartTime, DataDirection.Pc_From_Controller, m_intIndex)
@@ -167,7 +168,7 @@ Public Class WaterAndFeedBreeder
                 Next
                 m_listRowsData.Add(iRowIndex, m_structRowLayout)
             Catch ex As Exception
-
+                m_intIndex = intRowStart + m_intRecordSize
             End Try
         Next
     End Sub
