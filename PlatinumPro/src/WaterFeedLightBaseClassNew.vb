@@ -438,7 +438,7 @@ Public Class WaterFeedLightBaseClassNew
     ''' </summary>
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As DalnoMex.datagridTable)
 
-        For indexRow As Integer = 0 To m_listRowsData.Count - 1
+        For indexRow As Integer = 0 To TABLE_TOTAL_ROWS - 1
             Try
                 m_structRowLayout = m_listRowsData.Item(CType(indexRow, Int16))
                 For i As Integer = 0 To m_structRowLayout.mRowColumnsData.Count - 1
@@ -477,6 +477,7 @@ Public Class WaterFeedLightBaseClassNew
         For intRowCounter = 0 To 49
             m_structRowLayout = New RowLayout(m_listColumnTemplate)
             m_listDevicesValues = New List(Of Single)
+            Dim intRowStart As Integer = m_intIndex
             Try
 
                 ElementConverterA(conv_buf, m_structDeviceData.Day, DataDirection.rcv_data, m_intIndex)
@@ -503,10 +504,11 @@ Public Class WaterFeedLightBaseClassNew
                 Next
 
                 ' Any exception in the row, including a duplicate column number in AddColumn,
-                ' skips this Add. That row key is then missing from m_listRowsData.
+                ' skips this Add. That row key is then missing from m_listRowsData, and the next
+                ' row is read from the start of its own record.
                 m_listRowsData.Add(CType(intRowCounter, Int16), m_structRowLayout)
             Catch ex As Exception
-
+                m_intIndex = intRowStart + m_intRecordSize
             End Try
 
 
