@@ -215,7 +215,7 @@ Public Class WaterFeedLightBaseClassVer24
 
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As DalnoMex.datagridTable)
 
-        For i As Integer = 0 To (m_listRowsData.Count - 1)
+        For i As Integer = 0 To (TABLE_TOTAL_ROWS - 1)
             ' Each row is guarded separately. A failed row leaves the rest of its cells unset, and
             ' the remaining rows still load.
             Try
@@ -248,6 +248,7 @@ Public Class WaterFeedLightBaseClassVer24
 
             m_structRowLayout = New RowLayout(m_listColumnTemplate)
             m_listDevicesValues = New List(Of Single)
+            Dim intRowStart As Integer = m_intIndex
 
             Try
 
@@ -294,10 +295,11 @@ Public Class WaterFeedLightBaseClassVer24
 
                 Next
                 ' A row whose conversion threw is never added, so m_listRowsData can hold fewer
-                ' than TABLE_TOTAL_ROWS keys.
+                ' than TABLE_TOTAL_ROWS keys. The next row is read from the start of its own record.
                 m_listRowsData.Add(iRowNum, m_structRowLayout)
 
             Catch ex As Exception
+                m_intIndex = intRowStart + m_intRecordSize
             End Try
 
 
