@@ -213,6 +213,7 @@ Public Class VentAndCurtainLevelsLayer
         For Each VentStructure As VentAndCurtain In m_listStructVentAndCurtain
             If VentStructure.VentType = Utilities.NOT_CONNECTED_IO Then
                 column_index = 1
+                DeviceGroupKeyName = ""
             Else
                 DeviceGroupKeyName = m_objDevicesGroupsManager.GroupKeyName(VentStructure.VentType)
             End If
