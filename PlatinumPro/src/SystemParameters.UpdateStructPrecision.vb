@@ -391,10 +391,11 @@ Partial Public Class SystemParameters
             End If
 
         Catch ex As Exception
-            ' The exception is only logged and never rethrown, so the caller cannot tell that the
+            ' The exception is logged and then thrown again, so the caller can tell that the
             ' update stopped partway. Fields assigned before the failing line keep their new
             ' values, and every later field keeps its previous value.
             Utilities.WriteErrorToFile("", "", m_intControllerID, m_intTableCommandID, ex.ToString, 0, False, "", False)
+            Throw
         End Try
     End Sub
 #End Region
