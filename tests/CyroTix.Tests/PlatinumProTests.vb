@@ -160,4 +160,26 @@ Public Class PlatinumProTests
         Assert.Equal(12, objManager.LastExistChannelNumber(DalnoMex.CARD_KIND.RELAY_CARD))
     End Sub
 
+    <Fact>
+    Public Sub TheSystemParametersShowTheCoolPadHysteresesAndOfferTheSilosToChoose()
+        Dim objMain As New CyroTix.frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(251)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "CONTROL", "System Parameters")
+            ' The house's cool pad (version 1) holds a temperature hysteresis of 1 and a humidity one of 5.
+            Assert.Equal("1.0", PlatinumRelatedTablesTests.Value(objMain, "Cool Temp Hyst"))
+            Assert.Equal("5", PlatinumRelatedTablesTests.Value(objMain, "Cool Hum Hyst"))
+            ' Its four silos (the feed scale off) are offered by name in the active silo's drop-down.
+            Dim objCell = objMain.dgvTable.Rows.Cast(Of System.Windows.Forms.DataGridViewRow).First(Function(r) Convert.ToString(r.Cells(0).Value) = "Active Silo").Cells(1)
+            Assert.IsType(Of System.Windows.Forms.DataGridViewComboBoxCell)(objCell)
+            Assert.Equal("All|Active Feed Bin1|Active Feed Bin2|Active Feed Bin3|Active Feed Bin4", String.Join("|", CType(objCell, System.Windows.Forms.DataGridViewComboBoxCell).Items.Cast(Of Object)))
+            Assert.Equal("All", Convert.ToString(objCell.FormattedValue))
+        Finally
+            CyroTix.modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
 End Class
