@@ -182,4 +182,26 @@ Public Class PlatinumProTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ASystemParametersSetWithAValueOutOfItsRangeSendsNoneOfTheEdits()
+        Dim objMain As New CyroTix.frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(252)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "CONTROL", "System Parameters")
+            Dim listRows = objMain.dgvTable.Rows.Cast(Of System.Windows.Forms.DataGridViewRow)
+            listRows.First(Function(r) Convert.ToString(r.Cells(0).Value) = "Target Hyst").Cells(1).Value = "1.5"
+            ' An ignition time past its byte's 255 seconds cannot be copied.
+            listRows.First(Function(r) Convert.ToString(r.Cells(0).Value) = "Ignition Rad Time").Cells(1).Value = "300"
+            objMain.btnSet.PerformClick()
+            PlatinumMenuTablesTests.OpenMenu(objMain, "CONTROL", "System Parameters")
+            Assert.Equal("1.0", PlatinumRelatedTablesTests.Value(objMain, "Target Hyst"))
+            Assert.Equal("30", PlatinumRelatedTablesTests.Value(objMain, "Ignition Rad Time"))
+        Finally
+            CyroTix.modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
 End Class
