@@ -204,4 +204,32 @@ Public Class PlatinumProTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub AWorkRoomFanOnAtItsLowestIsRefusedWhenItsOffWouldFallBelowTheRange()
+        ' Every on and off setpoint at 25.0.
+        Dim objTable As New PlatinumPro.WorkRoom
+        objTable.InitializeTable(New PlatinumProSetPointTests.FoggersPreferences)
+        objTable.ConvertSettingHexStringToByteBuffer("00" & String.Concat(Enumerable.Repeat("0000C841", 8)))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Dim listMessages As New List(Of String)
+        Dim objTimer As System.Windows.Forms.Timer = PlatinumMenuTablesTests.CatchMessages(listMessages)
+        Try
+            objTimer.Start()
+            ' Fan 1 on at the lowest 0.2 would take its off, a deadband of 0.2 below, to 0.0.
+            objGrid(2, 1) = 0.2
+            objTable.ValueValidation(2, 1, objGrid)
+            objTimer.Stop()
+        Finally
+            objTimer.Dispose()
+        End Try
+        Assert.Single(listMessages)
+        Assert.Equal(25, CDbl(objGrid(2, 1)))
+        Assert.Equal(25, CDbl(objGrid(2, 2)))
+    End Sub
+
 End Class
