@@ -1025,7 +1025,7 @@ Public Class Setup
                 End If
             ' The 3G labels have no wind-speed entry, and no SpeedUnit value is written, matching
             ' the 3G layout.
-            Case ControllerType.TARGET_3G
+            Case ControllerType.TARGET_3G, ControllerType.TARGET_3G_ITALY
                 For i = 0 To m_strListParamLanguage_3G.Count - 1
                     dg_table.AddData(Language(m_strListParamLanguage_3G(i)), i, 0)
                 Next
