@@ -135,11 +135,13 @@ Public Class Sys_Ammonia_Pre
         ' after a receive.
         FanId.DeviceID = m_structAmmonia.Fan
         If data_direction = DataDirection.Rx_Data Then
-            ' Treatment 0 and 1 show the "PP_TreatmentBy" text with the value appended; any other
+            ' Treatment 0 shows the "PP_TreatmentBy0" text and 1 the "PP_Level" entry; any other
             ' value shows the fan's group name and number.
             Select Case m_structAmmonia.Ammonia_Treatment
-                Case 0 To 1
+                Case 0
                     m_strSelectedDevice = Language("PP_TreatmentBy" & m_structAmmonia.Ammonia_Treatment)
+                Case 1
+                    m_strSelectedDevice = Language("PP_Level")
                 Case Else
                     ' DeviceNumber is shown one-based; a DeviceNumber of 0 is displayed as the
                     ' group name followed by "1".
