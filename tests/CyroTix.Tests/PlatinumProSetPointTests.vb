@@ -98,4 +98,21 @@ Public Class PlatinumProSetPointTests
         Assert.Equal(12, objGrid.GetDataTable.Rows.Count)
     End Sub
 
+    ' Version 1 layout after the unused byte 0: on, off and cycle seconds (shorts), then air change,
+    ' warm and cold temperatures (Single): on 60, off 240, cycle 300.
+    <Fact>
+    Public Sub ByWeightMinMaxLevelOfVersionOneShowsItsSixRows()
+        Dim objTable As New PlatinumPro.Sys_ByWeightMinMaxLevel
+        objTable.InitializeTable(New FoggersPreferences)
+        objTable.ConvertSettingHexStringToByteBuffer("00" & "3C00" & "F000" & "2C01" & "00000000" & "00000000" & "00000000")
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Assert.Equal(6, objGrid.GetDataTable.Rows.Count)
+        Assert.Equal({300, 60, 240}, {CInt(objGrid(3, 1)), CInt(objGrid(4, 1)), CInt(objGrid(5, 1))})
+    End Sub
+
 End Class
