@@ -115,4 +115,48 @@ Public Class PlatinumProSetPointTests
         Assert.Equal({300, 60, 240}, {CInt(objGrid(3, 1)), CInt(objGrid(4, 1)), CInt(objGrid(5, 1))})
     End Sub
 
+    Public Class SetupPreferences
+        Public Table_Version As Integer = 3
+        Public PlatinumType As DalnoMex.ControllerType
+        Public MemoryVersion As Short = 17
+        Public Configurator As ControllerConfiguration.clsControllerConfiguratorManager
+        Public LangCollection As DalnoMex.LanguageCollection = DalnoMex.Utilities.Load_International_Msg(DalnoMex.Lang.ENGLISH, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LanguageFiles", CyroTix.modGlobals.LANGUAGE_FILE))
+    End Class
+
+    ''' <summary>
+    ''' The installation setup of a table version 3 controller of the given type, shown from a
+    ''' program setup of 3 growing zones, feed area on and history resolution 2 (10 minutes).
+    ''' </summary>
+    Private Function ShowSetup(ByVal enumType As DalnoMex.ControllerType) As DalnoMex.datagridTable
+        Dim objConfig As New DalnoMex.cProgramConfigData(DalnoMex.Memory_Version.Ver_17)
+        objConfig.GrowingZone = 3
+        objConfig.FeedArea = DalnoMex.YES_NO.YES
+        objConfig.HistoryResolution = CType(2, DalnoMex.CONTROLLER_HISTORY_RESULOTION)
+        Dim objConfigurator As New ControllerConfiguration.clsControllerConfiguratorManager(Path.GetTempPath, "Farm", New DalnoMex.ControllerInfo With {.ControllerID = 3}, "S1", "P", "M1")
+        objConfigurator.UpdateConfiguration(DalnoMex.ConfigurationType.Program, objConfig)
+        Dim objTable As New PlatinumPro.SetupBroiler
+        objTable.InitializeTable(New SetupPreferences With {.PlatinumType = enumType, .Configurator = objConfigurator})
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Return objGrid
+    End Function
+
+    <Fact>
+    Public Sub SetupOfThe3GItalyShowsItsElevenRows()
+        Dim objGrid As DalnoMex.datagridTable = ShowSetup(DalnoMex.ControllerType.TARGET_3G_ITALY)
+        Assert.Equal(11, objGrid.GetDataTable.Rows.Count)
+        Assert.Equal("3", CStr(objGrid(6, 1)))
+    End Sub
+
+    <Fact>
+    Public Sub SetupOfTheACPurShowsTheFeedAreaBeforeTheHistoryResolution()
+        Dim objGrid As DalnoMex.datagridTable = ShowSetup(DalnoMex.ControllerType.TARGET_AC_PUR)
+        Assert.Equal(13, objGrid.GetDataTable.Rows.Count)
+        Assert.Equal("Yes", Convert.ToString(objGrid(11, 1)))
+        Assert.Equal({"History Resolution", "10 Minutes"}, {Convert.ToString(objGrid(12, 0)), Convert.ToString(objGrid(12, 1))})
+    End Sub
+
 End Class
