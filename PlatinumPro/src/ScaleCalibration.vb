@@ -209,9 +209,9 @@ Public Class ScaleCalibration
             CurrFactor = m_structScaleCalibrationData.Factor
             Select Case WeightUnit
                 Case WeightUnits.Kg
-                    ' The stored factor is lb-based. For example, a factor of 220.26 shows as
+                    ' The stored factor is lb-based. For example, a factor of 220.46 shows as
                     ' 100.000 in kg.
-                    CurrFactor /= 2.2026 'convert lb to kg
+                    CurrFactor /= 2.2046 'convert lb to kg
             End Select
             ' The unit conversion happens before formatting, so the chosen format applies to the
             ' kg value.

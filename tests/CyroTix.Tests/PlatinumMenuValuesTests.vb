@@ -129,7 +129,7 @@ Public Class PlatinumMenuValuesTests
             PlatinumMenuTablesTests.OpenMenu(objMain, "SCALE", "Scale Calibration")
             ' Eight analog input channels; the factor 1.5 (lb) shows in kg.
             Assert.Equal(8, objMain.dgvTable.Rows.Count)
-            Assert.EndsWith("|0.681|100", Row(objMain, 7))
+            Assert.EndsWith("|0.680|100", Row(objMain, 7))
             Assert.True(objMain.dgvTable.ColumnHeadersVisible)
             Assert.DoesNotContain(LoggedSince(intLogged), Function(l) l.StartsWith("[ERROR MSG:]"))
         Finally
