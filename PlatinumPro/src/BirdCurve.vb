@@ -440,9 +440,9 @@ Public Class BirdCurve
                         ' plus the offset already added above.
                         m_objDtForDownGrid.Rows(0)(col_num) = String.Format("{0:0.00}", m_objDtForDownGrid.Rows(0)(col_num) + ((TheGridDt.Rows.Item(i).Item(col_num) - TheGridDt.Rows.Item(i - 1).Item(col_num)) * (m_intGrowthDay + _Time.GetTime / 1440 - TheGridDt.Rows.Item(i - 1).Item(0)) / (TheGridDt.Rows.Item(i).Item(0) - TheGridDt.Rows.Item(i - 1).Item(0))))
                     End If
-                    While (m_objDtForDownGrid.Rows(0)(col_num) = 1 And i >= 0)
+                    While (m_objDtForDownGrid.Rows(0)(col_num) = 0 And i > 0)
 
-                        m_objDtForDownGrid.Rows(0)(col_num) = String.Format("{0:0.00}", TheGridDt.Rows.Item(i).Item(col_num))
+                        m_objDtForDownGrid.Rows(0)(col_num) = String.Format("{0:0.00}", TheGridDt.Rows.Item(i - 1).Item(col_num))
                         i -= 1
                     End While
                 End If
@@ -460,9 +460,9 @@ Public Class BirdCurve
 
                         m_objDtForDownGrid.Rows(0)(col_num) = String.Format("{0:0.000}", m_objDtForDownGrid.Rows(0)(col_num) + ((TheGridDt.Rows.Item(i).Item(col_num) - TheGridDt.Rows.Item(i - 1).Item(col_num)) * (m_intGrowthDay + _Time.GetTime / 1440 - TheGridDt.Rows.Item(i - 1).Item(0)) / (TheGridDt.Rows.Item(i).Item(0) - TheGridDt.Rows.Item(i - 1).Item(0))))
                     End If
-                    While (m_objDtForDownGrid.Rows(0)(col_num) = 1 And i >= 0)
+                    While (m_objDtForDownGrid.Rows(0)(col_num) = 0 And i > 0)
 
-                        m_objDtForDownGrid.Rows(0)(col_num) = String.Format("{0:0.000}", TheGridDt.Rows.Item(i).Item(col_num))
+                        m_objDtForDownGrid.Rows(0)(col_num) = String.Format("{0:0.000}", TheGridDt.Rows.Item(i - 1).Item(col_num))
                         i -= 1
                     End While
                 End If
