@@ -47,10 +47,9 @@ Public Class AlarmStatus
 
     Private Sub CopyDataVer4(ByVal data_direction As DalnoMex.DataDirection)
 
+        Dim index As Integer = 1
         For i As Integer = 1 To 124
-            ' Every call passes 1 as the element argument rather than the loop index; entries are
-            ' filled in order 1 to 124.
-            DalnoMex.Utilities.ElementConverterA(conv_buf, alarm_status(i - 1), data_direction, 1)
+            DalnoMex.Utilities.ElementConverterA(conv_buf, alarm_status(i - 1), data_direction, index)
         Next
     End Sub
 
