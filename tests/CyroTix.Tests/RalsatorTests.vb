@@ -70,4 +70,49 @@ Public Class RalsatorTests
         Assert.Equal(999, CDbl(objGrid(2, 1)))
     End Sub
 
+    ''' <summary>
+    ''' The table preferences fields AnalogSensors takes by name: version 6 with two input cards.
+    ''' </summary>
+    Public Class AnalogSensorsPreferences
+        Public Table_Version As Integer = 6
+        Public NofAnalogInputCards As Integer = 2
+        Public LangCollection As DalnoMex.LanguageCollection = Words("AnalogSensor_", [Enum].GetNames(GetType(Ralsator.modConsts.AnalogSensorsCodes)))
+    End Class
+
+    ''' <summary>
+    ''' A language collection whose text of each key is the key itself.
+    ''' </summary>
+    Private Shared Function Words(ByVal strPrefix As String, ByVal strNames As IEnumerable(Of String)) As DalnoMex.LanguageCollection
+        Dim objLanguage As New DalnoMex.LanguageCollection
+        For Each strName As String In strNames
+            Dim objWord As New DalnoMex.ControllerLanguage(DalnoMex.Lang.ENGLISH)
+            objWord.key = strPrefix & strName
+            objWord.KeyLanguagesStr.AddRange({"", objWord.key})
+            objLanguage.Add(objWord, objWord.key)
+        Next
+        Return objLanguage
+    End Function
+
+    <Fact>
+    Public Sub AnalogSensorsOfTwoCardsShowTheSensorOfEachStoredCode()
+        ' Byte 0 is left empty and byte 1 is an unused element, then one code per input, 11
+        ' inputs a card: codes 1 to 9 are temperatures 1 to 9, 10 to 18 temperatures 10 to 18,
+        ' 19 to 23 humidity in, humidity out, circuit breaker and the two vent positions. Card 1 input 1 is humidity in (19), card 2
+        ' input 1 temperature 10 (10) and input 2 vent position 2 (23).
+        Dim strRead As String = "00" & "00" & "13" & New String("0"c, 20) & "0A" & "17" & New String("0"c, 18)
+        Dim objTable As New Ralsator.AnalogSensors
+        objTable.InitializeTable(New AnalogSensorsPreferences)
+        objTable.ConvertSettingHexStringToByteBuffer(strRead)
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Assert.Equal("AnalogSensor_HumidityIn", CStr(objGrid(0, 1)))
+        Assert.Equal("AnalogSensor_None", CStr(objGrid(1, 1)))
+        Assert.Equal("AnalogSensor_Temperature10", CStr(objGrid(11, 1)))
+        Assert.Equal("AnalogSensor_VentPosition2", CStr(objGrid(12, 1)))
+    End Sub
+
 End Class
