@@ -115,4 +115,32 @@ Public Class RalsatorTests
         Assert.Equal("AnalogSensor_VentPosition2", CStr(objGrid(12, 1)))
     End Sub
 
+    ''' <summary>
+    ''' The table preferences field the switch cards and the emergency setting take by name.
+    ''' </summary>
+    Public Class VersionOnePreferences
+        Public Table_Version As Integer = 1
+    End Class
+
+    <Fact>
+    Public Sub EmergencySettingKeepsFiveRowsACardWhenItsDataIsCopiedAgain()
+        ' Byte 0 is left empty, then one type per switch card: card 8 is an emergency card (4),
+        ' card 7 not available (3).
+        Dim objCards As New Ralsator.SwitchCards
+        objCards.InitializeTable(New VersionOnePreferences)
+        objCards.ConvertSettingHexStringToByteBuffer("00" & "000000000000" & "03" & "04" & New String("0"c, 16))
+        objCards.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+
+        Dim objTable As New Ralsator.EmergencySetting
+        objTable.InitializeTable(New VersionOnePreferences, New List(Of Object) From {objCards})
+        ' Read, then sent: each copies the data.
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        Assert.Equal(5, objGrid.GetDataTable.Rows.Count)
+    End Sub
+
 End Class
