@@ -214,6 +214,7 @@ Public Class ReciveOnse
         ElementConverterA(conv_buf, m_structReceiveOnce.Pressure, DataDirection.Conv_Buf_To_Mem, index)
         ElementConverterA(conv_buf, m_structReceiveOnce.reminder, DataDirection.Conv_Buf_To_Mem, index)
         ElementConverterA(conv_buf, m_structReceiveOnce.temp, DataDirection.Conv_Buf_To_Mem, index)
+        Me.m_intArrayEmergencyCardSlotLocation.Clear()
         If (m_structReceiveOnce.relay_cards(6)) Then 'sets the card number of cards with active EC vents
             Me.m_intArrayEmergencyCardSlotLocation.Add(7)
         End If
