@@ -143,4 +143,45 @@ Public Class RalsatorTests
         Assert.Equal(5, objGrid.GetDataTable.Rows.Count)
     End Sub
 
+    ''' <summary>
+    ''' The table preferences fields Last100Weights takes by name: version 1, one scale per channel.
+    ''' </summary>
+    Public Class LastWeightsPreferences
+        Public Table_Version As Integer = 1
+        Public ScaleMode As DalnoMex.ScaleMode = DalnoMex.ScaleMode.MIXED
+        Public LangCollection As New DalnoMex.LanguageCollection
+    End Class
+
+    <Fact>
+    Public Sub Last100WeightsShowsTheNewestWeightFirstWhenThePointerIsAMultipleOf100()
+        ' Byte 0 is left empty, then 100 weights (grams, Shorts) per channel: female 1, male 1,
+        ' female 2, male 2. Scale 1 weighed 1.000 first (slot 0) and 2.450 last (slot 99); its
+        ' pointer counts 200 weighings, so the buffer has wrapped once and ends at slot 99.
+        Dim strRead As String = "00" & "E803" & New String("0"c, 98 * 4) & "9209" & New String("0"c, 300 * 4)
+        Dim objPointer As New Ralsator.WeightPointer
+        objPointer(0) = 200
+        Dim objTable As New Ralsator.Last100Weights
+        objTable.InitializeTable(New LastWeightsPreferences, New List(Of Object) From {objPointer})
+        objTable.ConvertSettingHexStringToByteBuffer(strRead)
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        ' A failed fill shows a modal message box: close this thread's message box as soon as it
+        ' shows.
+        Dim objTimer As New System.Windows.Forms.Timer With {.Interval = 200}
+        AddHandler objTimer.Tick, Sub()
+                                      For Each objForm As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
+                                          If Not objForm.InvokeRequired AndAlso objForm.GetType.Name.Contains("MessageBox") Then objForm.Close()
+                                      Next
+                                  End Sub
+        objTimer.Start()
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        objTimer.Stop()
+        Assert.Equal(100, objGrid.GetDataTable.Rows.Count)
+        Assert.Equal(2.45, CDbl(objGrid(0, 1)))
+        Assert.Equal(1.0, CDbl(objGrid(99, 1)))
+    End Sub
+
 End Class
