@@ -116,10 +116,12 @@ Public Class RalsatorTests
     End Sub
 
     ''' <summary>
-    ''' The table preferences field the switch cards and the emergency setting take by name.
+    ''' The table preferences fields the switch cards, the emergency setting and the levels by day
+    ''' take by name.
     ''' </summary>
     Public Class VersionOnePreferences
         Public Table_Version As Integer = 1
+        Public LangCollection As New DalnoMex.LanguageCollection
     End Class
 
     <Fact>
@@ -182,6 +184,25 @@ Public Class RalsatorTests
         Assert.Equal(100, objGrid.GetDataTable.Rows.Count)
         Assert.Equal(2.45, CDbl(objGrid(0, 1)))
         Assert.Equal(1.0, CDbl(objGrid(99, 1)))
+    End Sub
+
+    <Fact>
+    Public Sub MinMaxLevelDayPutsBackTheDayLastAcceptedWhenTheDayIsCleared()
+        ' By day (the level control's first mode), all days 0: the grid shows day, min and max.
+        Dim objTable As New Ralsator.MinMaxLevelDay
+        objTable.InitializeTable(New VersionOnePreferences)
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        objGrid(0, 0) = 7
+        objTable.ValueValidation(0, 0, objGrid)
+        Assert.Equal(1, CInt(objGrid(0, 1)))
+        ' An emptied cell takes the value last accepted.
+        objGrid(0, 0) = ""
+        objTable.ValueValidation(0, 0, objGrid)
+        Assert.Equal(7, CInt(objGrid(0, 0)))
     End Sub
 
 End Class
