@@ -287,6 +287,7 @@ Public Class ReciveOnse
         ElementConverterA(conv_buf, m_structReceiveOnce.reminder, DalnoMex.DataDirection.to_struct, bufferPosition)
 
         ' A slot value of 0 means no emergency card, so only positive slots are recorded.
+        m_intArrayEmergencyCardSlotLocation.Clear()
         If m_structPCI.IBus.Emergency_1 > 0 Then
             m_intArrayEmergencyCardSlotLocation.Add(m_structPCI.IBus.Emergency_1)
         End If
