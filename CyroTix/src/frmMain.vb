@@ -381,9 +381,15 @@ Public Class frmMain
         If SetTableObj Is Nothing OrElse mySite.current_node Is Nothing Then Exit Sub
         dgvTable.EndEdit()
         dgvDownGrid.EndEdit()
-        ' A table that refuses its edits (or finds none) sets AbortTransmit, and nothing is sent.
+        ' A table that refuses its edits (or finds none) sets AbortTransmit, and nothing is sent;
+        ' so it is when its copy stops partway and throws.
         Dim blnAbortTransmit As Boolean
-        SetTableObj.UpdateStruct(m_objTableGrid, m_objTableDisplay, blnAbortTransmit)
+        Try
+            SetTableObj.UpdateStruct(m_objTableGrid, m_objTableDisplay, blnAbortTransmit)
+        Catch ex As Exception
+            Utilities.WriteErrorToFile("frmMain", "btnSet_Click", CByte(mySite.current_node.Value.ControlNumber), , ex.ToString)
+            Exit Sub
+        End Try
         If blnAbortTransmit Then Exit Sub
         SetTableObj.CopyData(DataDirection.ViewToTransmit)
         ' A table whose copy cleared its lower grid for its next UpdateDownGrid (Feed Inventory's set
