@@ -160,4 +160,76 @@ Public Class PlatinumProTests
         Assert.Equal(12, objManager.LastExistChannelNumber(DalnoMex.CARD_KIND.RELAY_CARD))
     End Sub
 
+    <Fact>
+    Public Sub TheSystemParametersShowTheCoolPadHysteresesAndOfferTheSilosToChoose()
+        Dim objMain As New CyroTix.frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(251)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "CONTROL", "System Parameters")
+            ' The house's cool pad (version 1) holds a temperature hysteresis of 1 and a humidity one of 5.
+            Assert.Equal("1.0", PlatinumRelatedTablesTests.Value(objMain, "Cool Temp Hyst"))
+            Assert.Equal("5", PlatinumRelatedTablesTests.Value(objMain, "Cool Hum Hyst"))
+            ' Its four silos (the feed scale off) are offered by name in the active silo's drop-down.
+            Dim objCell = objMain.dgvTable.Rows.Cast(Of System.Windows.Forms.DataGridViewRow).First(Function(r) Convert.ToString(r.Cells(0).Value) = "Active Silo").Cells(1)
+            Assert.IsType(Of System.Windows.Forms.DataGridViewComboBoxCell)(objCell)
+            Assert.Equal("All|Active Feed Bin1|Active Feed Bin2|Active Feed Bin3|Active Feed Bin4", String.Join("|", CType(objCell, System.Windows.Forms.DataGridViewComboBoxCell).Items.Cast(Of Object)))
+            Assert.Equal("All", Convert.ToString(objCell.FormattedValue))
+        Finally
+            CyroTix.modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ASystemParametersSetWithAValueOutOfItsRangeSendsNoneOfTheEdits()
+        Dim objMain As New CyroTix.frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(252)
+            objMain.lstHouses.SelectedIndex = 0
+            PlatinumMenuTablesTests.OpenMenu(objMain, "CONTROL", "System Parameters")
+            Dim listRows = objMain.dgvTable.Rows.Cast(Of System.Windows.Forms.DataGridViewRow)
+            listRows.First(Function(r) Convert.ToString(r.Cells(0).Value) = "Target Hyst").Cells(1).Value = "1.5"
+            ' An ignition time past its byte's 255 seconds cannot be copied.
+            listRows.First(Function(r) Convert.ToString(r.Cells(0).Value) = "Ignition Rad Time").Cells(1).Value = "300"
+            objMain.btnSet.PerformClick()
+            PlatinumMenuTablesTests.OpenMenu(objMain, "CONTROL", "System Parameters")
+            Assert.Equal("1.0", PlatinumRelatedTablesTests.Value(objMain, "Target Hyst"))
+            Assert.Equal("30", PlatinumRelatedTablesTests.Value(objMain, "Ignition Rad Time"))
+        Finally
+            CyroTix.modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AWorkRoomFanOnAtItsLowestIsRefusedWhenItsOffWouldFallBelowTheRange()
+        ' Every on and off setpoint at 25.0.
+        Dim objTable As New PlatinumPro.WorkRoom
+        objTable.InitializeTable(New PlatinumProSetPointTests.FoggersPreferences)
+        objTable.ConvertSettingHexStringToByteBuffer("00" & String.Concat(Enumerable.Repeat("0000C841", 8)))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Dim listMessages As New List(Of String)
+        Dim objTimer As System.Windows.Forms.Timer = PlatinumMenuTablesTests.CatchMessages(listMessages)
+        Try
+            objTimer.Start()
+            ' Fan 1 on at the lowest 0.2 would take its off, a deadband of 0.2 below, to 0.0.
+            objGrid(2, 1) = 0.2
+            objTable.ValueValidation(2, 1, objGrid)
+            objTimer.Stop()
+        Finally
+            objTimer.Dispose()
+        End Try
+        Assert.Single(listMessages)
+        Assert.Equal(25, CDbl(objGrid(2, 1)))
+        Assert.Equal(25, CDbl(objGrid(2, 2)))
+    End Sub
+
 End Class

@@ -1,0 +1,70 @@
+Public Class RalsatorTablesTests
+
+    ''' <summary>
+    ''' The table preferences fields the tables take by name.
+    ''' </summary>
+    Public Class TablePreferences
+        Public Table_Version As Integer = 1
+        Public LangCollection As New DalnoMex.LanguageCollection
+        Public HumiditySensorsStatus As DalnoMex.EXIST_STATUS() = {DalnoMex.EXIST_STATUS.EXIST, DalnoMex.EXIST_STATUS.EXIST}
+    End Class
+
+    Private Function FilledGrid(ByVal objTable As SolnoLio.cTable) As DalnoMex.datagridTable
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Return objGrid
+    End Function
+
+    <Fact>
+    Public Sub TimerSettingsShowsEachTimersOnTimeUnderTheOnHeader()
+        ' Record 0, then timer 1: on 10 s, off 20 s (two Shorts, on first).
+        Dim objTable As New Ralsator.TimerSettings
+        objTable.Table_Version = 1
+        objTable.TableSize = 20
+        objTable.ConvertSettingHexStringToByteBuffer("00" & "00000000" & "0A001400" & New String("0"c, 24))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As DalnoMex.datagridTable = FilledGrid(objTable)
+        ' Column 1 is headed PP_OnSec and column 2 PP_OffSec.
+        Assert.Equal({"1", "10", "20"}, objGrid.GetDataTable.Rows(0).ItemArray.Select(Function(o) CStr(o)).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub PCIInfoShowsTheCardsOfAHouseWithOneAnalogInputCard()
+        ' Analog input card 1 in slot 1, no other card.
+        Dim objTable As New Ralsator.PCI_Info
+        objTable.Table_Version = 1
+        objTable.LangCollection = New DalnoMex.LanguageCollection
+        objTable.ConvertSettingHexStringToByteBuffer("00" & "01" & New String("0"c, 48))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As DalnoMex.datagridTable = FilledGrid(objTable)
+        ' Eleven rows: the card labels and states, then the counts of the four switched card types.
+        Assert.Equal(11, objGrid.GetDataTable.Rows.Count)
+        Assert.Equal({"0", "0"}, {CStr(objGrid(10, 1)), CStr(objGrid(10, 2))})
+    End Sub
+
+    <Fact>
+    Public Sub HumidityFactorLetsTheFactorOfAnExistingSensorBeEdited()
+        Dim objPreferences As New TablePreferences
+        Dim objReading As New Ralsator.HumidityReading
+        objReading.InitializeTable(objPreferences)
+        Dim objTable As New Ralsator.HumidityFactor
+        objTable.InitializeTable(objPreferences, New List(Of Object) From {objReading})
+        Dim objGrid As DalnoMex.datagridTable = FilledGrid(objTable)
+        Using objForm As New System.Windows.Forms.Form
+            Dim objView As New System.Windows.Forms.DataGridView
+            objForm.Controls.Add(objView)
+            objView.DataSource = objGrid.GetDataTable
+            objForm.Show()
+            Dim objDisplay As New DalnoMex.datagridDisplay
+            objDisplay.Initialize(objView)
+            Assert.True(objTable.PrepareGridForDisplay(objDisplay))
+            ' The factor (column 2) of the inside sensor can be edited; its reading can't.
+            Assert.False(objView(2, 0).ReadOnly)
+            Assert.True(objView(1, 0).ReadOnly)
+        End Using
+    End Sub
+
+End Class
