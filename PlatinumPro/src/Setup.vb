@@ -1209,20 +1209,9 @@ Public Class Setup
     Public Sub UpdateStructVer_2(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
         Select Case Me.PlatinumType
             ' This layout has no growing-zones row, so GrowingZone keeps its loaded value and is
-            ' still packed by CopyDataForTransmitVer_2.
+            ' still packed by CopyDataForTransmitVer_2. Its rows are those of table version 3.
             Case ControllerType.TARGET_P_PLUS, ControllerType.TARGET_PC_PLUS
-                m_objProgramSetup.TemperatureUnit = dg_display.Item(m_intTemperatureUnitRow, 1)
-                m_objProgramSetup.PressureUnit = dg_display.Item(m_intStaticPressureUnitRow, 1)
-
-                m_objProgramSetup.MinimumVentilation = dg_display.Item(m_intMinimumVentRow, 1)
-                m_objProgramSetup.NaturalVentilation = dg_display.Item(m_intNaturalVentilationRow, 1)
-                m_objProgramSetup.TunnelVentilation = dg_display.Item(m_intTunnelRow, 1)
-
-                m_objProgramSetup.HistoryResolution = dg_display.Item(m_intHistoryResolutionRow, 1)
-                m_objProgramSetup.LengthUnit = dg_display.Item(m_intLengthUnitRow, 1)
-                m_objProgramSetup.CapacityUnit = dg_display.Item(m_intFanAirCapacityUnitRow, 1)
-                m_objProgramSetup.WeightUnit = dg_display.Item(m_intWeightUnitRow, 1)
-                m_objProgramSetup.SpeedUnit = dg_display.Item(m_intWindSpeedRow, 1)
+                UpdateStructVer_3(dg_table, dg_display)
 
             Case ControllerType.TARGET_WEA_PLUS, ControllerType.TARGET_AC_PLUS, ControllerType.TARGET_PIG_PLUS, ControllerType.TARGET_AC_PP, ControllerType.TARGET_AC_PUR
                 If m_intMemoryVersion >= 17 Then
