@@ -160,12 +160,15 @@ Public Class Sys_TempAndTimerSetting
                 If Not m_objSysStirFan.TransmitData(Primery, offset) Then Return False
                 If Not m_objSysVentAndCurtainLevels.TransmitData(Primery, offset) Then Return False
                 Return m_objSysTemperatureCurve.TransmitData(Primery, offset)
-            Case 17
+            Case 17 To 23
+                ' Version 17 keeps its levels in the New table, versions 18 to 23 in the version 5
+                ' table.
+                Dim objLevels As Sys_VentAndCurtainLevelsNew = If(MyBase.MemoryVersion = 17, m_objSysVentAndCurtainLevelsNew, m_objSysVentAndCurtainLevelsTableVer5)
                 m_objSysRadiantHeaters.CopyData(DalnoMex.DataDirection.FromGridToStruct)
                 m_objSysVentilationLevels.CopyData(DalnoMex.DataDirection.FromGridToStruct)
                 m_objSysStirFan.CopyData(DalnoMex.DataDirection.FromGridToStruct)
                 m_objSysTemperatureCurve.CopyData(DalnoMex.DataDirection.FromGridToStruct)
-                m_objSysVentAndCurtainLevelsNew.CopyData(DalnoMex.DataDirection.FromGridToStruct)
+                objLevels.CopyData(DalnoMex.DataDirection.FromGridToStruct)
                 m_objSysSTD_Curtain.CopyData(DalnoMex.DataDirection.FromGridToStruct) 'P68
                 ' From version 17 the radiant heater and STD curtain tables are sent as well. The
                 ' radiant table goes first and the curtain table just before the temperature
@@ -173,20 +176,7 @@ Public Class Sys_TempAndTimerSetting
                 If Not m_objSysRadiantHeaters.TransmitData(Primery, offset) Then Return False
                 If Not m_objSysVentilationLevels.TransmitData(Primery, offset) Then Return False
                 If Not m_objSysStirFan.TransmitData(Primery, offset) Then Return False
-                If Not m_objSysVentAndCurtainLevelsNew.TransmitData(Primery, offset) Then Return False
-                If Not m_objSysSTD_Curtain.TransmitData(Primery, offset) Then Return False
-                Return m_objSysTemperatureCurve.TransmitData(Primery, offset)
-            Case 18 To 23
-                m_objSysRadiantHeaters.CopyData(DalnoMex.DataDirection.FromGridToStruct)
-                m_objSysVentilationLevels.CopyData(DalnoMex.DataDirection.FromGridToStruct)
-                m_objSysStirFan.CopyData(DalnoMex.DataDirection.FromGridToStruct)
-                m_objSysTemperatureCurve.CopyData(DalnoMex.DataDirection.FromGridToStruct)
-                m_objSysVentAndCurtainLevelsTableVer5.CopyData(DalnoMex.DataDirection.FromGridToStruct)
-                m_objSysSTD_Curtain.CopyData(DalnoMex.DataDirection.FromGridToStruct)
-                If Not m_objSysRadiantHeaters.TransmitData(Primery, offset) Then Return False
-                If Not m_objSysVentilationLevels.TransmitData(Primery, offset) Then Return False
-                If Not m_objSysStirFan.TransmitData(Primery, offset) Then Return False
-                If Not m_objSysVentAndCurtainLevelsTableVer5.TransmitData(Primery, offset) Then Return False
+                If Not objLevels.TransmitData(Primery, offset) Then Return False
                 If Not m_objSysSTD_Curtain.TransmitData(Primery, offset) Then Return False
                 Return m_objSysTemperatureCurve.TransmitData(Primery, offset)
             Case Else
