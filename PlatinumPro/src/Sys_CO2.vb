@@ -198,10 +198,12 @@ Public Class Sys_CO2
 
         If (data_direction = DataDirection.FromGridToTable) Then
             Select Case DirectCast(m_structCO2, CO2Treatment_ExtVer2).CO2_Treatment
-                Case 0 To 1
+                Case 0
                     ' Code 0 maps to the "PP_TreatmentBy0" text key and code 1 to "PP_Level"; any
                     ' higher code names the selected fan.
-                    m_strSelectedDevice = If(DirectCast(m_structCO2, CO2Treatment_ExtVer2).CO2_Treatment = 1, Language("PP_Level"), Language("PP_TreatmentBy" & DirectCast(m_structCO2, CO2Treatment_ExtVer2).CO2_Treatment))
+                    m_strSelectedDevice = Language("PP_TreatmentBy" & DirectCast(m_structCO2, CO2Treatment_ExtVer2).CO2_Treatment)
+                Case 1
+                    m_strSelectedDevice = Language("PP_Level")
                 Case Else
                     ' Fans are shown numbered from one, so DeviceNumber is offset by one. For
                     ' example, device number 0 shows as the group name followed by 1.
@@ -227,8 +229,10 @@ Public Class Sys_CO2
 
         If (data_direction = DataDirection.FromGridToTable) Then
             Select Case DirectCast(m_structCO2, CO2Treatment_ExtVer2).CO2_Treatment
-                Case 0 To 1
-                    m_strSelectedDevice = If(DirectCast(m_structCO2, CO2Treatment_ExtVer2).CO2_Treatment = 1, Language("PP_Level"), Language("PP_TreatmentBy" & DirectCast(m_structCO2, CO2Treatment_ExtVer2).CO2_Treatment))
+                Case 0
+                    m_strSelectedDevice = Language("PP_TreatmentBy" & DirectCast(m_structCO2, CO2Treatment_ExtVer2).CO2_Treatment)
+                Case 1
+                    m_strSelectedDevice = Language("PP_Level")
                 Case Else
                     m_strSelectedDevice = m_objDevicesGroupsManager.GroupNameForDisplay(FanId.DeviceID) & (FanId.DeviceNumber + 1)
             End Select
