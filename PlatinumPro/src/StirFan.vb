@@ -121,9 +121,10 @@ Public Class HK_StirFanBase
 
         For i As Byte = 0 To m_objDevicesGroupsManager.GroupDevicesIDs("VarStirFan", TypeOfIO.OUTPUT, True).Count - 1
             If m_objDevicesGroupsManager.GroupDevicesIDs("VarStirFan", TypeOfIO.OUTPUT, True).Contains(m_objDevicesGroupsManager.GroupDevicesIDs("VarStirFan", TypeOfIO.OUTPUT, True).Item(i)) Then
-                ExistIdx = Utilities.RelayIndex(m_intVarFanList.ToArray, m_objDevicesGroupsManager.GroupDevicesIDs("VarStirFan", TypeOfIO.OUTPUT, True).Item(i))
+                Dim intVarFanID As Integer = m_objDevicesGroupsManager.GroupDevicesIDs("VarStirFan", TypeOfIO.OUTPUT, True).Item(i)
+                ExistIdx = Utilities.RelayIndex(m_intVarFanList.ToArray, intVarFanID)
                 m_listIntExistVarFanIndexInLevelArray.Add(ExistIdx)
-                m_listEnumExistVarSpeed.Add(m_objDevicesGroupsManager.GroupDevicesIDs("VarStirFan", TypeOfIO.OUTPUT, True).Item(i))
+                m_listEnumExistVarSpeed.Add(intVarFanID)
                 m_ListIntExistVarSpeedFanColumnsIdx.Add(ExistColIndx)
                 ExistColIndx += 1 ' Addressing the next column..
             End If
