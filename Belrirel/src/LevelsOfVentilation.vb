@@ -557,7 +557,7 @@ Public Class LevelsOfVentilation
                 ' The entry is removed here and inserted back at RowNum once edited, so the row
                 ' order is kept.
                 LevelConfig = m_objListAllLevelsData(RowNum)
-                If LevelConfig.DeviceID(ExhNum) >= Relays.TUN_DAMPER And LevelConfig.DeviceID(ExhNum) <= Relays.TUN_DAMPER Then
+                If LevelConfig.DeviceID(ExhNum) = Relays.TUN_DAMPER Then
                     Exit Sub
                 End If
                 m_objListAllLevelsData.RemoveAt(RowNum)
