@@ -338,6 +338,7 @@ Partial Public Class cControl_PlatinumPro
             If m_objTablesConfigurator.MemoryVersion < Memory_Version.VER11 Then
 
                 m_objMainScreenParametersManager.UpdateItemsDisplayStatusByKey(MainScreenParametersKeys.PRESSURE_TESTING_FLAG, False)
+                m_objMainScreenParametersManager.UpdateItemsGridIndex()
             End If
 
 
