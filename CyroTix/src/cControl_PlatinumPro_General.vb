@@ -275,7 +275,6 @@ Partial Public Class cControl_PlatinumPro
                                         New PlatinumPro.Sys_CoolPad,
                                         New PlatinumPro.Sys_Light,
                                         New PlatinumPro.Sys_WaterAndFeed,
-                                        New PlatinumPro.Sys_NewFeedInventory,
                                         New PlatinumPro.Sys_EmergencySet,
                                         New Ralsator.Sys_Alarm_Setting,
                                         New PlatinumPro.Sys_STDFoggers,
