@@ -274,8 +274,8 @@ Public Class cControl_RSC2
             ' The reference is released only on a successful read.
             objControllerReciveOnce = Nothing
         Else
-            ' Don't throw the error if fail to initiate this property.
-            m_boolLoadConfigProcessSucceded = True
+            ' A failed read leaves the load failed, so StartConfigurationLoadProcess stops before the menu.
+            m_boolLoadConfigProcessSucceded = False
 
         End If
 
