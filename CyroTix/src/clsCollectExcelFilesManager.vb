@@ -123,10 +123,14 @@ Public Class clsCollectExcelFilesManager
 
             WriteLoggerFile("HistoryCollectManager", "SaveCollectToExcel", m_intCurrentHouseNumber, 0, " Save Collect To EXCEL files", 0, True, False, "", False, True)
 
-            objResult = m_objQueue.Dequeue()  ' get unique info 
+            SyncLock m_objLock
+                objResult = m_objQueue.Dequeue()  ' get unique info 
+            End SyncLock
             LoadDataFromExcel(objResult)
-            UpdateExcelDataset(objResult)
-            SaveExcelDatasetToExcelFile(objResult)
+            If objResult.ErrorMsg = "" Then
+                UpdateExcelDataset(objResult)
+                SaveExcelDatasetToExcelFile(objResult)
+            End If
 
             If objResult.ErrorMsg = "" Then     ' task ended without errors 
             End If
@@ -179,13 +183,15 @@ Public Class clsCollectExcelFilesManager
                     Next
 
                     CollectResult.DataForSaving.Tables.Add(dtCurrent)   ' add the new table to the source data
+                    objCurrentWorksheet.Dispose()
                 Next  ' next worksheet 
+                objCurrentDocument.Dispose()
 
 
             Catch ex As Exception
                 WriteErrorToFile("HistoryCollectManager", "LoadDataFromExcel", m_intCurrentHouseNumber, 0, $"OPPSSSS..... something went wrong loading data: {ex.ToString}", 0, False, "", False)
                 ' The sheets read before the failure stay in DataForSaving, and the update and
-                ' save steps still run.
+                ' save steps are skipped so the existing file is left as it is.
                 CollectResult.ErrorMsg = $"[ERROR],[{Now.ToString}],[CollectExcelManager],[Function: {System.Reflection.MethodBase.GetCurrentMethod()}],[File:{CollectResult.CollectTargetEXCELFile}],[{ex.ToString}] "
             End Try
         End If
@@ -231,7 +237,7 @@ Public Class clsCollectExcelFilesManager
                 ' so this Add throws and only that table is skipped.
                 CollectResult.DataForSaving.Tables.Add(dtCollect)
                 ' Only tables that were added are counted.
-                m_intTotalRows += dtCollect.Rows.Count
+                System.Threading.Interlocked.Add(m_intTotalRows, dtCollect.Rows.Count)
             Catch ex As Exception
                 WriteErrorToFile("HistoryCollectManager", "UpdateExcelDataset", m_intCurrentHouseNumber, 0, $"OPPSSSS..... something went wrong updating data: {ex.ToString}", 0, False, "", False)
                 CollectResult.SetError(System.Reflection.MethodBase.GetCurrentMethod.Name, ex.ToString)
@@ -251,7 +257,11 @@ Public Class clsCollectExcelFilesManager
             For Each dtCurrent As DataTable In CollectResult.DataForSaving.Tables
                 ' create a new work sheet 
                 objSL.AddWorksheet(dtCurrent.TableName)
-                Dim iColumnCounter = 0
+                ' remove the id_record column 
+                If dtCurrent.Columns.Contains("RecordIndex") Then
+                    dtCurrent.Columns.Remove("RecordIndex")
+                End If
+                Dim iColumnCounter = 1
                 For Each itm As DataColumn In dtCurrent.Columns
                     ' if the column is DateTime type then a file style needs to be applied
                     If itm.DataType Is GetType(System.DateTime) Then
@@ -262,10 +272,6 @@ Public Class clsCollectExcelFilesManager
                     iColumnCounter += 1
                 Next
 
-                ' remove the id_record column 
-                If dtCurrent.Columns.Contains("RecordIndex") Then
-                    dtCurrent.Columns.Remove("RecordIndex")
-                End If
                 objSL.ImportDataTable(iExcelSheetIndex, objExcelRowIndex, dtCurrent, True)                    ' import the current tb_display
                 ' A new SLDocument starts with a default "Sheet1". It can only be removed once
                 ' another sheet exists, which is why this runs after AddWorksheet.

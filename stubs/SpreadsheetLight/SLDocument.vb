@@ -96,6 +96,11 @@ Public Class SLDocument
         Next
     End Sub
 
+    Public Sub Dispose()
+        m_listSheets.Clear()
+        m_objCurrentSheet = Nothing
+    End Sub
+
     Public Sub SaveAs(ByVal FileName As String)
         Dim listStyles As New List(Of SLStyle)
         Using objDocument As SpreadsheetDocument = SpreadsheetDocument.Create(FileName, SpreadsheetDocumentType.Workbook)
