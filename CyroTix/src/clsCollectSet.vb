@@ -156,7 +156,7 @@ Public Structure SiteCollectDefinition
         ' This puts house N at position N-1 so the list follows house numbers. For example, with 3
         ' entries, ID 2 is inserted at index 1 and ID 4 goes in at index 3, the end. An ID past
         ' Count+1 is appended.
-        If HouseCollectData.HouseData.ControllerID - 1 <= HouseCollectSet.Count Then
+        If HouseCollectData.HouseData.ControllerID >= 1 AndAlso HouseCollectData.HouseData.ControllerID - 1 <= HouseCollectSet.Count Then
             HouseCollectSet.Insert(HouseCollectData.HouseData.ControllerID - 1, HouseCollectData)
         Else
             HouseCollectSet.Add(HouseCollectData)
@@ -230,6 +230,7 @@ Public Structure SiteCollectDefinition
             End If
         Next
 
+        If ctr >= HouseCollectSet.Count Then Exit Sub
         houseSet = HouseCollectSet(ctr)
         HouseCollectSet.Remove(houseSet)
         houseSet.SelectedTables.Clear()
@@ -288,8 +289,14 @@ Public Structure SitesSaveAndLoad_Settings
             End If
             If exist_set.SiteSaveLoadData Is Nothing Then Exit Sub
             Dim nI_ctr As Integer
+            Dim siteSetting As SaveLoadSettings
+            If SiteSaveLoadData Is Nothing Then SiteSaveLoadData = New List(Of SaveLoadSettings)
+            SiteSaveLoadData.Clear()
             For nI_ctr = 0 To exist_set.SiteSaveLoadData.Count - 1
-                SiteSaveLoadData(nI_ctr).copy_exist_set(SiteSaveLoadData(nI_ctr))
+                siteSetting = New SaveLoadSettings
+                siteSetting.initialize()
+                siteSetting.copy_exist_set(exist_set.SiteSaveLoadData(nI_ctr))
+                SiteSaveLoadData.Add(siteSetting)
             Next
 
         Catch ex As Exception
@@ -398,9 +405,18 @@ Public Structure SaveLoadSettings
     Public Sub copy_exist_set(exist_set As SaveLoadSettings)
         Dim nI_ctr As Integer
         Try
+            If has_valid_value(exist_set.FarmName, , "") Then
+                FarmName = exist_set.FarmName
+            End If
             If exist_set.HousesSaveAndLoadSetting Is Nothing Then Exit Sub
+            Dim houseSetting As HouseSaveAndLoadSetting
+            If HousesSaveAndLoadSetting Is Nothing Then HousesSaveAndLoadSetting = New List(Of HouseSaveAndLoadSetting)
+            HousesSaveAndLoadSetting.Clear()
             For nI_ctr = 0 To exist_set.HousesSaveAndLoadSetting.Count - 1
-                exist_set.HousesSaveAndLoadSetting(nI_ctr).copy_exist_set(exist_set.HousesSaveAndLoadSetting(nI_ctr))
+                houseSetting = New HouseSaveAndLoadSetting
+                houseSetting.Initialize()
+                houseSetting.copy_exist_set(exist_set.HousesSaveAndLoadSetting(nI_ctr))
+                HousesSaveAndLoadSetting.Add(houseSetting)
             Next
 
         Catch ex As Exception
