@@ -46,6 +46,7 @@ Public Class frmConnectToFarm
         Dim Query As String
         Dim farmNameList As DataTable
 
+        cmbFarmList.DataSource = Nothing
         cmbFarmList.Items.Clear()
         ' The Select Case below completes this WHERE clause for the current connection type.
         Query = "SELECT Farm_Name FROM FarmList WHERE "
