@@ -28,7 +28,9 @@ Public Class frmSensorsDBSetting
         g_objSensorsDBManager.EnableDisableUpload = Me.chkActivate.Checked
         ' Combo items are added from COLLECT_RESULOTION value 5 upward, so index 0 maps to 5. This
         ' offset must match the loop in LoadActiveAndIntervalSetting.
-        g_objSensorsDBManager.UploadIntervals = CType(Me.cmbUploadResulotion.SelectedIndex + 5, COLLECT_RESULOTION)
+        If Me.cmbUploadResulotion.SelectedIndex >= 0 Then
+            g_objSensorsDBManager.UploadIntervals = CType(Me.cmbUploadResulotion.SelectedIndex + 5, COLLECT_RESULOTION)
+        End If
         g_objSensorsDBManager.UpLoadTime = Me.txtOnceADayTime.Text
         For Each objUploadDef As HouseTablesUploadDef In m_dicHousesUploadDef.Values
             g_objSensorsDBManager.SaveHouseTablesDef(objUploadDef)
