@@ -295,10 +295,10 @@ Public Class Form1
                         m_enumInstallState = InstallState.ExitInstall
                         Exit Sub
                     Else
-                        ' The general error is recorded, and _NEXT moves to ErrorInInstall, which
-                        ' the next loop pass displays.
+                        ' The general error is recorded, and GoToErrorInInstallState moves to
+                        ' ErrorInInstall with its text, which the next loop pass displays.
                         m_enumInstallError = InstallErrors.InstallError_General
-                        m_enumInstallState = _NEXT()
+                        GoToErrorInInstallState(False)
                     End If
 
                 Case InstallState.ErrorInInstall
@@ -395,10 +395,13 @@ Public Class Form1
             lines = My.Computer.FileSystem.ReadAllText(ver_file)
 
             'Find start tag in lines
-            i = lines.IndexOf("[Version: ") + Len("[Version: ")
+            i = lines.IndexOf("[Version: ")
             If i >= 0 Then
+                i = i + Len("[Version: ")
                 j = lines.IndexOf("]", i)
-                VERSION = lines.Substring(i, j - i)
+                If j >= 0 Then
+                    VERSION = lines.Substring(i, j - i)
+                End If
             End If
         End If
     End Sub
@@ -438,13 +441,14 @@ Public Class Form1
             Dim files As List(Of String)
             If m_strVersionExeFileLocation = "" Then
                 Logger_WriteToLog("A path to the old version location not found, search for CyroTix.exe under " + strOldVersionLocation, "CheckIfPreviousVersionExist")
-                ' GetFiles throws when the folder does not exist. The Catch below then returns
-                ' False with InstallError_General set.
-                files = My.Computer.FileSystem.GetFiles(strOldVersionLocation, Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, "*.exe").ToList()
-                ' The match is exact and case-sensitive against the full paths GetFiles returns.
-                ' That is why the folder must end in a backslash from SetValidPath.
-                If files.Contains(strOldVersionLocation + PRODUCT_NAME + ".exe") Then
-                    sw_installed = True
+                ' GetFiles throws when the folder does not exist, so a missing folder is skipped.
+                If My.Computer.FileSystem.DirectoryExists(strOldVersionLocation) Then
+                    files = My.Computer.FileSystem.GetFiles(strOldVersionLocation, Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, "*.exe").ToList()
+                    ' The match is exact and case-sensitive against the full paths GetFiles returns.
+                    ' That is why the folder must end in a backslash from SetValidPath.
+                    If files.Contains(strOldVersionLocation + PRODUCT_NAME + ".exe") Then
+                        sw_installed = True
+                    End If
                 End If
             Else
                 SetValidPath(m_strVersionExeFileLocation)
@@ -487,6 +491,7 @@ Public Class Form1
 
         Catch ex As Exception
             m_enumInstallError = InstallErrors.InstallError_General
+            Logger_WriteErrorToLog(ex.ToString(), "CheckIfPreviousVersionExist")
             Return False
         End Try
 
@@ -574,6 +579,7 @@ Public Class Form1
             If FrameworkExist() Then
                 Return True
             Else
+                m_enumInstallError = InstallErrors.InstallError_FrameworkSetupFailed
                 Return False
             End If
         Catch ex As Exception
@@ -613,6 +619,8 @@ Public Class Form1
 
         Catch ex As Exception
             Me.WindowState = FormWindowState.Normal
+            StopProgressBar()
+            m_enumInstallError = InstallErrors.InstallError_CyroTixSetupFailed
             Logger_WriteErrorToLog(ex.ToString(), "RunCyroTixSetup")
             Return False
         End Try
@@ -894,9 +902,8 @@ Public Class Form1
     End Function
 
     ''' <summary>
-    ''' Each pass hands the whole TEMP History folder to FilesIO_CopyFiles, so every saved file is
-    ''' copied on every pass. fileName only chooses the destination: the dated folder or its
-    ''' Archive.
+    ''' Each pass copies the single saved file fileName. Its creation date chooses the destination:
+    ''' the dated folder or its Archive.
     ''' </summary>
     Private Function RestoreHistoryFiles() As Boolean
         Dim strHistoryFileName As String
@@ -915,13 +922,13 @@ Public Class Form1
             ' cutoff day gives 0. That file goes to Archive. This cutoff is one day later than the
             ' one in SaveOldLocationHistory.
             If DateDiff(DateInterval.Day, New DateTime(2011, 8, 1), fileInfoH.CreationTime) > 0 Then
-                'Copy all history files from temp folder, old history files will be override by the new history files
+                'Copy the history file from temp folder, old history files will be override by the new history files
                 Logger_WriteToLog("Restoring the file:" + fileName + " To " + Me.HISTORY_FOLDER, "RestoreHistoryFiles")
-                FilesIO_CopyFiles(Me.TEMP_FOLDER + "History\", Me.HISTORY_FOLDER + strHistoryFileName, "*.xml", FileIO.SearchOption.SearchAllSubDirectories)
+                My.Computer.FileSystem.CopyFile(fileName, Me.HISTORY_FOLDER + strHistoryFileName + fileInfoH.Name, True)
             Else
-                'Copy all history files from temp folder to the archive, old history files will be override by the new history files
+                'Copy the history file from temp folder to the archive, old history files will be override by the new history files
                 Logger_WriteToLog("Restoring the file:" + fileName + " To " + Me.HISTORY_FOLDER + "Archive\", "RestoreHistoryFiles")
-                FilesIO_CopyFiles(Me.TEMP_FOLDER + "History\", Me.HISTORY_FOLDER + strHistoryFileName + "Archive\", "*.xml", FileIO.SearchOption.SearchAllSubDirectories)
+                My.Computer.FileSystem.CopyFile(fileName, Me.HISTORY_FOLDER + strHistoryFileName + "Archive\" + fileInfoH.Name, True)
             End If
         Next
 
@@ -1312,6 +1319,7 @@ Public Class Form1
                     Next
 
                     Logger_WriteErrorToLog("The registry key [" + KeyFullName + "] don't had key value " + ValueName, "Registry_GetKeyValue")
+                    RegKey.Close()
                     Return ""
                 End If
                 ' CStr turns a DWORD into its decimal text and Nothing into "".
@@ -1434,11 +1442,14 @@ Public Class Form1
                 Next
 
                 ' Remove the requested key itself
+                RegSubKey.Close()
                 RegKey.DeleteSubKey(KeyName)
+                RegKey.Close()
 
                 Return True
             Catch ex As Exception
                 Logger_WriteErrorToLog("RootKey=" + RootKey.ToString + " KeyPath=" + KeyPath + " KeyName=" + KeyName + vbCrLf + ex.ToString, "Registry_DeleteKey")
+                RegKey.Close()
                 Return False
             End Try
         Else
@@ -1456,11 +1467,12 @@ Public Class Form1
                 ' Returns True also when the value did not exist.
                 If (Array.IndexOf(RegKey.GetValueNames, ValueName) < 0) = False Then
                     RegKey.DeleteValue(ValueName)
-                    RegKey.Close()
                 End If
+                RegKey.Close()
                 Return True
             Catch ex As Exception
                 Logger_WriteErrorToLog("RootKey=" + RootKey.ToString + " KeyFullName=" + KeyFullName + " ValueName=" + ValueName + vbCrLf + ex.ToString, "Registry_DeleteKeyValue")
+                RegKey.Close()
                 Return False
             End Try
         Else
