@@ -102,7 +102,7 @@ Public Class CUtils
                 ' leading "C:\" is removed, so "C:\Program Files (x86)" becomes
                 ' "VirtualStore\Program Files (x86)".
                 ExistVersionPath = Environment.GetEnvironmentVariable("LOCALAPPDATA") & "\VirtualStore\" & _
-                                    Environment.GetEnvironmentVariable("ProgramFiles(x86)").Replace("C:\", "") & _
+                                    If(Environment.GetEnvironmentVariable("ProgramFiles(x86)"), Environment.GetEnvironmentVariable("ProgramFiles")).Replace("C:\", "") & _
                                     "\Velvono\" & _
                                     ProductName
                 Logger_WriteToLog("Detected a Vista/WIN7 OS, change folder to look for files to: " & ExistVersionPath, "CheckIfPreviousVersionExist")
@@ -322,10 +322,10 @@ Public Class CUtils
                 Case RegistryRootKeys.HKEY_CURRENT_USER
                     OpenKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(KeyFullName, True)
                 Case RegistryRootKeys.HKEY_LOCAL_MACHINE
-                    ' Every root is opened writable, HKLM with WriteKey rights. A key the process
+                    ' Every root is opened writable. A key the process
                     ' can only read therefore throws, lands in the Catch and is reported as
                     ' Nothing, the same as a missing key.
-                    OpenKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(KeyFullName, CType(-1, Microsoft.Win32.RegistryKeyPermissionCheck), System.Security.AccessControl.RegistryRights.WriteKey)
+                    OpenKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(KeyFullName, True)
                 Case RegistryRootKeys.HKEY_USERS
                     OpenKey = Microsoft.Win32.Registry.Users.OpenSubKey(KeyFullName, True)
             End Select
@@ -382,9 +382,11 @@ Public Class CUtils
         Dim OpenKey As Microsoft.Win32.RegistryKey = Registry_OpenKey(RootKey, KeyPath)
         If Not OpenKey Is Nothing Then
             Try
-                OpenKey.CreateSubKey(KeyName)
+                Dim NewKey As Microsoft.Win32.RegistryKey = OpenKey.CreateSubKey(KeyName)
+                If Not NewKey Is Nothing Then NewKey.Close()
             Catch ex As Exception
                 Logger_WriteErrorToLog(ex.ToString(), "Registry_AddNewKey", "RootKey=" & RootKey.ToString(), "KeyPath=" & KeyPath, "KeyName=" & KeyName)
+                OpenKey.Close()
                 Return False
             End Try
             OpenKey.Close()
@@ -436,10 +438,12 @@ Public Class CUtils
                     Return ResultValueString
                 Else
                     Logger_WriteErrorToLog("The registry key [" & KeyFullName & "] don't had key value " & ValueName, "Registry_GetKeyValue", "RootKey=" & RootKey.ToString(), "KeyFullName=" & KeyFullName, "ValueName=" & ValueName)
+                    OpenKey.Close()
                     Return ""
                 End If
             Catch ex As Exception
                 Logger_WriteErrorToLog(ex.ToString(), "Registry_GetKeyValue", "RootKey=" & RootKey.ToString(), "KeyFullName=" & KeyFullName, "ValueName=" & ValueName)
+                OpenKey.Close()
                 Return ""
             End Try
         Else
@@ -510,7 +514,7 @@ Public Class CUtils
 
         Dim OpenKey As Microsoft.Win32.RegistryKey = Registry_OpenKey(RootKey, KeyPath)
         If Not OpenKey Is Nothing Then
-            Dim NewOpenKey As Microsoft.Win32.RegistryKey
+            Dim NewOpenKey As Microsoft.Win32.RegistryKey = Nothing
             Dim sItem As String
             Try
                 NewOpenKey = Registry_OpenKey(RootKey, KeyPath & "\" & KeyName)
@@ -523,11 +527,15 @@ Public Class CUtils
                 For Each sItem In NewOpenKey.GetSubKeyNames()
                     NewOpenKey.DeleteSubKey(sItem)
                 Next
+                NewOpenKey.Close()
                 OpenKey.DeleteSubKey(KeyName)
+                OpenKey.Close()
 
                 Return True
             Catch ex As Exception
                 Logger_WriteErrorToLog(ex.ToString(), "Registry_DeleteKey", "RootKey=" & RootKey.ToString(), "KeyPath=" & KeyPath, "KeyName=" & KeyName)
+                If Not NewOpenKey Is Nothing Then NewOpenKey.Close()
+                OpenKey.Close()
                 Return False
             End Try
         Else
@@ -546,11 +554,12 @@ Public Class CUtils
                 ' A value that is already absent still returns True.
                 If Array.IndexOf(OpenKey.GetValueNames(), ValueName) >= 0 Then
                     OpenKey.DeleteValue(ValueName)
-                    OpenKey.Close()
                 End If
+                OpenKey.Close()
                 Return True
             Catch ex As Exception
                 Logger_WriteErrorToLog(ex.ToString(), "Registry_DeleteKeyValue", "RootKey=" & RootKey.ToString(), "KeyFullName=" & KeyFullName, "ValueName=" & ValueName)
+                OpenKey.Close()
                 Return False
             End Try
         Else
@@ -580,13 +589,13 @@ Public Class CUtils
             Dim arrAllCsvFiles() As System.IO.FileInfo = Nothing
             Dim DontCheckFiles As Boolean = False
 
-            If Not InstallPath Is Nothing Then
+            If Not String.IsNullOrEmpty(InstallPath) Then
                 DirPath = New System.IO.DirectoryInfo(InstallPath)
                 arrAllXlmFiles = DirPath.GetFiles("*.xml")
                 arrAllCsvFiles = DirPath.GetFiles("*.csv")
             End If
-            ' File checks are skipped only when InstallPath is Nothing.
-            DontCheckFiles = (InstallPath Is Nothing)
+            ' File checks are skipped only when InstallPath is Nothing or empty.
+            DontCheckFiles = String.IsNullOrEmpty(InstallPath)
             Dim allowToContinue As Boolean = False
             Dim resDialog As DialogResult = DialogResult.Retry
             Dim programIsOpen As String = ""
@@ -790,9 +799,10 @@ Public Class CUtils
             'First delete the icons files
             FilesIO_MoveFiles(srcFolder, TargetDir & "DB" & "\", "*.mdb", SearchOption.SearchTopLevelOnly)
             ' srcFolder already ends with a backslash, so this path holds a doubled separator,
-            ' which Windows accepts. If complete.wav is absent, DeleteFile throws and the outer
-            ' Catch returns False, so none of the steps below run.
-            My.Computer.FileSystem.DeleteFile(srcFolder & "\complete.wav")
+            ' which Windows accepts. complete.wav is deleted only when it is present.
+            If My.Computer.FileSystem.FileExists(srcFolder & "\complete.wav") Then
+                My.Computer.FileSystem.DeleteFile(srcFolder & "\complete.wav")
+            End If
             FilesIO_DeleteFiles(srcFolder & "\Icons\", "*.*", _
                           FileIO.SearchOption.SearchAllSubDirectories)
             FilesIO_DeleteDirectory(srcFolder & "\Icons\")
@@ -806,12 +816,12 @@ Public Class CUtils
                 Is1427OnVistaWin7 = True
 
                 Logger_WriteToLog("Windows Version is Vista_And_UP, set the source folder to: " & srcFolder, "MoveFilesToNewFolders")
-                ' The replacement path has no trailing backslash, unlike the srcFolder built
+                ' The replacement path ends with a backslash, like the srcFolder built
                 ' above.
                 srcFolder = Environment.GetEnvironmentVariable("LOCALAPPDATA") & "\VirtualStore\" & _
                             Environment.GetEnvironmentVariable("ProgramFiles(x86)").Replace("C:\", "") & _
                             "\Velvono\" & _
-                            ProductName
+                            ProductName & "\"
 
             End If
             
@@ -823,7 +833,7 @@ Public Class CUtils
             If (Is1427OnVistaWin7) Then
                 ' From here on the new folders are built inside the VirtualStore folder, and the
                 ' moves below go from srcFolder into its own subfolders.
-                TargetDir = srcFolder & "\"
+                TargetDir = srcFolder
             End If
 
             Logger_WriteToLog("Create folder: " & TargetDir & "Logs", "MoveFilesToNewFolders")
@@ -965,8 +975,12 @@ Public Class CUtils
 
     Public Sub Logger_WriteErrorToLog(ByVal LogString As String, ByVal func_nm As String, ByVal ParamArray FuncParamList() As String)
         ' Errors go to a fixed file, separate from the info log in TEMP.
-        Dim objWriter As System.IO.StreamWriter = _
-            System.IO.File.AppendText("C:\Temp\InstallLog.txt")
+        Dim objWriter As System.IO.StreamWriter
+        Try
+            objWriter = System.IO.File.AppendText("C:\Temp\InstallLog.txt")
+        Catch ex As Exception
+            Return
+        End Try
         Dim strToLog As String = "ERROR -> Date: " & My.Computer.Clock.LocalTime
         Dim strParamList As String = "("
         If func_nm <> "" Then
