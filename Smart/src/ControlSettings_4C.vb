@@ -676,7 +676,7 @@ Partial Public Class ControlSettings_4C
 
                     .AddRow()
                     .Item(header_rows_count, 0) = Language("SM_Setting26")
-                    .Item(header_rows_count, 1) = m_structSettings_4.Mv_Fan1.MV_Off
+                    .Item(header_rows_count, 1) = Me.DiffToView(m_structSettings_4.Mv_Fan1.MV_Off)
                     .Item(header_rows_count, 2) = "m_structSettings_4.Mv_Fan1.MV_Off"
                     .Item(header_rows_count, 3) = increase(header_rows_count)
 
@@ -725,7 +725,7 @@ Partial Public Class ControlSettings_4C
 
                     .AddRow()
                     .Item(header_rows_count, 0) = Language("SM_Setting26")
-                    .Item(header_rows_count, 1) = m_structSettings_4.Mv_Fan2.MV_Off
+                    .Item(header_rows_count, 1) = Me.DiffToView(m_structSettings_4.Mv_Fan2.MV_Off)
                     .Item(header_rows_count, 2) = "m_structSettings_4.Mv_Fan2.MV_Off"
                     .Item(header_rows_count, 3) = increase(header_rows_count)
 
