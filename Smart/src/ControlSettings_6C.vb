@@ -344,6 +344,9 @@ Partial Public Class ControlSettings_6C
         Dim total_headers As Integer = 0
         Dim total_decimal_rows As Integer = 0
 
+        header_rows_list.Clear()
+        Decimal_rows.Clear()
+
         With dg_table
             ' Worked example with m_int16Analogoutput1 = 2 and m_boolIsTriac True: header at row
             ' 0, Var_Fan1 rows 1 to 6, header at row 7, Var_Fan2 rows 8 to 15. record_counter
@@ -800,7 +803,7 @@ Partial Public Class ControlSettings_6C
 
                     dg_table.AddRow()
                     .Item(record_counter, 0) = Language.Item("SM_Setting26")
-                    .Item(record_counter, 1) = m_structSettings_6.Mv_Fan1.MV_Off
+                    .Item(record_counter, 1) = DiffToView(m_structSettings_6.Mv_Fan1.MV_Off)
                     .Item(record_counter, 2) = "m_structSettings_6.Mv_Fan1.MV_Off"
                     .Item(record_counter, 3) = increase(record_counter)
 
@@ -859,7 +862,7 @@ Partial Public Class ControlSettings_6C
 
                     dg_table.AddRow()
                     .Item(record_counter, 0) = Language.Item("SM_Setting26")
-                    .Item(record_counter, 1) = m_structSettings_6.Mv_Fan2.MV_Off
+                    .Item(record_counter, 1) = DiffToView(m_structSettings_6.Mv_Fan2.MV_Off)
                     .Item(record_counter, 2) = "m_structSettings_6.Mv_Fan2.MV_Off"
                     .Item(record_counter, 3) = increase(record_counter)
 
