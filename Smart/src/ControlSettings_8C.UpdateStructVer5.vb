@@ -196,10 +196,11 @@ Partial Public Class ControlSettings_8C
 
 
         Catch ex As Exception
-            ' The exception is logged with the controller and table command IDs and then dropped.
-            ' The method returns normally, so the caller cannot tell a full read from a partial
-            ' one, and m_structSettings_8 keeps whatever was assigned before the failure.
+            ' The exception is logged with the controller and table command IDs and then passed
+            ' on, so the caller can tell a full read from a partial one. m_structSettings_8 keeps
+            ' whatever was assigned before the failure.
             WriteErrorToFile("", "", m_intControllerID, m_intTableCommandID, ex.ToString)
+            Throw
         End Try
     End Sub
 #End Region
