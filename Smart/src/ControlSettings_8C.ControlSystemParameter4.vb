@@ -253,6 +253,7 @@ Partial Public Class ControlSystemParameter4
             dg_display.ComboCellList(6, 1) = Language("SM_Analog1_Out_Triac2")
         Else
             dg_display.ComboCellList(6, 1) = Language("SM_Analog1_Out0")
+            dg_display.ComboCellList(6, 1) = Language("SM_Analog1_Out1")
             dg_display.ComboCellList(6, 1) = Language("SM_Analog1_Out2")
         End If
         dg_display.ComboCellList(7, 1) = Language("SM_Analog2_Out0")
