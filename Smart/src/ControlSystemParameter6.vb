@@ -241,6 +241,9 @@ Partial Public Class ControlSystemParameter6
         dg_display.ComboCellList(10, 1) = Language("SM_Digital0")
         dg_display.ComboCellList(10, 1) = Language("SM_Digital1")
 
+        dg_display.ComboCellList(11, 1) = Language("SM_NO_YES0")
+        dg_display.ComboCellList(11, 1) = Language("SM_NO_YES1")
+
         dg_display.ComboCellList(13, 1) = Language("SM_Hist_Res0")
         dg_display.ComboCellList(13, 1) = Language("SM_Hist_Res1")
         dg_display.ComboCellList(13, 1) = Language("SM_Hist_Res2")
