@@ -279,6 +279,7 @@ Partial Public Class ControlSystemParameter8
             dg_display.ComboCellList(10, 1) = Language("SM_Analog1_Out_Triac2")
         Else
             dg_display.ComboCellList(10, 1) = Language("SM_Analog1_Out0")
+            dg_display.ComboCellList(10, 1) = Language("SM_Analog1_Out1")
             dg_display.ComboCellList(10, 1) = Language("SM_Analog1_Out2")
         End If
 
@@ -395,7 +396,7 @@ Partial Public Class ControlSystemParameter8
         End If
         dg_table.AddData(Language.Item("SM_Analog2_Out" & CStr(m_structSystem_Par_8.Ana_Output2)), 11, 1)
         dg_table.AddData(Language.Item("SM_Digital" & CStr(m_structSystem_Par_8.Dig_In_2)), 12, 1)
-        dg_table.AddData(Language.Item("SM_NO_YES" & CStr(m_structSystem_Par_8.Pot)), 13, 1)
+        dg_table.AddData(Language.Item("SM_Pot" & CStr(m_structSystem_Par_8.Pot)), 13, 1)
         dg_table.AddData((m_structSystem_Par_8.Cal_Steps), 14, 1)
         dg_table.AddData(Language.Item("SM_Hist_Res" & CStr(m_structSystem_Par_8.History_Res)), 15, 1)
         ' Both parts are padded to two digits, so hour 9 and minute 3 give "09:03".
