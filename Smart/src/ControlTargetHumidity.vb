@@ -127,13 +127,13 @@ Public Class ControlTargetHumidity
             dg_table(row_num, col_num) = help_array(row_num, col_num)
             Exit Sub
         End If
-        ' Limits are per row: target 0 to 100, delay 0 to 999, duration 1 to 99.
+        ' Limits are per row: target 0 to 100, delay 0 to 255, duration 1 to 99.
         Select Case row_num
             Case 0
                 maxvalue = 100
                 minvalue = 0
             Case 1
-                maxvalue = 999
+                maxvalue = 255
                 minvalue = 0
 
             Case 2
