@@ -246,13 +246,13 @@ Public Class ControlTargetTemp
                     Case 1
                         minvalue = 1
                         maxvalue = 999
-                        If value >= dg_table(3, col_num) Then
+                        If value >= dg_table(3, col_num) AndAlso value <= maxvalue Then
                             dg_table(3, col_num) = dg_table(row_num, col_num)
                         End If
-                        If value >= dg_table(5, col_num) Then
+                        If value >= dg_table(5, col_num) AndAlso value <= maxvalue Then
                             dg_table(5, col_num) = dg_table(row_num, col_num)
                         End If
-                        If value >= dg_table(7, col_num) Then
+                        If value >= dg_table(7, col_num) AndAlso value <= maxvalue Then
                             dg_table(7, col_num) = dg_table(row_num, col_num)
                         End If
                     Case 3
@@ -260,16 +260,16 @@ Public Class ControlTargetTemp
                         ' order set by the copies above holds.
                         minvalue = dg_table(1, col_num)
                         maxvalue = 999
-                        If value >= dg_table(5, col_num) Then
+                        If value >= dg_table(5, col_num) AndAlso value <= maxvalue Then
                             dg_table(5, col_num) = dg_table(row_num, col_num)
                         End If
-                        If value >= dg_table(7, col_num) Then
+                        If value >= dg_table(7, col_num) AndAlso value <= maxvalue Then
                             dg_table(7, col_num) = dg_table(row_num, col_num)
                         End If
                     Case 5
                         minvalue = dg_table(3, col_num)
                         maxvalue = 999
-                        If value >= dg_table(7, col_num) Then
+                        If value >= dg_table(7, col_num) AndAlso value <= maxvalue Then
                             dg_table(7, col_num) = dg_table(row_num, col_num)
                         End If
                     Case 7
