@@ -354,11 +354,11 @@ Public Class TestInputOutput
         ' layout starts at "SM_Input_Output0" for Analog(0); the other starts at
         ' "SM_Input_Output1" because it has no Analog(0) row.
         If m_boolIsTriac Then
-            For i As Byte = 0 To m_intTableTotalRows
+            For i As Byte = 0 To m_intTableTotalRows - 1
                 dg_display(i, 0) = Language("SM_Input_Output" & Trim(i))
             Next
         Else
-            For i As Byte = 0 To m_intTableTotalRows
+            For i As Byte = 0 To m_intTableTotalRows - 1
                 dg_display(i, 0) = Language("SM_Input_Output" & Trim(i + 1))
             Next
         End If
