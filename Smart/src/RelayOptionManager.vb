@@ -240,7 +240,7 @@ Public Class RelayOptionManager
 
     Public Function GetDeviceIDString(ByVal Relay As RelaysNames, ByVal ID As DeviceID, ByVal SmartType As SmartType) As String
         GetRelayOptionsByDeviceID(Relay, ID, SmartType)
-        If (IsNothing(Me.m_structRelayOption)) Then Return ""
+        If (IsNothing(Me.m_structRelayOption.DevicesIDOptions)) Then Return ""
         Dim intIndex As Int16 = Me.m_structRelayOption.DevicesIDOptions.IndexOf(ID)
         If intIndex > -1 Then
             Return Me.m_structRelayOption.StringOptions.Item(intIndex)
@@ -250,8 +250,10 @@ Public Class RelayOptionManager
     End Function
     Public Function GetRelayHeaderForDevice(ByVal Relay As RelaysNames, ByVal ID As DeviceID, ByVal SmartType As SmartType) As String
         GetRelayOptionsByDeviceID(Relay, ID, SmartType)
-        ' SmartType here is the value as passed, because the fallback inside the search changes
+        If (IsNothing(Me.m_structRelayOption.DevicesIDOptions)) Then Return ""
+        ' SmartType is resolved here as well, because the fallback inside the search changes
         ' only that method's copy.
+        ConvertSmartType(Relay, SmartType)
         Return m_listStrRelaysHeaders.Item(SmartType).Item(m_enumRelay)
     End Function
     Public Function GetRelayHeaderForRelay(ByVal Relay As RelaysNames, ByVal SmartType As SmartType) As String
@@ -260,6 +262,7 @@ Public Class RelayOptionManager
     End Function
     Public Function RelayExist(ByVal Relay As RelaysNames, ByVal SmartType As SmartType) As Boolean
         ConvertSmartType(Relay, SmartType)
+        If Not (m_listIntNumberOfRelaysForSmart.ContainsKey(SmartType)) Then Return False
         ' Compares the relay's enum value with that of the last relay registered.
         If Relay > NumberOfRelaysForSmart(SmartType) Then Return False
         Return m_listObjRelayStringOptionPerRelayNumber.ContainsKey(Relay)
