@@ -89,20 +89,20 @@ Partial Public Class Settings
         ' three entries or the index throws.
         If m_listEnumAnalogOutputsFunctions(2) <> Analog_Outputs.VAR_FAN Then Exit Sub
 
-        m_structSettings.VarFan2SettingBySpeed.Diff = DiffToTransmit(GetValueFromGridByName(dg_table, "VarFan2Setting.Diff", 0, 0, m_structSettings.VarFanSettingBySpeed.Diff))
-        m_structSettings.VarFan2SettingBySpeed.Band_Width = DiffToTransmit(GetValueFromGridByName(dg_table, "VarFan2Setting.Band_Width", 0, 0, m_structSettings.VarFanSettingBySpeed.Band_Width))
-        m_structSettings.VarFan2SettingBySpeed.MV_Off = DiffToTransmit(GetValueFromGridByName(dg_table, "VarFan2Setting.MV_Off", 0, 0, m_structSettings.VarFanSettingBySpeed.MV_Off))
+        m_structSettings.VarFan2SettingBySpeed.Diff = DiffToTransmit(GetValueFromGridByName(dg_table, "VarFan2Setting.Diff", 0, 0, m_structSettings.VarFan2SettingBySpeed.Diff))
+        m_structSettings.VarFan2SettingBySpeed.Band_Width = DiffToTransmit(GetValueFromGridByName(dg_table, "VarFan2Setting.Band_Width", 0, 0, m_structSettings.VarFan2SettingBySpeed.Band_Width))
+        m_structSettings.VarFan2SettingBySpeed.MV_Off = DiffToTransmit(GetValueFromGridByName(dg_table, "VarFan2Setting.MV_Off", 0, 0, m_structSettings.VarFan2SettingBySpeed.MV_Off))
 
         For x As Byte = 0 To NUM_OF_ROW_FOR_CYCLE_AND_CURVE - 1
-            m_structSettings.VarFan2SettingBySpeed.min(x) = GetValueFromGridByName(dg_table, "VarFan2Setting.min" & x, 0, 0, m_structSettings.VarFanSettingBySpeed.min(x))
+            m_structSettings.VarFan2SettingBySpeed.min(x) = GetValueFromGridByName(dg_table, "VarFan2Setting.min" & x, 0, 0, m_structSettings.VarFan2SettingBySpeed.min(x))
         Next
         For x As Byte = 0 To NUM_OF_ROW_FOR_CYCLE_AND_CURVE - 1
-            m_structSettings.VarFan2SettingBySpeed.max(x) = GetValueFromGridByName(dg_table, "VarFan2Setting.max" & x, 0, 0, m_structSettings.VarFanSettingBySpeed.max(x))
+            m_structSettings.VarFan2SettingBySpeed.max(x) = GetValueFromGridByName(dg_table, "VarFan2Setting.max" & x, 0, 0, m_structSettings.VarFan2SettingBySpeed.max(x))
         Next
 
-        m_structSettings.VarFan2SettingBySpeed.MV_FromDay = GetValueFromGridByName(dg_table, "VarFan2Setting.MV_FromDay", 0, 0, m_structSettings.VarFanSettingBySpeed.MV_FromDay)
-        m_structSettings.VarFan2SettingBySpeed.Volt_Min = GetValueFromGridByName(dg_table, "VarFan2Setting.Volt_Min", 0, 0, m_structSettings.VarFanSettingBySpeed.Volt_Min)
-        m_structSettings.VarFan2SettingBySpeed.Volt_Max = GetValueFromGridByName(dg_table, "VarFan2Setting.Volt_Max", 0, 0, m_structSettings.VarFanSettingBySpeed.Volt_Max)
+        m_structSettings.VarFan2SettingBySpeed.MV_FromDay = GetValueFromGridByName(dg_table, "VarFan2Setting.MV_FromDay", 0, 0, m_structSettings.VarFan2SettingBySpeed.MV_FromDay)
+        m_structSettings.VarFan2SettingBySpeed.Volt_Min = GetValueFromGridByName(dg_table, "VarFan2Setting.Volt_Min", 0, 0, m_structSettings.VarFan2SettingBySpeed.Volt_Min)
+        m_structSettings.VarFan2SettingBySpeed.Volt_Max = GetValueFromGridByName(dg_table, "VarFan2Setting.Volt_Max", 0, 0, m_structSettings.VarFan2SettingBySpeed.Volt_Max)
     End Sub
 
     Private Sub UpdateInletStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
