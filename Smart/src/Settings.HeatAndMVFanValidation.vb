@@ -191,7 +191,7 @@ Partial Public Class Settings
                 m_intMinValue = DiffToView(-20)
                 m_intMaxValue = DiffToView(20)
                 If CheckMinMaxValue(m_intValue, m_intMinValue, m_intMaxValue) = True Then
-                    If Val(m_intValue) > (dg_table.GetValueFromGridByName(structName & ".TemperatureOn#" & FanNumber) + 0.2) Then
+                    If Val(m_intValue) > (dg_table.GetValueFromGridByName(structName & ".TemperatureOn#" & FanNumber) - 0.2) Then
                         ' At the top of the range On cannot rise further. In that case On is set
                         ' to the maximum and Off to the maximum minus 0.2.
                         If dg_table.Value(RowIndex, columnIndex) >= m_intMaxValue - 0.2 Then
