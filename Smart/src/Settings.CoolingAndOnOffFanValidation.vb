@@ -20,7 +20,7 @@ Partial Public Class Settings
                 m_intMinValue = DiffToView(0)
                 m_intMaxValue = DiffToView(20)
                 If CheckMinMaxValue(m_intValue, m_intMinValue, m_intMaxValue) Then
-                    If Val(m_intValue) < (GetValueFromGridByName(dg_table, structName & "." & "Temp_On") + 0.2) Then
+                    If Val(m_intValue) < (GetValueFromGridByName(dg_table, structName & "." & "Temp_Off") + 0.2) Then
 
                         ' Near the minimum, the off value has no room 0.2 lower, so both cells are
                         ' pinned. With minimum m, off becomes m and on becomes m + 0.2.
@@ -36,7 +36,7 @@ Partial Public Class Settings
                             dg_table.Item(RowIndex + 1, columnIndex) = dg_table.Item(RowIndex, columnIndex) - 0.2
                             help_array(RowIndex + 1, columnIndex) = dg_table.Item(RowIndex + 1, columnIndex)
                         End If
-                    ElseIf dg_table.Item(RowIndex, columnIndex) - 0.2 < dg_table.Item(RowIndex, columnIndex) Then
+                    ElseIf dg_table.Item(RowIndex, columnIndex) - 0.2 < dg_table.Item(RowIndex + 1, columnIndex) Then
                         dg_table.Item(RowIndex + 1, columnIndex) = dg_table.Item(RowIndex, columnIndex) - 0.2
                         help_array(RowIndex + 1, columnIndex) = dg_table.Item(RowIndex + 1, columnIndex)
                     End If
