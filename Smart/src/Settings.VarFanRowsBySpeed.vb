@@ -154,7 +154,7 @@ Partial Public Class Settings
                 Select Case m_enumOriginalSmartType
                     Case SmartType.Smart_4, SmartType.Smart_4_2, SmartType.Smart_Agres
                         dg_table.item(increase(m_intRowIndex), 0) = Language("SM_Var").ToString.ToUpper & " " & Language("SM_Fan").ToString.ToUpper & " " & 1
-                    Case SmartType.Smart_Valley, SmartType.Smart_3_Yaad
+                    Case SmartType.Smart_Valley, SmartType.Smart_3_Yaad, SmartType.Smart_2
                         dg_table.item(increase(m_intRowIndex), 0) = Language("SM_Var").ToString.ToUpper & " " & Language("SM_Fan").ToString.ToUpper & 2
                     Case SmartType.Smart_Heating
                     Case SmartType.Smart_Cooling
