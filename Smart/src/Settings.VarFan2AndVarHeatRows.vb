@@ -19,15 +19,15 @@ Partial Public Class Settings
         If m_listEnumAnalogOutputsFunctions(2) = Analog_Outputs.VAR_FAN Then
             dg_table.AddRow()
             ' The header's row index is recorded before any label is written. For types with no
-            ' branch below, the header row is added and recorded but left without a title.
+            ' title below (Case Else), the header row is added and recorded but left without a title.
             header_rows_list.Insert(increase(m_intHeaderRowIndex), m_intRowIndex)
             Select Case m_enumOriginalSmartType
                 Case SmartType.CONDENSER_SM16, SmartType.CONNDENSER_SM8PF, SmartType.OPTIMA
                     dg_table(increase(m_intRowIndex), 0) = Language("SM_Var").ToString.ToUpper & " " & Language("SM_Fan").ToString.ToUpper & " " & CStr(2)
                 Case SmartType.CONDENSER_UNIT, SmartType.UNIT_CONTROL, SmartType.UNIT_CONTROL_PF
                     dg_table(increase(m_intRowIndex), 0) = Language("SM_Var").ToString.ToUpper & " " & Language("SM_Fan").ToString.ToUpper & " " & CStr(2)
-                Case SmartType.INTERCOOLER
-                Case SmartType.UNIT
+                Case Else
+                    increase(m_intRowIndex)
             End Select
 
             dg_table.AddRow()
