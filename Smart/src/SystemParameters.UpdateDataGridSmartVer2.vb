@@ -98,7 +98,9 @@ Partial Public Class SystemParameters
             Case SmartType.VENT, SmartType.GENERAL_P, SmartType.VENT_P
                 Utilities.define_grid_cell_combo(Utilities.increase(m_intRowIndex), m_listAnalog1.Count, "SM_Analog1_Out", combo_rows)
             Case SmartType.DC_Smart
+                Utilities.increase(m_intRowIndex)
             Case SmartType.DiffSmart
+                Utilities.increase(m_intRowIndex)
         End Select
 
         ' ":System.AnalogOutput2",Analog_Output2
@@ -172,8 +174,8 @@ Partial Public Class SystemParameters
         dg_table.AddRow()
         ' This row sets no key in column 2 and no index in column 3.
         dg_table(m_intRowIndex, 0) = Language("SM_System_Table19")
-        dg_table(Utilities.increase(m_intRowIndex), 1) = m_structSystemParameters.Unit
         Cellformat.Add(CShort(m_intRowIndex), "0.00")
+        dg_table(Utilities.increase(m_intRowIndex), 1) = m_structSystemParameters.Unit
 
         dg_table.AddRow()
         dg_table(m_intRowIndex, 0) = Language("SM_System_Table20")
