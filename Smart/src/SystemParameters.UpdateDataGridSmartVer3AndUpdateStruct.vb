@@ -93,8 +93,10 @@ Partial Public Class SystemParameters
                 define_grid_cell_combo(increase(m_intRowIndex), m_listAnalog1.Count, "SM_Analog1_Out", combo_rows)
 
             Case SmartType.DUAL_Drive, SmartType.THREE_STEPS
+                increase(m_intRowIndex)
 
             Case SmartType.DUAL_Drive_NEW, SmartType.THREE_STEPS_NEW
+                increase(m_intRowIndex)
 
         End Select
 
@@ -170,8 +172,8 @@ Partial Public Class SystemParameters
         dg_table(m_intRowIndex, 0, -1) = Language("SM_System_Table19")
         ' This row and the baud-rate row get no key in column 2, so GetRowNumFromGridByName cannot
         ' find them.
-        dg_table(increase(m_intRowIndex), 1, -1) = m_structSystemParameters.Unit
-        Cellformat.Add(m_intRowIndex, "0.00")
+        dg_table(m_intRowIndex, 1, -1) = m_structSystemParameters.Unit
+        Cellformat.Add(increase(m_intRowIndex), "0.00")
 
 
         dg_table.AddRow()
@@ -274,7 +276,7 @@ Partial Public Class SystemParameters
         m_structSystemParameters.Temp3_In_Out = dg_display.Item(GetRowNumFromGridByName(dg_table, "System.Temp3"), 1)
 
         Dim index As Integer
-        Dim output_index As Byte
+        Dim output_index As Integer
         Dim output_name As String
 
         Dim temp_dev As DeviceID
