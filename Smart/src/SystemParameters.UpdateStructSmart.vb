@@ -13,7 +13,7 @@ Partial Public Class SystemParameters
         m_structSystemParameters.Temp_Curve = dg_display.Item(Utilities.GetRowNumFromGridByName(dg_table, "System.Curve", 0, Nothing), 1)
         m_structSystemParameters.Temp3_In_Out = dg_display.Item(Utilities.GetRowNumFromGridByName(dg_table, "System.Temp3", 0, Nothing), 1)
 
-        Dim byteRelayState As Byte
+        Dim byteRelayState As Integer
         Dim strRelayState As String
         Dim strRelayGroupName As String
         Dim dvidDeviceID As DeviceID
@@ -101,7 +101,7 @@ Partial Public Class SystemParameters
         m_structSystemParameters.Temp_Curve = dg_display.Item(Utilities.GetRowNumFromGridByName(dg_table, "System.Curve", 0, Nothing), 1)
         m_structSystemParameters.Temp3_In_Out = dg_display.Item(Utilities.GetRowNumFromGridByName(dg_table, "System.Temp3", 0, Nothing), 1)
 
-        Dim byteRelayState As Byte
+        Dim byteRelayState As Integer
         Dim strRelayState As String
         Dim strRelayGroupName As String
         Dim dvidDeviceID As DeviceID
@@ -185,7 +185,7 @@ Partial Public Class SystemParameters
         m_structSystemParameters.Allow_Natural = dg_display.Item(Utilities.GetRowNumFromGridByName(dg_table, "System.Natural.Vent", 0, Nothing), 1)
         m_structSystemParameters.Tunnel_Fan = dg_display.Item(Utilities.GetRowNumFromGridByName(dg_table, "System.Tunnel.Fan", 0, Nothing), 1)
 
-        Dim byteRelayState As Byte
+        Dim byteRelayState As Integer
         Dim strRelayState As String
         Dim strRelayGroupName As String
         Dim dvidDeviceID As DeviceID
