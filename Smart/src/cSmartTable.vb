@@ -234,8 +234,9 @@ Public Class cSmartTable
             Return m_listEnumAnalogOutputsFunctions
         End Get
         Set(ByVal value As List(Of Analog_Outputs))
+            Dim arrAnalogOutputs As Analog_Outputs() = value.ToArray
             m_listEnumAnalogOutputsFunctions.Clear()
-            m_listEnumAnalogOutputsFunctions.AddRange(value.ToArray)
+            m_listEnumAnalogOutputsFunctions.AddRange(arrAnalogOutputs)
         End Set
     End Property
 
