@@ -345,7 +345,7 @@ Partial Public Class cControl_PlatinumPro
 
     ''' <summary>
     ''' Returns the shared flag. It is set True only after a successful ReadData, and False when
-    ''' the size request fails or an exception is thrown.
+    ''' the read or the size request fails or an exception is thrown.
     ''' </summary>
     Private Function ReadControllerDeviceMapFromController(ByRef DeviceMap As PlatinumPro.ControllerOutputDeviceMap) As Boolean
         Dim boolCmdSizeSucceded As Boolean
@@ -363,6 +363,8 @@ Partial Public Class cControl_PlatinumPro
                     KeepTableForOffline(DeviceMap)
                     DeviceMap.CopyData()
                     m_boolLoadConfigProcessSucceded = True
+                Else
+                    m_boolLoadConfigProcessSucceded = False
                 End If
             Else
                 m_boolLoadConfigProcessSucceded = False
