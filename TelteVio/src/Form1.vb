@@ -458,8 +458,9 @@ Public Class Form1
             End If
 
             ' The Program Files root is searched only when no registry path was found at all. A
-            ' registry path without the exe does not fall back here.
-            If sw_installed = False And m_strVersionExeFileLocation = "" Then
+            ' registry path without the exe does not fall back here. A missing folder is skipped,
+            ' since GetFiles throws on it.
+            If sw_installed = False And m_strVersionExeFileLocation = "" And My.Computer.FileSystem.DirectoryExists(Me.PROGRAM_FILE_FOLDER) Then
                 'If no old data is found in the windows registry, and no old files founded on the original location
                 'Search for CyroTix version based on Program Files location backup
                 strOldVersionLocation = Me.PROGRAM_FILE_FOLDER
