@@ -586,6 +586,7 @@ Public Class Form1
         Catch ex As Exception
             Me.WindowState = FormWindowState.Normal
             StopProgressBar()
+            m_enumInstallError = InstallErrors.InstallError_FrameworkSetupFailed
             Logger_WriteErrorToLog(ex.ToString(), "RunFrameworkSetup")
             Return False
         End Try
