@@ -819,7 +819,7 @@ Public Class CUtils
                 ' The replacement path ends with a backslash, like the srcFolder built
                 ' above.
                 srcFolder = Environment.GetEnvironmentVariable("LOCALAPPDATA") & "\VirtualStore\" & _
-                            Environment.GetEnvironmentVariable("ProgramFiles(x86)").Replace("C:\", "") & _
+                            If(Environment.GetEnvironmentVariable("ProgramFiles(x86)"), Environment.GetEnvironmentVariable("ProgramFiles")).Replace("C:\", "") & _
                             "\Velvono\" & _
                             ProductName & "\"
 
