@@ -82,6 +82,8 @@ Public Class TelteVioTests
         Assert.Equal("<conn_type>Serial</conn_type>", File.ReadAllText(Path.Combine(m_strData, "Setting", "Config.xml")))
         Assert.False(Directory.Exists(Path.Combine(m_strRoot, "temp", "CyroTix")))
         AssertOldFiles(m_strData)
+        ' Each history file is put back in its own folder only.
+        Assert.Equal(2, Directory.GetFiles(Path.Combine(m_strData, "History"), "*.xml", SearchOption.AllDirectories).Length)
         Assert.False(File.Exists(Path.Combine(m_strData, "Setting", "Set1.xml")))
     End Sub
 
