@@ -245,6 +245,9 @@ Partial Public Class ControlSettings_4C
         Dim decimal_rows_count As Integer = 0
         Dim current_row As Short
 
+        Me.header_rows_list.Clear()
+        Me.Decimal_rows.Clear()
+
         With dg_table
 
             ' Analog output 1 selects the fan groups. With 0, Var_Fan1 is added only with a triac.
