@@ -29,6 +29,9 @@ Partial Public Class ControlSettings_8C
         ' rows are listed in grid order.
         Dim decimalRowsList As Integer = 0
 
+        header_rows_list.Clear()
+        Decimal_rows.Clear()
+
         ' The sections below run in a fixed order, and that order is the order of the groups in
         ' the grid: analog output 1, analog output 2, then relays 1, 2, 3, 4 and 6. Reordering
         ' them moves those groups and renumbers every row after them.
