@@ -79,8 +79,8 @@ Partial Public Class ControlSettings_8C
 
                         dg_table.AddRow()
                         .Item(line1_decimal, 0) = Language("SM_Setting4")
-                        ' For Var_Fan1 and Var_Fan2, MV_Off goes through DiffToView. The Mv_Fan
-                        ' groups further down show their MV_Off as read.
+                        ' MV_Off goes through DiffToView, here and in the Mv_Fan groups further
+                        ' down.
                         .Item(line1_decimal, 1) = DiffToView(m_structSettings_8.Var_Fan1.MV_Off)
                         .Item(line1_decimal, 2) = "m_structSettings_8.Var_Fan1.MV_Off"
                         .Item(line1_decimal, 3) = line1_decimal.increase
@@ -449,8 +449,8 @@ Partial Public Class ControlSettings_8C
                             .Item(line1_decimal, 2) = "m_structSettings_8.Floor_Heat.Sensor"
                             .Item(line1_decimal, 3) = line1_decimal.increase
                     End Select
-                ' The Mv_Fan1 rows show the two temperatures through TempToView and MV_Off and
-                ' MV_FromDay as read. None are decimal.
+                ' The Mv_Fan1 rows show the two temperatures through TempToView, MV_Off through
+                ' DiffToView and MV_FromDay as read. None are decimal.
                 Case 2
                     dg_table.AddRow()
                     header_rows_list.Insert(sm_header_rows_list.increase, line1_decimal)
@@ -470,7 +470,7 @@ Partial Public Class ControlSettings_8C
 
                     dg_table.AddRow()
                     .Item(line1_decimal, 0) = Language("SM_Setting26")
-                    .Item(line1_decimal, 1) = m_structSettings_8.Mv_Fan1.MV_Off
+                    .Item(line1_decimal, 1) = DiffToView(m_structSettings_8.Mv_Fan1.MV_Off)
                     .Item(line1_decimal, 2) = "m_structSettings_8.Mv_Fan1.MV_Off"
                     .Item(line1_decimal, 3) = line1_decimal.increase
 
@@ -524,7 +524,7 @@ Partial Public Class ControlSettings_8C
 
                     dg_table.AddRow()
                     .Item(line1_decimal, 0) = Language("SM_Setting26")
-                    .Item(line1_decimal, 1) = m_structSettings_8.Mv_Fan2.MV_Off
+                    .Item(line1_decimal, 1) = DiffToView(m_structSettings_8.Mv_Fan2.MV_Off)
                     .Item(line1_decimal, 2) = "m_structSettings_8.Mv_Fan2.MV_Off"
                     .Item(line1_decimal, 3) = line1_decimal.increase
 
