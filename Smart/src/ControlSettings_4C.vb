@@ -844,7 +844,7 @@ Partial Public Class ControlSettings_4C
         Dim row_count As Integer = 0
         ' Any exception ends the whole read-back and is logged with the controller ID and this
         ' table's command ID. Fields assigned before the failing one keep their new values and the
-        ' rest keep their old ones. Nothing is rethrown to the caller.
+        ' rest keep their old ones. The exception is then passed on, so the caller sends nothing.
         Try
             With dg_table
                 ' DiffToTransmit turns the shown difference back into stored form, reversing the
@@ -918,6 +918,7 @@ Partial Public Class ControlSettings_4C
             End With
         Catch ex As Exception
             WriteErrorToFile("", "", Me.m_intControllerID, Me.m_intTableCommandID, ex.ToString, 0, False, "")
+            Throw
         End Try
 
     End Sub
