@@ -1292,7 +1292,7 @@ Partial Public Class ControlSettings_6C
 
         ' A failing conversion stops the whole read-back at that line. Members assigned before it
         ' keep their new values and the rest keep their old ones, so the struct can be left partly
-        ' updated. The exception is only logged and is not passed on to the caller.
+        ' updated. The exception is logged and passed on, so the caller sends nothing.
         Try
             With dg_table
 
@@ -1424,6 +1424,7 @@ Partial Public Class ControlSettings_6C
             ' The log entry carries the controller ID and this table's command ID, which together
             ' locate the failing table.
             WriteErrorToFile("", "", m_intControllerID, m_intTableCommandID, ex.ToString, 0, False, "")
+            Throw
         End Try
 
 
