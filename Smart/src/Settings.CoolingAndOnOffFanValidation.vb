@@ -84,8 +84,17 @@ Partial Public Class Settings
                 If CheckMinMaxValue(m_intValue, m_intMinValue, m_intMaxValue) Then
                     If Val(m_intValue) > GetValueFromGridByName(dg_table, structName & "." & "Temp_On#" & FanNumber) - 0.2 Then
 
-                        dg_table.Item(RowIndex - 1, columnIndex) = dg_table.Item(RowIndex, columnIndex) + 0.2
-                        help_array(RowIndex - 1, columnIndex) = dg_table.Item(RowIndex - 1, columnIndex)
+                        ' At the top of the shared range on cannot rise further: on becomes the
+                        ' maximum and off the maximum minus 0.2.
+                        If dg_table.Item(RowIndex, columnIndex) >= (m_intMaxValue - 0.2) Then
+                            dg_table.Item(RowIndex - 1, columnIndex) = m_intMaxValue
+                            help_array(RowIndex - 1, columnIndex) = dg_table.Item(RowIndex - 1, columnIndex)
+                            dg_table.Item(RowIndex, columnIndex) = m_intMaxValue - 0.2
+                            help_array(RowIndex, columnIndex) = dg_table.Item(RowIndex, columnIndex)
+                        Else
+                            dg_table.Item(RowIndex - 1, columnIndex) = dg_table.Item(RowIndex, columnIndex) + 0.2
+                            help_array(RowIndex - 1, columnIndex) = dg_table.Item(RowIndex - 1, columnIndex)
+                        End If
                     End If
                 Else
                     dg_table.Item(RowIndex, columnIndex) = help_array(RowIndex, columnIndex)
