@@ -61,7 +61,7 @@ Partial Public Class SystemParameters
         m_structSystemParameters.Allow_Natural = dg_display.Item(DalnoMex.Utilities.GetRowNumFromGridByName(dg_table, "System.Natural.Vent"), 1)
         m_structSystemParameters.Tunnel_Fan = dg_display.Item(DalnoMex.Utilities.GetRowNumFromGridByName(dg_table, "System.Tunnel.Fan"), 1)
 
-        Dim valR As Byte, grpR As String
+        Dim valR As Integer, grpR As String
         Dim DevID As New DalnoMex.DeviceID
         Dim cntR As Integer = 0
         ' Each relay row fills one slot in Relays, and a row whose group text contains "&" fills
@@ -151,7 +151,7 @@ Partial Public Class SystemParameters
         m_structSystemParameters.Allow_Natural = dg_display.Item(DalnoMex.Utilities.GetRowNumFromGridByName(dg_table, "System.Natural.Vent"), 1)
         m_structSystemParameters.Tunnel_Fan = dg_display.Item(DalnoMex.Utilities.GetRowNumFromGridByName(dg_table, "System.Tunnel.Fan"), 1)
 
-        Dim valR As Byte, grpR As String
+        Dim valR As Integer, grpR As String
         Dim DevID As New DalnoMex.DeviceID
         Dim cntR As Integer = 0
         ' The slot numbering and hidden-relay pairing here match UpdateStructSmart_Ver2, so a
