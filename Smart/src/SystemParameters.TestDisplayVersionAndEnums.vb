@@ -99,8 +99,9 @@ Partial Public Class SystemParameters
         Next
 
     ' The grid cell holds the position of the chosen entry, not the output value. The list at that
-    ' position supplies the Analog_Outputs value that is stored.
-    m_structSystemParameters.Ana_Output1 = AnalogTransmit1.Item(CByte(dg_display.Item(DalnoMex.Utilities.GetRowNumFromGridByName(dg_table, "System.AnalogOutput1"), 1)))
+    ' position supplies the Analog_Outputs value that is stored. A row shown without a choice list
+    ' (DC_Smart, DiffSmart) holds the shown name, and the stored output stays.
+    If DalnoMex.Utilities.row_is_combo(DalnoMex.Utilities.GetRowNumFromGridByName(dg_table, "System.AnalogOutput1"), combo_rows) Then m_structSystemParameters.Ana_Output1 = AnalogTransmit1.Item(CByte(dg_display.Item(DalnoMex.Utilities.GetRowNumFromGridByName(dg_table, "System.AnalogOutput1"), 1)))
 
     m_structSystemParameters.Ana_Output2 = AnalogTransmit2.Item(CByte(dg_display.Item(DalnoMex.Utilities.GetRowNumFromGridByName(dg_table, "System.AnalogOutput2"), 1)))
 
@@ -183,7 +184,8 @@ Partial Public Class SystemParameters
             cntR += 1
         Next
 
-        m_structSystemParameters.Ana_Output1 = AnalogTransmit1.Item(CByte(dg_display.Item(DalnoMex.Utilities.GetRowNumFromGridByName(dg_table, "System.AnalogOutput1"), 1)))
+        ' A row shown without a choice list (DUAL_Drive, THREE_STEPS) leaves the stored output.
+        If DalnoMex.Utilities.row_is_combo(DalnoMex.Utilities.GetRowNumFromGridByName(dg_table, "System.AnalogOutput1"), combo_rows) Then m_structSystemParameters.Ana_Output1 = AnalogTransmit1.Item(CByte(dg_display.Item(DalnoMex.Utilities.GetRowNumFromGridByName(dg_table, "System.AnalogOutput1"), 1)))
         ' Only the Fmezzanin and FmezzaninHybrid types read output 2 from AnalogTransmit2. Every
         ' other type reads from AnalogTransmit2New, so the same grid index can give a different
         ' Analog_Outputs value.
