@@ -134,7 +134,7 @@ Partial Public Class SystemParameters
         dg_table(m_intRowIndex, 0) = Language("SM_System_Table19")
         ' The flow capacity row gets no setting key, row index or combo, unlike the combo rows.
         dg_table(increase(m_intRowIndex), 1) = m_structSystemParameters.Unit
-        Cellformat.Add(m_intRowIndex, "0.00")
+        Cellformat.Add(m_intRowIndex - 1, "0.00")
 
         'line baud rate
         dg_table.AddRow()
