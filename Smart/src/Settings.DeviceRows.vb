@@ -179,7 +179,7 @@ Partial Public Class Settings
 
             dg_table.AddRow()
             dg_table(m_intRowIndex, 0) = Language.Item("SM_MV") & " " & Language.Item("SM_Off") & m_strDegree
-            dg_table(m_intRowIndex, 1) = m_structSettings.MvFanSetting(FanNumber).MV_Off
+            dg_table(m_intRowIndex, 1) = DiffToView(m_structSettings.MvFanSetting(FanNumber).MV_Off)
             dg_table(m_intRowIndex, 2) = "MvFanSetting.MV_Off#" & CStr(FanNumber + 1)
             Decimal_rows.Insert(Utilities.increase(m_intDecimalRowIndex), m_intRowIndex)
             dg_table(m_intRowIndex, 3) = Utilities.increase(m_intRowIndex)
