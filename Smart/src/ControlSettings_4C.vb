@@ -245,6 +245,9 @@ Partial Public Class ControlSettings_4C
         Dim decimal_rows_count As Integer = 0
         Dim current_row As Short
 
+        Me.header_rows_list.Clear()
+        Me.Decimal_rows.Clear()
+
         With dg_table
 
             ' Analog output 1 selects the fan groups. With 0, Var_Fan1 is added only with a triac.
@@ -676,7 +679,7 @@ Partial Public Class ControlSettings_4C
 
                     .AddRow()
                     .Item(header_rows_count, 0) = Language("SM_Setting26")
-                    .Item(header_rows_count, 1) = m_structSettings_4.Mv_Fan1.MV_Off
+                    .Item(header_rows_count, 1) = Me.DiffToView(m_structSettings_4.Mv_Fan1.MV_Off)
                     .Item(header_rows_count, 2) = "m_structSettings_4.Mv_Fan1.MV_Off"
                     .Item(header_rows_count, 3) = increase(header_rows_count)
 
@@ -725,7 +728,7 @@ Partial Public Class ControlSettings_4C
 
                     .AddRow()
                     .Item(header_rows_count, 0) = Language("SM_Setting26")
-                    .Item(header_rows_count, 1) = m_structSettings_4.Mv_Fan2.MV_Off
+                    .Item(header_rows_count, 1) = Me.DiffToView(m_structSettings_4.Mv_Fan2.MV_Off)
                     .Item(header_rows_count, 2) = "m_structSettings_4.Mv_Fan2.MV_Off"
                     .Item(header_rows_count, 3) = increase(header_rows_count)
 
@@ -841,7 +844,7 @@ Partial Public Class ControlSettings_4C
         Dim row_count As Integer = 0
         ' Any exception ends the whole read-back and is logged with the controller ID and this
         ' table's command ID. Fields assigned before the failing one keep their new values and the
-        ' rest keep their old ones. Nothing is rethrown to the caller.
+        ' rest keep their old ones. The exception is then passed on, so the caller sends nothing.
         Try
             With dg_table
                 ' DiffToTransmit turns the shown difference back into stored form, reversing the
@@ -915,6 +918,7 @@ Partial Public Class ControlSettings_4C
             End With
         Catch ex As Exception
             WriteErrorToFile("", "", Me.m_intControllerID, Me.m_intTableCommandID, ex.ToString, 0, False, "")
+            Throw
         End Try
 
     End Sub

@@ -344,6 +344,9 @@ Partial Public Class ControlSettings_6C
         Dim total_headers As Integer = 0
         Dim total_decimal_rows As Integer = 0
 
+        header_rows_list.Clear()
+        Decimal_rows.Clear()
+
         With dg_table
             ' Worked example with m_int16Analogoutput1 = 2 and m_boolIsTriac True: header at row
             ' 0, Var_Fan1 rows 1 to 6, header at row 7, Var_Fan2 rows 8 to 15. record_counter
@@ -800,7 +803,7 @@ Partial Public Class ControlSettings_6C
 
                     dg_table.AddRow()
                     .Item(record_counter, 0) = Language.Item("SM_Setting26")
-                    .Item(record_counter, 1) = m_structSettings_6.Mv_Fan1.MV_Off
+                    .Item(record_counter, 1) = DiffToView(m_structSettings_6.Mv_Fan1.MV_Off)
                     .Item(record_counter, 2) = "m_structSettings_6.Mv_Fan1.MV_Off"
                     .Item(record_counter, 3) = increase(record_counter)
 
@@ -859,7 +862,7 @@ Partial Public Class ControlSettings_6C
 
                     dg_table.AddRow()
                     .Item(record_counter, 0) = Language.Item("SM_Setting26")
-                    .Item(record_counter, 1) = m_structSettings_6.Mv_Fan2.MV_Off
+                    .Item(record_counter, 1) = DiffToView(m_structSettings_6.Mv_Fan2.MV_Off)
                     .Item(record_counter, 2) = "m_structSettings_6.Mv_Fan2.MV_Off"
                     .Item(record_counter, 3) = increase(record_counter)
 
@@ -1289,7 +1292,7 @@ Partial Public Class ControlSettings_6C
 
         ' A failing conversion stops the whole read-back at that line. Members assigned before it
         ' keep their new values and the rest keep their old ones, so the struct can be left partly
-        ' updated. The exception is only logged and is not passed on to the caller.
+        ' updated. The exception is logged and passed on, so the caller sends nothing.
         Try
             With dg_table
 
@@ -1421,6 +1424,7 @@ Partial Public Class ControlSettings_6C
             ' The log entry carries the controller ID and this table's command ID, which together
             ' locate the failing table.
             WriteErrorToFile("", "", m_intControllerID, m_intTableCommandID, ex.ToString, 0, False, "")
+            Throw
         End Try
 
 

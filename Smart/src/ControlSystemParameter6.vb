@@ -122,36 +122,37 @@ Partial Public Class ControlSystemParameter6
     ''' writing stay symmetric.
     ''' </summary>
     Private Sub CopyDataVer5(ByVal data_direction As DataDirection)
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Hhour, data_direction, 1, Me.IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Mminutes, data_direction, 1, Me.IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Temp_Curve, data_direction, 1, Me.IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Relay1, data_direction, 1, Me.IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Relay2, data_direction, 1, Me.IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Relay3, data_direction, 1, Me.IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Relay4, data_direction, 1, Me.IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Relay6, data_direction, 1, Me.IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Temp3_In_Out, data_direction, 1, Me.IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Dig_In_2, data_direction, 1, Me.IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Pot, data_direction, 1, Me.IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Cal_Steps, data_direction, 1, Me.IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Unit, data_direction, 1, Me.IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.BaudRate, data_direction, 1, Me.IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.History_Res, data_direction, 1, Me.IsBigEndian)
+        Dim counter As Integer = 1
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Hhour, data_direction, counter, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Mminutes, data_direction, counter, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Temp_Curve, data_direction, counter, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Relay1, data_direction, counter, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Relay2, data_direction, counter, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Relay3, data_direction, counter, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Relay4, data_direction, counter, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Relay6, data_direction, counter, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Temp3_In_Out, data_direction, counter, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Dig_In_2, data_direction, counter, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Pot, data_direction, counter, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Cal_Steps, data_direction, counter, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Unit, data_direction, counter, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.BaudRate, data_direction, counter, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.History_Res, data_direction, counter, Me.IsBigEndian)
         ' Dummy3, Dummy1 and Dummy are never shown or edited. They only carry their bytes back to
         ' the device as received.
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Dummy3, data_direction, 1, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Dummy3, data_direction, counter, Me.IsBigEndian)
         ' Both Curt arrays need two elements here, which initialize() provides. Only index 0 is
         ' shown or edited; index 1 passes through unchanged.
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Curt_1(0), data_direction, 1, Me.IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Curt_1(1), data_direction, 1, Me.IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Curt_2(0), data_direction, 1, Me.IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Curt_2(1), data_direction, 1, Me.IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Empty_House, data_direction, 1, Me.IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Dummy1, data_direction, 1, Me.IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Ana_Output1, data_direction, 1, Me.IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Ana_Output2, data_direction, 1, Me.IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Allow_Natural, data_direction, 1, Me.IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Dummy, data_direction, 1, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Curt_1(0), data_direction, counter, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Curt_1(1), data_direction, counter, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Curt_2(0), data_direction, counter, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Curt_2(1), data_direction, counter, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Empty_House, data_direction, counter, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Dummy1, data_direction, counter, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Ana_Output1, data_direction, counter, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Ana_Output2, data_direction, counter, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Allow_Natural, data_direction, counter, Me.IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structSystem_Par_6.Dummy, data_direction, counter, Me.IsBigEndian)
     End Sub
     ''' <summary>
     ''' For versions other than 5 the grid is left unconfigured but True is still returned.
@@ -240,6 +241,9 @@ Partial Public Class ControlSystemParameter6
 
         dg_display.ComboCellList(10, 1) = Language("SM_Digital0")
         dg_display.ComboCellList(10, 1) = Language("SM_Digital1")
+
+        dg_display.ComboCellList(11, 1) = Language("SM_NO_YES0")
+        dg_display.ComboCellList(11, 1) = Language("SM_NO_YES1")
 
         dg_display.ComboCellList(13, 1) = Language("SM_Hist_Res0")
         dg_display.ComboCellList(13, 1) = Language("SM_Hist_Res1")

@@ -13,7 +13,7 @@ Partial Public Class SystemParameters
         m_structSystemParameters.Temp_Curve = dg_display.Item(Utilities.GetRowNumFromGridByName(dg_table, "System.Curve", 0, Nothing), 1)
         m_structSystemParameters.Temp3_In_Out = dg_display.Item(Utilities.GetRowNumFromGridByName(dg_table, "System.Temp3", 0, Nothing), 1)
 
-        Dim byteRelayState As Byte
+        Dim byteRelayState As Integer
         Dim strRelayState As String
         Dim strRelayGroupName As String
         Dim dvidDeviceID As DeviceID
@@ -101,7 +101,7 @@ Partial Public Class SystemParameters
         m_structSystemParameters.Temp_Curve = dg_display.Item(Utilities.GetRowNumFromGridByName(dg_table, "System.Curve", 0, Nothing), 1)
         m_structSystemParameters.Temp3_In_Out = dg_display.Item(Utilities.GetRowNumFromGridByName(dg_table, "System.Temp3", 0, Nothing), 1)
 
-        Dim byteRelayState As Byte
+        Dim byteRelayState As Integer
         Dim strRelayState As String
         Dim strRelayGroupName As String
         Dim dvidDeviceID As DeviceID
@@ -141,7 +141,8 @@ Partial Public Class SystemParameters
             intCounter += 1
         Next
 
-        m_structSystemParameters.Ana_Output1 = AnalogTransmit1(CByte(dg_display.Item(Utilities.GetRowNumFromGridByName(dg_table, "System.AnalogOutput1", 0, Nothing), 1)))
+        ' A row shown without a choice list (DUAL_Drive_NEW, THREE_STEPS_NEW) leaves the stored output.
+        If Utilities.row_is_combo(Utilities.GetRowNumFromGridByName(dg_table, "System.AnalogOutput1", 0, Nothing), combo_rows) Then m_structSystemParameters.Ana_Output1 = AnalogTransmit1(CByte(dg_display.Item(Utilities.GetRowNumFromGridByName(dg_table, "System.AnalogOutput1", 0, Nothing), 1)))
         ' The same grid index names a different function on SS_V3, because it is looked up in
         ' another list.
         Select Case m_enumSmartType
@@ -185,7 +186,7 @@ Partial Public Class SystemParameters
         m_structSystemParameters.Allow_Natural = dg_display.Item(Utilities.GetRowNumFromGridByName(dg_table, "System.Natural.Vent", 0, Nothing), 1)
         m_structSystemParameters.Tunnel_Fan = dg_display.Item(Utilities.GetRowNumFromGridByName(dg_table, "System.Tunnel.Fan", 0, Nothing), 1)
 
-        Dim byteRelayState As Byte
+        Dim byteRelayState As Integer
         Dim strRelayState As String
         Dim strRelayGroupName As String
         Dim dvidDeviceID As DeviceID
