@@ -101,7 +101,8 @@ Partial Public Class SystemParameters
     ' The grid cell holds the position of the chosen entry, not the output value. The list at that
     ' position supplies the Analog_Outputs value that is stored. A row shown without a choice list
     ' (DC_Smart, DiffSmart) holds the shown name, and the stored output stays.
-    If DalnoMex.Utilities.row_is_combo(DalnoMex.Utilities.GetRowNumFromGridByName(dg_table, "System.AnalogOutput1"), combo_rows) Then m_structSystemParameters.Ana_Output1 = AnalogTransmit1.Item(CByte(dg_display.Item(DalnoMex.Utilities.GetRowNumFromGridByName(dg_table, "System.AnalogOutput1"), 1)))
+    Dim intAnalogOutput1Row As Integer = DalnoMex.Utilities.GetRowNumFromGridByName(dg_table, "System.AnalogOutput1")
+    If DalnoMex.Utilities.row_is_combo(intAnalogOutput1Row, combo_rows) Then m_structSystemParameters.Ana_Output1 = AnalogTransmit1.Item(CByte(dg_display.Item(intAnalogOutput1Row, 1)))
 
     m_structSystemParameters.Ana_Output2 = AnalogTransmit2.Item(CByte(dg_display.Item(DalnoMex.Utilities.GetRowNumFromGridByName(dg_table, "System.AnalogOutput2"), 1)))
 
@@ -185,7 +186,8 @@ Partial Public Class SystemParameters
         Next
 
         ' A row shown without a choice list (DUAL_Drive, THREE_STEPS) leaves the stored output.
-        If DalnoMex.Utilities.row_is_combo(DalnoMex.Utilities.GetRowNumFromGridByName(dg_table, "System.AnalogOutput1"), combo_rows) Then m_structSystemParameters.Ana_Output1 = AnalogTransmit1.Item(CByte(dg_display.Item(DalnoMex.Utilities.GetRowNumFromGridByName(dg_table, "System.AnalogOutput1"), 1)))
+        Dim intAnalogOutput1Row As Integer = DalnoMex.Utilities.GetRowNumFromGridByName(dg_table, "System.AnalogOutput1")
+        If DalnoMex.Utilities.row_is_combo(intAnalogOutput1Row, combo_rows) Then m_structSystemParameters.Ana_Output1 = AnalogTransmit1.Item(CByte(dg_display.Item(intAnalogOutput1Row, 1)))
         ' Only the Fmezzanin and FmezzaninHybrid types read output 2 from AnalogTransmit2. Every
         ' other type reads from AnalogTransmit2New, so the same grid index can give a different
         ' Analog_Outputs value.

@@ -142,7 +142,8 @@ Partial Public Class SystemParameters
         Next
 
         ' A row shown without a choice list (DUAL_Drive_NEW, THREE_STEPS_NEW) leaves the stored output.
-        If Utilities.row_is_combo(Utilities.GetRowNumFromGridByName(dg_table, "System.AnalogOutput1", 0, Nothing), combo_rows) Then m_structSystemParameters.Ana_Output1 = AnalogTransmit1(CByte(dg_display.Item(Utilities.GetRowNumFromGridByName(dg_table, "System.AnalogOutput1", 0, Nothing), 1)))
+        Dim intAnalogOutput1Row As Integer = Utilities.GetRowNumFromGridByName(dg_table, "System.AnalogOutput1", 0, Nothing)
+        If Utilities.row_is_combo(intAnalogOutput1Row, combo_rows) Then m_structSystemParameters.Ana_Output1 = AnalogTransmit1(CByte(dg_display.Item(intAnalogOutput1Row, 1)))
         ' The same grid index names a different function on SS_V3, because it is looked up in
         ' another list.
         Select Case m_enumSmartType
