@@ -15,12 +15,7 @@ Public Class Issue64SmartcTests
         objSettings.DeviceManager.CreateDevicesDB(New List(Of Byte) From {Smart.DevicesGroups.COOL, Smart.DevicesGroups.MV_FAN, Smart.DevicesGroups.ON_OFF_FAN},
                                                   New List(Of Integer) From {1, 1, 1},
                                                   New List(Of DeviceManager.enumIOType) From {DeviceManager.enumIOType.Relay, DeviceManager.enumIOType.Relay, DeviceManager.enumIOType.Relay})
-        Dim objGrid As New DalnoMex.datagridTable
-        objGrid.Initialize(New System.Data.DataTable)
-        objSettings.SetRowsAndColsNum()
-        objGrid.AddColumns(objSettings.TableTotalColumns)
-        objSettings.ConvertDataFromStructureToDataTable(objGrid)
-        Return objGrid
+        Return SmartTests.Grid(objSettings)
     End Function
 
     Private Function RowOf(ByVal objGrid As DalnoMex.datagridTable, ByVal Name As String) As Integer

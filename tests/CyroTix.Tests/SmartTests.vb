@@ -40,7 +40,7 @@ Public Class SmartTests
         Return objSettings
     End Function
 
-    Private Function Grid(ByVal objSettings As Smart.Settings) As DalnoMex.datagridTable
+    Friend Shared Function Grid(ByVal objSettings As Smart.Settings) As DalnoMex.datagridTable
         Dim objGrid As New DalnoMex.datagridTable
         objGrid.Initialize(New System.Data.DataTable)
         objSettings.SetRowsAndColsNum()
