@@ -1,9 +1,9 @@
 ''' <summary>
-''' Issue 64, setup: the installer wizard (in the TelteVioTests surroundings) and SetupHelper CUtils on
+''' The installer wizard (in the TelteVioTests surroundings) and SetupHelper CUtils on
 ''' plain input.
 ''' </summary>
 <Collection("Setup")>
-Public Class Issue64SetupTests
+Public Class InstallerFailureTests
 
     <Fact>
     Public Sub MissingSetupStopsOnTheSetupFailedPage()
@@ -25,7 +25,7 @@ Public Class Issue64SetupTests
 
     <Fact>
     Public Sub OldLayoutWithoutCompleteWavIsMovedIntoTheNewFolders()
-        Dim strDir As String = Path.Combine(Path.GetTempPath(), "issue64setup_" & Guid.NewGuid().ToString("N"))
+        Dim strDir As String = Path.Combine(Path.GetTempPath(), "installerfailure_" & Guid.NewGuid().ToString("N"))
         Dim strOldTemp As String = Environment.GetEnvironmentVariable("TEMP")
         Directory.CreateDirectory(strDir)
         ' CUtils writes its log into TEMP.

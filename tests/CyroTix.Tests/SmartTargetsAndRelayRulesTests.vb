@@ -1,4 +1,4 @@
-Public Class Issue64SmartbTests
+Public Class SmartTargetsAndRelayRulesTests
 
     Public Class TablePreferences
         Public Table_Version As Integer = 1

@@ -1,4 +1,4 @@
-Public Class Issue64SmartdTests
+Public Class SmartAnalogOutputRowTests
 
     Public Class Preferences
         Public Table_Version As Integer

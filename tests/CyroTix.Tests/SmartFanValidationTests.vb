@@ -1,4 +1,4 @@
-Public Class Issue64SmartcTests
+Public Class SmartFanValidationTests
 
     ''' <summary>
     ''' The Smart settings grid built from zeroed settings, with a cooling group, MV fan 1 and

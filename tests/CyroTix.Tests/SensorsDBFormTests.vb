@@ -1,9 +1,9 @@
 Imports DalnoMex
 
 ''' <summary>
-''' Issue 64, group cxb: the sensors upload settings form.
+''' The sensors upload settings form.
 ''' </summary>
-Public Class Issue64CxbTests
+Public Class SensorsDBFormTests
 
     <Fact>
     Public Sub SavingTheSensorsFormWithNoIntervalChosenKeepsTheStoredInterval()

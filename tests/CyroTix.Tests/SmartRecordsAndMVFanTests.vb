@@ -2,7 +2,7 @@
 ''' The Smart 4, 6 and 8 relay tables: the system parameter records as the controller holds them,
 ''' and the MV fan rows of the settings tables in Fahrenheit.
 ''' </summary>
-Public Class Issue64SmartaTests
+Public Class SmartRecordsAndMVFanTests
 
     Private Shared Function Field(ByVal objType As Type, ByVal strName As String) As Reflection.FieldInfo
         Return objType.GetField(strName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)

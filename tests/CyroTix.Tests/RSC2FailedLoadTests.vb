@@ -1,10 +1,10 @@
 Imports CyroTix
 
 ''' <summary>
-''' Issue 64 (group cxa): an RSC2 house whose type and weight unit (command 20) cannot be read
+''' An RSC2 house whose type and weight unit (command 20) cannot be read
 ''' reports its load failed and offers no menu.
 ''' </summary>
-Public Class Issue64CxaTests
+Public Class RSC2FailedLoadTests
 
     <Fact>
     Public Sub AnRSC2HouseWhoseTypeIsNotReadOffersNoMenu()
