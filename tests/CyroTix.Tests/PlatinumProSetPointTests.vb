@@ -125,13 +125,13 @@ Public Class PlatinumProSetPointTests
 
     ''' <summary>
     ''' The installation setup of a table version 3 controller of the given type, shown from a
-    ''' program setup of 3 growing zones, feed area on and history resolution 2 (10 minutes).
+    ''' program setup of 3 growing zones, feed area on and a history resolution of 10 minutes.
     ''' </summary>
     Private Function ShowSetup(ByVal enumType As DalnoMex.ControllerType) As DalnoMex.datagridTable
         Dim objConfig As New DalnoMex.cProgramConfigData(DalnoMex.Memory_Version.Ver_17)
         objConfig.GrowingZone = 3
         objConfig.FeedArea = DalnoMex.YES_NO.YES
-        objConfig.HistoryResolution = CType(2, DalnoMex.CONTROLLER_HISTORY_RESULOTION)
+        objConfig.HistoryResolution = DalnoMex.CONTROLLER_HISTORY_RESULOTION.Ten_Minutes
         Dim objConfigurator As New ControllerConfiguration.clsControllerConfiguratorManager(Path.GetTempPath, "Farm", New DalnoMex.ControllerInfo With {.ControllerID = 3}, "S1", "P", "M1")
         objConfigurator.UpdateConfiguration(DalnoMex.ConfigurationType.Program, objConfig)
         Dim objTable As New PlatinumPro.SetupBroiler
