@@ -1,5 +1,4 @@
 Imports CyroTix
-Imports System.Windows.Forms
 
 ''' <summary>
 ''' The main window of a Platinum house: its menu bar at the window's default size, and its hot keys

@@ -1,5 +1,3 @@
-Imports System.Windows.Forms
-
 Public Class TeldaRoTests
     Private Shared Function NewFolder() As String
         Dim dir = Path.Combine(Path.GetTempPath(), "teldaro_" & Guid.NewGuid().ToString("N"))
