@@ -612,7 +612,7 @@ Public Class cProgramConfigData
 
     Public Property EnableChill() As YES_NO
         Get
-            Return If(m_stuctConfigData.m_enumEnableChill, YES_NO.YES, CType(0, YES_NO))
+            Return If(m_stuctConfigData.m_enumEnableChill, YES_NO.YES, YES_NO.No)
         End Get
         Set(value As YES_NO)
             m_stuctConfigData.m_enumEnableChill = value
