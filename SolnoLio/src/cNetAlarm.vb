@@ -71,7 +71,7 @@ Public Class cNetAlarm
     End Function
     Public Function AlarmExist(AlarmCode As Short) As Boolean
 
-        Return Me.Alarm.Exists(Function(a) CShort(a And CShort(255)) = AlarmCode)
+        Return Me.Alarm.Exists(Function(a) (a And CShort(255)) = AlarmCode)
 
     End Function
 
