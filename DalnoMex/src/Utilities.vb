@@ -302,7 +302,7 @@ Partial Public Class Utilities
             Dim baseName As String = dt.TableName
             Do
                 dt.TableName = baseName & "_" & History_cnt.ToString
-                History_cnt += CType(1, UInt32)
+                History_cnt += 1
             Loop While DEMO_Data.Tables.Contains(dt.TableName)
         ElseIf DEMO_Data.Tables.Contains(dt.TableName) And createOfflineFile Then
             For Each ta As DataTable In DEMO_Data.Tables
@@ -443,7 +443,7 @@ Partial Public Class Utilities
         dt.TableName = tableName & " (" & table_cmd & ")"
         If tbl_cmd.Contains("," & table_cmd & ",") Then
             dt.TableName &= "_" & History_cnt.ToString
-            History_cnt += CType(1, UInt32)
+            History_cnt += 1
         Else
             tbl_cmd &= table_cmd & ","
         End If
