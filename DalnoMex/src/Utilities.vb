@@ -374,18 +374,14 @@ Partial Public Class Utilities
         WriteControllerInfoForDemo(controller_info, False, fileWrited)
         ' The duplicate check runs for every controller, since all versions share one table name.
         If DEMO_Data.Tables.Contains(dt.TableName) Then
-            If DEMO_Data.Tables.Contains(dt.TableName) Then
-                If DEMO_Data.Tables.Contains(dt.TableName) Then
-                    For Each ta As DataTable In DEMO_Data.Tables
-                        If ta.TableName = dt.TableName Then
-                            If ta.Rows(0)(0) = controller_info.ControllerData.ControllerID And ta.Rows(0)(1) = controller_info.ControllerData.ControllerType Then
-                                If fileWrited Then DEMO_Data.WriteXml(modConsts.LogsFolder & "ControllerBuffer.xml")
-                                Exit Sub
-                            End If
-                        End If
-                    Next
+            For Each ta As DataTable In DEMO_Data.Tables
+                If ta.TableName = dt.TableName Then
+                    If ta.Rows(0)(0) = controller_info.ControllerData.ControllerID And ta.Rows(0)(1) = controller_info.ControllerData.ControllerType Then
+                        If fileWrited Then DEMO_Data.WriteXml(modConsts.LogsFolder & "ControllerBuffer.xml")
+                        Exit Sub
+                    End If
                 End If
-            End If
+            Next
         End If
         ' Name the columns.
         Dim dc As DataColumn
