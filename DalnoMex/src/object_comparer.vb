@@ -15,7 +15,6 @@ Public Class object_comparer
     Public Sub New(ByVal comper_member As String)
         compered_member = comper_member
     End Sub
-    Dim x_val, y_val As Object
     Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.Generic.IComparer(Of Object).Compare
         Dim x_val As Object = Nothing, y_val As Object = Nothing
         If y Is Nothing And x Is Nothing Then
