@@ -192,7 +192,7 @@ Public Class WaterAndFeed
                     m_intTableTotalColumns += 1
             End Select
         Next
-        m_intTableTotalColumns = 2 + CInt(water_relay(0)) + water_relay(1) + feed_relay(0) + feed_relay(1) + auger_relay(0) + auger_relay(1)
+        m_intTableTotalColumns = 2 + water_relay(0) + water_relay(1) + feed_relay(0) + feed_relay(1) + auger_relay(0) + auger_relay(1)
     End Sub
 
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As DalnoMex.datagridTable)
