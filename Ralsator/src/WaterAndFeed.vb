@@ -223,9 +223,6 @@ Partial Public Class WaterAndFeed
         ' 50 rows, mapping grid rows 0 to 49 onto entries 1 to 50.
         m_intTableTotalRows = 50
         m_intTableTotalColumns = 2
-        Dim water_num As Integer = 0
-        Dim feed_num As Integer = 0
-        Dim auger_num As Integer = 0
         ' Only positions 1 to 80 of _RelaysLayout are examined. Each matching relay id adds one
         ' column.
         For i As Integer = 1 To 80
