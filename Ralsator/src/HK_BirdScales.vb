@@ -122,11 +122,7 @@ Public Class HK_BirdScales
             ' Raw weights are divided by 1000 first, so 2345 is passed on as 2.345.
             dg_table(i + 1, 1) = String.Format(format, WeightToViewNoFormat(BirdAverage(i) / 1000))
 
-            If i < 2 Then
-                dg_table(i + 1, 3) = String.Format(format, WeightToViewNoFormat(BirdLast(i) / 1000))
-            Else
-                dg_table(i + 1, 3) = String.Format(format, WeightToViewNoFormat(BirdLast(i) / 1000))
-            End If
+            dg_table(i + 1, 3) = String.Format(format, WeightToViewNoFormat(BirdLast(i) / 1000))
             dg_table(i + 1, 4) = BirdCount(i)
         Next i
         ' Only the two scales have a reference weight; the average row's cell is left unset.
