@@ -714,12 +714,12 @@ Partial Public Class cControl_PlatinumPro
                 End If
             End Set
         End Property
-        Private m_intListRelaySwitchCardType As List(Of SWITCHED_CARD_TYPE)
+        Private m_enumListRelaySwitchCardType As List(Of SWITCHED_CARD_TYPE)
 
         Public Overloads Property ListRelaySwitchCardType As List(Of SWITCHED_CARD_TYPE)
             Get
-                If m_intListRelaySwitchCardType IsNot Nothing Then
-                    Return m_intListRelaySwitchCardType
+                If m_enumListRelaySwitchCardType IsNot Nothing Then
+                    Return m_enumListRelaySwitchCardType
                 Else
                     Return Nothing
                 End If
@@ -729,9 +729,9 @@ Partial Public Class cControl_PlatinumPro
 
                 ' Same rule as RelaysCardInfo: Nothing is ignored, otherwise a copy is kept.
                 If Not IsNothing(value) Then
-                    m_intListRelaySwitchCardType = New List(Of SWITCHED_CARD_TYPE)
+                    m_enumListRelaySwitchCardType = New List(Of SWITCHED_CARD_TYPE)
                     For cnt As Integer = 0 To value.Count - 1
-                        m_intListRelaySwitchCardType.Add(value.Item(cnt))
+                        m_enumListRelaySwitchCardType.Add(value.Item(cnt))
                     Next
                 End If
 
@@ -746,7 +746,7 @@ Partial Public Class cControl_PlatinumPro
                 Next
             End If
             Me.m_objRelaysCardInfo = Nothing
-            Me.m_intListRelaySwitchCardType = Nothing
+            Me.m_enumListRelaySwitchCardType = Nothing
         End Sub
 #End Region
     End Class
