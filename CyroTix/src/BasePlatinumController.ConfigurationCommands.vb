@@ -301,8 +301,7 @@ Namespace Global.PlatinumPro
     End Class
 
     ''' <summary>
-    ''' The history settings of the history view (command 249, a choice: no file fixes it, and 4.06's
-    ''' command 80 is the Platinum hot key Temperature and humidity).
+    ''' The history settings of the history view (command 249).
     ''' </summary>
     Public Class HistoryViewHistoryPropertyTable
         Inherits HistoryPropertyBaseTable
