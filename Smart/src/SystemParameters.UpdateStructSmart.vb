@@ -13,7 +13,7 @@ Partial Public Class SystemParameters
         m_structSystemParameters.Temp_Curve = dg_display.Item(Utilities.GetRowNumFromGridByName(dg_table, "System.Curve", 0, Nothing), 1)
         m_structSystemParameters.Temp3_In_Out = dg_display.Item(Utilities.GetRowNumFromGridByName(dg_table, "System.Temp3", 0, Nothing), 1)
 
-        Dim byteRelayState As Integer
+        Dim intRelayState As Integer
         Dim strRelayState As String
         Dim strRelayGroupName As String
         Dim dvidDeviceID As DeviceID
@@ -29,11 +29,11 @@ Partial Public Class SystemParameters
         For intListIndex = 0 To m_listIntRelaysRowsIndexes.Values.Count - 1 Step 1
             intRowNum = m_listIntRelaysRowsIndexes.Values(intListIndex)
             enumRelayName = m_listIntRelaysRowsIndexes.Keys(intListIndex)
-            byteRelayState = dg_display.Item(intRowNum, 1)
+            intRelayState = dg_display.Item(intRowNum, 1)
             ' Column 1 holds the selected index and column 0 the shown text.
             strRelayState = dg_display.Item(intRowNum, 0)
-            If (byteRelayState > -1) Then
-                dvidDeviceID.DeviceID = m_objRelayHelper.GetDeviceIDByIndex(enumRelayName, m_enumSmartType, byteRelayState)
+            If (intRelayState > -1) Then
+                dvidDeviceID.DeviceID = m_objRelayHelper.GetDeviceIDByIndex(enumRelayName, m_enumSmartType, intRelayState)
                 strRelayGroupName = dvidDeviceID.GroupID
 
                 ' When the text contains "&", the choice drives two relays: this slot gets the
@@ -101,7 +101,7 @@ Partial Public Class SystemParameters
         m_structSystemParameters.Temp_Curve = dg_display.Item(Utilities.GetRowNumFromGridByName(dg_table, "System.Curve", 0, Nothing), 1)
         m_structSystemParameters.Temp3_In_Out = dg_display.Item(Utilities.GetRowNumFromGridByName(dg_table, "System.Temp3", 0, Nothing), 1)
 
-        Dim byteRelayState As Integer
+        Dim intRelayState As Integer
         Dim strRelayState As String
         Dim strRelayGroupName As String
         Dim dvidDeviceID As DeviceID
@@ -115,10 +115,10 @@ Partial Public Class SystemParameters
         For intListIndex = 0 To m_listIntRelaysRowsIndexes.Values.Count - 1 Step 1
             intRowNum = m_listIntRelaysRowsIndexes.Values(intListIndex)
             enumRelayName = m_listIntRelaysRowsIndexes.Keys(intListIndex)
-            byteRelayState = dg_display.Item(intRowNum, 1)
+            intRelayState = dg_display.Item(intRowNum, 1)
             strRelayState = dg_display.Item(intRowNum, 0)
-            If (byteRelayState > -1) Then
-                dvidDeviceID.DeviceID = m_objRelayHelper.GetDeviceIDByIndex(enumRelayName, m_enumSmartType, byteRelayState)
+            If (intRelayState > -1) Then
+                dvidDeviceID.DeviceID = m_objRelayHelper.GetDeviceIDByIndex(enumRelayName, m_enumSmartType, intRelayState)
                 strRelayGroupName = dvidDeviceID.GroupID
 
                 ' An "&" row fills this slot and the next one, so intCounter can skip ahead of the
@@ -187,7 +187,7 @@ Partial Public Class SystemParameters
         m_structSystemParameters.Allow_Natural = dg_display.Item(Utilities.GetRowNumFromGridByName(dg_table, "System.Natural.Vent", 0, Nothing), 1)
         m_structSystemParameters.Tunnel_Fan = dg_display.Item(Utilities.GetRowNumFromGridByName(dg_table, "System.Tunnel.Fan", 0, Nothing), 1)
 
-        Dim byteRelayState As Integer
+        Dim intRelayState As Integer
         Dim strRelayState As String
         Dim strRelayGroupName As String
         Dim dvidDeviceID As DeviceID
@@ -201,10 +201,10 @@ Partial Public Class SystemParameters
         For intListIndex = 0 To m_listIntRelaysRowsIndexes.Values.Count - 1 Step 1
             intRowNum = m_listIntRelaysRowsIndexes.Values(intListIndex)
             enumRelayName = m_listIntRelaysRowsIndexes.Keys(intListIndex)
-            byteRelayState = dg_display.Item(intRowNum, 1)
+            intRelayState = dg_display.Item(intRowNum, 1)
             strRelayState = dg_display.Item(intRowNum, 0)
-            If (byteRelayState > -1) Then
-                dvidDeviceID.DeviceID = m_objRelayHelper.GetDeviceIDByIndex(enumRelayName, m_enumSmartType, byteRelayState)
+            If (intRelayState > -1) Then
+                dvidDeviceID.DeviceID = m_objRelayHelper.GetDeviceIDByIndex(enumRelayName, m_enumSmartType, intRelayState)
                 strRelayGroupName = dvidDeviceID.GroupID
 
                 ' An "&" row fills this slot and the next one, so intCounter can skip ahead of the
