@@ -153,7 +153,7 @@ Partial Public Class SystemParameters
         dg_table(m_intRowIndex, 1) = m_structSystemParameters.Cal_Steps
         dg_table(m_intRowIndex, 2) = "System.Cal.Steps"
         ' Calibration steps are shown with one decimal.
-        Cellformat.Add(CShort(m_intRowIndex), "0.0")
+        Cellformat.Add(m_intRowIndex, "0.0")
         dg_table(m_intRowIndex, 3) = Utilities.increase(m_intRowIndex)
         ':System.History,History_Res
         dg_table.AddRow()
@@ -168,13 +168,13 @@ Partial Public Class SystemParameters
         ' Shown as two-digit hour and minute, e.g. 7 h 5 min gives "07:05".
         dg_table(m_intRowIndex, 1) = String.Format("{0:00}", m_structSystemParameters.Sys_Clock.Hour) & ":" & String.Format("{0:00}", m_structSystemParameters.Sys_Clock.Minute)
         dg_table(m_intRowIndex, 2) = "System.Time"
-        Cellformat.Add(CShort(m_intRowIndex), "0.00:00")
+        Cellformat.Add(m_intRowIndex, "0.00:00")
         dg_table(m_intRowIndex, 3) = Utilities.increase(m_intRowIndex)
 
         dg_table.AddRow()
         ' This row sets no key in column 2 and no index in column 3.
         dg_table(m_intRowIndex, 0) = Language("SM_System_Table19")
-        Cellformat.Add(CShort(m_intRowIndex), "0.00")
+        Cellformat.Add(m_intRowIndex, "0.00")
         dg_table(Utilities.increase(m_intRowIndex), 1) = m_structSystemParameters.Unit
 
         dg_table.AddRow()
@@ -187,28 +187,28 @@ Partial Public Class SystemParameters
         dg_table(m_intRowIndex, 0) = Language("SM_System_Table21")
         dg_table(m_intRowIndex, 1) = m_structSystemParameters.Curt_1(0)
         dg_table(m_intRowIndex, 2) = "System.Curt1.Open"
-        Cellformat.Add(CShort(m_intRowIndex), "0.00")
+        Cellformat.Add(m_intRowIndex, "0.00")
         dg_table(m_intRowIndex, 3) = Utilities.increase(m_intRowIndex)
 
         dg_table.AddRow()
         dg_table(m_intRowIndex, 0) = Language("SM_System_Table22")
         dg_table(m_intRowIndex, 1) = m_structSystemParameters.Curt_1(1)
         dg_table(m_intRowIndex, 2) = "System.Curt1.Close"
-        Cellformat.Add(CShort(m_intRowIndex), "0.00")
+        Cellformat.Add(m_intRowIndex, "0.00")
         dg_table(m_intRowIndex, 3) = Utilities.increase(m_intRowIndex)
 
         dg_table.AddRow()
         dg_table(m_intRowIndex, 0) = Language("SM_System_Table23")
         dg_table(m_intRowIndex, 1) = m_structSystemParameters.Curt_2(0)
         dg_table(m_intRowIndex, 2) = "System.Curt2.Open"
-        Cellformat.Add(CShort(m_intRowIndex), "0.00")
+        Cellformat.Add(m_intRowIndex, "0.00")
         dg_table(m_intRowIndex, 3) = Utilities.increase(m_intRowIndex)
 
         dg_table.AddRow()
         dg_table(m_intRowIndex, 0) = Language("SM_System_Table24")
         dg_table(m_intRowIndex, 1) = m_structSystemParameters.Curt_2(1)
         dg_table(m_intRowIndex, 2) = "System.Curt2.Close"
-        Cellformat.Add(CShort(m_intRowIndex), "0.00")
+        Cellformat.Add(m_intRowIndex, "0.00")
         dg_table(m_intRowIndex, 3) = Utilities.increase(m_intRowIndex)
 
         dg_table.AddRow()
