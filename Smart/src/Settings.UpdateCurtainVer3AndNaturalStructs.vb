@@ -21,7 +21,7 @@ Partial Public Class Settings
                 ' Types 2, 6 and 8 tie each fan speed range to a fixed analog output slot (1 or
                 ' 2). The other types test whether any output has the function.
                 Select Case m_enumSmartType
-                    Case CType(2, SmartType), CType(6, SmartType), CType(8, SmartType)
+                    Case SmartType.HOOD_FLOOR_HOOD_4, SmartType.HOOD_FLOOR_HOOD_8, SmartType.SMART_10__SMART_14
                         If m_listEnumAnalogOutputsFunctions(1) = Analog_Outputs.VAR_FAN Then
                             .Min_Vent_Pos2 = Utilities.GetValueFromGridByName(dg_table, "CurtainSetting.VarFanVar1SpeedFrom#" & cont + 1, 0, 0, .Min_Vent_Pos2)
                             .Min_Vent_Pos3 = Utilities.GetValueFromGridByName(dg_table, "CurtainSetting.VarFanVar1SpeedTo#" & cont + 1, 0, 0, .Min_Vent_Pos3)
