@@ -62,7 +62,7 @@ Public MustInherit Class HistoryBaseClass
         Dim intBufferCycles As Integer = Fix((m_intCurrentControllerIndex * m_intRecordSize) / m_intControllersHistoryBufferSizeInBytes)
         If intBufferCycles <> 0 Then
             m_boolControllerBufferSpin = True
-            m_intControllerIndexAtFirstBufferEntry = m_intCurrentControllerIndex Mod 75 + 75 * (intBufferCycles - 1)
+            m_intControllerIndexAtFirstBufferEntry = m_intCurrentControllerIndex Mod SM_HIS_SIZE + SM_HIS_SIZE * (intBufferCycles - 1)
             m_intCalcGrowthDayAtControllerBufferFirstEntry = m_intControllerIndexAtFirstBufferEntry
             ' Division binds tighter than subtraction, so only the PC byte index becomes a record
             ' count. With controller index 100, PC index 1920 and record size 24: 1958 - (100 -

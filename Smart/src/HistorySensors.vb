@@ -44,7 +44,7 @@ Public Class HistorySensors
 
         m_intRecordSize = Me.struct_size
         ' Room for 75 records: 75 × 26 = 1950 bytes.
-        m_intControllersHistoryBufferSizeInBytes = 75L * m_intRecordSize
+        m_intControllersHistoryBufferSizeInBytes = SM_HIS_SIZE * m_intRecordSize
         m_intTableCommandID = VelvonoCommandsSpecialTables.sm_His
     End Sub
 
