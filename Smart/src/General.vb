@@ -479,15 +479,12 @@ Public Class TestVersion
     ''' m_intTotalTableDataSize.
     ''' </summary>
     Public Function ReadDataAndControlType(ByVal Primery As Byte, ByVal Secondery As Byte, ByVal offset As Short) As Boolean
-        Dim result As Boolean = False
-
         m_intControllerID = Primery
         curr_secondery = Secondery
         ' The upper bound equals the data size, giving positions 1 to size for the copy
         ' routine that starts at 1.
         ReDim conv_buf(m_intTotalTableDataSize)
-        result = ReadData(conv_buf, Primery, m_intTableCommandID, m_intTotalTableDataSize, offset, Me.Table_Version)
-        Return result
+        Return ReadData(conv_buf, Primery, m_intTableCommandID, m_intTotalTableDataSize, offset, Me.Table_Version)
     End Function
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
         CopyDataVer1(data_direction)
@@ -518,16 +515,12 @@ Public Class TestVersion
         ' Nothing to check
     End Sub
     Public Function DisplayCommVersion() As String
-        Dim temp As String = ""
         ' Minor is padded to two digits, e.g. major 2 and minor 3 give "2.03".
-        temp = VerCommMajor & "." & String.Format("{0:00}", VerCommMinor)
-        Return temp
+        Return VerCommMajor & "." & String.Format("{0:00}", VerCommMinor)
     End Function
     Public Function DisplaySoftVersion() As String
-        Dim temp As String = ""
         ' For example, software &H010502 gives "1.05  r02", with two spaces before the r.
-        temp = VerSoftMajor & "." & String.Format("{0:00}", VerSoftMinor) + "  r" + String.Format("{0:00}", VerSoftRevision)
-        Return temp
+        Return VerSoftMajor & "." & String.Format("{0:00}", VerSoftMinor) + "  r" + String.Format("{0:00}", VerSoftRevision)
     End Function
 End Class
 
