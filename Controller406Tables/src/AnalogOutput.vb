@@ -149,8 +149,8 @@ Public Class AnalogOutput
         Dim l_value, l_min, l_max As Object
         Dim l_analog_output_index As Analog_Outputs
 
-        l_min = CType(0, Object)
-        l_max = CType(0, Object)
+        l_min = 0
+        l_max = 0
 
         l_value = dg_table(row_num, col_num)
 
@@ -190,8 +190,8 @@ Public Class AnalogOutput
 
                 End If
 
-                l_min = CType(Analog_Outputs.NONE, Object)
-                l_max = CType(m_listStrAnalogOutput.Keys(m_listStrAnalogOutput.Count - 1), Object)
+                l_min = Analog_Outputs.NONE
+                l_max = m_listStrAnalogOutput.Keys(m_listStrAnalogOutput.Count - 1)
 
             Case 2, 3
                 ' Non-numeric entries and entries failing CheckMinus are reverted without a
@@ -203,8 +203,8 @@ Public Class AnalogOutput
 
                 ' Voltages must lie from 0 to 10. For example, 12.5 shows these limits and is
                 ' reverted.
-                l_min = CType(0, Object)
-                l_max = CType(10, Object)
+                l_min = 0
+                l_max = 10
 
             Case Else
                 Exit Sub
