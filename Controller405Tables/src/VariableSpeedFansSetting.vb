@@ -167,19 +167,19 @@ Public Class VariableSpeedFansSetting
 
         ' An empty cell gets its last accepted value back.
         If val.ToString() = "" Then
-            dg_table(row_num, col_num) = CType(Me.help_array(row_num, col_num), Object)
+            dg_table(row_num, col_num) = Me.help_array(row_num, col_num)
             Exit Sub
         End If
 
 
         If Not DalnoMex.Utilities.CheckMinus(val) Then
-            dg_table(row_num, col_num) = CType(Me.help_array(row_num, col_num), Object)
+            dg_table(row_num, col_num) = Me.help_array(row_num, col_num)
             Exit Sub
         End If
 
         ' Text that is not numeric is also replaced by the last accepted value.
         If Not DalnoMex.Utilities.CheckMinus(val) Or Not IsNumeric(val) Then
-            dg_table(row_num, col_num) = CType(Me.help_array(row_num, col_num), Object)
+            dg_table(row_num, col_num) = Me.help_array(row_num, col_num)
             Exit Sub
         End If
 
@@ -204,7 +204,7 @@ Public Class VariableSpeedFansSetting
 
         If Not DalnoMex.Utilities.CheckMinMaxValue(val, lower_limit, upper_limit) Then
             DalnoMex.Utilities.ShowMinMaxMsg(Language("PB_Message5"), lower_limit, upper_limit)
-            dg_table(row_num, col_num) = CType(Me.help_array(row_num, col_num), Object)
+            dg_table(row_num, col_num) = Me.help_array(row_num, col_num)
             Exit Sub
         End If
 
