@@ -113,7 +113,7 @@ Public Class VersionsDisplay
         ' A TestVersion must be among the related objects, matched by exact type name. Otherwise
         ' m_objTestVersion stays Nothing and the display calls below fail.
         For i = 0 To Me._RelatedObjects.Count - 1
-            Select Case CType(_RelatedObjects(i), Object).GetType().Name
+            Select Case _RelatedObjects(i).GetType().Name
                 Case "TestVersion"
                     Me.m_objTestVersion = CType(_RelatedObjects(i), TestVersion)
             End Select
