@@ -163,7 +163,7 @@ Public Class AnalogOutput
             Case 1
 
                 ' The variable codes are VARIABLE_SPEED_1 to VARIABLE_SPEED_4, and
-                ' VARIABLE_STIR_FAN_1 up to code 12.
+                ' VARIABLE_STIR_FAN_1 to VARIABLE_STIR_FAN_4.
                 Dim l_variable_selected As Boolean = False
                 '---------------------------------------------------------------
                 ' Checks if variable was selected, and if Platinum version, srtup ver is 3.01 and up 
@@ -174,7 +174,7 @@ Public Class AnalogOutput
                     End If
                 Next
 
-                For l_analog_output_index = Analog_Outputs.VARIABLE_STIR_FAN_1 To CType(12, Analog_Outputs)
+                For l_analog_output_index = Analog_Outputs.VARIABLE_STIR_FAN_1 To Analog_Outputs.VARIABLE_STIR_FAN_4
                     If l_value = l_analog_output_index Then
                         l_variable_selected = True
                     End If
@@ -182,7 +182,7 @@ Public Class AnalogOutput
 
                 ' A variable choice is refused only when all three conditions hold. The previous
                 ' value is then restored and no further check runs.
-                If m_boolPlatinumVersion301AndUp And m_enumVentMode = CType(1, VentMode) And l_variable_selected Then
+                If m_boolPlatinumVersion301AndUp And m_enumVentMode = DalnoMex.VentMode.STANDARD And l_variable_selected Then
 
                     MessageBox.Show(Language("Analog_output_Precision_only_msg"), My.Application.Info.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
                     dg_table(row_num, col_num) = help_array(row_num, col_num)

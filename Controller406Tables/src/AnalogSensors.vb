@@ -71,7 +71,7 @@ Public Class AnalogSensors
 
 
         ' Codes 0 to 27 are listed, so a code above 27 gets no display name.
-        For i As AnalogSensorsCodes = AnalogSensorsCodes.None To CType(27, AnalogSensorsCodes) Step 1
+        For i As AnalogSensorsCodes = AnalogSensorsCodes.None To AnalogSensorsCodes.Power Step 1
             m_strListSensorsNames.Add(Language("New_AnalogSensor_" & i.ToString()), i.ToString())
         Next
 
