@@ -18,10 +18,10 @@ Public Class AnalogOutput
         ' extra entries are added.
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
         'Init CV_Options
-        If Me.m_enumVentMode = CType(0, VentMode) Then
+        If Me.m_enumVentMode = DalnoMex.VentMode.PRECISION Then
             ' Functions 11 and 12 join the name list only in vent mode 0, so outputs set to them
             ' are named only in that mode.
-            For i As Ralsator.modConsts.Analog_Outputs = CType(11, Ralsator.modConsts.Analog_Outputs) To CType(12, Ralsator.modConsts.Analog_Outputs)
+            For i As Ralsator.modConsts.Analog_Outputs = Ralsator.modConsts.Analog_Outputs.VARIABLE_STIR_FAN_3 To Ralsator.modConsts.Analog_Outputs.VARIABLE_STIR_FAN_4
                 m_listStrAnalogOutput.Add(i, CStr(Language("PP_AnalogOutput" & i.ToString)))
             Next
         End If

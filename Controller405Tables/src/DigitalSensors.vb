@@ -31,7 +31,7 @@ Public Class DigitalSensors
         For i = 0 To m_intTableTotalRows - 1
 
             de = modConsts.DigitalSensorsCodes.None
-            While (de <= CType(19, modConsts.DigitalSensorsCodes))
+            While (de <= modConsts.DigitalSensorsCodes.LowWaterPressure)
                 ' Keys use the enum member name. A code with no member would appear as digits.
                 dg_display.ComboCellList(i, 1) = Language("DigitalSensorsCodes_" & de.ToString)
                 de += 1

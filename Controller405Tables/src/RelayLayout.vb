@@ -40,7 +40,7 @@ Public Class RelayLayout
 
 
         'first two columns are already dsiplayed, so skipping to 3rd column
-        If m_enumVentMode = CType(1, VentMode) Then
+        If m_enumVentMode = DalnoMex.VentMode.STANDARD Then
             ' Only vent mode 1 gets the mode flag columns. Their headers continue the PP_R_Layout
             ' keys from 2 upward.
             For i As Integer = 2 To m_intTableTotalColumns - 1
@@ -73,7 +73,7 @@ Public Class RelayLayout
             'second column
             dg_table.AddData(GetRelayLanguageString(CInt(Me.Relay(i + 1))), i, 1)
             '3rd column if not primco or onoffonly
-            If m_enumVentMode = CType(1, VentMode) Then
+            If m_enumVentMode = DalnoMex.VentMode.STANDARD Then
                 ' Mode is a bit set: bit 0 goes to column 2, bit 1 to column 3 and bit 2 to column
                 ' 4. For example, Mode = 5 gives 1, 0, 1. The / division yields a Double of 0 or 1
                 ' in columns 3 and 4.
