@@ -89,10 +89,10 @@ Public Class Configuration
     Public Overrides Property LengthUnit() As DalnoMex.LengthUnits
         Get
             ' Versions up to 3 have no Length_Unit member, so reading it through the late-bound
-            ' object would fail; 0 is returned instead.
+            ' object would fail; METERIC (0) is returned instead.
             Select Case Table_Version
                 Case 0 To 3
-                    LengthUnit = CType(0, DalnoMex.LengthUnits)
+                    LengthUnit = DalnoMex.LengthUnits.METERIC
                 Case Else
                     LengthUnit = CType(CByte(Me.m_structConfig.Length_Unit), DalnoMex.LengthUnits)
             End Select
