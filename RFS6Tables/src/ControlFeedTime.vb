@@ -144,7 +144,7 @@ Public Class ControlFeedTime
         ElseIf Table_Version = 2 Then
             ' A version 2 table on device type 1 uses the version 1 headers and four columns but
             ' keeps 10 rows.
-            If m_enumRFS6Type = 1 Then
+            If m_enumRFS6Type = RFS6_TYPES.RFS6_SINGLE_LINE Then
                 res = DisplayDataGridVer1(dg_display)
             Else
                 res = DisplayDataGridVer2(dg_display)
@@ -191,7 +191,7 @@ Public Class ControlFeedTime
             m_intTableTotalColumns = 4
             m_intTableTotalRows = FEED_ROWS
         ElseIf Table_Version = 2 Then
-            If m_enumRFS6Type = 1 Then
+            If m_enumRFS6Type = RFS6_TYPES.RFS6_SINGLE_LINE Then
                 m_intTableTotalColumns = 4
             Else
                 ' The columns are row number, from, to, then one per line, so 2 lines give 5
@@ -225,7 +225,7 @@ Public Class ControlFeedTime
     End Sub
 
     Private Sub UpdateDataGridVer2(ByRef dg_table As DalnoMex.datagridTable)
-        If m_enumRFS6Type = 1 Then
+        If m_enumRFS6Type = RFS6_TYPES.RFS6_SINGLE_LINE Then
             For i As Integer = 0 To m_intTableTotalRows - 1
                 dg_table.AddData(i + 1, i, 0)
                 dg_table.AddData(DalnoMex.Utilities.FromNumToTime(m_objfeed.m_structFeedTime(i).FromTime), i, 1)
@@ -271,7 +271,7 @@ Public Class ControlFeedTime
     End Sub
 
     Private Sub UpdateStructVer2(ByVal dg_table As DalnoMex.datagridTable, ByVal dg_display As DalnoMex.datagridDisplay)
-        If m_enumRFS6Type = 1 Then
+        If m_enumRFS6Type = RFS6_TYPES.RFS6_SINGLE_LINE Then
             For i As Integer = 0 To m_intTableTotalRows - 1
                 m_objfeed.m_structFeedTime(i).FromTime = DalnoMex.Utilities.FromTimeToNum(dg_table(i, 1, -1))
                 m_objfeed.m_structFeedTime(i).ToTime = DalnoMex.Utilities.FromTimeToNum(dg_table(i, 2, -1))
