@@ -102,7 +102,7 @@ Public Class InstVentLevels
     End Sub
     Private Sub CopyDataVer1(ByVal data_direction As DataDirection)
         Dim i As Integer = 1
-        If (data_direction <> 0) Then
+        If (data_direction <> DataDirection.ObjectToByteArray) Then
             m_objVentLevelData.Clear()
         End If
 
@@ -113,7 +113,7 @@ Public Class InstVentLevels
                 Dim Vent_Level As New Vent_Level_Version1
                 ' In direction 0 the existing record is serialized. Otherwise a fresh record
                 ' receives the converted values.
-                If (data_direction = 0) Then
+                If (data_direction = DataDirection.ObjectToByteArray) Then
                     Vent_Level = m_objVentLevelData(j)
                 End If
                 ElementConverter(conv_buf, Vent_Level.Vent_Group, data_direction, i, IsBigEndian)
@@ -121,7 +121,7 @@ Public Class InstVentLevels
                 ElementConverter(conv_buf, Vent_Level.Vent_Off, data_direction, i, IsBigEndian)
                 ElementConverter(conv_buf, Vent_Level.Vent_Diff, data_direction, i, IsBigEndian)
                 ElementConverter(conv_buf, Vent_Level.Vent_speed, data_direction, i, IsBigEndian)
-                If (data_direction <> 0) Then
+                If (data_direction <> DataDirection.ObjectToByteArray) Then
                     m_objVentLevelData.Add(Vent_Level)
                 End If
             Catch ex As Exception
@@ -132,14 +132,14 @@ Public Class InstVentLevels
     End Sub
     Private Sub CopyDataVer2(ByVal data_direction As DataDirection)
         Dim i As Integer = 1
-        If (data_direction <> 0) Then
+        If (data_direction <> DataDirection.ObjectToByteArray) Then
             m_objVentLevelData.Clear()
         End If
 
         For j As Integer = 0 To 19
             Try
                 Dim Vent_Level As New Vent_Level_Version2
-                If (data_direction = 0) Then
+                If (data_direction = DataDirection.ObjectToByteArray) Then
                     Vent_Level = m_objVentLevelData(j)
                 End If
                 ElementConverter(conv_buf, Vent_Level.Vent_Group, data_direction, i, IsBigEndian)
@@ -147,7 +147,7 @@ Public Class InstVentLevels
                 ElementConverter(conv_buf, Vent_Level.Vent_Off, data_direction, i, IsBigEndian)
                 ElementConverter(conv_buf, Vent_Level.Vent_Diff, data_direction, i, IsBigEndian)
                 ElementConverter(conv_buf, Vent_Level.Vent_speed, data_direction, i, IsBigEndian)
-                If (data_direction <> 0) Then
+                If (data_direction <> DataDirection.ObjectToByteArray) Then
                     m_objVentLevelData.Add(Vent_Level)
                 End If
             Catch ex As Exception
@@ -158,14 +158,14 @@ Public Class InstVentLevels
     End Sub
     Private Sub CopyDataVer3(ByVal data_direction As DataDirection)
         Dim i As Integer = 1
-        If (data_direction <> 0) Then
+        If (data_direction <> DataDirection.ObjectToByteArray) Then
             m_objVentLevelData.Clear()
         End If
 
         For j As Integer = 0 To 19
             Try
                 Dim Vent_Level As New Vent_Level_Version3
-                If (data_direction = 0) Then
+                If (data_direction = DataDirection.ObjectToByteArray) Then
                     Vent_Level = m_objVentLevelData(j)
                 End If
                 ElementConverter(conv_buf, Vent_Level.Vent_Group, data_direction, i, IsBigEndian)
@@ -174,7 +174,7 @@ Public Class InstVentLevels
                 ElementConverter(conv_buf, Vent_Level.Vent_Diff, data_direction, i, IsBigEndian)
                 ElementConverter(conv_buf, Vent_Level.Vent_speed, data_direction, i, IsBigEndian)
                 ElementConverter(conv_buf, Vent_Level.Vent_speed2, data_direction, i, IsBigEndian)
-                If (data_direction <> 0) Then
+                If (data_direction <> DataDirection.ObjectToByteArray) Then
                     m_objVentLevelData.Add(Vent_Level)
                 End If
             Catch ex As Exception
