@@ -491,13 +491,13 @@ Partial Public Class SystemParameters
         dg_table.AddRow()
         'Sys_Light_Struct.Signal 13
         dg_table(current_row, 0) = Language("Sys_Light_Struct.Signal")
-        Dim light_short_33 As Short = m_objSys_Light.m_structSysLight.Signal
+        Dim light_signal As Short = m_objSys_Light.m_structSysLight.Signal
         ' A Signal of zero is passed to GetRelayLanguageString unchanged. Any other stored value
         ' is raised by 145 before the lookup, so 2 is looked up as 147.
-        If light_short_33 <> 0 Then
-            light_short_33 = CType(CType(m_objSys_Light.m_structSysLight.Signal, Short) + 145, Short)
+        If light_signal <> 0 Then
+            light_signal = CType(CType(m_objSys_Light.m_structSysLight.Signal, Short) + 145, Short)
         End If
-        dg_table(current_row, 1) = GetRelayLanguageString(light_short_33)
+        dg_table(current_row, 1) = GetRelayLanguageString(light_signal)
         dg_table(current_row, 2) = "Sys_Light_Struct.Signal"
         dg_table(current_row, 3) = current_row
         ' The Signal choice list is registered under the field's own key, not under a PP_ list
