@@ -19,7 +19,6 @@ Partial Public Class SystemParameters
         ' VB checks such narrowing and throws OverflowException when a value does not fit.
         Dim temp_param As Int16
         Dim decimal_Row_Counter As Int32 = 0
-        Dim LanguageLookupStud As datagridTable = dg_table
         Dim Updates_Blocked As Int32
         Dim header_row_count As Int32 = 0
         Dim combo_row_counter As Int32 = 0
@@ -691,8 +690,6 @@ Partial Public Class SystemParameters
         ' index when stored below. Any row appended after this one must first advance the counter,
         ' or it will overwrite this row's cells.
         define_grid_cell_combo(Table_Row_Counter, 1, "PP_Yes_No", combo_rows)
-
-        LanguageLookupStud = Nothing
 
         ' Takes the counter's final value, which is the alarm row's own index because that row did
         ' not advance the counter.
