@@ -107,7 +107,7 @@ Public Class AnimalCount
         ' buffer. The offset argument is not used; 0 is passed.
         m_objInitiatePoultry.CopyData(DataDirection.StructToBuffer)
         ' Cast to parent class.
-        bolSucceeded = CType(m_objInitiatePoultry, cTable).TransmitData(Primery, 0)
+        bolSucceeded = m_objInitiatePoultry.TransmitData(Primery, 0)
         Return bolSucceeded
     End Function
 End Class

@@ -106,7 +106,7 @@ Public Class AnimalCountVer13
         ' The offset argument is ignored and 0 is sent.
         m_objInitiatePoultry.CopyData(DataDirection.StructToBuffer)
         ' Cast to parent class.
-        bolSucceeded = CType(m_objInitiatePoultry, cTable).TransmitData(Primery, 0)
+        bolSucceeded = m_objInitiatePoultry.TransmitData(Primery, 0)
         Return bolSucceeded
     End Function
 End Class

@@ -628,7 +628,7 @@ Public Class InstVentLevels
             ' The curtain table is serialized from its objects and sent first, with the same
             ' controller and offset, because curtain values edited in this grid are stored there.
             m_objInstCurtainLevel.CopyData(DataDirection.ObjectToByteArray)
-            CType(m_objInstCurtainLevel, cTable).TransmitData(Primery, offset)
+            m_objInstCurtainLevel.TransmitData(Primery, offset)
         End If
         Return MyBase.TransmitData(Primery, offset)
     End Function

@@ -79,7 +79,7 @@ Public Class ManagementTimeAndGrowthDay
 
         m_objTimeTable.CopyData(DalnoMex.DataDirection.StructToBuffer)
         ' The time table is sent with offset 0, while the growth day uses the offset argument.
-        If Not CType(m_objTimeTable, cTable).TransmitData(Primery, 0) Then
+        If Not m_objTimeTable.TransmitData(Primery, 0) Then
             strErrMsg += " Failed to transmit time table"
             bolSucceeded = False
         End If
