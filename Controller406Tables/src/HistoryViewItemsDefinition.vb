@@ -140,7 +140,7 @@ Public Class HistoryViewItemsDefinition
   Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
     MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
     m_objLanguge = Language
-    DirectCast(m_objLanguge, MyCol).langIndex = Lang.English
+    m_objLanguge.langIndex = Lang.English
   End Sub
   Public Overrides Function ReadData(ByVal Primary As Byte, ByVal Secondery As Byte, ByVal offset As UShort) As Boolean
 
