@@ -87,9 +87,9 @@ Partial Public Class ACGrowthDay
                     Case 1
                         objMax = 500
                     Case 2
-                        objMax = CShort(360)
+                        objMax = MAX_DAY_NEW
                     Case Else
-                        objMax = CShort(299)
+                        objMax = MAX_DAY_VER11
                 End Select
         End Select
 
