@@ -255,7 +255,7 @@ Partial Public Class HK_StirFan
 
     End Sub
     Public Overloads Overrides Sub SetRowsAndColsNum()
-        m_intTableTotalRows = 6
+        m_intTableTotalRows = TOTAL_ROWS
         ' The single column is for level names. AddImageAndCalculatedDataCellsToGrid raises the
         ' count by one per added column.
         m_intTableTotalColumns = 1

@@ -61,7 +61,7 @@ Public Class WaterOnDemand
     Public Overrides Sub SetRowsAndColsNum()
 
         ' Keep equal to ARRAY_SIZE; the copy loops always process ARRAY_SIZE rows.
-        m_intTableTotalRows = 50
+        m_intTableTotalRows = ARRAY_SIZE
         m_intTableTotalColumns = 4
 
     End Sub
