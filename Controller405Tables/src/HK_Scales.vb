@@ -71,21 +71,19 @@ Public Class HK_Scales
         ElementConverterA(conv_buf, byte_dummy, data_direction, y)
 
 
-        ' The bounds are fixed: 1 is TOTAL_SCALES - 1 and 2 is TOTAL_SCALES. They must change
-        ' together with that constant.
-        For x = 0 To 1
+        For x = 0 To TOTAL_SCALES - 1
             ElementConverterA(conv_buf, m_structHK.BirdRef(x), data_direction, y)
         Next
 
-        For x = 0 To 2
+        For x = 0 To TOTAL_SCALES
             ElementConverterA(conv_buf, m_structHK.BirdAvg(x), data_direction, y)
         Next
 
-        For x = 0 To 2
+        For x = 0 To TOTAL_SCALES
             ElementConverterA(conv_buf, m_structHK.LastWeight(x), data_direction, y)
         Next
 
-        For x = 0 To 2
+        For x = 0 To TOTAL_SCALES
             ElementConverterA(conv_buf, m_structHK.WeighCount(x), data_direction, y)
         Next
 
