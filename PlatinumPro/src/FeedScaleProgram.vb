@@ -51,18 +51,18 @@ Public Class FeedScaleProgram
     ''' device layout.
     ''' </summary>
     Public Sub CopyDataVer1(data_direction As DalnoMex.DataDirection)
-        Dim i, array_size As Integer
+        Dim i, conv_index As Integer
 
-        array_size = 1
+        conv_index = 1
 
-        Utilities.ElementConverterA(conv_buf, TotalBirds, data_direction, array_size)
-        For i = 0 To FeedScaleProgram.ARRAY_SIZE - 1
-            Utilities.ElementConverterA(conv_buf, FeedScaleStruct(i).Day, data_direction, array_size)
-            Utilities.ElementConverterA(conv_buf, FeedScaleStruct(i).Percent1, data_direction, array_size)
-            Utilities.ElementConverterA(conv_buf, FeedScaleStruct(i).Percent2, data_direction, array_size)
-            Utilities.ElementConverterA(conv_buf, FeedScaleStruct(i).Percent3, data_direction, array_size)
-            Utilities.ElementConverterA(conv_buf, FeedScaleStruct(i).Percent4, data_direction, array_size)
-            Utilities.ElementConverterA(conv_buf, FeedScaleStruct(i).FeedPerBird, data_direction, array_size)
+        Utilities.ElementConverterA(conv_buf, TotalBirds, data_direction, conv_index)
+        For i = 0 To ARRAY_SIZE - 1
+            Utilities.ElementConverterA(conv_buf, FeedScaleStruct(i).Day, data_direction, conv_index)
+            Utilities.ElementConverterA(conv_buf, FeedScaleStruct(i).Percent1, data_direction, conv_index)
+            Utilities.ElementConverterA(conv_buf, FeedScaleStruct(i).Percent2, data_direction, conv_index)
+            Utilities.ElementConverterA(conv_buf, FeedScaleStruct(i).Percent3, data_direction, conv_index)
+            Utilities.ElementConverterA(conv_buf, FeedScaleStruct(i).Percent4, data_direction, conv_index)
+            Utilities.ElementConverterA(conv_buf, FeedScaleStruct(i).FeedPerBird, data_direction, conv_index)
         Next i
     End Sub
 
