@@ -66,7 +66,7 @@ Public Class ScaleCalibration
                         ' cards and one subtype-104 card give TotalChannel = 14 and a size of 14
                         ' record sizes.
                         For i As Integer = 0 To m_objConfigurator.TotalCards(CARD_KIND.AI) - 1
-                            CardSubType = m_objConfigurator.CardSubType(CARD_KIND.AI, CByte(i))
+                            CardSubType = m_objConfigurator.CardSubType(CARD_KIND.AI, i)
                             Select Case CardSubType
                                 Case 1
                                     m_intTotalTableDataSize += m_intRecordSize * 6
