@@ -452,7 +452,7 @@ Public Class EggRoom
             End Select
             ' The range check comes after the pair adjustment is worked out but before anything is
             ' stored, so a rejected value leaves both cells and help_array unchanged.
-            If Utilities.CheckMinMaxValue(VALUEtoCHECK, LowLevel, HighLevel) = False Or Utilities.CheckMinMaxValue(If(col_num = 1, OtherVal, ActiveVal), LowLevel, If(row_num = HUMIDIFIER_ROW, 100, HighLevel)) = False Then
+            If Utilities.CheckMinMaxValue(VALUEtoCHECK, LowLevel, HighLevel) = False Or Utilities.CheckMinMaxValue(If(col_num = ON_COL, OtherVal, ActiveVal), LowLevel, If(row_num = HUMIDIFIER_ROW, 100, HighLevel)) = False Then
                 Utilities.ShowMinMaxMsg(CStr(Language("PP_Message5")), LowLevel, HighLevel)
                 dg_table.Cell(row_num, col_num) = CType(help_array, Object(,)).GetValue(row_num, col_num)
                 Exit Sub
