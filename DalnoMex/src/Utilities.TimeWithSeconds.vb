@@ -173,11 +173,7 @@ Partial Public Class Utilities
                     End If
                     Value = String.Format("{0:00}", CInt(Hr)) & ":" & String.Format("{0:00}", CInt(Min)) & ":" & String.Format("{0:00}", CInt(Sec))
                 Else
-                    If InStr(Value, ":") Then
-                        ParamerError = True
-                    Else
-                        ParamerError = True
-                    End If
+                    ParamerError = True
                 End If
 
             Case Else
