@@ -183,16 +183,13 @@ Public Class WaterAndFeed
                     ' The offsets 125, 127 and 131 give index 0 or 1 only while each enum pair is
                     ' consecutive starting at those values.
                     water_relay(m_objRelayLayout(k) - 125) = 1
-                    m_intTableTotalColumns += 1
                 Case modConsts.Relays.feed_1, modConsts.Relays.feed_2
                     feed_relay(m_objRelayLayout(k) - 127) = 1
-                    m_intTableTotalColumns += 1
                 Case modConsts.Relays.auger_1, modConsts.Relays.auger_2
                     auger_relay(m_objRelayLayout(k) - 131) = 1
-                    m_intTableTotalColumns += 1
             End Select
         Next
-        m_intTableTotalColumns = 2 + water_relay(0) + water_relay(1) + feed_relay(0) + feed_relay(1) + auger_relay(0) + auger_relay(1)
+        m_intTableTotalColumns += water_relay(0) + water_relay(1) + feed_relay(0) + feed_relay(1) + auger_relay(0) + auger_relay(1)
     End Sub
 
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As DalnoMex.datagridTable)
