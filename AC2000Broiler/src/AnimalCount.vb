@@ -106,7 +106,6 @@ Public Class AnimalCount
         ' The struct must be copied into the byte buffer first, because the transmit sends the
         ' buffer. The offset argument is not used; 0 is passed.
         m_objInitiatePoultry.CopyData(DataDirection.StructToBuffer)
-        ' Cast to parent class.
         bolSucceeded = m_objInitiatePoultry.TransmitData(Primery, 0)
         Return bolSucceeded
     End Function

@@ -105,7 +105,6 @@ Public Class AnimalCountVer13
         ' The buffer is refreshed from the struct before sending, otherwise stale bytes go out.
         ' The offset argument is ignored and 0 is sent.
         m_objInitiatePoultry.CopyData(DataDirection.StructToBuffer)
-        ' Cast to parent class.
         bolSucceeded = m_objInitiatePoultry.TransmitData(Primery, 0)
         Return bolSucceeded
     End Function
