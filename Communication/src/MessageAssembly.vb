@@ -606,7 +606,7 @@ Public Class MessageAssembly
                                                    ControllerID, _
                                                    MessageCommand, _
                                                    Me.m_intArrayBytesToRead(intBlockIDX), _
-                                                   intBlockIDX * Me.m_intCalculatedBlockSize, _
+                                                   intBlockIDX * Me.m_intCalculatedBlockSize + MessageOffset, _
                                                    MessageVersion, _
                                                    Me._EndOfDataToSendIndicator(intBlockIDX)) = False Then
                     Utilities.WriteErrorToFile("clsFTP", "ReadMessage", ControllerID, MessageCommand, "Failed to get data from controller. [" & _

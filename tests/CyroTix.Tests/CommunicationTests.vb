@@ -133,4 +133,14 @@ Public Class CommunicationTests
         Assert.False(objAssembly.ReadMessage(read, 7, 50, 600, 0, 1, 300))
     End Sub
 
+    <Fact>
+    Public Sub ASendAtAnOffsetLandsWhereAReadAtThatOffsetFindsIt()
+        Dim objAssembly As Communication.MessageAssembly = Connect(StandIn("controller 8 23 2 22 little"), New DalnoMex.clsEventsManager).MessageAssembly
+        Dim written() As Byte = {0, 1, 2, 3, 4}
+        Dim read(4) As Byte
+        Assert.True(objAssembly.TransmitMessage(written, 8, 50, 4, 40, 1))
+        Assert.True(objAssembly.ReadMessage(read, 8, 50, 4, 40, 1))
+        Assert.Equal(written, read)
+    End Sub
+
 End Class
