@@ -32,6 +32,7 @@ Friend Class frmProperties
         Me.chart_form = chart_form
         table_settings = t_settings
         table_index = tbl_index
+        table_property = t_settings.table(tbl_index)
         ' The designer sets both NumericUpDown values to 5 inside InitializeComponent, and that
         ' raises ValueChanged; first_load stops those handlers from writing 5 into the stored
         ' widths and the chart.
