@@ -411,6 +411,7 @@ Partial Public Class Utilities
             Next
 
             myConnection.Close()
+            Return True
 
         Catch ex As Exception
 

@@ -116,4 +116,18 @@ Public Class DalnoMexTests
         Assert.Equal(-1S, objHelper.ReplaceChannelDeviceNumber(2, "1"))
         Assert.Equal(1S, objHelper.SelectedDeviceNumberByChannel(2))
     End Sub
+
+    <Fact>
+    Public Sub AddingColumnsToATableSaysWhetherTheyWereAdded()
+        Dim dir = Path.Combine(Path.GetTempPath(), "velvono_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Dim db As New cVelvonoDB(dir, "House1.RDB")
+        db.CreateDBFile()
+        db.OpenConnection()
+        db.CreateTable("Temperature", "Day", "Temp")
+        db.CloseConnection()
+        Dim file = Path.Combine(dir, "House1.RDB")
+        Assert.True(Utilities.AddColumnsToTable("Temperature", file, New List(Of String) From {"Hum", "Wind"}))
+        Assert.False(Utilities.AddColumnsToTable("Temperature", file, New List(Of String) From {"Hum"}))
+    End Sub
 End Class
