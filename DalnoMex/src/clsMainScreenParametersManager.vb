@@ -19,6 +19,7 @@ Public Class clsMainScreenParametersManager
 	Private m_enumListDisplayedItemsKeys As New List(Of MainScreenParametersKeys)
 	Private m_enumListRelevantItemsKeys As New List(Of MainScreenParametersKeys)
 	Private m_enumItemToSearch As MainScreenParametersKeys ' Changed to MainScreenParametersKeys type Was String
+	Private m_strNameToSearch As String
 	Private m_strSearchItemBy As String
 	Private m_intItemIndex, m_intItemIndexInGrid As Integer
 	Private m_enumControllerType As ControllerType
@@ -282,7 +283,8 @@ Public Class clsMainScreenParametersManager
 
 	''' <summary>
 	''' Predicate for List.FindIndex. The value to match and the field to compare come through
-	''' m_enumItemToSearch and m_strSearchItemBy, so both must be set just before each search.
+	''' m_enumItemToSearch (a key) or m_strNameToSearch (a name) and m_strSearchItemBy, so both
+	''' must be set just before each search.
 	''' </summary>
 	Private Function FindItem(item As MainScreenParameterExtendDefinition) As Boolean
 		If IsNothing(item) Then
@@ -294,7 +296,7 @@ Public Class clsMainScreenParametersManager
 					Return True
 				End If
 			Case "Name"
-				If item.Name = m_enumItemToSearch Then
+				If item.Name = m_strNameToSearch Then
 					Return True
 				End If
 		End Select
@@ -665,7 +667,7 @@ Public Class clsMainScreenParametersManager
 #Region " Accessors "
 
 	Public Function GetItemListIndex(ItemName As String) As Integer
-		m_enumItemToSearch = CType(ItemName, MainScreenParametersKeys)
+		m_strNameToSearch = ItemName
 		m_strSearchItemBy = "Name"
 		m_intItemIndex = m_structListMainScreenParamsDef.FindIndex(AddressOf FindItem)
 		If m_intItemIndex < 0 Then

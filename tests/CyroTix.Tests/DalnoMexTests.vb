@@ -130,4 +130,14 @@ Public Class DalnoMexTests
         Assert.True(Utilities.AddColumnsToTable("Temperature", file, New List(Of String) From {"Hum", "Wind"}))
         Assert.False(Utilities.AddColumnsToTable("Temperature", file, New List(Of String) From {"Hum"}))
     End Sub
+
+    <Fact>
+    Public Sub AParameterIsFoundByItsName()
+        Dim listDef As New List(Of MainScreenParameterExtendDefinition) From {
+            New MainScreenParameterExtendDefinition With {.Key = MainScreenParametersKeys.Alarm, .Name = "Alarm"},
+            New MainScreenParameterExtendDefinition With {.Key = MainScreenParametersKeys.Growth_Day, .Name = "Growth Day"}}
+        Dim objManager As New clsMainScreenParametersManager(ControllerType.PLATINUM_PLUS, {1, 0, 0}, listDef)
+        Assert.Equal(1, objManager.GetItemListIndex("Growth Day"))
+        Assert.Equal(-1, objManager.GetItemListIndex("Humidity"))
+    End Sub
 End Class
