@@ -300,13 +300,14 @@ Partial Public Class clsWMI
     Private Sub QueryNamespaces()
         Try
             Dim nsClass As New System.Management.ManagementClass(New System.Management.ManagementScope(_QueryNamespace), New System.Management.ManagementPath("__namespace"), Nothing)
+            Dim strParentNamespace As String = _QueryNamespace
             For Each ManagementObject As ManagementObject In nsClass.GetInstances
                 With ManagementObject
                     Dim Isn As WMI_NameSpace
                     Isn = New WMI_NameSpace
                     ' The entry is named after the namespace being enumerated, not the child
                     ' instance, and it is kept only when at least one class qualifies.
-                    Isn.Init(_QueryNamespace)
+                    Isn.Init(strParentNamespace)
 
                     QueryNamespacesClasses(Isn)
                     If Isn.NamespaceClasses.Count > 0 Then
@@ -314,9 +315,9 @@ Partial Public Class clsWMI
                     End If
 
                     ' The recursive call takes its path from _QueryNamespace rather than a
-                    ' parameter, so the child name is appended here first and later siblings
-                    ' extend the same string.
-                    _QueryNamespace = _QueryNamespace & "\" & .Item("Name").ToString
+                    ' parameter, so the child's path is set here first, each sibling's from the
+                    ' path of the namespace being enumerated.
+                    _QueryNamespace = strParentNamespace & "\" & .Item("Name").ToString
                     If _RecursiveSearch Then QueryNamespaces()
 
 
