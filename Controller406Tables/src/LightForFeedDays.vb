@@ -27,10 +27,6 @@ Public Class LightForFeedDays
         'If relay exists, then the [relay .toString] will be added to a list that will represent the relays
         'If relay doen't exists, the string will not be added and the relay will not be displayed in the table
         For relay_num As Relays = Relays.LIGHT1 To Relays.LIGHT4
-            ' A name is added for all four relays, fitted or not. Only fitted relays add a mask,
-            ' so the two lists can differ in length.
-            m_strListLightString.Add(GetRelayLanguageString(relay_num))
-
             ' Set before each search, because the predicate receives only the array element.
             SearchedValue = relay_num
 
@@ -39,6 +35,7 @@ Public Class LightForFeedDays
             'With this way we can check in one order if relay exists and recieve the [exist relay value -- by powering the relay number by 2]
             'The exist relay value we insert to our list in addition to the string
             If (Array.Exists(_RelaysLayout, AddressOf FindItemInArray)) Then
+                m_strListLightString.Add(GetRelayLanguageString(relay_num))
                 ' Bit by offset from LIGHT1: LIGHT1 gives 1, LIGHT2 gives 2, LIGHT3 gives 4,
                 ' LIGHT4 gives 8.
                 m_ExistLightRelay.Add(Math.Pow(2, relay_num - Relays.LIGHT1))
