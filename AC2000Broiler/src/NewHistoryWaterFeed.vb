@@ -226,6 +226,7 @@ Public Class NewHistoryWaterFeed
                     obj_value = daily_feed
                     Me.m_objHistoryRecord.UpdateData(StructMember.DailyValueFeed, obj_value)
                 End If
+                growth_day = old_growth_day
             End If
             ' The total runs on across blocks and across earlier stored rows. It is updated before
             ' the percent change.
