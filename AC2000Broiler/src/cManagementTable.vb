@@ -80,10 +80,10 @@ Public Class MaleFemaleCurve
   End Sub
 
   Public Overrides Function TransmitData(Primery As Byte, offset As UInt16) As Boolean
-    ' The female curve goes first; both transmits decide the return value. The male structure is
-    ' refreshed before its own transmit.
+    ' The female curve goes first; both transmits decide the return value. The male buffer is
+    ' packed from its curve before its own transmit.
     Dim bolFemaleSent As Boolean = MyBase.TransmitData(Primery, offset)
-    m_objCurveMale.CopyData(DataDirection.ToStructure)
+    m_objCurveMale.CopyData(DataDirection.ViewToTransmit)
     Return m_objCurveMale.TransmitData(Primery, offset) And bolFemaleSent
   End Function
 
