@@ -115,9 +115,9 @@ Public Class PoultryCount
 
   End Sub
   Public Overrides Function TransmitData(Primery As Byte, offset As UInt16) As Boolean
-    ' The structure must be filled from InitPoultry before transmitting. The offset argument is
+    ' The buffer must be filled from InitPoultry before transmitting. The offset argument is
     ' not used and 0 is sent.
-    m_objInitiatePoultry.CopyData(DataDirection.ToStructure)
+    m_objInitiatePoultry.CopyData(DataDirection.StructToBuffer)
     Return m_objInitiatePoultry.TransmitData(Primery, 0)
   End Function
 
@@ -223,7 +223,7 @@ Public Class PoultryCountVer13
 
   End Sub
   Public Overrides Function TransmitData(Primery As Byte, offset As UInt16) As Boolean
-    m_objInitiatePoultry.CopyData(DataDirection.ToStructure)
+    m_objInitiatePoultry.CopyData(DataDirection.StructToBuffer)
     Return m_objInitiatePoultry.TransmitData(Primery, 0)
   End Function
 
