@@ -116,7 +116,7 @@ Public Class NewManagementMortality
     For i As Integer = 0 To MyBase.RelatedObjects.Count - 1
       other_class_name = MyBase.RelatedObjects(i).GetType.Name
       Select Case other_class_name
-        Case "MortalityUpdate"
+        Case "NewMortalityUpdate"
           m_objMortalityUpdate = MyBase.RelatedObjects(i)
       End Select
     Next
@@ -134,11 +134,11 @@ Public Class NewManagementMortality
 
   End Sub
   Public Overrides Function TransmitData(Primery As Byte, offset As UInt16) As Boolean
-    ' Totals, not just today's additions, are handed over before the structure is built. The
+    ' Totals, not just today's additions, are handed over before the buffer is packed. The
     ' offset is ignored and 0 is sent.
     m_objMortalityUpdate.AddMortality = m_intMortality
     m_objMortalityUpdate.AddedCulled = m_intCulled
-    m_objMortalityUpdate.CopyData(DataDirection.ToStructure)
+    m_objMortalityUpdate.CopyData(DataDirection.StructToBuffer)
     Return m_objMortalityUpdate.TransmitData(Primery, 0)
   End Function
   Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean
@@ -250,7 +250,7 @@ Public Class NewManagementMortalityVer13
     For i As Integer = 0 To MyBase.RelatedObjects.Count - 1
       other_class_name = MyBase.RelatedObjects(i).GetType.Name
       Select Case other_class_name
-        Case "MortalityUpdate"
+        Case "NewMortalityUpdate"
           m_objMortalityUpdate = MyBase.RelatedObjects(i)
       End Select
     Next
@@ -268,7 +268,7 @@ Public Class NewManagementMortalityVer13
   Public Overrides Function TransmitData(Primery As Byte, offset As UInt16) As Boolean
     m_objMortalityUpdate.AddMortality = m_intMortality
     m_objMortalityUpdate.AddedCulled = m_intCulled
-    m_objMortalityUpdate.CopyData(DataDirection.ToStructure)
+    m_objMortalityUpdate.CopyData(DataDirection.StructToBuffer)
     Return m_objMortalityUpdate.TransmitData(Primery, 0)
   End Function
   Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean
