@@ -546,7 +546,7 @@ Public MustInherit Class cTable : Inherits cUnits
 
     Protected m_enumScaleMode As ScaleMode
 
-    Private _SyncLockObj As Object
+    Private _SyncLockObj As New Object
 #Region "Settings functions"
     Public Overridable Function ReadData(ByRef buffer() As Byte, ByVal Primary As Byte, ByVal TableCommand As Byte, ByVal TableSize As UShort, ByVal Offset As UShort, ByVal TableVersion As TableVersion) As Boolean
         Dim bRes As Boolean = False

@@ -132,4 +132,13 @@ Public Class SolnoLioTests
         Assert.Equal({"Heaters"}, objMenu5.MenuItemsList("DEVICE", 1))
     End Sub
 
+    <Fact>
+    Public Sub ReadingRelatedTablesWithAStatusReportsAllReceived()
+        Dim objTable As New SolnoLio.PlatinumHistoryMortality
+        objTable.RelatedObjects = New List(Of Object)
+        Dim objStatus As Object = Nothing
+        objTable.ReadRelatedTables(objStatus)
+        Assert.Equal(DalnoMex.CommunicationStatus.ReceivedAll, objStatus)
+    End Sub
+
 End Class
