@@ -61,8 +61,8 @@ Public Class PlatinumHistoryFeed
 			If Value.Rows.Count = 0 Then Exit Property
 
 			With m_dtObjTableDB.Rows(m_dtObjTableDB.Rows.Count - 1)
-				m_sngPreviousFeed1 = .Item("Feeder_1")
-				m_sngPreviousFeed2 = .Item("Feeder_2")
+				m_sngPreviousFeed1 = WeightToTransmit(.Item("Feeder_1"))
+				m_sngPreviousFeed2 = WeightToTransmit(.Item("Feeder_2"))
 			End With
 		End Set
 	End Property

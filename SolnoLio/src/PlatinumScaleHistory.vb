@@ -331,7 +331,7 @@ Public Class PlatinumScaleHistory : Inherits cPlatinumHistoryBaseClass
                     IsNot DBNull.Value _
                     Then
                     m_ListSngLastDailyGainValue(m_enumScaleIndexer) = _
-                         mixed_last_db_row(m_enumScaleIndexer.ToString() & "_Weight")
+                         WeightToTransmit(mixed_last_db_row(m_enumScaleIndexer.ToString() & "_Weight"))
 
                 End If
             Else

@@ -141,4 +141,75 @@ Public Class SolnoLioTests
         Assert.Equal(DalnoMex.CommunicationStatus.ReceivedAll, objStatus)
     End Sub
 
+    <Fact>
+    Public Sub FeedHistoryShownInPoundsComparesANewDayWithTheStoredOne()
+        ' Two 12-byte records (total, feeder 1, feeder 2 in kilograms): 110 kg, then an empty day.
+        Dim records(23) As Byte
+        BitConverter.GetBytes(110.0F).CopyTo(records, 0)
+        BitConverter.GetBytes(110.0F).CopyTo(records, 4)
+        Dim objPreferences As New SolnoLio.TablesPreferencesInitiator(Connect("controller 21 23 2 22 little", "table 21 62 " & BitConverter.ToString(records).Replace("-", "")))
+        objPreferences.DeviceID = 21
+        objPreferences.EventManager = New DalnoMex.clsEventsManager
+        objPreferences.LangCollection = New DalnoMex.LanguageCollection
+        objPreferences.WeightUnit = DalnoMex.WeightUnits.Pounds
+        Dim objTable As New SolnoLio.PlatinumHistoryFeed
+        objTable.TableCmd = 62
+        objTable.RelatedObjects = New List(Of Object)
+        objTable.InitializeTable(objPreferences)
+        ' The stored day before: 220 lb (about 99.8 kg) from feeder 1.
+        Dim dtStored As System.Data.DataTable = objTable.TableDB.Clone
+        Dim drDay As System.Data.DataRow = dtStored.NewRow
+        drDay("Feeder_1") = "220"
+        drDay("Feeder_2") = "0"
+        dtStored.Rows.Add(drDay)
+        objTable.TableDB = dtStored
+
+        objTable.CurrentControllerTableIndex = 2
+        objTable.StartReadProcess()
+        Dim objSaver As New Threading.Thread(AddressOf objTable.DequeueData)
+        objSaver.Start()
+        Do
+            Assert.True(objTable.ReadData(21, 0, 0))
+            objTable.ProcessReceivedBlockOfData()
+        Loop Until objTable.DoneReadProcess
+        objSaver.Join()
+
+        ' 110 kg against about 99.8 kg is a rise of 10 percent.
+        Assert.Equal("10", CStr(objTable.TableDB.Rows(1)("ChangeFeeder_1")))
+    End Sub
+
+    <Fact>
+    Public Sub ScaleHistoryShownInPoundsGainsFromTheStoredWeight()
+        ' One 10-byte record of the first scale: 1.5 kg.
+        Dim records(9) As Byte
+        BitConverter.GetBytes(1.5F).CopyTo(records, 6)
+        Dim objPreferences As New SolnoLio.TablesPreferencesInitiator(Connect("controller 21 23 2 22 little", "table 21 61 " & BitConverter.ToString(records).Replace("-", "")))
+        objPreferences.DeviceID = 21
+        objPreferences.EventManager = New DalnoMex.clsEventsManager
+        objPreferences.LangCollection = New DalnoMex.LanguageCollection
+        objPreferences.WeightUnit = DalnoMex.WeightUnits.Pounds
+        Dim objTable As New SolnoLio.PlatinumScaleHistory(61)
+        objTable.RelatedObjects = New List(Of Object)
+        objTable.InitializeTable(objPreferences)
+        ' The stored day before: 2.646 lb (1.2 kg).
+        Dim dtStored As System.Data.DataTable = objTable.TableDB.Clone
+        Dim drDay As System.Data.DataRow = dtStored.NewRow
+        drDay("Sacel1Female1_Weight") = "2.646"
+        dtStored.Rows.Add(drDay)
+        objTable.TableDB = dtStored
+
+        objTable.CurrentControllerTableIndex = 1
+        objTable.StartReadProcess()
+        Dim objSaver As New Threading.Thread(AddressOf objTable.DequeueData)
+        objSaver.Start()
+        Do
+            Assert.True(objTable.ReadData(21, 0, 0))
+            objTable.ProcessReceivedBlockOfData()
+        Loop Until objTable.DoneReadProcess
+        objSaver.Join()
+
+        ' A gain of 0.3 kg, shown in pounds.
+        Assert.Equal("0.661", CStr(objTable.TableDB.Rows(1)("Sacel1Female1_DailyGain")))
+    End Sub
+
 End Class
