@@ -139,7 +139,8 @@ Public Class HK_Natural
         Utilities.ElementConverterA(conv_buf, m_structHK.Natural_Sensors.NaturalAsTunnel, data_direction, pos)
 
         ' These are kept apart from the structure so UpdateDownGrid chooses its layout from the
-        ' last buffer read.
+        ' last buffer read; a change of either changes that layout, which is then built anew.
+        If m_IsNatural <> m_structHK.Natural_Sensors.IsAtNatural OrElse m_NaturalAsTunnel <> m_structHK.Natural_Sensors.NaturalAsTunnel Then Refresh_Grid = True
         m_IsNatural = m_structHK.Natural_Sensors.IsAtNatural
         m_NaturalAsTunnel = m_structHK.Natural_Sensors.NaturalAsTunnel
 
@@ -255,9 +256,10 @@ Public Class HK_Natural
         Dim row As DataRow
         ' Outside natural mode the lower grid lists the conditions for entering it. In natural
         ' mode it shows one column per device slot.
+        If Refresh_Grid Then m_objDtForDownGrid = New DataTable
         If m_IsNatural = 0 Then
-            ' Refresh_Grid is set only by InitializeTable, so columns and rows are created once.
-            ' Later calls only overwrite cell values.
+            ' Refresh_Grid is set by InitializeTable and by CopyData when the layout changes, so
+            ' columns and rows are created anew only then. Other calls only overwrite cell values.
             If Refresh_Grid Then
                 m_objDtForDownGrid.Columns.Add()
                 m_objDtForDownGrid.Columns.Add()

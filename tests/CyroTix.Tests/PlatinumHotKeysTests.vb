@@ -146,4 +146,29 @@ Public Class PlatinumHotKeysTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TheNaturalHotKeyLaysItsLowerGridOutAnewWhenTheHouseEntersNaturalMode()
+        Dim objMain As New frmMain
+        Try
+            objMain.Show()
+            PlatinumMenuTablesTests.ScanHouseFile(216)
+            objMain.lstHouses.SelectedIndex = 0
+            ClickHotKey(objMain, MachineStatus.Controller_Hot_Key.ChickenChaseHotKey)
+            ' The table on show reads the house again (command 127 of the house file), now in natural mode.
+            Dim objTable As Object = modGlobals.TableObj
+            objTable.ConvertSettingHexStringToByteBuffer(("00 0000803F 00004040 000000C0 00000040 0000803F 00002041 0100 2800 6801 3804 B4000000 41000000 50000000 00006040 00009041 0000C441 0000C841 00 01 00").Replace(" ", ""))
+            objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+            Dim objGrid As New DalnoMex.datagridTable
+            objGrid.Initialize(New System.Data.DataTable)
+            objTable.SetRowsAndColsNum()
+            objTable.AddRowsAndColumnsToDatatable(objGrid)
+            objTable.ConvertDataFromStructureToDataTable(objGrid)
+            ' A row of names, then the ten rows of each curtain's readings.
+            Assert.Equal(11, objMain.dgvDownGrid.RowCount)
+        Finally
+            modScan.Disconnect()
+            objMain.Close()
+        End Try
+    End Sub
+
 End Class
