@@ -65,10 +65,10 @@ Public Class Setup
     ''' </summary>
     Protected m_strListParamLanguage_STD As New List(Of String)({"PP_Instl_Setup1", "PP_Instl_Setup2", "PP_Instl_Setup3", "PP_Instl_Setup12", "PP_Instl_Setup4", "PP_Instl_Setup5", "PP_Instl_Setup6", "PP_Instl_Setup7", "PP_Instl_Setup8", "PP_Instl_Setup10", "PP_Instl_Setup11"})
     ''' <summary>
-    ''' 13 labels for the 13-row layout. Row 11 is the feed area and history resolution moves to row
-    ''' 12.
+    ''' 13 labels for the 13-row layout. Row 11 is the feed area, labelled by its own key Setup13,
+    ''' and history resolution moves to row 12.
     ''' </summary>
-    Protected m_strListParamLanguage_BRE_PP6_16 As New List(Of String)({"PP_Instl_Setup1", "PP_Instl_Setup2", "PP_Instl_Setup3", "PP_Instl_Setup12", "PP_Instl_Setup4", "PP_Instl_Setup5", "PP_Instl_Setup6", "PP_Instl_Setup7", "PP_Instl_Setup8", "PP_Instl_Setup9", "PP_Instl_Setup10", "PP_Instl_Setup12", "PP_Instl_Setup11"})
+    Protected m_strListParamLanguage_BRE_PP6_16 As New List(Of String)({"PP_Instl_Setup1", "PP_Instl_Setup2", "PP_Instl_Setup3", "PP_Instl_Setup12", "PP_Instl_Setup4", "PP_Instl_Setup5", "PP_Instl_Setup6", "PP_Instl_Setup7", "PP_Instl_Setup8", "PP_Instl_Setup9", "PP_Instl_Setup10", "PP_Instl_Setup13", "PP_Instl_Setup11"})
     Protected m_listObjValidate As New Dictionary(Of Int16, Action(Of DalnoMex.datagridDisplay))
     Protected m_listIntModifyRows As New SortedSet(Of Int16)
 
