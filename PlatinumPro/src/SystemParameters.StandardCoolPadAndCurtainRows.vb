@@ -122,7 +122,7 @@ Partial Public Class SystemParameters
 
             dg_table.AddRow()
             .Item(row_num, 0, -1) = CType(Language("Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD"), String)
-            .Item(row_num, 1, -1) = m_listFans.Item(m_objSys_VentAndCurtainLevels.AtticStopFanNew)
+            .Item(row_num, 1, -1) = m_listFans.Item(m_objSys_VentAndCurtainLevelsNew.AtticStopFanNew)
             .Item(row_num, 2, -1) = "Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD"
             .Item(row_num, 3, -1) = row_num
             define_grid_cell_combo(increase(row_num), m_listFans.Count - 1, "Attic_Stop_Fan_New", combo_rows, Nothing, Nothing)
