@@ -143,7 +143,9 @@ Public Class RelayLayout
         If Me.Table_Version = 7 Or Me.Table_Version = 71 Then
             CopyDataVer7(data_direction)
             ' different relays number in different tables 10/14/99 9:48AM
-            convert_relays()
+            ' Only what was read is converted; the structure already holds converted codes when it
+            ' is copied out.
+            If data_direction = DataDirection.DATA_TO_PC Then convert_relays()
         ElseIf Me.Table_Version = 8 Then
         End If
 

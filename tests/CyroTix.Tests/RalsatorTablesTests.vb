@@ -67,4 +67,19 @@ Public Class RalsatorTablesTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub RelayLayoutKeepsTheFunctionsReadWhenCopiedOutTwice()
+        ' Slot 0, then relay 1 with the controller's code 10: the layout shows it as RADIANT1HIGH.
+        Dim objTable As New Ralsator.RelayLayout
+        objTable.Table_Version = 7
+        objTable.TableSize = 162
+        objTable.ConvertSettingHexStringToByteBuffer("00" & "0000" & "0A00" & New String("0"c, 79 * 4))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Assert.Equal(Ralsator.Relays.RADIANT1HIGH, objTable(1))
+        ' Copying out for two sends leaves the functions as they were read.
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
+        Assert.Equal(Ralsator.Relays.RADIANT1HIGH, objTable(1))
+    End Sub
+
 End Class
