@@ -33,8 +33,9 @@ Public Class ServiceHumidity
 
 
     Private Sub CopyDataVer1(ByVal data_direction As DalnoMex.DataDirection)
-        ElementConverter(conv_buf, hum(0), data_direction, 1, Me.IsBigEndian)
-        ElementConverter(conv_buf, hum(1), data_direction, 1, Me.IsBigEndian)
+        Dim index As Integer = 1
+        ElementConverter(conv_buf, hum(0), data_direction, index, Me.IsBigEndian)
+        ElementConverter(conv_buf, hum(1), data_direction, index, Me.IsBigEndian)
     End Sub
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean
 

@@ -81,4 +81,14 @@ Public Class BelrirelTablesTests
         Assert.Equal(1.0, CDbl(objGrid(99, 1)))
     End Sub
 
+    <Fact>
+    Public Sub ServiceHumidityReadsEachHumidityFromItsOwnPlace()
+        ' Pad byte, then the two humidities as Singles: 40 and 60.
+        Dim objTable As New Belrirel.ServiceHumidity
+        objTable.Table_Version = 1
+        objTable.ConvertSettingHexStringToByteBuffer("00" & DalnoMex.Utilities.BytesToHex(BitConverter.GetBytes(40.0F)) & DalnoMex.Utilities.BytesToHex(BitConverter.GetBytes(60.0F)))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Assert.Equal({40.0F, 60.0F}, {objTable(0), objTable(1)})
+    End Sub
+
 End Class
