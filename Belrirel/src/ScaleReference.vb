@@ -39,8 +39,9 @@ Public Class ScaleReference
     End Sub
 
     Private Sub CopyDataVer1(ByVal data_direction As DalnoMex.DataDirection)
-        ElementConverter(conv_buf, scale_reference(0), data_direction, 1, Me.IsBigEndian)
-        ElementConverter(conv_buf, scale_reference(1), data_direction, 1, Me.IsBigEndian)
+        Dim index As Integer = 1
+        ElementConverter(conv_buf, scale_reference(0), data_direction, index, Me.IsBigEndian)
+        ElementConverter(conv_buf, scale_reference(1), data_direction, index, Me.IsBigEndian)
     End Sub
 
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean

@@ -91,4 +91,14 @@ Public Class BelrirelTablesTests
         Assert.Equal({40.0F, 60.0F}, {objTable(0), objTable(1)})
     End Sub
 
+    <Fact>
+    Public Sub ScaleReferenceReadsEachWeightFromItsOwnPlace()
+        ' Pad byte, then the two reference weights as Singles: 1.5 and 2.5.
+        Dim objTable As New Belrirel.ScaleReference
+        objTable.Table_Version = 1
+        objTable.ConvertSettingHexStringToByteBuffer("00" & DalnoMex.Utilities.BytesToHex(BitConverter.GetBytes(1.5F)) & DalnoMex.Utilities.BytesToHex(BitConverter.GetBytes(2.5F)))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Assert.Equal({1.5F, 2.5F}, {objTable(0), objTable(1)})
+    End Sub
+
 End Class
