@@ -33,12 +33,13 @@ Public Class WeatherOut
     ''' read the wrong position.
     ''' </summary>
     Private Sub CopyDataVer1(ByVal data_direction As DalnoMex.DataDirection)
-        ElementConverter(conv_buf, weather.Rain, data_direction, 1, Me.IsBigEndian)
-        ElementConverter(conv_buf, weather.Humidity, data_direction, 1, Me.IsBigEndian)
-        ElementConverter(conv_buf, weather.temp, data_direction, 1, Me.IsBigEndian)
-        ElementConverter(conv_buf, weather.Wind_Speed, data_direction, 1, Me.IsBigEndian)
-        ElementConverter(conv_buf, weather.Rain_Flow, data_direction, 1, Me.IsBigEndian)
-        ElementConverter(conv_buf, weather.Wind_Direction, data_direction, 1, Me.IsBigEndian)
+        Dim index As Integer = 1
+        ElementConverter(conv_buf, weather.Rain, data_direction, index, Me.IsBigEndian)
+        ElementConverter(conv_buf, weather.Humidity, data_direction, index, Me.IsBigEndian)
+        ElementConverter(conv_buf, weather.temp, data_direction, index, Me.IsBigEndian)
+        ElementConverter(conv_buf, weather.Wind_Speed, data_direction, index, Me.IsBigEndian)
+        ElementConverter(conv_buf, weather.Rain_Flow, data_direction, index, Me.IsBigEndian)
+        ElementConverter(conv_buf, weather.Wind_Direction, data_direction, index, Me.IsBigEndian)
     End Sub
 
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean

@@ -139,16 +139,17 @@ Public Class WeatherStation
     ''' different position.
     ''' </summary>
     Private Sub CopyDataVer1(ByVal data_direction As DalnoMex.DataDirection)
-        ElementConverter(conv_buf, weather_station.temp, data_direction, 1, Me.IsBigEndian)
-        ElementConverter(conv_buf, weather_station.Humidity, data_direction, 1, Me.IsBigEndian)
-        ElementConverter(conv_buf, weather_station.Wind_Speed, data_direction, 1, Me.IsBigEndian)
-        ElementConverter(conv_buf, weather_station.Wind_Dir, data_direction, 1, Me.IsBigEndian)
-        ElementConverter(conv_buf, weather_station.Radiation, data_direction, 1, Me.IsBigEndian)
-        ElementConverter(conv_buf, weather_station.Pressure, data_direction, 1, Me.IsBigEndian)
-        ElementConverter(conv_buf, weather_station.Daily_Rain, data_direction, 1, Me.IsBigEndian)
-        ElementConverter(conv_buf, weather_station.Rain_Flow, data_direction, 1, Me.IsBigEndian)
-        ElementConverter(conv_buf, weather_station.Rain, data_direction, 1, Me.IsBigEndian)
-        ElementConverter(conv_buf, weather_station.House_No, data_direction, 1, Me.IsBigEndian)
+        Dim index As Integer = 1
+        ElementConverter(conv_buf, weather_station.temp, data_direction, index, Me.IsBigEndian)
+        ElementConverter(conv_buf, weather_station.Humidity, data_direction, index, Me.IsBigEndian)
+        ElementConverter(conv_buf, weather_station.Wind_Speed, data_direction, index, Me.IsBigEndian)
+        ElementConverter(conv_buf, weather_station.Wind_Dir, data_direction, index, Me.IsBigEndian)
+        ElementConverter(conv_buf, weather_station.Radiation, data_direction, index, Me.IsBigEndian)
+        ElementConverter(conv_buf, weather_station.Pressure, data_direction, index, Me.IsBigEndian)
+        ElementConverter(conv_buf, weather_station.Daily_Rain, data_direction, index, Me.IsBigEndian)
+        ElementConverter(conv_buf, weather_station.Rain_Flow, data_direction, index, Me.IsBigEndian)
+        ElementConverter(conv_buf, weather_station.Rain, data_direction, index, Me.IsBigEndian)
+        ElementConverter(conv_buf, weather_station.House_No, data_direction, index, Me.IsBigEndian)
 
 
     End Sub

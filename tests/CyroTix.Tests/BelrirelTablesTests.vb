@@ -101,4 +101,20 @@ Public Class BelrirelTablesTests
         Assert.Equal({1.5F, 2.5F}, {objTable(0), objTable(1)})
     End Sub
 
+    <Fact>
+    Public Sub WeatherTablesReadEachValueFromItsOwnPlace()
+        ' Outside weather: rain (Short 0), four Singles of 0, then the wind direction 270.
+        Dim objOut As New Belrirel.WeatherOut
+        objOut.Table_Version = 1
+        objOut.ConvertSettingHexStringToByteBuffer("00" & "0000" & New String("0"c, 32) & DalnoMex.Utilities.BytesToHex(BitConverter.GetBytes(270.0F)))
+        objOut.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Assert.Equal(270.0F, objOut.WindDirection)
+        ' Station: temperature 25 and humidity 60, six more Shorts of 0, rain 0, house 3.
+        Dim objStation As New Belrirel.WeatherStation
+        objStation.Table_Version = 1
+        objStation.ConvertSettingHexStringToByteBuffer("00" & "1900" & "3C00" & New String("0"c, 24) & "00" & "03")
+        objStation.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Assert.Equal({25S, 60S, 3S}, {objStation.Temperature, objStation.Humidity, CShort(objStation.HouseNumber)})
+    End Sub
+
 End Class
