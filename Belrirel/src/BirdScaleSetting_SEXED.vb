@@ -122,7 +122,7 @@ Partial Public Class BirdScaleSetting_SEXED
     Private Sub UpdateDataGridVer6(ByRef dg_table As DalnoMex.datagridTable)
         Try
             For row_num As Integer = 0 To m_intTableTotalRows - 1
-                dg_table(row_num, 0) = "PPE_Scale_Sexed" & CStr(row_num)
+                dg_table(row_num, 0) = Language("PPE_Scale_Sexed" & CStr(row_num))
             Next
 
             ' Needs both related objects from InitializeTable; if either is Nothing the exception

@@ -117,4 +117,21 @@ Public Class BelrirelTablesTests
         Assert.Equal({25S, 60S, 3S}, {objStation.Temperature, objStation.Humidity, CShort(objStation.HouseNumber)})
     End Sub
 
+    <Fact>
+    Public Sub SexedScaleSettingShowsItsRowNamesInTheLanguage()
+        Dim objWord As New DalnoMex.ControllerLanguage(DalnoMex.Lang.ENGLISH)
+        objWord.key = "PPE_Scale_Sexed0"
+        objWord.KeyLanguagesStr.AddRange({"", "Begin time"})
+        Dim objPreferences As New BelrirelTests.TablePreferences With {.Table_Version = 6}
+        objPreferences.LangCollection.Add(objWord, objWord.key)
+        Dim objTable As New Belrirel.BirdScaleSetting_SEXED
+        objTable.InitializeTable(objPreferences, New List(Of Object) From {New Belrirel.ScaleReference, New Belrirel.ScaleTimes})
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Assert.Equal("Begin time", CStr(objGrid(0, 0)))
+    End Sub
+
 End Class
