@@ -16,9 +16,9 @@ Public Class LightForFeedDays
         ' time and PPFD columns.
         m_intTableTotalColumns = 0
         For RelayIndex As modConsts.Relays = modConsts.Relays.LIGHT1 To modConsts.Relays.LIGHT4
-            m_strListLightString.Add(GetRelayLanguageString(CShort(RelayIndex)))
             SearchedValue = RelayIndex
             If Array.Exists(_RelaysLayout, AddressOf FindItemInArray) Then
+                m_strListLightString.Add(GetRelayLanguageString(CShort(RelayIndex)))
                 ' 2 raised to the relay's offset from &H94 gives a one-bit mask. An offset of 2
                 ' gives 4.
                 m_ExistLightRelay.Add(CByte(2 ^ CShort(RelayIndex - &H94S)))

@@ -156,8 +156,7 @@ Public Class PlatinumProSetPointTests
         Dim objGrid As DalnoMex.datagridTable = ShowSetup(DalnoMex.ControllerType.TARGET_AC_PUR)
         Assert.Equal(13, objGrid.GetDataTable.Rows.Count)
         Assert.Equal("Yes", Convert.ToString(objGrid(11, 1)))
-        ' The feed area's row is not labelled as the wind speed's.
-        Assert.NotEqual(Convert.ToString(objGrid(3, 0)), Convert.ToString(objGrid(11, 0)))
+        Assert.Equal("Feed Area", Convert.ToString(objGrid(11, 0)))
         Assert.Equal({"History Resolution", "10 Minutes"}, {Convert.ToString(objGrid(12, 0)), Convert.ToString(objGrid(12, 1))})
     End Sub
 
