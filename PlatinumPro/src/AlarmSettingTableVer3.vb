@@ -92,11 +92,9 @@ Public Class AlarmSettingTableVer3
                 Utilities.ElementConverterA(Me.conv_buf, Me.m_objAlarmSettingParameters.Value, DataDirection.FromByteToElement, pointer)
                 Utilities.ElementConverterA(Me.conv_buf, Me.m_objAlarmSettingParameters.Title, DataDirection.FromByteToElement, pointer)
                 Utilities.ElementConverterA(Me.conv_buf, Me.m_objAlarmSettingParameters.IsDisplay, DataDirection.FromByteToElement, pointer)
-                ' Entries with IsDisplay other than 1 are dropped here and never reach the grid or
-                ' the transmit buffer. This method appends to the list and does not clear it.
-                If Me.m_objAlarmSettingParameters.IsDisplay = 1 Then
-                    Me.m_listStructAlarmSetting.Add(Me.m_objAlarmSettingParameters)
-                End If
+                ' Every entry is kept, hidden ones included, so transmit writes each back in its own
+                ' slot. This method appends to the list and does not clear it.
+                Me.m_listStructAlarmSetting.Add(Me.m_objAlarmSettingParameters)
             Next
         Catch ex As Exception
 
@@ -106,8 +104,8 @@ Public Class AlarmSettingTableVer3
     Protected Overrides Sub CopyDataForTransmit()
         Dim pointer As Integer = 1
         Try
-            ' Only the entries kept at receive are written, packed back to back from offset 1 in
-            ' list order; row is not sent.
+            ' The entries kept at receive are written back to back from offset 1 in list order; row
+            ' is not sent.
             For i = 0 To Me.m_listStructAlarmSetting.Count - 1
                 Me.m_objAlarmSettingParameters = Me.m_listStructAlarmSetting(i)
                 Utilities.ElementConverterA(Me.conv_buf, Me.m_objAlarmSettingParameters.Type, DataDirection.FromElementToByte, pointer)

@@ -107,11 +107,9 @@ Public Class AlarmSettingTableVer4
 
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, DataDirection.ReadDataFromController, pointer)
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.ReadDataFromController, pointer)
-                ' Only records flagged for display are kept, so the list, and everything
-                ' CopyDataForTransmit writes, holds displayed records only.
-                If m_objAlarmSettingParameters.IsDisplay = 1 Then
-                    m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
-                End If
+                ' Every record is kept, hidden ones included, so CopyDataForTransmit writes each
+                ' back in its own slot.
+                m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
             Next
 
         Catch ex As Exception

@@ -16,7 +16,7 @@ Partial Public Class AlarmSettingTableVer5
         Dim row As Byte
     End Structure
     ''' <summary>
-    ''' Holds only the records the controller flagged IsDisplay = 1, in the order received.
+    ''' Holds every record the controller sent, hidden ones included, in the order received.
     ''' </summary>
     Protected m_listStructAlarmSetting As New List(Of AlarmSetting_Struct)
     Private m_objSysAlarmSetting As Ralsator.Sys_Alarm_Setting
@@ -92,11 +92,9 @@ Partial Public Class AlarmSettingTableVer5
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.Value, DataDirection.FromByteArray, conv_pos)
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, DataDirection.FromByteArray, conv_pos)
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.FromByteArray, conv_pos)
-                ' Only records flagged IsDisplay = 1 are kept. The others are dropped here and
-                ' are never transmitted back.
-                If m_objAlarmSettingParameters.IsDisplay = 1 Then
-                    m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
-                End If
+                ' Every record is kept, hidden ones included, so each is transmitted back in its
+                ' own slot.
+                m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
             Next
             conv_pos = 64
         Catch ex As Exception

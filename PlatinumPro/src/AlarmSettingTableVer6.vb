@@ -7,7 +7,7 @@ Imports ControllerConfiguration
 
  
 ''' <summary>
-''' Alarm settings table. It holds the displayed alarm records received from the controller, builds
+''' Alarm settings table. It holds the alarm records received from the controller, builds
 ''' grid rows from them and writes edited values back.
 ''' </summary>
 Public Class AlarmSettingTableVer6
@@ -105,11 +105,9 @@ Public Class AlarmSettingTableVer6
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.Value, DataDirection.FromControllerToPlatinumPro, startPos)
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, DataDirection.FromControllerToPlatinumPro, startPos)
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.FromControllerToPlatinumPro, startPos)
-                ' Only records marked for display are kept, so m_listStructAlarmSetting holds the
-                ' displayed parameters in controller order.
-                If m_objAlarmSettingParameters.IsDisplay = 1 Then
-                    m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
-                End If
+                ' Every record is kept, hidden ones included, so m_listStructAlarmSetting holds the
+                ' parameters in controller order.
+                m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
             Next
             startPos = 67
         Catch ex As Exception

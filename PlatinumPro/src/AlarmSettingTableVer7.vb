@@ -98,11 +98,9 @@ Public Class AlarmSettingTableVer7
                 Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.Value, DataDirection.read_from_array, st_index)
                 Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, DataDirection.read_from_array, st_index)
                 Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.read_from_array, st_index)
-                ' Only records flagged IsDisplay = 1 are kept. Hidden records are dropped here and
-                ' are therefore never sent back by CopyDataForTransmit.
-                If (m_objAlarmSettingParameters.IsDisplay = 1) Then
-                    m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
-                End If
+                ' Every record is kept, hidden ones included, so CopyDataForTransmit sends each
+                ' back in its own slot.
+                m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
             Next
             st_index = 68
         Catch ex As Exception

@@ -2,7 +2,7 @@ Imports DalnoMex
 
 ''' <summary>
 ''' Table of alarm settings. Each record carries a row kind in Title, a type, an index and a value;
-''' only records with IsDisplay = 1 are kept, shown and sent back.
+''' every record is kept and sent back, and only records with IsDisplay = 1 are shown.
 ''' </summary>
 Public Class AlarmSettingTableVer8Layers
     Inherits cPlatinumProTable
@@ -93,11 +93,9 @@ Public Class AlarmSettingTableVer8Layers
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.Value, DataDirection.Receive, pointer)
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, DataDirection.Receive, pointer)
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.Receive, pointer)
-                ' Hidden records are dropped here, so the list and anything later sent from it
-                ' hold only displayed records.
-                If m_objAlarmSettingParameters.IsDisplay = 1 Then
-                    m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
-                End If
+                ' Every record is kept, hidden ones included, so each is sent back in its own
+                ' slot.
+                m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
             Next
 
             pointer = 71

@@ -5,7 +5,7 @@ Public Class AlarmSettingTableVer9
     Inherits cPlatinumProTable
 
     ''' <summary>
-    ''' Holds only the decoded records whose IsDisplay is 1, in receive order. Building the grid,
+    ''' Holds every decoded record, hidden ones included, in receive order. Building the grid,
     ''' UpdateStruct and transmit all follow this list.
     ''' </summary>
     Protected m_listStructAlarmSetting As New List(Of AlarmSetting_Struct)
@@ -134,11 +134,9 @@ Public Class AlarmSettingTableVer9
                 Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, DataDirection.Retrieve, index)
                 Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.Retrieve, index)
 
-                ' Records with IsDisplay other than 1 are dropped here. They appear in no grid and
-                ' are not sent back by CopyDataForTransmit.
-                If m_objAlarmSettingParameters.IsDisplay = 1 Then
-                    m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
-                End If
+                ' Every record is kept. Records with IsDisplay other than 1 appear in no grid and
+                ' are sent back unchanged by CopyDataForTransmit.
+                m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
 
             Next
             index = 72
@@ -153,8 +151,7 @@ Public Class AlarmSettingTableVer9
 
 
         Try
-            ' Only the kept records are written, in list order, so the transmitted count can be
-            ' smaller than the number of records received.
+            ' The kept records are written in list order.
             For i = 0 To m_listStructAlarmSetting.Count - 1
                 m_objAlarmSettingParameters = Me.m_listStructAlarmSetting.Item(i)
 
@@ -564,13 +561,12 @@ Public Class AlarmSettingTableVer9
                                 .Item(row, 3, -1) = row
 
                         End Select   'end title select()
-                    End If   'end if display
 
 
 
-                    ' row advances once per record whether or not a grid row was added above. The
-                    ' exception is Platinum and Platinum_Q, where the types listed here leave it
-                    ' unchanged.
+                    ' row advances once per displayed record whether or not a grid row was added
+                    ' above. The exception is Platinum and Platinum_Q, where the types listed here
+                    ' leave it unchanged.
                     Select Case m_listStructAlarmSetting(i).Type
 
                         Case EnumAlarmSettingTableVer9.Aout_Offset, EnumAlarmSettingTableVer9.AOutMin, EnumAlarmSettingTableVer9.AOutMax,
@@ -599,6 +595,7 @@ Public Class AlarmSettingTableVer9
                             row = row + 1
 
                     End Select
+                    End If   'end if display
 
                 Next
 

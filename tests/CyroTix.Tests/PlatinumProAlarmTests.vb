@@ -83,6 +83,38 @@ Public Class PlatinumProAlarmTests
         Assert.Equal("00" & strHidden & strNoRow & "01000000" & "00000000" & "00003442" & "0000" & "0100", objTable.ConvertTableBufferToHexString)
     End Sub
 
+    <Theory>
+    <InlineData("AlarmSettingTableVer3")>
+    <InlineData("AlarmSettingTableVer4")>
+    <InlineData("AlarmSettingTableVer5")>
+    <InlineData("AlarmSettingTableVer6")>
+    <InlineData("AlarmSettingTableVer7")>
+    <InlineData("AlarmSettingTableVer8Layers")>
+    <InlineData("AlarmSettingTableVer9")>
+    Public Sub AlarmSettingSendsAHiddenRecordBackInItsSlot(ByVal strClass As String)
+        ' A hidden reminder (5), then the shown global delay (30).
+        Dim strHidden As String = "02000000" & "00000000" & "0000A040" & "0000" & "0000"
+        Dim strShown As String = "01000000" & "00000000" & "0000F041" & "0000" & "0100"
+        Dim objTable As Object = Activator.CreateInstance(GetType(PlatinumPro.AlarmSettingTableVer8).Assembly.GetType("PlatinumPro." & strClass))
+        objTable.InitializeTable(New AlarmPreferences)
+        objTable.TableSize = 32
+        objTable.ConvertSettingHexStringToByteBuffer("00" & strHidden & strShown)
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Assert.Equal(1, objGrid.GetDataTable.Rows.Count)
+        Assert.Equal("30", CStr(objGrid(0, 1)))
+
+        objGrid(0, 1) = 45
+        objTable.UpdateStruct(objGrid, New DalnoMex.datagridDisplay)
+        objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, 66))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
+        Assert.Equal("00" & strHidden & "01000000" & "00000000" & "00003442" & "0000" & "0100", objTable.ConvertTableBufferToHexString)
+    End Sub
+
     ''' <summary>
     ''' Reads the current house's main screen block by block until it is shown, and gives its values.
     ''' </summary>
