@@ -712,9 +712,7 @@ Public Class AlarmSettingTableVer9
 
                             Select Case m_listStructAlarmSetting(i).Type
                                 Case Else
-                                    ' Header rows read their value from the display grid, not from
-                                    ' dg_table as the other titles do.
-                                    m_objAlarmSettingParameters.Value = dg_display.Item(m_objAlarmSettingParameters.row, 1)
+                                    ' Header rows show no value, so they keep the one received.
                             End Select
 
                         Case eAlarmTitleTypes.AlarmDialogs

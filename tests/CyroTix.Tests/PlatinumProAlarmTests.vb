@@ -115,6 +115,27 @@ Public Class PlatinumProAlarmTests
         Assert.Equal("00" & strHidden & "01000000" & "00000000" & "00003442" & "0000" & "0100", objTable.ConvertTableBufferToHexString)
     End Sub
 
+    <Fact>
+    Public Sub AlarmSettingVer9SavesTheValuesAfterAHeader()
+        ' The sensor alarm header (Title 1), then the global delay (30).
+        Dim strHeader As String = "03000000" & "00000000" & "00000000" & "0100" & "0100"
+        Dim objTable As New PlatinumPro.AlarmSettingTableVer9
+        objTable.InitializeTable(New AlarmPreferences)
+        objTable.TableSize = 32
+        objTable.ConvertSettingHexStringToByteBuffer("00" & strHeader & "01000000" & "00000000" & "0000F041" & "0000" & "0100")
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        objGrid(1, 1) = 45
+        objTable.UpdateStruct(objGrid, New DalnoMex.datagridDisplay)
+        objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, 66))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
+        Assert.Equal("00" & strHeader & "01000000" & "00000000" & "00003442" & "0000" & "0100", objTable.ConvertTableBufferToHexString)
+    End Sub
+
     ''' <summary>
     ''' Reads the current house's main screen block by block until it is shown, and gives its values.
     ''' </summary>
