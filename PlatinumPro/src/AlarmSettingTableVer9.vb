@@ -717,8 +717,11 @@ Public Class AlarmSettingTableVer9
 
                         Case eAlarmTitleTypes.AlarmDialogs
                             Select Case m_objAlarmSettingParameters.Type
+                                Case EnumAlarmSettingTableVer9.Injection_Method, EnumAlarmSettingTableVer9.EnIn_Injection_Method, EnumAlarmSettingTableVer9.EnIn_Application_Type
+                                    ' Shown as headers, so they keep the value received.
                                 Case Else
-                                    m_objAlarmSettingParameters.Value = dg_table.Item(m_objAlarmSettingParameters.row, 1, -1)
+                                    ' Choice rows: dg_table holds the item text, dg_display its index.
+                                    m_objAlarmSettingParameters.Value = dg_display.Item(m_objAlarmSettingParameters.row, 1)
                             End Select
 
 

@@ -136,6 +136,36 @@ Public Class PlatinumProAlarmTests
         Assert.Equal("00" & strHeader & "01000000" & "00000000" & "00003442" & "0000" & "0100", objTable.ConvertTableBufferToHexString)
     End Sub
 
+    <Fact>
+    Public Sub AlarmSettingVer9SavesAChoiceAsTheIndexShown()
+        ' The injection method header and the disable on alarm choice (No) are dialog records
+        ' (Title 2), then the global delay (30).
+        Dim strHeader As String = "5E000000" & "00000000" & "00000000" & "0200" & "0100"
+        Dim objTable As New PlatinumPro.AlarmSettingTableVer9
+        objTable.InitializeTable(New AlarmPreferences)
+        objTable.TableSize = 48
+        objTable.ConvertSettingHexStringToByteBuffer("00" & strHeader & "61000000" & "00000000" & "00000000" & "0200" & "0100" & "01000000" & "00000000" & "0000F041" & "0000" & "0100")
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        ' The choice set to Yes (index 1 in the display grid), the delay to 45.
+        objGrid(2, 1) = 45
+        Dim objView As New System.Windows.Forms.DataGridView
+        objView.ColumnCount = 2
+        objView.Rows.Add("", "")
+        objView.Rows.Add("", 1)
+        objView.Rows.Add("", 45)
+        Dim objDisplay As New DalnoMex.datagridDisplay
+        objDisplay.Initialize(objView)
+        objTable.UpdateStruct(objGrid, objDisplay)
+        objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, 98))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
+        Assert.Equal("00" & strHeader & "61000000" & "00000000" & "0000803F" & "0200" & "0100" & "01000000" & "00000000" & "00003442" & "0000" & "0100", objTable.ConvertTableBufferToHexString)
+    End Sub
+
     ''' <summary>
     ''' Reads the current house's main screen block by block until it is shown, and gives its values.
     ''' </summary>
