@@ -74,6 +74,26 @@ Public Class PlatinumProTests
     End Sub
 
     <Fact>
+    Public Sub ControlModePigsShowsTheLevelControlRead()
+        ' House mode, temperature curve, minimum, natural and tunnel ventilation, level control by
+        ' time (1), heat mode, empty house, heat cycle.
+        Dim objPrefs As New PlatinumPreferences With {.PlatinumType = DalnoMex.ControllerType.Platinum_pig, .MemoryVersion = 20}
+        Dim objWord As New DalnoMex.ControllerLanguage(DalnoMex.Lang.ENGLISH)
+        objWord.key = "LevelControlByTime"
+        objWord.KeyLanguagesStr.AddRange({"", "By time"})
+        objPrefs.LangCollection.Add(objWord, objWord.key)
+        Dim objTable = New PlatinumPro.ControlMode().CreateTable(objPrefs)
+        objTable.ConvertSettingHexStringToByteBuffer("00" & "000000000001000000")
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Assert.Equal("By time", CStr(objGrid(2, 1)))
+    End Sub
+
+    <Fact>
     Public Sub MinMaxLevelCreatesTheTableOfTheLevelControl()
         Dim objConfigurator = Configurator(Path.GetTempPath, "P")
         objConfigurator.UpdateConfiguration(DalnoMex.ConfigurationType.Program, New DalnoMex.cProgramConfigData(CType(20, DalnoMex.Memory_Version)))
