@@ -77,7 +77,7 @@ Public Class ControlModePigs : Inherits ControlModeBroiler
                     dg_table.AddData(Language("PP_On_Off1"), 1, 1)
                 End If
 
-                dg_table.AddData(Language(Me.LevelControlStrings(m_structControlMode.Min_Max)), 2, 1)
+                dg_table.AddData(Language(Me.LevelControlStrings(m_structControlMode.Min_Max)).ToString.ToUpper, 2, 1)
             Case Else
                 dg_table.AddData(Language("PP_CONTROL_MODE1" & m_structControlMode.Empty_House + 4), 0, 1)
 
@@ -88,7 +88,7 @@ Public Class ControlModePigs : Inherits ControlModeBroiler
                     dg_table.AddData(Language("PP_On_Off1"), 1, 1)
                 End If
 
-                dg_table.AddData(Language(Me.LevelControlStrings(m_structControlMode.Min_Max)), 2, 1)
+                dg_table.AddData(Language(Me.LevelControlStrings(m_structControlMode.Min_Max)).ToString.ToUpper, 2, 1)
                 dg_table.AddData(Language("PP_P_CONTROL_MODE_CAP5"), 3, 0)
                 dg_table.AddData(Language("PP_P_CONTROL_MODE_CAP6"), 4, 0)
 

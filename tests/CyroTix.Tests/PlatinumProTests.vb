@@ -78,10 +78,12 @@ Public Class PlatinumProTests
         ' House mode, temperature curve, minimum, natural and tunnel ventilation, level control by
         ' time (1), heat mode, empty house, heat cycle.
         Dim objPrefs As New PlatinumPreferences With {.PlatinumType = DalnoMex.ControllerType.Platinum_pig, .MemoryVersion = 20}
-        Dim objWord As New DalnoMex.ControllerLanguage(DalnoMex.Lang.ENGLISH)
-        objWord.key = "LevelControlByTime"
-        objWord.KeyLanguagesStr.AddRange({"", "By time"})
-        objPrefs.LangCollection.Add(objWord, objWord.key)
+        For Each strWord As String In {"ByDays By days", "ByTime By time", "SoftMin Soft minimum"}
+            Dim objWord As New DalnoMex.ControllerLanguage(DalnoMex.Lang.ENGLISH)
+            objWord.key = "LevelControl" & strWord.Split(" "c)(0)
+            objWord.KeyLanguagesStr.AddRange({"", strWord.Substring(strWord.IndexOf(" ") + 1)})
+            objPrefs.LangCollection.Add(objWord, objWord.key)
+        Next
         Dim objTable = New PlatinumPro.ControlMode().CreateTable(objPrefs)
         objTable.ConvertSettingHexStringToByteBuffer("00" & "000000000001000000")
         objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
@@ -90,7 +92,20 @@ Public Class PlatinumProTests
         objTable.SetRowsAndColsNum()
         objTable.AddRowsAndColumnsToDatatable(objGrid)
         objTable.ConvertDataFromStructureToDataTable(objGrid)
-        Assert.Equal("By time", CStr(objGrid(2, 1)))
+        Assert.Equal("By time", CStr(objGrid(2, 1)), ignoreCase:=True)
+
+        ' Set from the display: the level control shown is one of its choices and is sent back.
+        Dim objView As New System.Windows.Forms.DataGridView
+        objView.BindingContext = New System.Windows.Forms.BindingContext
+        objView.DataSource = objGrid.GetDataTable
+        Dim objFormat As New DalnoMex.datagridFormat
+        objFormat.Initialize(objGrid.GetDataTable)
+        Dim objDisplay As New DalnoMex.datagridDisplay
+        objDisplay.Initialize(objView, New System.Windows.Forms.Label, objFormat, objView.Font)
+        objTable.PrepareGridForDisplay(objDisplay)
+        objTable.UpdateStruct(objGrid, objDisplay)
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
+        Assert.Equal("00" & "000000000001000000", objTable.ConvertTableBufferToHexString)
     End Sub
 
     <Fact>
