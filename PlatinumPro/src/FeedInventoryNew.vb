@@ -88,10 +88,11 @@ Public Class FeedInventoryNew
             End Select
         End If
         ' Total_Feed's length sets how many totals CopyData moves. Changing it shifts where
-        ' m_intActiveFeedBin is read.
+        ' m_intActiveFeedBin is read. Below version 22 the two-silo models hold only the silos
+        ' displayed.
         Select Case m_enumPlatinumType
             Case ControllerType.AP01, ControllerType.AP08
-                ReDim Total_Feed(NumSiloForDisplay - 1)
+                ReDim Total_Feed(If(m_intMemoryVersion >= 22, m_intNumberOfSilos, NumSiloForDisplay) - 1)
             Case Else
                 ReDim Total_Feed(m_intNumberOfSilos - 1)
         End Select
@@ -110,7 +111,7 @@ Public Class FeedInventoryNew
         Select Case m_enumPlatinumType
             Case ControllerType.AP01, ControllerType.AP08
                 For ctr = 0 To ARRAY_SIZE - 1
-                    m_objArrayFeedInv(ctr) = New FeedInventory_Struct(NumSiloForDisplay - 1)
+                    m_objArrayFeedInv(ctr) = New FeedInventory_Struct(If(m_intMemoryVersion >= 22, m_intNumberOfSilos, NumSiloForDisplay) - 1)
                 Next
             Case Else
                 For ctr = 0 To ARRAY_SIZE - 1

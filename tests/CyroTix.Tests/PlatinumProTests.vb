@@ -9,6 +9,7 @@ Public Class PlatinumProTests
         Public LevelControl As Integer
         Public Configurator As ControllerConfiguration.clsControllerConfiguratorManager
         Public LangCollection As New DalnoMex.LanguageCollection
+        Public DevicesGroupsManager As Global.DevicesGroupsManager.cDevicesGroupsManager
     End Class
 
     Private Function MenuKeys(ByVal objFactory As PlatinumPro.PlatinumProTableFactory) As List(Of String)
@@ -118,6 +119,27 @@ Public Class PlatinumProTests
         Assert.IsType(Of PlatinumPro.MinMaxLevelWeight)(New PlatinumPro.MinMaxLevel().CreateTable(objPrefs))
         objPrefs.LevelControl = DalnoMex.LevelControl.CM_ByDay
         Assert.IsType(Of PlatinumPro.MinMaxLevelDay)(New PlatinumPro.MinMaxLevel().CreateTable(objPrefs))
+    End Sub
+
+    <Fact>
+    Public Sub FeedInventoryOfATwoSiloModelAtVersion22ReadsRecordsOfEightSilos()
+        ' A record is a date and eight silos (Singles): record 1 holds 1000 and 2000 in silos 1 and
+        ' 2, record 2 holds 300 and 400; then eight totals and the active bin.
+        Dim objConfigurator = Configurator(Path.GetTempPath, "P")
+        objConfigurator.UpdateConfiguration(DalnoMex.ConfigurationType.Program, New DalnoMex.cProgramConfigData(CType(22, DalnoMex.Memory_Version)))
+        Dim objPrefs As New PlatinumPreferences With {.PlatinumType = DalnoMex.ControllerType.AP01, .MemoryVersion = 22, .Configurator = objConfigurator,
+            .DevicesGroupsManager = New Global.DevicesGroupsManager.cDevicesGroupsManager(DalnoMex.ControllerType.AP01, "A", New DalnoMex.ControllerInfo, Path.GetTempPath, "None.db", "S1")}
+        Dim objTable As New PlatinumPro.FeedInventoryNew
+        objTable.InitializeTable(objPrefs, New List(Of Object) From {New PlatinumPro.WeekOfFlock})
+        Dim strSixSilos As String = New String("0"c, 48)
+        objTable.ConvertSettingHexStringToByteBuffer("00" & New String("0"c, 68) & "0000" & "00007A44" & "0000FA44" & strSixSilos & "0000" & "00009643" & "0000C843" & strSixSilos & New String("0"c, 97 * 68 + 72))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Assert.Equal({1000.0, 2000.0, 300.0, 400.0}, {objGrid(0, 2), objGrid(0, 3), objGrid(1, 2), objGrid(1, 3)}.Select(Function(o) CDbl(o)))
     End Sub
 
     <Fact>
