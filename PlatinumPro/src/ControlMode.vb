@@ -62,7 +62,7 @@ Public Class ControlModeBroiler
     ''' <summary>
     ''' Indexed by the Min_Max byte, so its order must follow the controller's values.
     ''' </summary>
-    Private LevelControlStrings As List(Of String)
+    Private LevelControlStrings As New List(Of String)({"LevelControlByDays", "LevelControlByTime", "LevelControlSoftMin"})
     Private Level_Control As List(Of DalnoMex.LevelControl)
     ''' <summary>
     ''' Min_Max is used as a zero-based index, so it must be less than the number of entries in
@@ -253,7 +253,7 @@ Public Class ControlModeBroiler
                     Else
                         dg_table.AddData(Language("PP_On_Off1"), 2, 1)
                     End If
-                    dg_table.AddData(Language(LevelControlStrings(m_structControlMode.Min_Max)), 3, 1)
+                    dg_table.AddData(Language(LevelControlStrings(m_structControlMode.Min_Max)).ToString.ToUpper, 3, 1)
 
                 Case Else
                     For index = 1 To 6
@@ -272,7 +272,7 @@ Public Class ControlModeBroiler
                     Else
                         dg_table.AddData(Language("PP_On_Off1"), 2, 1)
                     End If
-                    dg_table.AddData(Language(LevelControlStrings(m_structControlMode.Min_Max)), 3, 1)
+                    dg_table.AddData(Language(LevelControlStrings(m_structControlMode.Min_Max)).ToString.ToUpper, 3, 1)
                     dg_table.AddData(Language("PP_Yes_No" & m_structControlMode.Heat_Cycle), 4, 1)
                     ' VarHeatMode is a zero-based index into HeatModeStrings. It must be below 2
                     ' up to version 18 and below 3 after, or this lookup throws.
