@@ -81,4 +81,57 @@ Public Class BelrirelTablesTests
         Assert.Equal(1.0, CDbl(objGrid(99, 1)))
     End Sub
 
+    <Fact>
+    Public Sub ServiceHumidityReadsEachHumidityFromItsOwnPlace()
+        ' Pad byte, then the two humidities as Singles: 40 and 60.
+        Dim objTable As New Belrirel.ServiceHumidity
+        objTable.Table_Version = 1
+        objTable.ConvertSettingHexStringToByteBuffer("00" & DalnoMex.Utilities.BytesToHex(BitConverter.GetBytes(40.0F)) & DalnoMex.Utilities.BytesToHex(BitConverter.GetBytes(60.0F)))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Assert.Equal({40.0F, 60.0F}, {objTable(0), objTable(1)})
+    End Sub
+
+    <Fact>
+    Public Sub ScaleReferenceReadsEachWeightFromItsOwnPlace()
+        ' Pad byte, then the two reference weights as Singles: 1.5 and 2.5.
+        Dim objTable As New Belrirel.ScaleReference
+        objTable.Table_Version = 1
+        objTable.ConvertSettingHexStringToByteBuffer("00" & DalnoMex.Utilities.BytesToHex(BitConverter.GetBytes(1.5F)) & DalnoMex.Utilities.BytesToHex(BitConverter.GetBytes(2.5F)))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Assert.Equal({1.5F, 2.5F}, {objTable(0), objTable(1)})
+    End Sub
+
+    <Fact>
+    Public Sub WeatherTablesReadEachValueFromItsOwnPlace()
+        ' Outside weather: rain (Short 0), four Singles of 0, then the wind direction 270.
+        Dim objOut As New Belrirel.WeatherOut
+        objOut.Table_Version = 1
+        objOut.ConvertSettingHexStringToByteBuffer("00" & "0000" & New String("0"c, 32) & DalnoMex.Utilities.BytesToHex(BitConverter.GetBytes(270.0F)))
+        objOut.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Assert.Equal(270.0F, objOut.WindDirection)
+        ' Station: temperature 25 and humidity 60, six more Shorts of 0, rain 0, house 3.
+        Dim objStation As New Belrirel.WeatherStation
+        objStation.Table_Version = 1
+        objStation.ConvertSettingHexStringToByteBuffer("00" & "1900" & "3C00" & New String("0"c, 24) & "00" & "03")
+        objStation.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Assert.Equal({25S, 60S, 3S}, {objStation.Temperature, objStation.Humidity, CShort(objStation.HouseNumber)})
+    End Sub
+
+    <Fact>
+    Public Sub SexedScaleSettingShowsItsRowNamesInTheLanguage()
+        Dim objWord As New DalnoMex.ControllerLanguage(DalnoMex.Lang.ENGLISH)
+        objWord.key = "PPE_Scale_Sexed0"
+        objWord.KeyLanguagesStr.AddRange({"", "Begin time"})
+        Dim objPreferences As New BelrirelTests.TablePreferences With {.Table_Version = 6}
+        objPreferences.LangCollection.Add(objWord, objWord.key)
+        Dim objTable As New Belrirel.BirdScaleSetting_SEXED
+        objTable.InitializeTable(objPreferences, New List(Of Object) From {New Belrirel.ScaleReference, New Belrirel.ScaleTimes})
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Assert.Equal("Begin time", CStr(objGrid(0, 0)))
+    End Sub
+
 End Class
