@@ -48,14 +48,7 @@ Public Class RSC2TablesTests
         objPreferences.LangCollection = New DalnoMex.LanguageCollection
         objTable.InitializeTable(objPreferences)
         objTable.CurrentControllerTableIndex = Count
-        objTable.StartReadProcess()
-        Dim objSaver As New Threading.Thread(AddressOf objTable.DequeueData)
-        objSaver.Start()
-        Do
-            Assert.True(objTable.ReadData(9, 0, 0))
-            objTable.ProcessReceivedBlockOfData()
-        Loop Until objTable.DoneReadProcess
-        objSaver.Join()
+        SolnoLioTests.ReadAsTheProgramDoes(objTable, 9)
         Dim objGrid As New DalnoMex.datagridTable
         objGrid.Initialize(New System.Data.DataTable)
         objTable.ConvertDataFromStructureToDataTable(objGrid)

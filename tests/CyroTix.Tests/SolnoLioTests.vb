@@ -19,6 +19,21 @@ Public Class SolnoLioTests
         Return objManager.MessageAssembly
     End Function
 
+    ''' <summary>
+    ''' Reads a history table as the program does: blocks from the controller until the read is
+    ''' done, while the records are saved on another thread.
+    ''' </summary>
+    Friend Shared Sub ReadAsTheProgramDoes(ByVal objTable As SolnoLio.cHistoryTable, ByVal Primary As Byte)
+        objTable.StartReadProcess()
+        Dim objSaver As New Threading.Thread(AddressOf objTable.DequeueData)
+        objSaver.Start()
+        Do
+            Assert.True(objTable.ReadData(Primary, 0, 0))
+            objTable.ProcessReceivedBlockOfData()
+        Loop Until objTable.DoneReadProcess
+        objSaver.Join()
+    End Sub
+
     <Fact>
     Public Sub HistoryTableReadThroughTheMessageAssemblyFillsTheGridRows()
         ' Two 36-byte mortality records as the controller keeps them: total, male and female
@@ -37,14 +52,7 @@ Public Class SolnoLioTests
         ' As the program reads a history table: the controller's index, then blocks until done
         ' while the records are saved on another thread.
         objTable.CurrentControllerTableIndex = 2
-        objTable.StartReadProcess()
-        Dim objSaver As New Threading.Thread(AddressOf objTable.DequeueData)
-        objSaver.Start()
-        Do
-            Assert.True(objTable.ReadData(21, 0, 0))
-            objTable.ProcessReceivedBlockOfData()
-        Loop Until objTable.DoneReadProcess
-        objSaver.Join()
+        SolnoLioTests.ReadAsTheProgramDoes(objTable, 21)
 
         Dim objGrid As New DalnoMex.datagridTable
         objGrid.Initialize(New System.Data.DataTable)
@@ -90,14 +98,7 @@ Public Class SolnoLioTests
         objTable.InitializeTable(objPreferences)
 
         objTable.CurrentControllerTableIndex = 2
-        objTable.StartReadProcess()
-        Dim objSaver As New Threading.Thread(AddressOf objTable.DequeueData)
-        objSaver.Start()
-        Do
-            Assert.True(objTable.ReadData(21, 0, 0))
-            objTable.ProcessReceivedBlockOfData()
-        Loop Until objTable.DoneReadProcess
-        objSaver.Join()
+        SolnoLioTests.ReadAsTheProgramDoes(objTable, 21)
 
         Dim objGrid As New DalnoMex.datagridTable
         objGrid.Initialize(New System.Data.DataTable)
@@ -165,14 +166,7 @@ Public Class SolnoLioTests
         objTable.TableDB = dtStored
 
         objTable.CurrentControllerTableIndex = 2
-        objTable.StartReadProcess()
-        Dim objSaver As New Threading.Thread(AddressOf objTable.DequeueData)
-        objSaver.Start()
-        Do
-            Assert.True(objTable.ReadData(21, 0, 0))
-            objTable.ProcessReceivedBlockOfData()
-        Loop Until objTable.DoneReadProcess
-        objSaver.Join()
+        SolnoLioTests.ReadAsTheProgramDoes(objTable, 21)
 
         ' 110 kg against about 99.8 kg is a rise of 10 percent.
         Assert.Equal("10", CStr(objTable.TableDB.Rows(1)("ChangeFeeder_1")))
@@ -199,14 +193,7 @@ Public Class SolnoLioTests
         objTable.TableDB = dtStored
 
         objTable.CurrentControllerTableIndex = 1
-        objTable.StartReadProcess()
-        Dim objSaver As New Threading.Thread(AddressOf objTable.DequeueData)
-        objSaver.Start()
-        Do
-            Assert.True(objTable.ReadData(21, 0, 0))
-            objTable.ProcessReceivedBlockOfData()
-        Loop Until objTable.DoneReadProcess
-        objSaver.Join()
+        SolnoLioTests.ReadAsTheProgramDoes(objTable, 21)
 
         ' A gain of 0.3 kg, shown in pounds.
         Assert.Equal("0.661", CStr(objTable.TableDB.Rows(1)("Sacel1Female1_DailyGain")))
