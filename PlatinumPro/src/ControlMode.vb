@@ -62,7 +62,7 @@ Public Class ControlModeBroiler
     ''' <summary>
     ''' Indexed by the Min_Max byte, so its order must follow the controller's values.
     ''' </summary>
-    Private LevelControlStrings As New List(Of String)({"LevelControlByDays", "LevelControlByTime", "LevelControlSoftMin"})
+    Protected LevelControlStrings As New List(Of String)({"LevelControlByDays", "LevelControlByTime", "LevelControlSoftMin"})
     Private Level_Control As List(Of DalnoMex.LevelControl)
     ''' <summary>
     ''' Min_Max is used as a zero-based index, so it must be less than the number of entries in

@@ -4,7 +4,6 @@
 ''' </summary>
 Public Class ControlModePigs : Inherits ControlModeBroiler
 
-    Dim LevelControlStrings As New List(Of String)({"LevelControlByDays", "LevelControlByTime", "LevelControlSoftMin"})
     Dim Level_Control As List(Of DalnoMex.LevelControl)
 
     Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
