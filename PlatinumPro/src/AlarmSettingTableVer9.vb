@@ -708,12 +708,7 @@ Public Class AlarmSettingTableVer9
                             End Select
 
                         Case eAlarmTitleTypes.ControllerSetting
-
-
-                            Select Case m_listStructAlarmSetting(i).Type
-                                Case Else
-                                    ' Header rows show no value, so they keep the one received.
-                            End Select
+                            ' Header rows show no value, so they keep the one received.
 
                         Case eAlarmTitleTypes.AlarmDialogs
                             Select Case m_objAlarmSettingParameters.Type
