@@ -28,16 +28,14 @@ Public Class PlatinumProAlarmTests
         Assert.Equal(strExpected, objFactory.CreateTable("Management", "Alarm Setting").GetType.Name)
     End Sub
 
-    <Fact>
-    Public Sub AlarmSettingVer8ShowsTheDisplayedRecordsAndSendsThemBackEdited()
-        ' Byte 0 is the command. Records: Type (Int32), Num (Int32), Value (Single), Title (Int16),
-        ' IsDisplay (Int16). The global delay (30) is shown; the alarm reminder (5) is hidden.
-        Dim strShown As String = "01000000" & "00000000" & "0000F041" & "0000" & "0100"
-        Dim strHidden As String = "02000000" & "00000000" & "0000A040" & "0000" & "0000"
-        Dim objTable As New PlatinumPro.AlarmSettingTableVer8
+    ''' <summary>
+    ''' Shows an alarm setting table read with the given records (after the command byte), checks
+    ''' that only the global delay (30) is shown, edits it to 45 and gives what the table sends.
+    ''' </summary>
+    Private Shared Function SentAfterEditingTheDelay(ByVal objTable As Object, ByVal strRecords As String) As String
         objTable.InitializeTable(New AlarmPreferences)
-        objTable.TableSize = 32
-        objTable.ConvertSettingHexStringToByteBuffer("00" & strShown & strHidden)
+        objTable.TableSize = strRecords.Length \ 2
+        objTable.ConvertSettingHexStringToByteBuffer("00" & strRecords)
         objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
         Dim objGrid As New DalnoMex.datagridTable
         objGrid.Initialize(New System.Data.DataTable)
@@ -46,14 +44,23 @@ Public Class PlatinumProAlarmTests
         objTable.ConvertDataFromStructureToDataTable(objGrid)
         Assert.Equal(1, objGrid.GetDataTable.Rows.Count)
         Assert.Equal("30", CStr(objGrid(0, 1)))
-
-        ' The delay edited to 45 goes out in the record layout it came in; the hidden reminder goes
-        ' back unchanged in its own slot.
         objGrid(0, 1) = 45
         objTable.UpdateStruct(objGrid, New DalnoMex.datagridDisplay)
-        objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, 66))
+        objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, strRecords.Length + 2))
         objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
-        Assert.Equal("00" & "01000000" & "00000000" & "00003442" & "0000" & "0100" & strHidden, objTable.ConvertTableBufferToHexString)
+        Return objTable.ConvertTableBufferToHexString
+    End Function
+
+    <Fact>
+    Public Sub AlarmSettingVer8ShowsTheDisplayedRecordsAndSendsThemBackEdited()
+        ' Byte 0 is the command. Records: Type (Int32), Num (Int32), Value (Single), Title (Int16),
+        ' IsDisplay (Int16). The global delay (30) is shown; the alarm reminder (5) is hidden.
+        Dim strShown As String = "01000000" & "00000000" & "0000F041" & "0000" & "0100"
+        Dim strHidden As String = "02000000" & "00000000" & "0000A040" & "0000" & "0000"
+        Dim objTable As New PlatinumPro.AlarmSettingTableVer8
+        ' The delay edited to 45 goes out in the record layout it came in; the hidden reminder goes
+        ' back unchanged in its own slot.
+        Assert.Equal("00" & "01000000" & "00000000" & "00003442" & "0000" & "0100" & strHidden, SentAfterEditingTheDelay(objTable, strShown & strHidden))
     End Sub
 
     <Fact>
@@ -64,23 +71,7 @@ Public Class PlatinumProAlarmTests
         Dim strNoRow As String = "01000000" & "00000000" & "0000E040" & "0200" & "0100"
         Dim strShown As String = "01000000" & "00000000" & "0000F041" & "0000" & "0100"
         Dim objTable As New PlatinumPro.AlarmSettingTableVer9Layers
-        objTable.InitializeTable(New AlarmPreferences)
-        objTable.TableSize = 48
-        objTable.ConvertSettingHexStringToByteBuffer("00" & strHidden & strNoRow & strShown)
-        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
-        Dim objGrid As New DalnoMex.datagridTable
-        objGrid.Initialize(New System.Data.DataTable)
-        objTable.SetRowsAndColsNum()
-        objTable.AddRowsAndColumnsToDatatable(objGrid)
-        objTable.ConvertDataFromStructureToDataTable(objGrid)
-        Assert.Equal(1, objGrid.GetDataTable.Rows.Count)
-        Assert.Equal("30", CStr(objGrid(0, 1)))
-
-        objGrid(0, 1) = 45
-        objTable.UpdateStruct(objGrid, New DalnoMex.datagridDisplay)
-        objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, 98))
-        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
-        Assert.Equal("00" & strHidden & strNoRow & "01000000" & "00000000" & "00003442" & "0000" & "0100", objTable.ConvertTableBufferToHexString)
+        Assert.Equal("00" & strHidden & strNoRow & "01000000" & "00000000" & "00003442" & "0000" & "0100", SentAfterEditingTheDelay(objTable, strHidden & strNoRow & strShown))
     End Sub
 
     <Theory>
@@ -96,23 +87,7 @@ Public Class PlatinumProAlarmTests
         Dim strHidden As String = "02000000" & "00000000" & "0000A040" & "0000" & "0000"
         Dim strShown As String = "01000000" & "00000000" & "0000F041" & "0000" & "0100"
         Dim objTable As Object = Activator.CreateInstance(GetType(PlatinumPro.AlarmSettingTableVer8).Assembly.GetType("PlatinumPro." & strClass))
-        objTable.InitializeTable(New AlarmPreferences)
-        objTable.TableSize = 32
-        objTable.ConvertSettingHexStringToByteBuffer("00" & strHidden & strShown)
-        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
-        Dim objGrid As New DalnoMex.datagridTable
-        objGrid.Initialize(New System.Data.DataTable)
-        objTable.SetRowsAndColsNum()
-        objTable.AddRowsAndColumnsToDatatable(objGrid)
-        objTable.ConvertDataFromStructureToDataTable(objGrid)
-        Assert.Equal(1, objGrid.GetDataTable.Rows.Count)
-        Assert.Equal("30", CStr(objGrid(0, 1)))
-
-        objGrid(0, 1) = 45
-        objTable.UpdateStruct(objGrid, New DalnoMex.datagridDisplay)
-        objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, 66))
-        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
-        Assert.Equal("00" & strHidden & "01000000" & "00000000" & "00003442" & "0000" & "0100", objTable.ConvertTableBufferToHexString)
+        Assert.Equal("00" & strHidden & "01000000" & "00000000" & "00003442" & "0000" & "0100", SentAfterEditingTheDelay(objTable, strHidden & strShown))
     End Sub
 
     <Fact>
