@@ -277,9 +277,9 @@ Public Class clsOfflineManager
     ''' </summary>
     ''' <param name="ControllerIndex">Index of controller under template node</param>
     Private Sub FindControllerInActiveTemplate(ControllerIndex As Integer)
-        ' Loads only when ControllerIndex is the last position in the list; any other index leaves
+        ' Loads only when ControllerIndex is a position in the list; an index past its end leaves
         ' the current controller and element as they were.
-        If m_objCurrentTemplate.mlistExistController.Count = ControllerIndex + 1 Then
+        If m_objCurrentTemplate.mlistExistController.Count > ControllerIndex Then
             m_objControllerNodeElement = m_objCurrentTemplate.mMainElement.Elements().ElementAtOrDefault(ControllerIndex)
             m_objControllerInfo = m_objCurrentTemplate.mlistExistController(ControllerIndex)
         End If

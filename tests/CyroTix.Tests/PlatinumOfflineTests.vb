@@ -69,4 +69,26 @@ Public Class PlatinumOfflineTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub AHouseKeptBesideAnotherVersionOfItsTypeIsFoundOffline()
+        DalnoMex.modConsts.OfflineFolder = Path.Combine(Path.GetTempPath(), "PlatinumOffline" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(DalnoMex.modConsts.OfflineFolder)
+        ' House 7 kept with protocol version 4, then house 8 of its type with version 5: one template holds both.
+        Dim objSaving As New clsOfflineManager
+        For intVersion As Integer = 4 To 5
+            Dim objHouse As New DalnoMex.ControllerInfoForDemo
+            objHouse.ControllerData.ControllerID = intVersion + 3
+            objHouse.ControllerData.ControllerType = DalnoMex.ControllerType.PLATINUM_PLUS.ToString
+            objHouse.ControllerData.ControllerVersionMajor = intVersion
+            objHouse.VentMode = ""
+            objHouse.ProtocolVersion = intVersion
+            objSaving.AddController(objHouse)
+        Next
+        Dim objOffline As New clsOfflineManager
+        Dim objDevice As New DalnoMex.DeviceProtocolPreferences
+        objOffline.OfflinePing(1, objDevice)
+        Assert.Equal(7, objOffline.HouseNumber)
+        Assert.Equal(4, objDevice.ProtocolVersion)
+    End Sub
+
 End Class
