@@ -250,8 +250,7 @@ Public Class SmartCurve
     ''' <remarks></remarks>
     Public Overrides Sub CopyData(data_direction As DalnoMex.DataDirection)
 
-        Dim curve_type As Byte
-        Utilities.ElementConverter(conv_buf, curve_type, data_direction, 1)
+        Utilities.ElementConverter(conv_buf, m_enumSmartCurve, data_direction, 1)
 
     End Sub
 

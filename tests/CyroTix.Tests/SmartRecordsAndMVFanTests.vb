@@ -30,6 +30,20 @@ Public Class SmartRecordsAndMVFanTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub CurveRecordKeepsTheCurveType()
+        ' The curve table holds one byte, the curve type, at index 1: read, it is the table's
+        ' curve, and sent back it goes where it was read from.
+        Dim bytRecord As Byte() = {0, 2, 0, 0}
+        Dim objTable As New Smart.SmartCurve
+        Buffer.SetValue(objTable, bytRecord.Clone)
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Assert.Equal(2, CInt(objTable.SmartCurve))
+        Buffer.SetValue(objTable, New Byte(3) {})
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
+        Assert.Equal(bytRecord, CType(Buffer.GetValue(objTable), Byte()))
+    End Sub
+
     Private Shared Function Grid(ByVal objTable As SolnoLio.cSmartTable) As DalnoMex.datagridTable
         Dim objGrid As New DalnoMex.datagridTable
         objGrid.Initialize(New System.Data.DataTable)
