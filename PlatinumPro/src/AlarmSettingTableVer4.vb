@@ -41,6 +41,8 @@ Public Class AlarmSettingTableVer4
 
     Private m_listIntTypesCount As New List(Of EnumAlarmSettingTableVer4)
     Private m_intMaxAlarmsParameter As Integer
+    ' The records given a grid row by the last conversion; UpdateStruct reads back only these.
+    Private m_listShownRecords As New List(Of Integer)
 
 
     Private Structure combo_def
@@ -196,6 +198,7 @@ Public Class AlarmSettingTableVer4
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
         ' The two pig controller types use a layout that hides some types and gives them no row
         ' number; every other controller uses the full layout.
+        m_listShownRecords.Clear()
         Select Case m_enumPlatinumType
             Case ControllerType._16Blowers_4TMP_CO2_Pigs, ControllerType.k70_16Blowers_4TMP_CO2_PigsBoom
                 ConvertDataFromStructureToDataTablePigs(dg_table)
@@ -337,7 +340,7 @@ Public Class AlarmSettingTableVer4
                             ' above added no grid row. If a type that adds a row is listed here,
                             ' or a type that adds none is left out, every later stored row number
                             ' stops matching the rows AddRow appended.
-                            Case 25 To 39, 41 To 44
+                            Case 25 To 44
                             Case Else
                                 ' Row numbers are held in a Byte, so CByte throws an
                                 ' OverflowException once the counter passes 255. The Catch below
@@ -348,6 +351,7 @@ Public Class AlarmSettingTableVer4
                                 ' Assigning it back is what stores the row number that
                                 ' UpdateStruct later reads.
                                 m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
+                                m_listShownRecords.Add(i)
                                 Grid_Row_Counter += 1
                         End Select
                     End If
@@ -497,6 +501,7 @@ Public Class AlarmSettingTableVer4
                         ' Stores the row number back into the list, because the item read from the
                         ' list is a copy.
                         m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
+                        m_listShownRecords.Add(i)
                         Grid_Row_Counter += 1
                     End If
 
@@ -554,7 +559,7 @@ Public Class AlarmSettingTableVer4
         Try
             For i = 0 To m_listStructAlarmSetting.Count - 1
                 m_objAlarmSettingParameters = m_listStructAlarmSetting.Item(i)
-                If m_listStructAlarmSetting.Item(i).IsDisplay = 1 Then
+                If m_listStructAlarmSetting.Item(i).IsDisplay = 1 AndAlso m_listShownRecords.Contains(i) Then
                     ' Title 1 header rows match no case here, so their Value is sent back as
                     ' received.
                     Select Case m_objAlarmSettingParameters.Title

@@ -90,6 +90,17 @@ Public Class PlatinumProAlarmTests
         Assert.Equal("00" & strHidden & "01000000" & "00000000" & "00003442" & "0000" & "0100", SentAfterEditingTheDelay(objTable, strHidden & strShown))
     End Sub
 
+    <Theory>
+    <InlineData("AlarmSettingTableVer4", 260, "28000000", "01000000")>
+    Public Sub AlarmSettingSavesTheValuesAfterAChoiceItsControllerLeavesOut(ByVal strClass As String, ByVal intPlatinumType As Integer, ByVal strHiddenType As String, ByVal strShownType As String)
+        ' A shown choice (Title 2) that the layout of this controller type gives no row, then a
+        ' shown value (30).
+        Dim strChoice As String = strHiddenType & "00000000" & "0000A040" & "0200" & "0100"
+        Dim objTable As Object = Activator.CreateInstance(GetType(PlatinumPro.AlarmSettingTableVer8).Assembly.GetType("PlatinumPro." & strClass))
+        objTable.PlatinumType = CType(intPlatinumType, DalnoMex.ControllerType)
+        Assert.Equal("00" & strChoice & strShownType & "00000000" & "00003442" & "0000" & "0100", SentAfterEditingTheDelay(objTable, strChoice & strShownType & "00000000" & "0000F041" & "0000" & "0100"))
+    End Sub
+
     <Fact>
     Public Sub AlarmSettingVer9SavesTheValuesAfterAHeader()
         ' The sensor alarm header (Title 1), then the global delay (30).
