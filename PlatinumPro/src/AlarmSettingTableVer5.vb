@@ -38,6 +38,8 @@ Partial Public Class AlarmSettingTableVer5
     Private m_intRowIndexForDecimal As Integer = 0
     Private m_listIntTypesCount As New List(Of EnumAlarmSettingTableVer5)
     Private m_intMaxAlarmsParameter As Integer
+    ' The records given a grid row by the last conversion; UpdateStruct reads back only these.
+    Private m_listShownRecords As New List(Of Integer)
     Private Local_Total_Row As Integer
 
     Public Sub New()
@@ -199,6 +201,7 @@ Partial Public Class AlarmSettingTableVer5
         Dim dgt_row As Integer = 0
         Dim Decimal_row As Integer = 0
         Dim LongDecimal_row As Integer = 0
+        m_listShownRecords.Clear()
 
         Try
             With dg_table
@@ -358,7 +361,7 @@ Partial Public Class AlarmSettingTableVer5
                                         .Item(dgt_row, 3) = dgt_row
                                         define_grid_cell_combo(dgt_row, 1, "PerMinOrHour", combo_rows)
                                     Case Else
-
+                                        Continue For
                                 End Select
                             Case 3 'time
                                 Select Case m_listStructAlarmSetting(i).Type
@@ -411,15 +414,17 @@ Partial Public Class AlarmSettingTableVer5
                                 End If
                                 ' The grid row is stored back into the list entry because
                                 ' UpdateStruct reads each value from this row number. A record
-                                ' skipped by Continue For keeps the row it had before, which
-                                ' is 0 after a fresh receive.
+                                ' skipped by Continue For keeps the row it had before, and
+                                ' UpdateStruct leaves it as received.
                                 m_objAlarmSettingParameters.row = dgt_row
                                 m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
+                                m_listShownRecords.Add(i)
                                 dgt_row += 1
 
                             Case Else
                                 m_objAlarmSettingParameters.row = dgt_row
                                 m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
+                                m_listShownRecords.Add(i)
                                 dgt_row += 1
                         End Select
 
@@ -489,7 +494,7 @@ Partial Public Class AlarmSettingTableVer5
 
 
     ''' <summary>
-    ''' Copies edited values back into the displayed records by their stored row. Each
+    ''' Copies edited values back into the records given a grid row, by their stored row. Each
     ''' conversion is the reverse of the one used for display, for example TempToView and
     ''' TempToTransmit.
     ''' </summary>
@@ -500,7 +505,7 @@ Partial Public Class AlarmSettingTableVer5
         Try
             For i As Int16 = 0 To m_listStructAlarmSetting.Count - 1
                 m_objAlarmSettingParameters = m_listStructAlarmSetting(i)
-                If m_listStructAlarmSetting(i).IsDisplay <> 1 Then Continue For
+                If m_listStructAlarmSetting(i).IsDisplay <> 1 OrElse Not m_listShownRecords.Contains(i) Then Continue For
 
                 ' Title 1 (header) has no case here, so a header keeps the Value received from
                 ' the controller.

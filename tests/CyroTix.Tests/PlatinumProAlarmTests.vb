@@ -92,6 +92,7 @@ Public Class PlatinumProAlarmTests
 
     <Theory>
     <InlineData("AlarmSettingTableVer4", 260, "28000000", "01000000")>
+    <InlineData("AlarmSettingTableVer5", 262, "14000000", "17000000")>
     Public Sub AlarmSettingSavesTheValuesAfterAChoiceItsControllerLeavesOut(ByVal strClass As String, ByVal intPlatinumType As Integer, ByVal strHiddenType As String, ByVal strShownType As String)
         ' A shown choice (Title 2) that the layout of this controller type gives no row, then a
         ' shown value (30).
@@ -99,6 +100,18 @@ Public Class PlatinumProAlarmTests
         Dim objTable As Object = Activator.CreateInstance(GetType(PlatinumPro.AlarmSettingTableVer8).Assembly.GetType("PlatinumPro." & strClass))
         objTable.PlatinumType = CType(intPlatinumType, DalnoMex.ControllerType)
         Assert.Equal("00" & strChoice & strShownType & "00000000" & "00003442" & "0000" & "0100", SentAfterEditingTheDelay(objTable, strChoice & strShownType & "00000000" & "0000F041" & "0000" & "0100"))
+    End Sub
+
+    <Theory>
+    <InlineData("AlarmSettingTableVer5", 0)>
+    Public Sub AlarmSettingSavesTheValuesAfterAChoiceOfAnUnlistedType(ByVal strClass As String, ByVal intPlatinumType As Integer)
+        ' A shown choice (Title 2) of a type no choice row is listed for (2), then the shown
+        ' global delay (30).
+        Dim strChoice As String = "02000000" & "00000000" & "0000A040" & "0200" & "0100"
+        Dim strShown As String = "01000000" & "00000000" & "0000F041" & "0000" & "0100"
+        Dim objTable As Object = Activator.CreateInstance(GetType(PlatinumPro.AlarmSettingTableVer8).Assembly.GetType("PlatinumPro." & strClass))
+        objTable.PlatinumType = CType(intPlatinumType, DalnoMex.ControllerType)
+        Assert.Equal("00" & strChoice & "01000000" & "00000000" & "00003442" & "0000" & "0100", SentAfterEditingTheDelay(objTable, strChoice & strShown))
     End Sub
 
     <Fact>
