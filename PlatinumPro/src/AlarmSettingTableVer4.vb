@@ -305,6 +305,8 @@ Public Class AlarmSettingTableVer4
 
                                     Case 26, 38
                                     Case 40
+                                    Case Else
+                                        Continue For
                                 End Select
 
                             Case 3
@@ -467,6 +469,8 @@ Public Class AlarmSettingTableVer4
                                         dg_table.Item(Grid_Row_Counter, 2, -1) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
                                         dg_table.Item(Grid_Row_Counter, 3, -1) = Grid_Row_Counter
                                         define_grid_cell_combo(Grid_Row_Counter, 1, "PerMinOrHour", combo_rows, Nothing, Nothing)
+                                    Case Else
+                                        Continue For
                                 End Select
 
                             Case 3
@@ -492,10 +496,11 @@ Public Class AlarmSettingTableVer4
 
                         End Select
 
-                        ' The counter advances for every displayed record, so each Title branch
-                        ' above is expected to add exactly one grid row. If a branch adds none,
-                        ' later records are written to row indexes that no longer match the
-                        ' appended rows. As in the pigs layout, a counter above 255 makes CByte
+                        ' The counter advances for every displayed record that gets here (a choice
+                        ' of an unlisted type was skipped above), so each Title branch above is
+                        ' expected to add exactly one grid row. If a branch adds none, later
+                        ' records are written to row indexes that no longer match the appended
+                        ' rows. As in the pigs layout, a counter above 255 makes CByte
                         ' throw and ends the conversion.
                         m_objAlarmSettingParameters.row = CByte(Grid_Row_Counter)
                         ' Stores the row number back into the list, because the item read from the

@@ -103,6 +103,8 @@ Public Class PlatinumProAlarmTests
     End Sub
 
     <Theory>
+    <InlineData("AlarmSettingTableVer4", 0)>
+    <InlineData("AlarmSettingTableVer4", 260)>
     <InlineData("AlarmSettingTableVer5", 0)>
     Public Sub AlarmSettingSavesTheValuesAfterAChoiceOfAnUnlistedType(ByVal strClass As String, ByVal intPlatinumType As Integer)
         ' A shown choice (Title 2) of a type no choice row is listed for (2), then the shown
