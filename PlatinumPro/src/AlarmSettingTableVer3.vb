@@ -39,6 +39,8 @@ Public Class AlarmSettingTableVer3
     Private m_intRowIndexForDecimal As Integer = 0
     Private m_listIntTypesCount As New List(Of EnumAlarmSettingTableVer3)
     Private m_intMaxAlarmsParameter As Integer
+    ' The entries given a grid row by the last conversion; UpdateStruct reads back only these.
+    Private m_listShownRecords As New List(Of Integer)
     'update values
     Private Local_Total_Row As Integer 'No need to save this number
 
@@ -182,6 +184,7 @@ Public Class AlarmSettingTableVer3
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
         ' Both pig controller types get a layout that hides several parameter groups; every other
         ' type shows all displayed entries.
+        Me.m_listShownRecords.Clear()
         Select Case Me.m_enumPlatinumType
             Case ControllerType.icc2_pig, ControllerType.Platinum_AN_Pig
                 ConvertDataFromStructureToDataTablePigs(dg_table)
@@ -283,6 +286,8 @@ Public Class AlarmSettingTableVer3
                                     .Cell(m_intCurrentRowIndex, 2) = "AlarmSetParameters_" & Me.m_objAlarmSettingParameters.Type.ToString
                                     .Cell(m_intCurrentRowIndex, 3) = m_intCurrentRowIndex 'row number
                                     Utilities.define_grid_cell_combo(m_intCurrentRowIndex, 2, "AlarmSetting_FeederOffDuringOvertime_Combo", Me.combo_rows, Nothing, Nothing)
+                                Case Else
+                                    Continue For
                             End Select
                         Case 3 'Temps By time ? remove From table
                             Select Case Me.m_listStructAlarmSetting(i).Type
@@ -333,6 +338,7 @@ Public Class AlarmSettingTableVer3
                             ' AlarmSetting_Struct is a value type and the list indexer returns a
                             ' copy, so the new row only sticks by assigning the copy back.
                             Me.m_listStructAlarmSetting(i) = Me.m_objAlarmSettingParameters
+                            Me.m_listShownRecords.Add(i)
                             m_intCurrentRowIndex = m_intCurrentRowIndex + 1
                     End Select
 
@@ -440,7 +446,7 @@ Public Class AlarmSettingTableVer3
                                     .Cell(m_intCurrentRowIndex, 3) = m_intCurrentRowIndex 'row number
                                     Utilities.define_grid_cell_combo(m_intCurrentRowIndex, 1, "PerMinOrHour", Me.combo_rows, Nothing, Nothing)
                                 Case Else
-
+                                    Continue For
                             End Select
 
                         ' Shown as time text, and UpdateStruct converts back with FromTimeToNum.
@@ -465,11 +471,13 @@ Public Class AlarmSettingTableVer3
                             Me.Decimal_rows.Insert(Utilities.increase(m_intCurrentTempRowIndex), m_intCurrentRowIndex)
                             .Cell(m_intCurrentRowIndex, 3) = m_intCurrentRowIndex 'row number
                     End Select
-                    ' Unlike the pig layout, every displayed entry advances the row index here,
-                    ' whatever its Title. Each branch that is reached must add exactly one row, or
-                    ' row numbers and grid rows drift apart.
+                    ' Unlike the pig layout, every displayed entry that gets here advances the row
+                    ' index, whatever its Title (a choice of an unlisted type was skipped above).
+                    ' Each branch that is reached must add exactly one row, or row numbers and grid
+                    ' rows drift apart.
                     Me.m_objAlarmSettingParameters.row = CByte(m_intCurrentRowIndex)
                     Me.m_listStructAlarmSetting(i) = Me.m_objAlarmSettingParameters
+                    Me.m_listShownRecords.Add(i)
                     m_intCurrentRowIndex = m_intCurrentRowIndex + 1
                 Next
             End With
@@ -523,14 +531,14 @@ Public Class AlarmSettingTableVer3
     End Function
     ''' <summary>
     ''' Values are read back through each entry's stored row, so the grid must come from the last
-    ''' conversion of this same list. Headers (Title 1) and entries with IsDisplay other than 1 keep
-    ''' their received values.
+    ''' conversion of this same list. Headers (Title 1), entries given no row and entries with
+    ''' IsDisplay other than 1 keep their received values.
     ''' </summary>
     Public Overrides Sub UpdateStruct(ByRef dg_table As DalnoMex.datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
         Try
             For j As Short = 0 To Me.m_listStructAlarmSetting.Count - 1
                 Me.m_objAlarmSettingParameters = Me.m_listStructAlarmSetting(j)
-                If Me.m_listStructAlarmSetting(j).IsDisplay = 1 Then
+                If Me.m_listStructAlarmSetting(j).IsDisplay = 1 AndAlso Me.m_listShownRecords.Contains(j) Then
                     Select Case Me.m_objAlarmSettingParameters.Title
 
                         Case 0  'not header and not enum

@@ -103,6 +103,8 @@ Public Class PlatinumProAlarmTests
     End Sub
 
     <Theory>
+    <InlineData("AlarmSettingTableVer3", 0)>
+    <InlineData("AlarmSettingTableVer3", 258)>
     <InlineData("AlarmSettingTableVer4", 0)>
     <InlineData("AlarmSettingTableVer4", 260)>
     <InlineData("AlarmSettingTableVer5", 0)>
