@@ -45,6 +45,8 @@ Public Class AlarmSettingTableVer6
     Private m_intRowIndexForHeader As Integer = 0
     Private m_intRowIndexForDecimal As Integer = 0
     Private m_listIntTypesCount As New List(Of EnumAlarmSettingTableVer6)
+    ' The records given a grid row by the last conversion; UpdateStruct reads back only these.
+    Private m_listShownRecords As New List(Of Integer)
 
 #Disable Warning BC42105 ' Function doesn't return a value on all code paths
 #Disable Warning BC42105 ' Function doesn't return a value on all code paths
@@ -205,12 +207,14 @@ Public Class AlarmSettingTableVer6
     ''' <summary>
     ''' Rule: row must advance exactly once for each AddRow. IsRowSkipped lists every
     ''' type that the first Select skips on Platinum_Intech_t and Platinum_PkPlus, so both lists
-    ''' must be changed together or later rows land on the wrong grid line.
+    ''' must be changed together or later rows land on the wrong grid line. A choice of a type
+    ''' with no choice row listed is passed over with Continue For, taking no row.
     ''' </summary>
     Public Sub ConvertDataFromStructureToDataTableAll(ByRef dg_table As datagridTable)
         Dim row As Integer = 0
         Dim combo_rows_index As Integer = 0
         Dim LongDecimal_rows_index As Integer = 0
+        m_listShownRecords.Clear()
 
         Try
             With dg_table
@@ -368,7 +372,8 @@ Public Class AlarmSettingTableVer6
                                         dg_table(row, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString()
                                         dg_table(row, 3) = row
                                         Utilities.define_grid_cell_combo(row, 1, "PerMinOrHour", combo_rows)
-
+                                    Case Else
+                                        Continue For
                                 End Select
 
                             Case 3
@@ -422,6 +427,7 @@ Public Class AlarmSettingTableVer6
                             ' line.
                             m_objAlarmSettingParameters.row = row
                             m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
+                            m_listShownRecords.Add(i)
                             row += 1
                         End If
 
@@ -512,7 +518,7 @@ Public Class AlarmSettingTableVer6
         Try
             For irow As Short = 0 To m_listStructAlarmSetting.Count - 1
                 m_objAlarmSettingParameters = m_listStructAlarmSetting(irow)
-                If m_listStructAlarmSetting(irow).IsDisplay = 1 AndAlso Not IsRowSkipped(m_objAlarmSettingParameters.Type) Then 'Change the way the controller is returning the status, and this control - from is_display for diplay to isActive for not show and just for internal indcation 
+                If m_listStructAlarmSetting(irow).IsDisplay = 1 AndAlso Not IsRowSkipped(m_objAlarmSettingParameters.Type) AndAlso m_listShownRecords.Contains(irow) Then 'Change the way the controller is returning the status, and this control - from is_display for diplay to isActive for not show and just for internal indcation 
                     Select Case m_objAlarmSettingParameters.Title
                         Case 0
                             Select Case m_listStructAlarmSetting(irow).Type
