@@ -347,6 +347,8 @@ Public Class AlarmSettingTableVer7
                                         .Item(row_number, 2, -1) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString()
                                         .Item(row_number, 3, -1) = row_number
                                         Utilities.define_grid_cell_combo(row_number, 1, "COMBO_NO_YES", combo_rows, Nothing, Nothing)
+                                    Case Else
+                                        Continue For
                                 End Select
                             Case 3
                                 Select Case m_listStructAlarmSetting(i).Type
@@ -395,9 +397,10 @@ Public Class AlarmSettingTableVer7
                                 Decimal_rows.Insert(Utilities.increase(decimal_list_index), row_number)
                                 .Item(row_number, 3, -1) = row_number
                         End Select
-                        ' Row numbers advance only here, never next to AddRow. A record hidden for
-                        ' CONU or CONW must fall inside one of these enum ranges, and a record
-                        ' outside them must get a row above. Otherwise row_number drifts from the
+                        ' Row numbers advance only here, never next to AddRow (a choice of an
+                        ' unlisted type was passed over above). A record hidden for CONU or CONW
+                        ' must fall inside one of these enum ranges, and a record outside them
+                        ' must get a row above. Otherwise row_number drifts from the
                         ' real grid row count and every later row is misaddressed. The ranges rely
                         ' on the declared order of EnumAlarmSettingTableVer7, so inserting an enum
                         ' member between the bounds changes which records are hidden.
