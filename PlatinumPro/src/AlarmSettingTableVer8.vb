@@ -5,6 +5,8 @@ Public Class AlarmSettingTableVer8
     Protected m_listStructAlarmSetting As New List(Of AlarmSetting_Struct)
     Private m_objSysAlarmSetting As Ralsator.Sys_Alarm_Setting
     Private m_objAlarmSettingParameters As AlarmSetting_Struct
+    ' The records given a grid row by the last conversion; UpdateStruct reads back only these.
+    Private m_listShownRecords As New List(Of Integer)
 
     Dim header_rows As Byte()
     Dim header_rows_list As New List(Of Integer)
@@ -162,11 +164,12 @@ Public Class AlarmSettingTableVer8
 
     Public Sub ConvertDataFromStructureToDataTableAll(ByRef dg_table As datagridTable)
         ' row_number is only advanced after a record's row is handled (see the second Select
-        ' below). Rows are numbered 0, 1, 2… in list order, counting only records that produced a
-        ' row.
+        ' below); a choice of an unlisted type is passed over with Continue For. Rows are numbered
+        ' 0, 1, 2… in list order, counting only records that produced a row.
         Dim row_number As Integer = 0
         Dim row_number_for_decimal As Integer = 0
         Dim row_number_for_long_decimal As Integer = 0
+        m_listShownRecords.Clear()
         Try
             With dg_table
                 ' The counter is a Short, so a list of more than 32767 records overflows here.
@@ -333,6 +336,8 @@ Public Class AlarmSettingTableVer8
                                                 .Item(row_number, 3, -1) = row_number
                                                 define_grid_cell_combo(row_number, 1, "COMBO_NO_YES", combo_rows, Nothing, Nothing)
                                         End Select
+                                    Case Else
+                                        Continue For
                                 End Select
 
                             Case 3
@@ -394,6 +399,7 @@ Public Class AlarmSettingTableVer8
                             ' row must be stored back. Without this, UpdateStruct
                             ' would read every record from row 0.
                             m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
+                            m_listShownRecords.Add(i)
                             row_number += 1
                         End If
                     End If
@@ -487,7 +493,7 @@ Public Class AlarmSettingTableVer8
         Try
             For ii As Short = 0 To m_listStructAlarmSetting.Count - 1
                 m_objAlarmSettingParameters = m_listStructAlarmSetting(ii)
-                If m_listStructAlarmSetting(ii).IsDisplay = 1 AndAlso Not IsRowSkipped(m_objAlarmSettingParameters.Type) Then
+                If m_listStructAlarmSetting(ii).IsDisplay = 1 AndAlso Not IsRowSkipped(m_objAlarmSettingParameters.Type) AndAlso m_listShownRecords.Contains(ii) Then
                     Select Case m_objAlarmSettingParameters.Title
                         Case 0
                             Select Case m_listStructAlarmSetting(ii).Type
