@@ -26,6 +26,8 @@ Partial Public Class AlarmSettingTableVer7Layers
 
     Private m_intMaxAlarmsParameter As Integer
     Private Local_Total_Row As Integer
+    ' The records given a grid row by the last conversion; UpdateStruct reads back only these.
+    Private m_listShownRecords As New List(Of Integer)
 
     Public Sub New()
         MyBase.New()
@@ -179,6 +181,7 @@ Partial Public Class AlarmSettingTableVer7Layers
         Dim i As Integer = 0
         Dim j As Integer = 0
         Dim k As Integer = 0
+        m_listShownRecords.Clear()
 
         Try
             With dg_table
@@ -310,7 +313,8 @@ Partial Public Class AlarmSettingTableVer7Layers
 
                                         .Item(i, 3) = i
                                         define_grid_cell_combo(i, 1, "COMBO_NO_YES", Me.combo_rows)
-
+                                    Case Else
+                                        Continue For
                                 End Select
                             Case 3
                                 Select Case m_objAlarmSettingParameters.Type
@@ -362,11 +366,13 @@ Partial Public Class AlarmSettingTableVer7Layers
                                 ' be stored back into the list, or UpdateStruct later reads every
                                 ' record at its old row.
                                 m_listStructAlarmSetting.Item(iStructCtr) = m_objAlarmSettingParameters
+                                m_listShownRecords.Add(iStructCtr)
                                 i += 1
 
                             Case Else
                                 m_objAlarmSettingParameters.row = i
                                 m_listStructAlarmSetting.Item(iStructCtr) = m_objAlarmSettingParameters
+                                m_listShownRecords.Add(iStructCtr)
                                 i += 1
 
                         End Select
@@ -442,7 +448,7 @@ Partial Public Class AlarmSettingTableVer7Layers
             ' their received values.
             For iAllAlarmSettings As Int16 = 0 To m_listStructAlarmSetting.Count - 1
                 m_objAlarmSettingParameters = m_listStructAlarmSetting.Item(iAllAlarmSettings)
-                If m_listStructAlarmSetting(iAllAlarmSettings).IsDisplay = 1 Then
+                If m_listStructAlarmSetting(iAllAlarmSettings).IsDisplay = 1 AndAlso m_listShownRecords.Contains(iAllAlarmSettings) Then
                     Select Case m_objAlarmSettingParameters.Title
                         Case 0
                             Select Case m_listStructAlarmSetting(iAllAlarmSettings).Type

@@ -110,6 +110,7 @@ Public Class PlatinumProAlarmTests
     <InlineData("AlarmSettingTableVer5", 0)>
     <InlineData("AlarmSettingTableVer6", 0)>
     <InlineData("AlarmSettingTableVer7", 0)>
+    <InlineData("AlarmSettingTableVer7Layers", 0)>
     <InlineData("AlarmSettingTableVer8", 0)>
     Public Sub AlarmSettingSavesTheValuesAfterAChoiceOfAnUnlistedType(ByVal strClass As String, ByVal intPlatinumType As Integer)
         ' A shown choice (Title 2) of a type no choice row is listed for (2), then the shown
