@@ -64,6 +64,10 @@ Public Class AlarmSettingTableVer9
     ''' </summary>
     Dim m_intMaxAlarmsParameter As Integer
     Dim Local_Total_Row As Integer
+    ''' <summary>
+    ''' The records given a grid row by the last conversion; UpdateStruct reads back only these.
+    ''' </summary>
+    Dim m_listShownRecords As New List(Of Integer)
 
 #End Region
 #Region " Structors "
@@ -246,6 +250,7 @@ Public Class AlarmSettingTableVer9
         Dim intRowIndexForHeader As Integer = 0
         Dim intRowIndexForDecimal As Integer = 0
         Dim intRowIndexForLongDecimal As Integer = 0
+        m_listShownRecords.Clear()
 
         Try
 
@@ -261,6 +266,7 @@ Public Class AlarmSettingTableVer9
 
                     If Me.m_listStructAlarmSetting.Item(i).IsDisplay = 1 Then
 
+                        Dim intRowsBefore As Integer = dg_table.GetDataTable.Rows.Count
                         Dim typ As Short = m_objAlarmSettingParameters.Title
                         Select Case typ
 
@@ -564,9 +570,10 @@ Public Class AlarmSettingTableVer9
 
 
 
-                    ' row advances once per displayed record whether or not a grid row was added
-                    ' above. The exception is Platinum and Platinum_Q, where the types listed here
-                    ' leave it unchanged.
+                    ' row advances once per displayed record that added a grid row above (on
+                    ' Platinum and Platinum_Q many types add none). The exception is Platinum and
+                    ' Platinum_Q, where the types listed here leave it unchanged.
+                    If dg_table.GetDataTable.Rows.Count = intRowsBefore Then Continue For
                     Select Case m_listStructAlarmSetting(i).Type
 
                         Case EnumAlarmSettingTableVer9.Aout_Offset, EnumAlarmSettingTableVer9.AOutMin, EnumAlarmSettingTableVer9.AOutMax,
@@ -587,11 +594,13 @@ Public Class AlarmSettingTableVer9
                                     ' copy alone leaves the list item unchanged.
                                     m_objAlarmSettingParameters.row = row
                                     m_listStructAlarmSetting.Item(i) = m_objAlarmSettingParameters
+                                    m_listShownRecords.Add(i)
                                     row = row + 1
                             End Select
                         Case Else
                             m_objAlarmSettingParameters.row = row
                             m_listStructAlarmSetting.Item(i) = m_objAlarmSettingParameters
+                            m_listShownRecords.Add(i)
                             row = row + 1
 
                     End Select
@@ -687,7 +696,7 @@ Public Class AlarmSettingTableVer9
 
                 m_objAlarmSettingParameters = Me.m_listStructAlarmSetting.Item(i)
 
-                If Me.m_listStructAlarmSetting.Item(i).IsDisplay = 1 Then
+                If Me.m_listStructAlarmSetting.Item(i).IsDisplay = 1 AndAlso m_listShownRecords.Contains(i) Then
 
                     Dim typ As Short = m_objAlarmSettingParameters.Title
                     Select Case typ

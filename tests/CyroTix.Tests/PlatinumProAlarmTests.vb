@@ -93,6 +93,7 @@ Public Class PlatinumProAlarmTests
     <Theory>
     <InlineData("AlarmSettingTableVer4", 260, "28000000", "01000000")>
     <InlineData("AlarmSettingTableVer5", 262, "14000000", "17000000")>
+    <InlineData("AlarmSettingTableVer9", 279, "61000000", "01000000")>
     Public Sub AlarmSettingSavesTheValuesAfterAChoiceItsControllerLeavesOut(ByVal strClass As String, ByVal intPlatinumType As Integer, ByVal strHiddenType As String, ByVal strShownType As String)
         ' A shown choice (Title 2) that the layout of this controller type gives no row, then a
         ' shown value (30).
