@@ -413,7 +413,7 @@ Public Class AlarmSettingTableVer7
                                         m_listShownRecords.Add(i)
                                         row_number = row_number + 1
                                 End Select
-                            Case EnumAlarmSettingTableVer7.SPP_Header To EnumAlarmSettingTableVer7.EVIStepMode, EnumAlarmSettingTableVer7.EEV_Header To EnumAlarmSettingTableVer7.OilReturnControlSTime
+                            Case EnumAlarmSettingTableVer7.LPLowPresureTemp To EnumAlarmSettingTableVer7.EvaporatorRetunTempOffset, EnumAlarmSettingTableVer7.SPP_Header To EnumAlarmSettingTableVer7.EVIStepMode, EnumAlarmSettingTableVer7.EEV_Header To EnumAlarmSettingTableVer7.OilReturnControlSTime
                                 Select Case m_enumPlatinumType
                                     Case ControllerType.PlatinumProCONU
                                     Case ControllerType.PlatinumProCONW

@@ -91,16 +91,17 @@ Public Class PlatinumProAlarmTests
     End Sub
 
     <Theory>
-    <InlineData("AlarmSettingTableVer4", 260, "28000000", "01000000")>
-    <InlineData("AlarmSettingTableVer5", 262, "14000000", "17000000")>
-    <InlineData("AlarmSettingTableVer9", 279, "61000000", "01000000")>
-    Public Sub AlarmSettingSavesTheValuesAfterAChoiceItsControllerLeavesOut(ByVal strClass As String, ByVal intPlatinumType As Integer, ByVal strHiddenType As String, ByVal strShownType As String)
-        ' A shown choice (Title 2) that the layout of this controller type gives no row, then a
-        ' shown value (30).
-        Dim strChoice As String = strHiddenType & "00000000" & "0000A040" & "0200" & "0100"
+    <InlineData("AlarmSettingTableVer4", 260, "28000000", "0200", "01000000")>
+    <InlineData("AlarmSettingTableVer5", 262, "14000000", "0200", "17000000")>
+    <InlineData("AlarmSettingTableVer7", 267, "02000000", "0000", "0E000000")>
+    <InlineData("AlarmSettingTableVer9", 279, "61000000", "0200", "01000000")>
+    Public Sub AlarmSettingSavesTheValuesAfterARecordItsControllerLeavesOut(ByVal strClass As String, ByVal intPlatinumType As Integer, ByVal strHiddenType As String, ByVal strHiddenTitle As String, ByVal strShownType As String)
+        ' A shown record that the layout of this controller type gives no row, then a shown value
+        ' (30).
+        Dim strLeftOut As String = strHiddenType & "00000000" & "0000A040" & strHiddenTitle & "0100"
         Dim objTable As Object = Activator.CreateInstance(GetType(PlatinumPro.AlarmSettingTableVer8).Assembly.GetType("PlatinumPro." & strClass))
         objTable.PlatinumType = CType(intPlatinumType, DalnoMex.ControllerType)
-        Assert.Equal("00" & strChoice & strShownType & "00000000" & "00003442" & "0000" & "0100", SentAfterEditingTheDelay(objTable, strChoice & strShownType & "00000000" & "0000F041" & "0000" & "0100"))
+        Assert.Equal("00" & strLeftOut & strShownType & "00000000" & "00003442" & "0000" & "0100", SentAfterEditingTheDelay(objTable, strLeftOut & strShownType & "00000000" & "0000F041" & "0000" & "0100"))
     End Sub
 
     <Theory>
