@@ -188,6 +188,7 @@ Partial Public Class AlarmSettingTableVer7Layers
                 For iStructCtr As Int16 = 0 To m_listStructAlarmSetting.Count - 1
                     m_objAlarmSettingParameters = m_listStructAlarmSetting(iStructCtr)
                     If m_listStructAlarmSetting(iStructCtr).IsDisplay = 1 Then
+                        Dim intRowsBefore As Integer = dg_table.GetDataTable.Rows.Count
                         Select Case m_objAlarmSettingParameters.Title
 
                             Case 0  '                   0 - regular ,     1 - header
@@ -351,6 +352,9 @@ Partial Public Class AlarmSettingTableVer7Layers
                                 .Item(i, 3) = i
 
                         End Select
+                        ' A record that got no row above (as those left out on models other
+                        ' than MVXL and MVXES_TA) takes no row index.
+                        If dg_table.GetDataTable.Rows.Count = intRowsBefore Then Continue For
                         Select Case Me.m_listStructAlarmSetting(iStructCtr).Type
                             Case CType(59, EnumAlarmSettingTableVer7_Layers) To CType(63, EnumAlarmSettingTableVer7_Layers)
                                 Select Case m_enumPlatinumType

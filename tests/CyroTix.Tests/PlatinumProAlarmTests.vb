@@ -94,6 +94,7 @@ Public Class PlatinumProAlarmTests
     <InlineData("AlarmSettingTableVer4", 260, "28000000", "0200", "01000000")>
     <InlineData("AlarmSettingTableVer5", 262, "14000000", "0200", "17000000")>
     <InlineData("AlarmSettingTableVer7", 267, "02000000", "0000", "0E000000")>
+    <InlineData("AlarmSettingTableVer7Layers", 0, "05000000", "0300", "01000000")>
     <InlineData("AlarmSettingTableVer9", 279, "61000000", "0200", "01000000")>
     Public Sub AlarmSettingSavesTheValuesAfterARecordItsControllerLeavesOut(ByVal strClass As String, ByVal intPlatinumType As Integer, ByVal strHiddenType As String, ByVal strHiddenTitle As String, ByVal strShownType As String)
         ' A shown record that the layout of this controller type gives no row, then a shown value
