@@ -574,6 +574,7 @@ Public Class AlarmSettingTableVer3
                 Me.m_listStructAlarmSetting(j) = Me.m_objAlarmSettingParameters
             Next
         Catch ex As Exception
+            AbortTransmit = True
             Utilities.WriteErrorToFile("AlarmSettingTableVer3", "UpdateStruct", Me.m_intControllerID, 0, ex.ToString, 0, False, "", False)
         End Try
     End Sub

@@ -612,7 +612,8 @@ Public Class AlarmSettingTableVer4
 
         Catch ex As Exception
             ' An exception stops the loop. Records before it are already updated, later ones keep
-            ' their received values, and AbortTransmit stays False.
+            ' their received values, and AbortTransmit keeps the table from being sent.
+            AbortTransmit = True
             WriteErrorToFile("NewAlaramSetting", "UpdateStruct", m_intControllerID, 0, ex.ToString, 0, False, "", False)
         End Try
     End Sub

@@ -541,6 +541,7 @@ Partial Public Class AlarmSettingTableVer5
         Catch ex As Exception
             ' If an exception occurs, it is logged and updating stops. Records updated before
             ' the failure keep their new values.
+            AbortTransmit = True
             WriteErrorToFile("NewAlaramSetting", "UpdateStruct", m_intControllerID, 0, ex.ToString)
         End Try
 

@@ -479,6 +479,7 @@ Public Class AlarmSettingTableVer5Layers
                 m_listStructAlarmSetting(e) = m_objAlarmSettingParameters
             Next
         Catch ex As Exception
+            AbortTransmit = True
             WriteErrorToFile("NewAlaramSetting", "UpdateStruct", m_intControllerID, 0, ex.ToString, 0, False, "", False)
 
         End Try

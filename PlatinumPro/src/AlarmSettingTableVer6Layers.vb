@@ -502,6 +502,7 @@ Public Class AlarmSettingTableVer6Layers
         Catch ex As Exception
             ' Records before the failing one are already updated; later ones keep their previous
             ' values.
+            AbortTransmit = True
             WriteErrorToFile("NewAlaramSetting", "UpdateStruct", m_intControllerID, 0, ex.ToString, 0, False, "", False)
         End Try
     End Sub

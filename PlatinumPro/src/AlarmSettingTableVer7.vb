@@ -514,6 +514,7 @@ Public Class AlarmSettingTableVer7
                 m_listStructAlarmSetting.Item(i) = m_objAlarmSettingParameters
             Next
         Catch ex As Exception
+            AbortTransmit = True
             Utilities.WriteErrorToFile("NewAlaramSetting", "UpdateStruct", m_intControllerID, 0, ex.ToString(), 0, False, "", False)
         End Try
     End Sub

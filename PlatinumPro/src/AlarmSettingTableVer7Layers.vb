@@ -505,6 +505,7 @@ Partial Public Class AlarmSettingTableVer7Layers
                 m_listStructAlarmSetting.Item(iAllAlarmSettings) = m_objAlarmSettingParameters
             Next
         Catch ex As Exception
+            AbortTransmit = True
             WriteErrorToFile("NewAlaramSetting", "UpdateStruct", CByte(m_intControllerID), 0, ex.ToString)
         End Try
     End Sub

@@ -527,6 +527,7 @@ Public Class AlarmSettingTableVer8
                 m_listStructAlarmSetting(ii) = m_objAlarmSettingParameters
             Next
         Catch ex As Exception
+            AbortTransmit = True
             Utilities.WriteErrorToFile("NewAlaramSetting", "UpdateStruct", m_intControllerID, 0, ex.ToString, 0, False, "", False)
         End Try
     End Sub

@@ -750,6 +750,7 @@ Public Class AlarmSettingTableVer9
             Next
 
         Catch ex As Exception
+            AbortTransmit = True
             WriteErrorToFile("NewAlaramSetting", "UpdateStruct", m_intControllerID, 0, ex.ToString)
 
         End Try

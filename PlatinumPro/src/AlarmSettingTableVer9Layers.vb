@@ -508,6 +508,7 @@ Public Class AlarmSettingTableVer9Layers
                 m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
             Next
         Catch ex As Exception
+            AbortTransmit = True
             WriteErrorToFile("NewAlaramSetting", "UpdateStruct", m_intControllerID, , ex.ToString)
         End Try
     End Sub

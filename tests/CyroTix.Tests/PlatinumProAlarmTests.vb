@@ -30,9 +30,10 @@ Public Class PlatinumProAlarmTests
 
     ''' <summary>
     ''' Shows an alarm setting table read with the given records (after the command byte), checks
-    ''' that only the global delay (30) is shown, edits it to 45 and gives what the table sends.
+    ''' that only the global delay (30) is shown, edits it to Value (45) and gives what the table
+    ''' sends, and through AbortTransmit whether it refused to.
     ''' </summary>
-    Private Shared Function SentAfterEditingTheDelay(ByVal objTable As Object, ByVal strRecords As String) As String
+    Private Shared Function SentAfterEditingTheDelay(ByVal objTable As Object, ByVal strRecords As String, Optional ByVal Value As Object = 45, Optional ByRef AbortTransmit As Boolean = False) As String
         objTable.InitializeTable(New AlarmPreferences)
         objTable.TableSize = strRecords.Length \ 2
         objTable.ConvertSettingHexStringToByteBuffer("00" & strRecords)
@@ -44,8 +45,8 @@ Public Class PlatinumProAlarmTests
         objTable.ConvertDataFromStructureToDataTable(objGrid)
         Assert.Equal(1, objGrid.GetDataTable.Rows.Count)
         Assert.Equal("30", CStr(objGrid(0, 1)))
-        objGrid(0, 1) = 45
-        objTable.UpdateStruct(objGrid, New DalnoMex.datagridDisplay)
+        objGrid(0, 1) = Value
+        objTable.UpdateStruct(objGrid, New DalnoMex.datagridDisplay, AbortTransmit)
         objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, strRecords.Length + 2))
         objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
         Return objTable.ConvertTableBufferToHexString
@@ -123,6 +124,24 @@ Public Class PlatinumProAlarmTests
         Dim objTable As Object = Activator.CreateInstance(GetType(PlatinumPro.AlarmSettingTableVer8).Assembly.GetType("PlatinumPro." & strClass))
         objTable.PlatinumType = CType(intPlatinumType, DalnoMex.ControllerType)
         Assert.Equal("00" & strChoice & "01000000" & "00000000" & "00003442" & "0000" & "0100", SentAfterEditingTheDelay(objTable, strChoice & strShown))
+    End Sub
+
+    <Theory>
+    <InlineData("AlarmSettingTableVer3")>
+    <InlineData("AlarmSettingTableVer4")>
+    <InlineData("AlarmSettingTableVer5")>
+    <InlineData("AlarmSettingTableVer5Layers")>
+    <InlineData("AlarmSettingTableVer6Layers")>
+    <InlineData("AlarmSettingTableVer7")>
+    <InlineData("AlarmSettingTableVer7Layers")>
+    <InlineData("AlarmSettingTableVer8")>
+    <InlineData("AlarmSettingTableVer9")>
+    <InlineData("AlarmSettingTableVer9Layers")>
+    Public Sub AlarmSettingRefusesToSendAValueThatIsNoNumber(ByVal strClass As String)
+        Dim objTable As Object = Activator.CreateInstance(GetType(PlatinumPro.AlarmSettingTableVer8).Assembly.GetType("PlatinumPro." & strClass))
+        Dim blnAbortTransmit As Boolean
+        SentAfterEditingTheDelay(objTable, "01000000" & "00000000" & "0000F041" & "0000" & "0100", "abc", blnAbortTransmit)
+        Assert.True(blnAbortTransmit)
     End Sub
 
     <Fact>
