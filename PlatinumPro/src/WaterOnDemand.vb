@@ -307,36 +307,34 @@ Public Class WaterOnDemand
         If MyBase.Table_Version() = 1 Then
             UpdateStructVer1(dg_table, dg_display)
         Else
-            UpdateStructVer2(dg_table, dg_display)
+            UpdateStructVer2(dg_table, dg_display, AbortTransmit)
         End If
     End Sub
     Public Sub UpdateStructVer1(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay,
                                       Optional ByRef AbortTransmit As Boolean = False)
         For i As Integer = 0 To ARRAY_SIZE - 1
             m_structWaterOnDemand = m_listStructWaterOnDemand(i)
-            ' The record is removed and reinserted at the same index, which keeps the list
-            ' order and its count of 50.
-            m_listStructWaterOnDemand.RemoveAt(i)
+            ' Once its cells convert, the record is removed and reinserted at the same index,
+            ' which keeps the list order and its count of 50.
 
             ' CShort and CSng throw on non-numeric cell text, and this version has no handler.
             m_structWaterOnDemand.Day = CShort((dg_table.Item(i, 0, True)))
             m_structWaterOnDemand.FromTime = (Utilities.FromTimeToNum(CStr(dg_table.Item(i, 1, True))))
             m_structWaterOnDemand.ToTime = (Utilities.FromTimeToNum(CStr(dg_table.Item(i, 2, True))))
             m_structWaterOnDemand.Valve = CSng((dg_table.Item(i, 3, True)))
+            m_listStructWaterOnDemand.RemoveAt(i)
             m_listStructWaterOnDemand.Insert(i, m_structWaterOnDemand)
         Next
     End Sub
     Public Sub UpdateStructVer2(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay,
                                       Optional ByRef AbortTransmit As Boolean = False)
-        ' Any conversion error ends the loop without reporting it. AbortTransmit is never set
-        ' here.
+        ' Any conversion error ends the loop and sets AbortTransmit, so the table is not sent.
         Try
 
 
             ' 49 is ARRAY_SIZE - 1.
             For i As Integer = 0 To 49
                 m_structWaterOnDemand = m_listStructWaterOnDemandVer2(i)
-                m_listStructWaterOnDemandVer2.RemoveAt(i)
 
                 m_structWaterOnDemand.Day = CShort((dg_table.Item(i, 0, True)))
                 m_structWaterOnDemand.FromTime = (Utilities.FromTimeToNum(CStr(dg_table.Item(i, 1, True))))
@@ -358,10 +356,11 @@ Public Class WaterOnDemand
                     ' the value is converted back from the display unit before it is stored.
                     CType(m_structWaterOnDemand, WaterOnDemand_Struct_Ver2).Pressure = PressureToTransmit(CSng(dg_table.Item(i, byteColumnNumber, True)))
                 End If
+                m_listStructWaterOnDemandVer2.RemoveAt(i)
                 m_listStructWaterOnDemandVer2.Insert(i, m_structWaterOnDemand)
             Next
         Catch ex As Exception
-
+            AbortTransmit = True
         End Try
     End Sub
 

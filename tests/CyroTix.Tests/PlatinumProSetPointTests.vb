@@ -115,6 +115,51 @@ Public Class PlatinumProSetPointTests
         Assert.Equal({300, 60, 240}, {CInt(objGrid(3, 1)), CInt(objGrid(4, 1)), CInt(objGrid(5, 1))})
     End Sub
 
+    ''' <summary>
+    ''' The water on demand of a house with no valve or transducer connected (version 2 records
+    ''' hold only day and time).
+    ''' </summary>
+    Public Class WaterOnDemandPreferences
+        Inherits FoggersPreferences
+        Public DevicesGroupsManager As New Global.DevicesGroupsManager.cDevicesGroupsManager(DalnoMex.ControllerType.AP01, "A", New DalnoMex.ControllerInfo, Path.GetTempPath, "None.db", "S1")
+    End Class
+
+    ''' <summary>
+    ''' A day cell left as letters stops the set (version 2 aborts it, version 1 throws); set again
+    ''' once the day is put right, all 50 records go out with the edit.
+    ''' </summary>
+    <Theory>
+    <InlineData(1, "0000" & "0100" & "0000" & "0000", "0000" & "0700" & "0000" & "0000")>
+    <InlineData(2, "0100" & "0000", "0700" & "0000")>
+    Public Sub WaterOnDemandSetWithLettersInADayIsStoppedAndSentOnceItIsPutRight(ByVal intVersion As Integer, ByVal strRecord As String, ByVal strDay7 As String)
+        Dim objTable As New PlatinumPro.WaterOnDemand
+        objTable.InitializeTable(New WaterOnDemandPreferences With {.Table_Version = intVersion})
+        Dim strRead As String = "00" & String.Concat(Enumerable.Repeat(strRecord, 50))
+        objTable.ConvertSettingHexStringToByteBuffer(strRead)
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+
+        Dim blnAbort As Boolean
+        objGrid(3, 0) = "x"
+        Try
+            objTable.UpdateStruct(objGrid, New DalnoMex.datagridDisplay, blnAbort)
+            Assert.True(blnAbort)
+        Catch ex As InvalidCastException
+            Assert.Equal(1, intVersion)
+        End Try
+        objGrid(3, 0) = 7
+        blnAbort = False
+        objTable.UpdateStruct(objGrid, New DalnoMex.datagridDisplay, blnAbort)
+        Assert.False(blnAbort)
+        objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, strRead.Length))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
+        Assert.Equal(strRead.Remove(2 + 3 * strRecord.Length, strRecord.Length).Insert(2 + 3 * strRecord.Length, strDay7), objTable.ConvertTableBufferToHexString)
+    End Sub
+
     Public Class SetupPreferences
         Public Table_Version As Integer = 3
         Public PlatinumType As DalnoMex.ControllerType
