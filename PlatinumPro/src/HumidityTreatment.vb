@@ -29,6 +29,7 @@ Public Class HumidityTreatment
     '---------------------------------------------------------
     Protected m_listStructHumidityTreatment As New List(Of HumidityTreatment_Struct)
     Protected m_structHumidityTreatment As HumidityTreatment_Struct
+    Protected m_structLeadingRecord As HumidityTreatment_Struct
     Protected m_objDgTable As datagridTable
     '---------------------------------------------------------
     Protected m_listColumnsHeader As New List(Of String)
@@ -52,14 +53,15 @@ Public Class HumidityTreatment
         Dim v As Integer
         Dim byte_num As Integer = 1
 
-        ' The record read here comes before the row records and is never added to the list. It
-        ' only moves byte_num past that leading slot, so the list gets exactly
-        ' m_intTableTotalRows rows.
+        ' The record read here comes before the row records and is never added to the list, so
+        ' the list gets exactly m_intTableTotalRows rows. It is kept in m_structLeadingRecord,
+        ' which transmit sends back in the leading slot.
         m_structHumidityTreatment = New HumidityTreatment_Struct
         ElementConverterA(conv_buf, m_structHumidityTreatment.Day, m_enumDataDirection, byte_num)
         ElementConverterA(conv_buf, m_structHumidityTreatment.Target, m_enumDataDirection, byte_num)
         ElementConverterA(conv_buf, m_structHumidityTreatment.Duration, m_enumDataDirection, byte_num)
         ElementConverterA(conv_buf, m_structHumidityTreatment._On, m_enumDataDirection, byte_num)
+        m_structLeadingRecord = m_structHumidityTreatment
 
         m_listStructHumidityTreatment.Clear()
         For v = 0 To m_intTableTotalRows - 1
@@ -79,6 +81,7 @@ Public Class HumidityTreatment
 
         ' Transmit keeps the same layout as receive: one leading four-field record, then the
         ' rows. The field order in both methods must stay identical.
+        m_structHumidityTreatment = m_structLeadingRecord
         ElementConverterA(conv_buf, m_structHumidityTreatment.Day, m_enumDataDirection, byte_num)
         ElementConverterA(conv_buf, m_structHumidityTreatment.Target, m_enumDataDirection, byte_num)
         ElementConverterA(conv_buf, m_structHumidityTreatment.Duration, m_enumDataDirection, byte_num)

@@ -160,6 +160,25 @@ Public Class PlatinumProSetPointTests
         Assert.Equal(strRead.Remove(2 + 3 * strRecord.Length, strRecord.Length).Insert(2 + 3 * strRecord.Length, strDay7), objTable.ConvertTableBufferToHexString)
     End Sub
 
+    <Fact>
+    Public Sub HumidityTreatmentSentUneditedGoesOutAsItCameWithItsLeadingRecord()
+        ' A leading record of 9, 8, 7 and 6, then 20 rows: 19 empty and the last of day 40.
+        Dim strRead As String = "00" & "0900080007000600" & New String("0"c, 19 * 16) & "2800370002000100"
+        Dim objTable As New PlatinumPro.HumidityTreatment
+        objTable.InitializeTable(New FoggersPreferences)
+        objTable.ConvertSettingHexStringToByteBuffer(strRead)
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        objTable.UpdateStruct(objGrid, New DalnoMex.datagridDisplay)
+        objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, strRead.Length))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
+        Assert.Equal(strRead, objTable.ConvertTableBufferToHexString)
+    End Sub
+
     Public Class SetupPreferences
         Public Table_Version As Integer = 3
         Public PlatinumType As DalnoMex.ControllerType
