@@ -129,6 +129,19 @@ Public Class PlatinumHotKeysTests
     End Sub
 
     <Fact>
+    Public Sub TheAdvancedFeedScaleHotKeyShowsEachOfAnOddNumberOfLineHoppersOnce()
+        ' Five line hopper valves: hoppers 1 to 3 in the left pair of columns, 4 and 5 in the right.
+        Dim objTable As New PlatinumPro.HK_FeedScaleBre_Advance
+        objTable.InitializeTable(New PlatinumProTests.PlatinumPreferences With {.DevicesGroupsManager = PlatinumProTests.GroupsManager("LineHopperValve", 5, 0)})
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Assert.Equal({"1|4", "2|5", "3|"}, Enumerable.Range(6, 3).Select(Function(r) Convert.ToString(objGrid(r, 0)).Split(" "c).Last & "|" & Convert.ToString(objGrid(r, 2)).Split(" "c).Last))
+    End Sub
+
+    <Fact>
     Public Sub TheBirdScalesAndNaturalHotKeysShowTheirLowerGrids()
         Dim objMain As New frmMain
         Try

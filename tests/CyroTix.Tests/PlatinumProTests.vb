@@ -12,6 +12,25 @@ Public Class PlatinumProTests
         Public DevicesGroupsManager As Global.DevicesGroupsManager.cDevicesGroupsManager
     End Class
 
+    ''' <summary>
+    ''' A groups manager of one output group, GroupName, of Most devices, the first Connected of them on relays.
+    ''' </summary>
+    Friend Shared Function GroupsManager(ByVal GroupName As String, ByVal Most As Short, ByVal Connected As Short) As Global.DevicesGroupsManager.cDevicesGroupsManager
+        Dim strRoot As String = Path.Combine(Path.GetTempPath, "PlatinumProTests" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(strRoot)
+        DalnoMex.modConsts.DBFolder = strRoot
+        DalnoMex.modConsts.SettingFolder = strRoot
+        File.WriteAllText(strRoot & "Groups.db", "<Groups><OutputDevicesGroups><Group><GroupName>" & GroupName & "</GroupName><DisplayOutsideLayoutScreen>true</DisplayOutsideLayoutScreen><GroupID>40</GroupID></Group></OutputDevicesGroups><InputDevicesGroups /></Groups>")
+        Dim objManager As New Global.DevicesGroupsManager.cDevicesGroupsManager(DalnoMex.ControllerType.NONE, "A", New DalnoMex.ControllerInfo, strRoot, "Groups.db", "S1")
+        Dim objGroups As New DalnoMex.DevicesGroup
+        objGroups.OutputDevicesGroupMap.Add(New DalnoMex.DeviceGroupDefinition With {.GroupID = 40, .MaxDevicesForGroup = Most, .DeviceTypeForOutputIs = DalnoMex.OutputDeviceTypeIs.IS_RELAY})
+        Assert.True(objManager.LoadDevicesGroupsDefinition(objGroups, New List(Of List(Of String))))
+        For intDevice As Short = 1 To Connected
+            objManager.ConnectDevice(GroupName, intDevice, New DalnoMex.DeviceConfigData With {.CardKind = DalnoMex.CARD_KIND.RELAY_CARD})
+        Next
+        Return objManager
+    End Function
+
     Private Function MenuKeys(ByVal objFactory As PlatinumPro.PlatinumProTableFactory) As List(Of String)
         Dim objField = GetType(PlatinumPro.PlatinumProTableFactory).GetField("m_objTablesMenusFunctions", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         Return New List(Of String)(CType(objField.GetValue(objFactory), SortedList(Of String, Action)).Keys)
