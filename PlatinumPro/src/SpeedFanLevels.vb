@@ -139,9 +139,10 @@ Public Class SpeedFanLevels
                     m_listStrColumnsHeaders.Add(m_objDevicesGroupsManager.GroupNameForDisplay(RecordFanCode) & " - " & m_objDevicesGroupsManager.DeviceNumber(CInt(RecordFanCode)).ToString)
                     m_intTableTotalColumns += 1
                 End If
-                ' Keyed by fan code, so two fans with the same code throw ArgumentException; fans
-                ' with code 0 are still stored and sent back.
-                m_listObjFansData.Add(CInt(RecordFanCode), SingleFansLevelData)
+                ' Keyed by the fan's place in the record, so slots of the same code (such as
+                ' several with code 0) each keep their data; fans with code 0 are still stored
+                ' and sent back.
+                m_listObjFansData.Add(FanIndex, SingleFansLevelData)
             Next
         Catch ex As Exception
             Throw
@@ -167,7 +168,7 @@ Public Class SpeedFanLevels
                 ' Fans are matched by position in the dictionary, which must follow the order they
                 ' were received in, so the record goes back with the same fan order.
                 SingleFansLevelData = m_listObjFansData.Values(FanIndex - 1)
-                recodFanCode = m_listObjFansData.Keys(FanIndex - 1)
+                recodFanCode = m_listObjFansCode(FanIndex - 1)
                 ElementConverterA(conv_buf, recodFanCode, DataDirection.ToConvBuf, RecordPointer)
                 For j = 1 To 30
                     ElementConverterA(conv_buf, SingleFansLevelData.GetSpeedValue(CByte(j)), DataDirection.ToConvBuf, RecordPointer)

@@ -13,6 +13,14 @@ Public Class PlatinumProTests
     End Class
 
     ''' <summary>
+    ''' The preferences of a table read at version 1.
+    ''' </summary>
+    Public Class Version1Preferences
+        Inherits PlatinumPreferences
+        Public Table_Version As Integer = 1
+    End Class
+
+    ''' <summary>
     ''' A groups manager of one output group, GroupName, of Most devices, the first Connected of them on relays.
     ''' </summary>
     Friend Shared Function GroupsManager(ByVal GroupName As String, ByVal Most As Short, ByVal Connected As Short) As Global.DevicesGroupsManager.cDevicesGroupsManager
@@ -159,6 +167,18 @@ Public Class PlatinumProTests
         objTable.AddRowsAndColumnsToDatatable(objGrid)
         objTable.ConvertDataFromStructureToDataTable(objGrid)
         Assert.Equal({1000.0, 2000.0, 300.0, 400.0}, {objGrid(0, 2), objGrid(0, 3), objGrid(1, 2), objGrid(1, 3)}.Select(Function(o) CDbl(o)))
+    End Sub
+
+    <Fact>
+    Public Sub VariableSpeedFanLevelsKeepEachSlotOfARecordWithTwoUnassignedFans()
+        ' Two variable speed fans; both slots hold code 0 (no fan), speed 30 and 40 at level 1.
+        Dim objTable As New PlatinumPro.SpeedFanLevels
+        objTable.InitializeTable(New Version1Preferences With {.DevicesGroupsManager = GroupsManager("VariableSpeedFan", 2, 2)})
+        Dim strRecords As String = "00000000" & "1E" & New String("0"c, 58) & "00000000" & "28" & New String("0"c, 58)
+        objTable.ConvertSettingHexStringToByteBuffer("00" & strRecords)
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
+        Assert.Equal("00" & strRecords, objTable.ConvertTableBufferToHexString.Replace(" ", ""))
     End Sub
 
     <Fact>
