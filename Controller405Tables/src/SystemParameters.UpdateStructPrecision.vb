@@ -121,12 +121,12 @@ Partial Public Class SystemParameters
                 'Sys_WaterAndFeed_Struct
                 m_objSys_WaterAndFeed.m_structWaterAndFeed.FeedCycle = CByte(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_WaterAndFeed_Struct.FeedCycle"), 1))
 
-                ' The four bin quantities are indexed by FeedInvBin and converted with
-                ' WeightToTransmit, one grid row per bin.
+                ' The bin quantities are indexed by FeedInvBin and converted with
+                ' WeightToTransmit, one grid row per bin; a house has only as many bins as silos.
                 m_objFeedQuantityUpdate.Quantity(FeedInvBin.FeedBin1) = WeightToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin1")))
                 m_objFeedQuantityUpdate.Quantity(FeedInvBin.FeedBin2) = WeightToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin2")))
-                m_objFeedQuantityUpdate.Quantity(FeedInvBin.FeedBin3) = WeightToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin3")))
-                m_objFeedQuantityUpdate.Quantity(FeedInvBin.FeedBin4) = WeightToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin4")))
+                If m_intNumberOfSilos > 2 Then m_objFeedQuantityUpdate.Quantity(FeedInvBin.FeedBin3) = WeightToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin3")))
+                If m_intNumberOfSilos > 3 Then m_objFeedQuantityUpdate.Quantity(FeedInvBin.FeedBin4) = WeightToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin4")))
                 ' The byte from the display grid is cast straight to ActiveFeedBin. CType does
                 ' not check that the number is a defined member, so an undefined value is kept
                 ' as it is.

@@ -97,8 +97,8 @@ Partial Public Class SystemParameters
             ' Bin1 through Bin4 map to Quantity indexes 0 through 3.
             m_objFeedQuantityUpdate.Quantity(0) = WeightToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin1", 0, 0, Nothing)))
             m_objFeedQuantityUpdate.Quantity(1) = WeightToTransmit(CType(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin2", 0, 0, Nothing), Single))
-            m_objFeedQuantityUpdate.Quantity(2) = WeightToTransmit(CType(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin3", 0, 0, Nothing), Single))
-            m_objFeedQuantityUpdate.Quantity(3) = WeightToTransmit(CType(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin4", 0, 0, Nothing), Single))
+            If m_intNumberOfSilos > 2 Then m_objFeedQuantityUpdate.Quantity(2) = WeightToTransmit(CType(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin3", 0, 0, Nothing), Single))
+            If m_intNumberOfSilos > 3 Then m_objFeedQuantityUpdate.Quantity(3) = WeightToTransmit(CType(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin4", 0, 0, Nothing), Single))
             ' The selected display value is narrowed to Byte and then cast to ActiveFeedBin. It
             ' must match an enum member's numeric value, because the cast itself does not check
             ' this.

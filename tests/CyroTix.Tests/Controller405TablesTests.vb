@@ -41,6 +41,29 @@ Public Class Controller405TablesTests
         Return objTables
     End Function
 
+    ''' <summary>
+    ''' Shows the system parameters over the given sub-tables in the given layout; the display
+    ''' grid holds 0 in every row.
+    ''' </summary>
+    Private Function ShowSystemParameters(ByVal objPreferences As TablePreferences, ByVal objTables As List(Of Object), ByVal intMode As DalnoMex.VentMode, ByRef objGrid As DalnoMex.datagridTable, ByRef objDisplay As DalnoMex.datagridDisplay) As Controller_405_Tables.SystemParameters
+        Dim objTable As New Controller_405_Tables.SystemParameters
+        objTable.InitializeTable(objPreferences, objTables)
+        objTable.VentMode = intMode
+        objGrid = New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Dim objView As New System.Windows.Forms.DataGridView
+        objView.ColumnCount = 2
+        For i As Integer = 0 To objGrid.GetDataTable.Rows.Count - 1
+            objView.Rows.Add("", 0)
+        Next
+        objDisplay = New DalnoMex.datagridDisplay
+        objDisplay.Initialize(objView)
+        Return objTable
+    End Function
+
     <Fact>
     Public Sub SystemParametersShowsTheTemperatureCurveReadAndPacksAnEditedOffset()
         Dim objPreferences As New TablePreferences
@@ -76,6 +99,22 @@ Public Class Controller405TablesTests
         objTable.UpdateStruct(objGrid, objDisplay)
         objCurve.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
         Assert.Equal("00" & "03" & "01" & "32" & "00" & "00002040" & "00000040", objCurve.ConvertTableBufferToHexString.Substring(0, 26))
+    End Sub
+
+    <Fact>
+    Public Sub SystemParametersOfATwoSiloHouseTakesTheRowsAfterTheBins()
+        ' Two silos show two bin rows; the alarm mode, after the bins, is taken in both layouts.
+        For Each intMode As DalnoMex.VentMode In {DalnoMex.VentMode.PRECISION, DalnoMex.VentMode.STANDARD}
+            Dim objPreferences As New TablePreferences
+            Dim objTables As List(Of Object) = SystemSubTables(objPreferences)
+            objTables.AddRange({New Controller_405_Tables.Sys_STDFoggers, New Controller_405_Tables.Sys_STDVar_Speed})
+            Dim objGrid As DalnoMex.datagridTable = Nothing
+            Dim objDisplay As DalnoMex.datagridDisplay = Nothing
+            Dim objTable As Controller_405_Tables.SystemParameters = ShowSystemParameters(objPreferences, objTables, intMode, objGrid, objDisplay)
+            objDisplay.Item(DalnoMex.Utilities.GetRowNumFromGridByName(objGrid, "Sys_Alarm_Setting_Struct.Advanced"), 1) = 1
+            objTable.UpdateStruct(objGrid, objDisplay)
+            Assert.Equal(CByte(1), CType(objTables(14), Ralsator.Sys_Alarm_Setting).AlarmMode)
+        Next
     End Sub
 
     <Fact>
