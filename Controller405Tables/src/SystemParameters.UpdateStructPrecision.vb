@@ -7,7 +7,7 @@ Partial Public Class SystemParameters
     ''' Overrides the 403-table version and does not call MyBase, so only the fields assigned
     ''' here are refreshed from the grid. All conversions share one Try. The first value that
     ''' fails to convert stops the rest, and the fields already assigned above it stay changed.
-    ''' The error is only logged and never rethrown to the caller.
+    ''' The error is logged and then thrown again, so the caller sends nothing.
     ''' </summary>
     Public Overrides Sub UpdateStructPrecision(ByVal dg_table As datagridTable, ByVal dg_display As datagridDisplay)
         Try
@@ -151,6 +151,7 @@ Partial Public Class SystemParameters
             ' The controller ID is narrowed with CByte for the log call, so it must be 0 to
             ' 255 for this call to complete.
             WriteErrorToFile("", "", CByte(m_intControllerID), m_intTableCommandID, ex.ToString, 0)
+            Throw
         End Try
     End Sub
 

@@ -118,6 +118,17 @@ Public Class Controller405TablesTests
     End Sub
 
     <Fact>
+    Public Sub SystemParametersStopsTheSendWhenAnEditedValueDoesNotFit()
+        ' A compensation of 300 % does not fit its byte: the copy stops there, and the send with it.
+        Dim objPreferences As New TablePreferences
+        Dim objGrid As DalnoMex.datagridTable = Nothing
+        Dim objDisplay As DalnoMex.datagridDisplay = Nothing
+        Dim objTable As Controller_405_Tables.SystemParameters = ShowSystemParameters(objPreferences, SystemSubTables(objPreferences), DalnoMex.VentMode.PRECISION, objGrid, objDisplay)
+        objGrid(DalnoMex.Utilities.GetRowNumFromGridByName(objGrid, "Sys_TempCurve_Struct.Temp_Comp_Percent"), 1) = 300
+        Assert.Throws(Of OverflowException)(Sub() objTable.UpdateStruct(objGrid, objDisplay))
+    End Sub
+
+    <Fact>
     Public Sub RelaysTestSendsTheRelayStateSet()
         Dim objPreferences As New TablePreferences
         Dim objTable As New Controller_405_Tables.RelaysTest
