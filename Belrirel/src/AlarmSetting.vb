@@ -410,15 +410,15 @@ Partial Public Class AlarmSetting
     Public Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, _
            ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
 
-        ' Other versions leave the structure unchanged, and AbortTransmit is never set here.
+        ' Other versions leave the structure unchanged. A version 6 copy that stops sets AbortTransmit.
         If Table_Version = 6 Then
-            Call UpdateStructVer6(dg_table, dg_display)
+            Call UpdateStructVer6(dg_table, dg_display, AbortTransmit)
             Exit Sub
         End If
 
     End Sub
 
-    Private Sub UpdateStructVer6(ByVal dg_table As datagridTable, ByVal dg_display As datagridDisplay)
+    Private Sub UpdateStructVer6(ByVal dg_table As datagridTable, ByVal dg_display As datagridDisplay, ByRef AbortTransmit As Boolean)
         ' Rows are read by fixed index and header rows are skipped. When Advanced is not 1, the
         ' advanced fields keep the values last copied from the device, so a send still carries
         ' them.
@@ -512,6 +512,7 @@ Partial Public Class AlarmSetting
             End If
 
         Catch err As Exception
+            AbortTransmit = True
             MessageBox.Show(err.Message, "AlarmSetting::UpdateStructVer2")
         End Try
 

@@ -82,6 +82,40 @@ Public Class BelrirelTablesTests
     End Sub
 
     <Fact>
+    Public Sub AlarmSettingStopsTheSendWhenACellIsLeftEmpty()
+        Dim objTable As New Belrirel.AlarmSetting
+        objTable.InitializeTable(New BelrirelTests.TablePreferences With {.Table_Version = 6}, New List(Of Object) From {New Belrirel.Sys_Alarm_Setting})
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Dim objView As New System.Windows.Forms.DataGridView
+        objView.BindingContext = New System.Windows.Forms.BindingContext
+        objView.DataSource = objGrid.GetDataTable
+        Dim objFormat As New DalnoMex.datagridFormat
+        objFormat.Initialize(objGrid.GetDataTable)
+        Dim objDisplay As New DalnoMex.datagridDisplay
+        objDisplay.Initialize(objView, New System.Windows.Forms.Label, objFormat, objView.Font)
+        objTable.PrepareGridForDisplay(objDisplay)
+        ' The alarm timeout (row 1) left empty does not convert.
+        objGrid(1, 1) = ""
+
+        ' The failure shows a modal box: close this thread's message box as soon as it shows.
+        Dim objTimer As New System.Windows.Forms.Timer With {.Interval = 200}
+        AddHandler objTimer.Tick, Sub()
+                                      For Each objForm As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
+                                          If Not objForm.InvokeRequired AndAlso objForm.GetType.Name.Contains("MessageBox") Then objForm.Close()
+                                      Next
+                                  End Sub
+        objTimer.Start()
+        Dim blnAbortTransmit As Boolean
+        objTable.UpdateStruct(objGrid, objDisplay, blnAbortTransmit)
+        objTimer.Stop()
+        Assert.True(blnAbortTransmit)
+    End Sub
+
+    <Fact>
     Public Sub ServiceHumidityReadsEachHumidityFromItsOwnPlace()
         ' Pad byte, then the two humidities as Singles: 40 and 60.
         Dim objTable As New Belrirel.ServiceHumidity
