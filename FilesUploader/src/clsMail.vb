@@ -36,6 +36,7 @@ Public Class clsMail
         Try
             m_objMailMessage.Body = MailBody
             m_objMailMessage.Subject = MailSubject & " - Farm: " & m_objUploadDefinitionSet.FarmName
+            m_objMailMessage.To.Clear()
             For i As Integer = 0 To MailTargetAddress.Count - 1
                 ' MailAddress throws on a null or malformed address, which ends the send with
                 ' False.
@@ -109,6 +110,7 @@ Public Class clsMail
             m_objMailMessage.Body = MailBody
             m_objMailMessage.Subject = MailSubject & " - Farm: " & FarmName
             MailTargetAddress = TargetMailAddresses
+            m_objMailMessage.To.Clear()
 
             For i As Integer = 0 To MailTargetAddress.Count - 1
                 m_objMailMessage.To.Add(New System.Net.Mail.MailAddress(MailTargetAddress(i))) ' send mail to multiple address

@@ -68,4 +68,14 @@ Public Class FilesUploaderTests
         AssertAttached(objReceived, strFile)
         Assert.DoesNotContain(Path.GetFileName(strFailed), objReceived.Data)
     End Sub
+
+    <Fact>
+    Public Sub EachMailThroughTheSameInstanceGoesOnlyToItsOwnRecipients()
+        Dim objMail As New FilesUploader.clsMail()
+        Assert.True(objMail.UploadFile("", "", "", "Upper", "", "", NewFile("d"), "vet@farm.example", "", "History", ""))
+        Assert.True(objMail.UploadFile("", "", "", "Lower", "", "", NewFile("e"), "office@farm.example", "", "History", ""))
+        Assert.Equal({"office@farm.example"}, MailOfFarm("Lower").Recipients)
+        Assert.True(objMail.SendMail("Middle", New List(Of String) From {NewFile("f")}, New List(Of String) From {"manager@farm.example"}, "", "History", ""))
+        Assert.Equal({"manager@farm.example"}, MailOfFarm("Middle").Recipients)
+    End Sub
 End Class
