@@ -151,7 +151,7 @@ Public MustInherit Class cTable : Inherits cUnits
     Protected m_boolConvertDataForUpload As Boolean
     Protected m_intStartColumnIndexForConvertDataForUpload As Integer
     Protected m_intStartRowIndexForConvertDataForUpload As Integer
-    Protected _RelatedObjects As List(Of Object)
+    Protected _RelatedObjects As New List(Of Object)
     Protected _TableName As String
     Protected _EventManager As DalnoMex.clsEventsManager
     Protected struct_size As Integer
@@ -920,7 +920,7 @@ Public MustInherit Class cTable : Inherits cUnits
         ' Order matters. The own buffer and the related tables are read first, then CopyData fills
         ' the structure, then the grid is rebuilt from it. The read results are not checked here.
         Me.ReadData(CByte(Me.m_intControllerID), Me.curr_secondery, 0)
-        ' Needs _RelatedObjects to be set; its Count is read outside any Try.
+        ' A table initialized without related objects has an empty list and reads none.
         ReadRelatedTables()
         Me.CopyData(DataDirection.Incoming)
         Me.ConvertDataFromStructureToDataTable(dg_table)

@@ -143,6 +143,16 @@ Public Class SolnoLioTests
     End Sub
 
     <Fact>
+    Public Sub ATableInitializedWithoutRelatedObjectsReadsItsRelatedTables()
+        Dim objTable As New SolnoLio.Version
+        objTable.InitializeTable(Nothing)
+        Assert.True(objTable.ReadRelatedTables())
+        Dim objStatus As Object = Nothing
+        objTable.ReadRelatedTables(objStatus)
+        Assert.Equal(DalnoMex.CommunicationStatus.ReceivedAll, objStatus)
+    End Sub
+
+    <Fact>
     Public Sub FeedHistoryShownInPoundsComparesANewDayWithTheStoredOne()
         ' Two 12-byte records (total, feeder 1, feeder 2 in kilograms): 110 kg, then an empty day.
         Dim records(23) As Byte
