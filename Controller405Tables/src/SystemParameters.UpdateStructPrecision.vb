@@ -7,7 +7,7 @@ Partial Public Class SystemParameters
     ''' Overrides the 403-table version and does not call MyBase, so only the fields assigned
     ''' here are refreshed from the grid. All conversions share one Try. The first value that
     ''' fails to convert stops the rest, and the fields already assigned above it stay changed.
-    ''' The error is only logged and never rethrown to the caller.
+    ''' The error is logged and then thrown again, so the caller sends nothing.
     ''' </summary>
     Public Overrides Sub UpdateStructPrecision(ByVal dg_table As datagridTable, ByVal dg_display As datagridDisplay)
         Try
@@ -121,12 +121,12 @@ Partial Public Class SystemParameters
                 'Sys_WaterAndFeed_Struct
                 m_objSys_WaterAndFeed.m_structWaterAndFeed.FeedCycle = CByte(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_WaterAndFeed_Struct.FeedCycle"), 1))
 
-                ' The four bin quantities are indexed by FeedInvBin and converted with
-                ' WeightToTransmit, one grid row per bin.
+                ' The bin quantities are indexed by FeedInvBin and converted with
+                ' WeightToTransmit, one grid row per bin; a house has only as many bins as silos.
                 m_objFeedQuantityUpdate.Quantity(FeedInvBin.FeedBin1) = WeightToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin1")))
                 m_objFeedQuantityUpdate.Quantity(FeedInvBin.FeedBin2) = WeightToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin2")))
-                m_objFeedQuantityUpdate.Quantity(FeedInvBin.FeedBin3) = WeightToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin3")))
-                m_objFeedQuantityUpdate.Quantity(FeedInvBin.FeedBin4) = WeightToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin4")))
+                If m_intNumberOfSilos > 2 Then m_objFeedQuantityUpdate.Quantity(FeedInvBin.FeedBin3) = WeightToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin3")))
+                If m_intNumberOfSilos > 3 Then m_objFeedQuantityUpdate.Quantity(FeedInvBin.FeedBin4) = WeightToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin4")))
                 ' The byte from the display grid is cast straight to ActiveFeedBin. CType does
                 ' not check that the number is a defined member, so an undefined value is kept
                 ' as it is.
@@ -151,6 +151,7 @@ Partial Public Class SystemParameters
             ' The controller ID is narrowed with CByte for the log call, so it must be 0 to
             ' 255 for this call to complete.
             WriteErrorToFile("", "", CByte(m_intControllerID), m_intTableCommandID, ex.ToString, 0)
+            Throw
         End Try
     End Sub
 

@@ -41,6 +41,8 @@ Public Class AlarmSettingTableVer4
 
     Private m_listIntTypesCount As New List(Of EnumAlarmSettingTableVer4)
     Private m_intMaxAlarmsParameter As Integer
+    ' The records given a grid row by the last conversion; UpdateStruct reads back only these.
+    Private m_listShownRecords As New List(Of Integer)
 
 
     Private Structure combo_def
@@ -196,6 +198,7 @@ Public Class AlarmSettingTableVer4
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
         ' The two pig controller types use a layout that hides some types and gives them no row
         ' number; every other controller uses the full layout.
+        m_listShownRecords.Clear()
         Select Case m_enumPlatinumType
             Case ControllerType._16Blowers_4TMP_CO2_Pigs, ControllerType.k70_16Blowers_4TMP_CO2_PigsBoom
                 ConvertDataFromStructureToDataTablePigs(dg_table)
@@ -302,6 +305,8 @@ Public Class AlarmSettingTableVer4
 
                                     Case 26, 38
                                     Case 40
+                                    Case Else
+                                        Continue For
                                 End Select
 
                             Case 3
@@ -337,7 +342,7 @@ Public Class AlarmSettingTableVer4
                             ' above added no grid row. If a type that adds a row is listed here,
                             ' or a type that adds none is left out, every later stored row number
                             ' stops matching the rows AddRow appended.
-                            Case 25 To 39, 41 To 44
+                            Case 25 To 44
                             Case Else
                                 ' Row numbers are held in a Byte, so CByte throws an
                                 ' OverflowException once the counter passes 255. The Catch below
@@ -348,6 +353,7 @@ Public Class AlarmSettingTableVer4
                                 ' Assigning it back is what stores the row number that
                                 ' UpdateStruct later reads.
                                 m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
+                                m_listShownRecords.Add(i)
                                 Grid_Row_Counter += 1
                         End Select
                     End If
@@ -463,6 +469,8 @@ Public Class AlarmSettingTableVer4
                                         dg_table.Item(Grid_Row_Counter, 2, -1) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
                                         dg_table.Item(Grid_Row_Counter, 3, -1) = Grid_Row_Counter
                                         define_grid_cell_combo(Grid_Row_Counter, 1, "PerMinOrHour", combo_rows, Nothing, Nothing)
+                                    Case Else
+                                        Continue For
                                 End Select
 
                             Case 3
@@ -488,15 +496,17 @@ Public Class AlarmSettingTableVer4
 
                         End Select
 
-                        ' The counter advances for every displayed record, so each Title branch
-                        ' above is expected to add exactly one grid row. If a branch adds none,
-                        ' later records are written to row indexes that no longer match the
-                        ' appended rows. As in the pigs layout, a counter above 255 makes CByte
+                        ' The counter advances for every displayed record that gets here (a choice
+                        ' of an unlisted type was skipped above), so each Title branch above is
+                        ' expected to add exactly one grid row. If a branch adds none, later
+                        ' records are written to row indexes that no longer match the appended
+                        ' rows. As in the pigs layout, a counter above 255 makes CByte
                         ' throw and ends the conversion.
                         m_objAlarmSettingParameters.row = CByte(Grid_Row_Counter)
                         ' Stores the row number back into the list, because the item read from the
                         ' list is a copy.
                         m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
+                        m_listShownRecords.Add(i)
                         Grid_Row_Counter += 1
                     End If
 
@@ -554,7 +564,7 @@ Public Class AlarmSettingTableVer4
         Try
             For i = 0 To m_listStructAlarmSetting.Count - 1
                 m_objAlarmSettingParameters = m_listStructAlarmSetting.Item(i)
-                If m_listStructAlarmSetting.Item(i).IsDisplay = 1 Then
+                If m_listStructAlarmSetting.Item(i).IsDisplay = 1 AndAlso m_listShownRecords.Contains(i) Then
                     ' Title 1 header rows match no case here, so their Value is sent back as
                     ' received.
                     Select Case m_objAlarmSettingParameters.Title
@@ -602,7 +612,8 @@ Public Class AlarmSettingTableVer4
 
         Catch ex As Exception
             ' An exception stops the loop. Records before it are already updated, later ones keep
-            ' their received values, and AbortTransmit stays False.
+            ' their received values, and AbortTransmit keeps the table from being sent.
+            AbortTransmit = True
             WriteErrorToFile("NewAlaramSetting", "UpdateStruct", m_intControllerID, 0, ex.ToString, 0, False, "", False)
         End Try
     End Sub

@@ -26,6 +26,8 @@ Partial Public Class AlarmSettingTableVer7Layers
 
     Private m_intMaxAlarmsParameter As Integer
     Private Local_Total_Row As Integer
+    ' The records given a grid row by the last conversion; UpdateStruct reads back only these.
+    Private m_listShownRecords As New List(Of Integer)
 
     Public Sub New()
         MyBase.New()
@@ -179,12 +181,14 @@ Partial Public Class AlarmSettingTableVer7Layers
         Dim i As Integer = 0
         Dim j As Integer = 0
         Dim k As Integer = 0
+        m_listShownRecords.Clear()
 
         Try
             With dg_table
                 For iStructCtr As Int16 = 0 To m_listStructAlarmSetting.Count - 1
                     m_objAlarmSettingParameters = m_listStructAlarmSetting(iStructCtr)
                     If m_listStructAlarmSetting(iStructCtr).IsDisplay = 1 Then
+                        Dim intRowsBefore As Integer = dg_table.GetDataTable.Rows.Count
                         Select Case m_objAlarmSettingParameters.Title
 
                             Case 0  '                   0 - regular ,     1 - header
@@ -310,7 +314,8 @@ Partial Public Class AlarmSettingTableVer7Layers
 
                                         .Item(i, 3) = i
                                         define_grid_cell_combo(i, 1, "COMBO_NO_YES", Me.combo_rows)
-
+                                    Case Else
+                                        Continue For
                                 End Select
                             Case 3
                                 Select Case m_objAlarmSettingParameters.Type
@@ -347,6 +352,9 @@ Partial Public Class AlarmSettingTableVer7Layers
                                 .Item(i, 3) = i
 
                         End Select
+                        ' A record that got no row above (as those left out on models other
+                        ' than MVXL and MVXES_TA) takes no row index.
+                        If dg_table.GetDataTable.Rows.Count = intRowsBefore Then Continue For
                         Select Case Me.m_listStructAlarmSetting(iStructCtr).Type
                             Case CType(59, EnumAlarmSettingTableVer7_Layers) To CType(63, EnumAlarmSettingTableVer7_Layers)
                                 Select Case m_enumPlatinumType
@@ -362,11 +370,13 @@ Partial Public Class AlarmSettingTableVer7Layers
                                 ' be stored back into the list, or UpdateStruct later reads every
                                 ' record at its old row.
                                 m_listStructAlarmSetting.Item(iStructCtr) = m_objAlarmSettingParameters
+                                m_listShownRecords.Add(iStructCtr)
                                 i += 1
 
                             Case Else
                                 m_objAlarmSettingParameters.row = i
                                 m_listStructAlarmSetting.Item(iStructCtr) = m_objAlarmSettingParameters
+                                m_listShownRecords.Add(iStructCtr)
                                 i += 1
 
                         End Select
@@ -442,7 +452,7 @@ Partial Public Class AlarmSettingTableVer7Layers
             ' their received values.
             For iAllAlarmSettings As Int16 = 0 To m_listStructAlarmSetting.Count - 1
                 m_objAlarmSettingParameters = m_listStructAlarmSetting.Item(iAllAlarmSettings)
-                If m_listStructAlarmSetting(iAllAlarmSettings).IsDisplay = 1 Then
+                If m_listStructAlarmSetting(iAllAlarmSettings).IsDisplay = 1 AndAlso m_listShownRecords.Contains(iAllAlarmSettings) Then
                     Select Case m_objAlarmSettingParameters.Title
                         Case 0
                             Select Case m_listStructAlarmSetting(iAllAlarmSettings).Type
@@ -495,6 +505,7 @@ Partial Public Class AlarmSettingTableVer7Layers
                 m_listStructAlarmSetting.Item(iAllAlarmSettings) = m_objAlarmSettingParameters
             Next
         Catch ex As Exception
+            AbortTransmit = True
             WriteErrorToFile("NewAlaramSetting", "UpdateStruct", CByte(m_intControllerID), 0, ex.ToString)
         End Try
     End Sub

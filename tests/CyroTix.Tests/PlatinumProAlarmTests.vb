@@ -30,9 +30,10 @@ Public Class PlatinumProAlarmTests
 
     ''' <summary>
     ''' Shows an alarm setting table read with the given records (after the command byte), checks
-    ''' that only the global delay (30) is shown, edits it to 45 and gives what the table sends.
+    ''' that only the global delay (30) is shown, edits it to Value (45) and gives what the table
+    ''' sends, and through AbortTransmit whether it refused to.
     ''' </summary>
-    Private Shared Function SentAfterEditingTheDelay(ByVal objTable As Object, ByVal strRecords As String) As String
+    Private Shared Function SentAfterEditingTheDelay(ByVal objTable As Object, ByVal strRecords As String, Optional ByVal Value As Object = 45, Optional ByRef AbortTransmit As Boolean = False) As String
         objTable.InitializeTable(New AlarmPreferences)
         objTable.TableSize = strRecords.Length \ 2
         objTable.ConvertSettingHexStringToByteBuffer("00" & strRecords)
@@ -44,8 +45,8 @@ Public Class PlatinumProAlarmTests
         objTable.ConvertDataFromStructureToDataTable(objGrid)
         Assert.Equal(1, objGrid.GetDataTable.Rows.Count)
         Assert.Equal("30", CStr(objGrid(0, 1)))
-        objGrid(0, 1) = 45
-        objTable.UpdateStruct(objGrid, New DalnoMex.datagridDisplay)
+        objGrid(0, 1) = Value
+        objTable.UpdateStruct(objGrid, New DalnoMex.datagridDisplay, AbortTransmit)
         objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, strRecords.Length + 2))
         objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
         Return objTable.ConvertTableBufferToHexString
@@ -88,6 +89,59 @@ Public Class PlatinumProAlarmTests
         Dim strShown As String = "01000000" & "00000000" & "0000F041" & "0000" & "0100"
         Dim objTable As Object = Activator.CreateInstance(GetType(PlatinumPro.AlarmSettingTableVer8).Assembly.GetType("PlatinumPro." & strClass))
         Assert.Equal("00" & strHidden & "01000000" & "00000000" & "00003442" & "0000" & "0100", SentAfterEditingTheDelay(objTable, strHidden & strShown))
+    End Sub
+
+    <Theory>
+    <InlineData("AlarmSettingTableVer4", 260, "28000000", "0200", "01000000")>
+    <InlineData("AlarmSettingTableVer5", 262, "14000000", "0200", "17000000")>
+    <InlineData("AlarmSettingTableVer7", 267, "02000000", "0000", "0E000000")>
+    <InlineData("AlarmSettingTableVer7Layers", 0, "05000000", "0300", "01000000")>
+    <InlineData("AlarmSettingTableVer9", 279, "61000000", "0200", "01000000")>
+    Public Sub AlarmSettingSavesTheValuesAfterARecordItsControllerLeavesOut(ByVal strClass As String, ByVal intPlatinumType As Integer, ByVal strHiddenType As String, ByVal strHiddenTitle As String, ByVal strShownType As String)
+        ' A shown record that the layout of this controller type gives no row, then a shown value
+        ' (30).
+        Dim strLeftOut As String = strHiddenType & "00000000" & "0000A040" & strHiddenTitle & "0100"
+        Dim objTable As Object = Activator.CreateInstance(GetType(PlatinumPro.AlarmSettingTableVer8).Assembly.GetType("PlatinumPro." & strClass))
+        objTable.PlatinumType = CType(intPlatinumType, DalnoMex.ControllerType)
+        Assert.Equal("00" & strLeftOut & strShownType & "00000000" & "00003442" & "0000" & "0100", SentAfterEditingTheDelay(objTable, strLeftOut & strShownType & "00000000" & "0000F041" & "0000" & "0100"))
+    End Sub
+
+    <Theory>
+    <InlineData("AlarmSettingTableVer3", 0)>
+    <InlineData("AlarmSettingTableVer3", 258)>
+    <InlineData("AlarmSettingTableVer4", 0)>
+    <InlineData("AlarmSettingTableVer4", 260)>
+    <InlineData("AlarmSettingTableVer5", 0)>
+    <InlineData("AlarmSettingTableVer6", 0)>
+    <InlineData("AlarmSettingTableVer7", 0)>
+    <InlineData("AlarmSettingTableVer7Layers", 0)>
+    <InlineData("AlarmSettingTableVer8", 0)>
+    Public Sub AlarmSettingSavesTheValuesAfterAChoiceOfAnUnlistedType(ByVal strClass As String, ByVal intPlatinumType As Integer)
+        ' A shown choice (Title 2) of a type no choice row is listed for (2), then the shown
+        ' global delay (30).
+        Dim strChoice As String = "02000000" & "00000000" & "0000A040" & "0200" & "0100"
+        Dim strShown As String = "01000000" & "00000000" & "0000F041" & "0000" & "0100"
+        Dim objTable As Object = Activator.CreateInstance(GetType(PlatinumPro.AlarmSettingTableVer8).Assembly.GetType("PlatinumPro." & strClass))
+        objTable.PlatinumType = CType(intPlatinumType, DalnoMex.ControllerType)
+        Assert.Equal("00" & strChoice & "01000000" & "00000000" & "00003442" & "0000" & "0100", SentAfterEditingTheDelay(objTable, strChoice & strShown))
+    End Sub
+
+    <Theory>
+    <InlineData("AlarmSettingTableVer3")>
+    <InlineData("AlarmSettingTableVer4")>
+    <InlineData("AlarmSettingTableVer5")>
+    <InlineData("AlarmSettingTableVer5Layers")>
+    <InlineData("AlarmSettingTableVer6Layers")>
+    <InlineData("AlarmSettingTableVer7")>
+    <InlineData("AlarmSettingTableVer7Layers")>
+    <InlineData("AlarmSettingTableVer8")>
+    <InlineData("AlarmSettingTableVer9")>
+    <InlineData("AlarmSettingTableVer9Layers")>
+    Public Sub AlarmSettingRefusesToSendAValueThatIsNoNumber(ByVal strClass As String)
+        Dim objTable As Object = Activator.CreateInstance(GetType(PlatinumPro.AlarmSettingTableVer8).Assembly.GetType("PlatinumPro." & strClass))
+        Dim blnAbortTransmit As Boolean
+        SentAfterEditingTheDelay(objTable, "01000000" & "00000000" & "0000F041" & "0000" & "0100", "abc", blnAbortTransmit)
+        Assert.True(blnAbortTransmit)
     End Sub
 
     <Fact>
