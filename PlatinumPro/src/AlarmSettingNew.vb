@@ -44,6 +44,8 @@ Public Class AlarmSettingNew
     Dim m_intRowIndexForDecimal As Integer = 0
 
     Dim m_listIntTypesCount As New List(Of EnumAlarmSetting)
+    ' The records given a grid row by the last conversion; UpdateStruct reads back only these.
+    Dim m_listShownRecords As New List(Of Integer)
 
     Sub New()
         MyBase.New()
@@ -180,6 +182,7 @@ Public Class AlarmSettingNew
         m_intNumberOFColumnsToDisplay = 2
     End Sub
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
+        m_listShownRecords.Clear()
         Select Case m_enumPlatinumType
             ' These two controller types use the reduced pig-house layout. All other types get the
             ' full set.
@@ -217,8 +220,8 @@ Public Class AlarmSettingNew
                                         .Item(row, 2, -1) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString & " " & (m_objAlarmSettingParameters.Num + 1)
                                         .Item(row, 3, -1) = row
 
-                                    ' In the pig layout these types fall into an empty branch, so
-                                    ' no grid row is added for them.
+                                    ' In the pig layout these types are skipped, so no grid row
+                                    ' and no row number is given to them.
                                     Case EnumAlarmSetting.BarSP_Offset,
                                          EnumAlarmSetting.BarSP_Offset_ventilation_only,
                                          EnumAlarmSetting.Min_Vent_Speed_Div_Factor,
@@ -229,6 +232,7 @@ Public Class AlarmSettingNew
                                          EnumAlarmSetting.Min_Vent_Pressure,
                                          EnumAlarmSetting.Min_Vent_Pressure_Range,
                                          EnumAlarmSetting.Sinus_Offset
+                                        Continue For
 
                                     Case EnumAlarmSetting.Min_speed_limit
                                         .AddRow()
@@ -340,7 +344,7 @@ Public Class AlarmSettingNew
                         Select Case m_listStructAlarmSetting(fct).Type
                             ' Only types outside this range record their grid row and advance the
                             ' row counter. A type inside the range keeps the row it already held,
-                            ' and UpdateStruct still reads that row.
+                            ' and UpdateStruct leaves it as received.
                             Case EnumAlarmSetting.start_week_days To EnumAlarmSetting.breed_day
                                 'Skip Not Sinus pigs types
                             Case Else
@@ -350,6 +354,7 @@ Public Class AlarmSettingNew
                                 ' written back here, and UpdateStruct would then read the wrong
                                 ' grid row.
                                 m_listStructAlarmSetting(fct) = m_objAlarmSettingParameters
+                                m_listShownRecords.Add(fct)
                                 row += 1
                         End Select
                     End If
@@ -492,6 +497,7 @@ Public Class AlarmSettingNew
                         ' Writing back is required because the list holds structure copies.
                         ' UpdateStruct finds each value only through the row stored here.
                         m_listStructAlarmSetting(fct) = m_objAlarmSettingParameters
+                        m_listShownRecords.Add(fct)
                         row += 1
                     End If
                 Next
@@ -543,7 +549,7 @@ Public Class AlarmSettingNew
         Try
             For fct As Int16 = 0 To m_listStructAlarmSetting.Count - 1
                 m_objAlarmSettingParameters = m_listStructAlarmSetting(fct)
-                If m_listStructAlarmSetting(fct).IsDisplay = 1 Then
+                If m_listStructAlarmSetting(fct).IsDisplay = 1 AndAlso m_listShownRecords.Contains(fct) Then
 
 
                     Select Case m_objAlarmSettingParameters.Title
@@ -574,7 +580,8 @@ Public Class AlarmSettingNew
                     End Select
                 End If
                 ' Every record is written back, changed or not, because the list holds copies.
-                ' Records whose Title matches no branch, such as headers, go back unchanged.
+                ' Records whose Title matches no branch, such as headers, and records given no
+                ' row go back unchanged.
                 m_listStructAlarmSetting(fct) = m_objAlarmSettingParameters
             Next
 

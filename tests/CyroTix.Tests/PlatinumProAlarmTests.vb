@@ -97,6 +97,8 @@ Public Class PlatinumProAlarmTests
     <InlineData("AlarmSettingTableVer7", 267, "02000000", "0000", "0E000000")>
     <InlineData("AlarmSettingTableVer7Layers", 0, "05000000", "0300", "01000000")>
     <InlineData("AlarmSettingTableVer9", 279, "61000000", "0200", "01000000")>
+    <InlineData("AlarmSettingNew", 256, "01000000", "0000", "0B000000")>
+    <InlineData("AlarmSettingNew", 256, "12000000", "0200", "0B000000")>
     Public Sub AlarmSettingSavesTheValuesAfterARecordItsControllerLeavesOut(ByVal strClass As String, ByVal intPlatinumType As Integer, ByVal strHiddenType As String, ByVal strHiddenTitle As String, ByVal strShownType As String)
         ' A shown record that the layout of this controller type gives no row, then a shown value
         ' (30).
