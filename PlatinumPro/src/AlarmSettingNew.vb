@@ -310,6 +310,8 @@ Public Class AlarmSettingNew
                                     Case EnumAlarmSetting.CO2EnableOrDisable,
                                          EnumAlarmSetting.NH3EnableOrDisable
 
+                                    Case Else
+                                        Continue For
                                 End Select
                             Case 3
                                 Select Case m_listStructAlarmSetting(fct).Type
@@ -471,6 +473,8 @@ Public Class AlarmSettingNew
                                         .Item(row, 3, -1) = row
                                         define_grid_cell_combo(row, 2, "AlarmSetting_FeederOffDuringOvertime_Combo", combo_rows)
 
+                                    Case Else
+                                        Continue For
                                 End Select
                             Case 3
                                 .AddRow()

@@ -98,6 +98,7 @@ Public Class PlatinumProAlarmTests
     <InlineData("AlarmSettingTableVer7Layers", 0, "05000000", "0300", "01000000")>
     <InlineData("AlarmSettingTableVer9", 279, "61000000", "0200", "01000000")>
     <InlineData("AlarmSettingNew", 256, "01000000", "0000", "0B000000")>
+    <InlineData("AlarmSettingNew", 257, "02000000", "0200", "0B000000")>
     <InlineData("AlarmSettingNew", 256, "12000000", "0200", "0B000000")>
     Public Sub AlarmSettingSavesTheValuesAfterARecordItsControllerLeavesOut(ByVal strClass As String, ByVal intPlatinumType As Integer, ByVal strHiddenType As String, ByVal strHiddenTitle As String, ByVal strShownType As String)
         ' A shown record that the layout of this controller type gives no row, then a shown value
@@ -118,6 +119,7 @@ Public Class PlatinumProAlarmTests
     <InlineData("AlarmSettingTableVer7", 0)>
     <InlineData("AlarmSettingTableVer7Layers", 0)>
     <InlineData("AlarmSettingTableVer8", 0)>
+    <InlineData("AlarmSettingNew", 0)>
     Public Sub AlarmSettingSavesTheValuesAfterAChoiceOfAnUnlistedType(ByVal strClass As String, ByVal intPlatinumType As Integer)
         ' A shown choice (Title 2) of a type no choice row is listed for (2), then the shown
         ' global delay (30).
