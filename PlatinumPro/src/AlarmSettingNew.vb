@@ -591,6 +591,7 @@ Public Class AlarmSettingNew
 
 
         Catch ex As Exception
+            AbortTransmit = True
             WriteErrorToFile("NewAlaramSetting", "UpdateStruct", m_intControllerID, 0, ex.ToString)
 
         End Try

@@ -141,6 +141,7 @@ Public Class PlatinumProAlarmTests
     <InlineData("AlarmSettingTableVer8")>
     <InlineData("AlarmSettingTableVer9")>
     <InlineData("AlarmSettingTableVer9Layers")>
+    <InlineData("AlarmSettingNew")>
     Public Sub AlarmSettingRefusesToSendAValueThatIsNoNumber(ByVal strClass As String)
         Dim objTable As Object = Activator.CreateInstance(GetType(PlatinumPro.AlarmSettingTableVer8).Assembly.GetType("PlatinumPro." & strClass))
         Dim blnAbortTransmit As Boolean
