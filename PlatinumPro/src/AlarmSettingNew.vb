@@ -96,12 +96,9 @@ Public Class AlarmSettingNew
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, DataDirection.Input, index)
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.Input, index)
 
-                ' Only records flagged for display are kept. CopyDataForTransmit later writes just
-                ' this list, so hidden records are never sent back. An exception ends the loop but
-                ' keeps the records added so far.
-                If m_objAlarmSettingParameters.IsDisplay = 1 Then
-                    m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
-                End If
+                ' Every record is kept, hidden ones included, so CopyDataForTransmit writes each
+                ' back in its own slot. An exception ends the loop but keeps the records added so far.
+                m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
 
             Next
         Catch ex As Exception
@@ -111,8 +108,7 @@ Public Class AlarmSettingNew
     Protected Overrides Sub CopyDataForTransmit()
         Dim index As Integer = 1
         Try
-            ' The records are written in list order, which is the order they were received, less
-            ' the hidden records.
+            ' The records are written in list order, which is the order they were received.
             For fct As Integer = 0 To m_listStructAlarmSetting.Count - 1
                 m_objAlarmSettingParameters = m_listStructAlarmSetting(fct)
                 ' The field order must stay Type, Num, Value, Title, IsDisplay, exactly as in

@@ -83,6 +83,7 @@ Public Class PlatinumProAlarmTests
     <InlineData("AlarmSettingTableVer7")>
     <InlineData("AlarmSettingTableVer8Layers")>
     <InlineData("AlarmSettingTableVer9")>
+    <InlineData("AlarmSettingNew")>
     Public Sub AlarmSettingSendsAHiddenRecordBackInItsSlot(ByVal strClass As String)
         ' A hidden reminder (5), then the shown global delay (30).
         Dim strHidden As String = "02000000" & "00000000" & "0000A040" & "0000" & "0000"
