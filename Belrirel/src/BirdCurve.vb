@@ -225,10 +225,10 @@ Public Class BirdCurve
     End Sub
     Public Overrides Sub UpdateStruct(ByRef dg_table As DalnoMex.datagridTable, ByRef dg_display As DalnoMex.datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
         If Me.Table_Version = 1 Then
-            UpdateStructVer1(dg_table, dg_display)
+            UpdateStructVer1(dg_table, dg_display, AbortTransmit)
         End If
     End Sub
-    Private Sub UpdateStructVer1(ByVal dg_table As DalnoMex.datagridTable, ByVal dg_display As DalnoMex.datagridDisplay)
+    Private Sub UpdateStructVer1(ByVal dg_table As DalnoMex.datagridTable, ByVal dg_display As DalnoMex.datagridDisplay, ByRef AbortTransmit As Boolean)
 
         Dim i As Integer
 
@@ -241,6 +241,7 @@ Public Class BirdCurve
                 bird_curve(i - 1).Weight(m_objGeneralSetting.CurveSelector(), 1) = WeightToTransmit(CSng(dg_display(i - 1, 2)))
             Next
         Catch ex As Exception
+            AbortTransmit = True
             MessageBox.Show(ex.Message, "BirdCurve::UpdateStructVer1")
         End Try
     End Sub

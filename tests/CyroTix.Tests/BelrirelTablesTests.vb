@@ -81,10 +81,33 @@ Public Class BelrirelTablesTests
         Assert.Equal(1.0, CDbl(objGrid(99, 1)))
     End Sub
 
-    <Fact>
-    Public Sub AlarmSettingStopsTheSendWhenACellIsLeftEmpty()
-        Dim objTable As New Belrirel.AlarmSetting
-        objTable.InitializeTable(New BelrirelTests.TablePreferences With {.Table_Version = 6}, New List(Of Object) From {New Belrirel.Sys_Alarm_Setting})
+    ''' <summary>
+    ''' A grid cell the user clears (a bound cell then holds DBNull) does not convert: the table's copy
+    ''' stops partway, and the Set must send nothing. The scale settings are shown through
+    ''' BirdScaleSetting, which hands the copy to the table of the scale's mode.
+    ''' </summary>
+    <Theory>
+    <InlineData("AlarmSetting", 6, 1, 1)>
+    <InlineData("BirdCurve", 1, 0, 2)>
+    Public Sub TablesStopTheSendWhenACellIsLeftEmpty(ByVal strTable As String, ByVal intVersion As Integer, ByVal intRow As Integer, ByVal intColumn As Integer)
+        ' The failure shows a modal box: close this thread's message box as soon as it shows.
+        Dim objTimer As New System.Windows.Forms.Timer With {.Interval = 200}
+        AddHandler objTimer.Tick, Sub()
+                                      For Each objForm As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
+                                          If Not objForm.InvokeRequired AndAlso objForm.GetType.Name.Contains("MessageBox") Then objForm.Close()
+                                      Next
+                                  End Sub
+        objTimer.Start()
+        Dim objTable As SolnoLio.cTable = CType(Activator.CreateInstance(GetType(Belrirel.AlarmSetting).Assembly.GetType("Belrirel." & strTable)), SolnoLio.cTable)
+        objTable.InitializeTable(New BelrirelTests.TablePreferences With {.Table_Version = intVersion}, New List(Of Object) From {
+            New Belrirel.Sys_Alarm_Setting, New Belrirel.ScaleReference, New Belrirel.ScaleTimes, New Belrirel.ScaleGeneralSetting, New Belrirel.Time,
+            New Belrirel.WeekOfFlock With {.Day = 1, .Month = 1}, New Belrirel.HistoryMortality, New Belrirel.Sys_FeedInv, New Belrirel.ScaleLayout})
+        If strTable.StartsWith("BirdScaleSetting_") Then
+            ' As BirdScaleSetting's ReadData makes it the active table.
+            Dim objShown As New Belrirel.BirdScaleSetting
+            GetType(Belrirel.BirdScaleSetting).GetField("_ActiveScaleSettingMode", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(objShown, objTable)
+            objTable = objShown
+        End If
         Dim objGrid As New DalnoMex.datagridTable
         objGrid.Initialize(New System.Data.DataTable)
         objTable.SetRowsAndColsNum()
@@ -98,18 +121,11 @@ Public Class BelrirelTablesTests
         Dim objDisplay As New DalnoMex.datagridDisplay
         objDisplay.Initialize(objView, New System.Windows.Forms.Label, objFormat, objView.Font)
         objTable.PrepareGridForDisplay(objDisplay)
-        ' The alarm timeout (row 1) left empty does not convert.
-        objGrid(1, 1) = ""
-
-        ' The failure shows a modal box: close this thread's message box as soon as it shows.
-        Dim objTimer As New System.Windows.Forms.Timer With {.Interval = 200}
-        AddHandler objTimer.Tick, Sub()
-                                      For Each objForm As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
-                                          If Not objForm.InvokeRequired AndAlso objForm.GetType.Name.Contains("MessageBox") Then objForm.Close()
-                                      Next
-                                  End Sub
-        objTimer.Start()
         Dim blnAbortTransmit As Boolean
+        objTable.UpdateStruct(objGrid, objDisplay, blnAbortTransmit)
+        Assert.False(blnAbortTransmit)
+
+        objGrid(intRow, intColumn) = DBNull.Value
         objTable.UpdateStruct(objGrid, objDisplay, blnAbortTransmit)
         objTimer.Stop()
         Assert.True(blnAbortTransmit)
