@@ -289,7 +289,7 @@ Public Class BirdInventory
     Public Overrides Sub UpdateStruct(ByRef dg_table As DalnoMex.datagridTable, ByRef dg_display As DalnoMex.datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
 
         If Me.Table_Version = 1 Then
-            UpdateStructVer1(dg_table)
+            UpdateStructVer1(dg_table, AbortTransmit)
         End If
 
     End Sub
@@ -299,7 +299,7 @@ Public Class BirdInventory
     ''' in both the grid and help_array. This keeps later edits measured from zero. Row 3 keeps its
     ''' value.
     ''' </summary>
-    Private Sub UpdateStructVer1(ByVal dg_table As DalnoMex.datagridTable)
+    Private Sub UpdateStructVer1(ByVal dg_table As DalnoMex.datagridTable, ByRef AbortTransmit As Boolean)
         Dim e As Integer
 
         Try
@@ -321,6 +321,7 @@ Public Class BirdInventory
 
         Catch ex As Exception
 
+            AbortTransmit = True
             MessageBox.Show(ex.Message, ("BirdInventory::UpdateStructVer1"))
 
         End Try
