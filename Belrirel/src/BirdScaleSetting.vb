@@ -110,7 +110,7 @@ Public Class BirdScaleSetting
     End Sub
 
     Public Overrides Sub UpdateStruct(ByRef dg_table As DalnoMex.datagridTable, ByRef dg_display As DalnoMex.datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
-        _ActiveScaleSettingMode.UpdateStruct(dg_table, dg_display)
+        _ActiveScaleSettingMode.UpdateStruct(dg_table, dg_display, AbortTransmit)
     End Sub
     Public Overrides Sub ValueValidation(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
         _ActiveScaleSettingMode.ValueValidation(row_num, col_num, dg_table)

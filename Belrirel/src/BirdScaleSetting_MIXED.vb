@@ -142,14 +142,14 @@ Partial Public Class BirdScaleSetting_MIXED
     Public Overrides Sub UpdateStruct(ByRef dg_table As DalnoMex.datagridTable, ByRef dg_display As DalnoMex.datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
 
         If Table_Version = 6 Then
-            UpdateStructVer6(dg_table, dg_display)
+            UpdateStructVer6(dg_table, dg_display, AbortTransmit)
         End If
 
     End Sub
     ''' <summary>
     ''' Only the in-memory values change here; nothing reaches the controller until TransmitData.
     ''' </summary>
-    Private Sub UpdateStructVer6(ByVal dg_table As DalnoMex.datagridTable, ByVal dg_display As DalnoMex.datagridDisplay)
+    Private Sub UpdateStructVer6(ByVal dg_table As DalnoMex.datagridTable, ByVal dg_display As DalnoMex.datagridDisplay, ByRef AbortTransmit As Boolean)
 
         Try
             ' The times are parsed from the raw table text, while the weights come from the
@@ -161,6 +161,7 @@ Partial Public Class BirdScaleSetting_MIXED
             scale_mixed.Male_Range(0) = dg_display.Item(4, 1)
             scale_mixed.Male_Range(1) = dg_display.Item(5, 1)
         Catch ex As Exception
+            AbortTransmit = True
             MessageBox.Show(ex.Message, "BirdScaleSetting_MIXED::UpdateStructVer5")
 
         End Try
