@@ -140,15 +140,15 @@ Partial Public Class BirdScaleSetting_SEXED
     End Sub
     Public Overrides Sub UpdateStruct(ByRef dg_table As DalnoMex.datagridTable, ByRef dg_display As DalnoMex.datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
         Select Case Table_Version
-            Case 6 : UpdateStructVer6(dg_table, dg_display)
+            Case 6 : UpdateStructVer6(dg_table, dg_display, AbortTransmit)
             Case Else
         End Select
     End Sub
-    Private Sub UpdateStructVer6(ByVal dg_table As DalnoMex.datagridTable, ByVal dg_display As DalnoMex.datagridDisplay)
+    Private Sub UpdateStructVer6(ByVal dg_table As DalnoMex.datagridTable, ByVal dg_display As DalnoMex.datagridDisplay, ByRef AbortTransmit As Boolean)
         Try
             ' Ranges come from the display grid, the rest from the table. A range outside 0 to 255
-            ' throws on the Byte assignment; the error is only shown, and the values assigned
-            ' above it are already kept.
+            ' throws on the Byte assignment; the error is shown and the send stopped, though the
+            ' values assigned above it are already kept.
             m_objScaleTimes.BeginTime = Utilities.FromTimeToNum(dg_table(0, 1))
             m_objScaleTimes.EndTime = Utilities.FromTimeToNum(dg_table(1, 1))
             scale_sexed.Range(0) = dg_display.Item(2, 1)
@@ -156,6 +156,7 @@ Partial Public Class BirdScaleSetting_SEXED
             m_objRefWeight(0) = WeightToTransmit(dg_table(4, 1))
             m_objRefWeight(1) = WeightToTransmit(dg_table(5, 1))
         Catch ex As Exception
+            AbortTransmit = True
             MessageBox.Show(ex.Message, "BirdScaleSetting_SEXED::UpdateStructVer2")
         End Try
     End Sub
