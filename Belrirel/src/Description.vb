@@ -180,12 +180,13 @@ Public Class Time
                                ByRef dg_display As DalnoMex.datagridDisplay, _
                                Optional ByRef AbortTransmit As Boolean = False)
         If Table_Version = 1 Then
-            UpdateStructVer1(dg_table, dg_display)
+            UpdateStructVer1(dg_table, dg_display, AbortTransmit)
         End If
     End Sub
 
     Private Sub UpdateStructVer1(ByVal dg_table As DalnoMex.datagridTable, _
-                                 ByVal dg_display As DalnoMex.datagridDisplay)
+                                 ByVal dg_display As DalnoMex.datagridDisplay, _
+                                 ByRef AbortTransmit As Boolean)
         Dim date_time As Date
         Try
             date_time = CDate(dg_display(1, 1))
@@ -200,6 +201,7 @@ Public Class Time
             m_objWeekOfFlock.CopyData(DalnoMex.DataDirection.Struct2DataArray)
             time = DalnoMex.Utilities.FromTimeToNum(dg_display(0, 1))
         Catch ex As Exception
+            AbortTransmit = True
             MessageBox.Show(ex.Message, "Time::UpdateStructVer1")
         End Try
     End Sub

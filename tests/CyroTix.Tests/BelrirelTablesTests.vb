@@ -92,6 +92,7 @@ Public Class BelrirelTablesTests
     <InlineData("BirdInventory", 1, 3, 2)>
     <InlineData("BirdScaleSetting_MIXED", 6, 4, 1)>
     <InlineData("BirdScaleSetting_SEXED", 6, 4, 1)>
+    <InlineData("Time", 1, 0, 1)>
     Public Sub TablesStopTheSendWhenACellIsLeftEmpty(ByVal strTable As String, ByVal intVersion As Integer, ByVal intRow As Integer, ByVal intColumn As Integer)
         ' The failure shows a modal box: close this thread's message box as soon as it shows.
         Dim objTimer As New System.Windows.Forms.Timer With {.Interval = 200}
@@ -105,6 +106,7 @@ Public Class BelrirelTablesTests
         objTable.InitializeTable(New BelrirelTests.TablePreferences With {.Table_Version = intVersion}, New List(Of Object) From {
             New Belrirel.Sys_Alarm_Setting, New Belrirel.ScaleReference, New Belrirel.ScaleTimes, New Belrirel.ScaleGeneralSetting, New Belrirel.Time,
             New Belrirel.WeekOfFlock With {.Day = 1, .Month = 1}, New Belrirel.HistoryMortality, New Belrirel.Sys_FeedInv, New Belrirel.ScaleLayout})
+        objTable.SetDateFormat()
         If strTable.StartsWith("BirdScaleSetting_") Then
             ' As BirdScaleSetting's ReadData makes it the active table.
             Dim objShown As New Belrirel.BirdScaleSetting
