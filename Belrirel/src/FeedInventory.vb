@@ -188,10 +188,10 @@ Partial Public Class FeedInventory
     End Sub
     Public Overrides Sub UpdateStruct(ByRef dg_table As DalnoMex.datagridTable, ByRef dg_display As DalnoMex.datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
         If Table_Version = 1 Then
-            UpdateStructVer1(dg_table, dg_display)
+            UpdateStructVer1(dg_table, dg_display, AbortTransmit)
         End If
     End Sub
-    Private Sub UpdateStructVer1(ByVal dg_table As DalnoMex.datagridTable, ByVal dg_display As DalnoMex.datagridDisplay)
+    Private Sub UpdateStructVer1(ByVal dg_table As DalnoMex.datagridTable, ByVal dg_display As DalnoMex.datagridDisplay, ByRef AbortTransmit As Boolean)
         Dim i As Integer
         Dim cur_date As DateTime = New DateTime
 
@@ -213,6 +213,7 @@ Partial Public Class FeedInventory
 
             Next
         Catch excp As Exception
+            AbortTransmit = True
             MessageBox.Show(excp.Message, "FeedInventory::UpdateStructVer1")
         End Try
 

@@ -93,6 +93,7 @@ Public Class BelrirelTablesTests
     <InlineData("BirdScaleSetting_MIXED", 6, 4, 1)>
     <InlineData("BirdScaleSetting_SEXED", 6, 4, 1)>
     <InlineData("Time", 1, 0, 1)>
+    <InlineData("FeedInventory", 1, 0, 3)>
     Public Sub TablesStopTheSendWhenACellIsLeftEmpty(ByVal strTable As String, ByVal intVersion As Integer, ByVal intRow As Integer, ByVal intColumn As Integer)
         ' The failure shows a modal box: close this thread's message box as soon as it shows.
         Dim objTimer As New System.Windows.Forms.Timer With {.Interval = 200}
