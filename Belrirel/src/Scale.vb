@@ -108,16 +108,17 @@ Public Class ScaleLayout
     End Sub
 
     Public Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
-        If Table_Version = 1 Then UpdateStructVer1(dg_table, dg_display)
+        If Table_Version = 1 Then UpdateStructVer1(dg_table, dg_display, AbortTransmit)
     End Sub
 
-    Private Sub UpdateStructVer1(ByVal dg_table As datagridTable, ByVal dg_display As datagridDisplay)
+    Private Sub UpdateStructVer1(ByVal dg_table As datagridTable, ByVal dg_display As datagridDisplay, ByRef AbortTransmit As Boolean)
         Dim i As Integer
         Try
             For i = 0 To m_intTableTotalRows - 1
                 scale_layout(i) = dg_display(i, 1)
             Next
         Catch ex As Exception
+            AbortTransmit = True
             MessageBox.Show(ex.Message, "ScaleLayout::UpdateStructVer1")
         End Try
     End Sub

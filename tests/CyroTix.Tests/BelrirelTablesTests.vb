@@ -94,6 +94,7 @@ Public Class BelrirelTablesTests
     <InlineData("BirdScaleSetting_SEXED", 6, 4, 1)>
     <InlineData("Time", 1, 0, 1)>
     <InlineData("FeedInventory", 1, 0, 3)>
+    <InlineData("ScaleLayout", 1, 1, 1)>
     Public Sub TablesStopTheSendWhenACellIsLeftEmpty(ByVal strTable As String, ByVal intVersion As Integer, ByVal intRow As Integer, ByVal intColumn As Integer)
         ' The failure shows a modal box: close this thread's message box as soon as it shows.
         Dim objTimer As New System.Windows.Forms.Timer With {.Interval = 200}
