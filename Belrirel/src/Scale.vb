@@ -243,22 +243,22 @@ Public Class ScaleGeneralSetting
     End Sub
 
     Public Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
-        If Table_Version = 6 Then UpdateStructVer6(dg_table, dg_display)
+        If Table_Version = 6 Then UpdateStructVer6(dg_table, dg_display, AbortTransmit)
     End Sub
 
-    Private Sub UpdateStructVer6(ByVal dg_table As datagridTable, ByVal dg_display As datagridDisplay)
+    Private Sub UpdateStructVer6(ByVal dg_table As datagridTable, ByVal dg_display As datagridDisplay, ByRef AbortTransmit As Boolean)
         Try
             ' The combo rows are read from the display grid, while the numeric rows below come
             ' from the table.
             general_setting.Sexed_Or_Mixed = dg_display(0, 1)
-            ' A value that does not fit in a Byte raises an exception. The empty Catch then leaves
-            ' this field and the ones after it unchanged.
+            ' A value that does not fit in a Byte raises an exception. The Catch then leaves this
+            ' field and the ones after it unchanged, and stops the send.
             general_setting.Tare_Sensitivity = dg_table(1, 1)
             general_setting.Weight_Sensitivity = dg_table(2, 1)
             general_setting.Uniformity = dg_table(3, 1)
             general_setting.Curve_select = dg_display(4, 1)
         Catch ex As Exception
-
+            AbortTransmit = True
         End Try
     End Sub
 

@@ -95,6 +95,7 @@ Public Class BelrirelTablesTests
     <InlineData("Time", 1, 0, 1)>
     <InlineData("FeedInventory", 1, 0, 3)>
     <InlineData("ScaleLayout", 1, 1, 1)>
+    <InlineData("ScaleGeneralSetting", 6, 2, 1)>
     Public Sub TablesStopTheSendWhenACellIsLeftEmpty(ByVal strTable As String, ByVal intVersion As Integer, ByVal intRow As Integer, ByVal intColumn As Integer)
         ' The failure shows a modal box: close this thread's message box as soon as it shows.
         Dim objTimer As New System.Windows.Forms.Timer With {.Interval = 200}
@@ -128,6 +129,7 @@ Public Class BelrirelTablesTests
         Dim objDisplay As New DalnoMex.datagridDisplay
         objDisplay.Initialize(objView, New System.Windows.Forms.Label, objFormat, objView.Font)
         objTable.PrepareGridForDisplay(objDisplay)
+        ' The grid as shown converts whole; then one cell is cleared.
         Dim blnAbortTransmit As Boolean
         objTable.UpdateStruct(objGrid, objDisplay, blnAbortTransmit)
         Assert.False(blnAbortTransmit)
