@@ -15,14 +15,31 @@ Public Class PlatinumProSetPointTests
     Private Function ReadFoggers(ByRef objGrid As DalnoMex.datagridTable) As PlatinumPro.Sys_Foggers
         Dim objTable As New PlatinumPro.Sys_Foggers
         objTable.InitializeTable(New FoggersPreferences)
-        objTable.ConvertSettingHexStringToByteBuffer(FOGGERS_READ)
+        objGrid = Shown(objTable, FOGGERS_READ)
+        Return objTable
+    End Function
+
+    ''' <summary>
+    ''' Reads strRead into the initialized table and shows it in a new grid, as a menu does.
+    ''' </summary>
+    Private Function Shown(ByVal objTable As Object, ByVal strRead As String) As DalnoMex.datagridTable
+        objTable.ConvertSettingHexStringToByteBuffer(strRead)
         objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
-        objGrid = New DalnoMex.datagridTable
+        Dim objGrid As New DalnoMex.datagridTable
         objGrid.Initialize(New System.Data.DataTable)
         objTable.SetRowsAndColsNum()
         objTable.AddRowsAndColumnsToDatatable(objGrid)
         objTable.ConvertDataFromStructureToDataTable(objGrid)
-        Return objTable
+        Return objGrid
+    End Function
+
+    ''' <summary>
+    ''' Packs the table as the Set does and returns the bytes sent.
+    ''' </summary>
+    Private Function Sent(ByVal objTable As Object, ByVal intLength As Integer) As String
+        objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, intLength))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
+        Return objTable.ConvertTableBufferToHexString
     End Function
 
     <Fact>
@@ -62,20 +79,12 @@ Public Class PlatinumProSetPointTests
         Dim objTable As New PlatinumPro.FeedScaleProgram
         Dim strRead As String = FEED_SCALE_READ & New String("0"c, 18 * 48) & FEED_SCALE_LAST
         objTable.InitializeTable(New FoggersPreferences)
-        objTable.ConvertSettingHexStringToByteBuffer(strRead)
-        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
-        Dim objGrid As New DalnoMex.datagridTable
-        objGrid.Initialize(New System.Data.DataTable)
-        objTable.SetRowsAndColsNum()
-        objTable.AddRowsAndColumnsToDatatable(objGrid)
-        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Dim objGrid As DalnoMex.datagridTable = Shown(objTable, strRead)
         Assert.Equal({21, 60, 40}, {CInt(objGrid(19, 0)), CInt(objGrid(19, 2)), CInt(objGrid(19, 3))})
 
         ' Sent back unedited, every record goes out as it came.
         objTable.UpdateStruct(objGrid, New DalnoMex.datagridDisplay)
-        objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, strRead.Length))
-        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
-        Assert.Equal(strRead, objTable.ConvertTableBufferToHexString)
+        Assert.Equal(strRead, Sent(objTable, strRead.Length))
     End Sub
 
     Public Class FeedScalePreferences
@@ -88,13 +97,7 @@ Public Class PlatinumProSetPointTests
     Public Sub TheFeedScaleOfALaterTableVersionShowsAllTwelveRowsOnAnOlderMemory()
         Dim objTable As New PlatinumPro.HK_FeedScale
         objTable.InitializeTable(New FeedScalePreferences)
-        objTable.ConvertSettingHexStringToByteBuffer("00" & "0000CC41" & "000000" & "01000000" & "0100")
-        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
-        Dim objGrid As New DalnoMex.datagridTable
-        objGrid.Initialize(New System.Data.DataTable)
-        objTable.SetRowsAndColsNum()
-        objTable.AddRowsAndColumnsToDatatable(objGrid)
-        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Dim objGrid As DalnoMex.datagridTable = Shown(objTable, "00" & "0000CC41" & "000000" & "01000000" & "0100")
         Assert.Equal(12, objGrid.GetDataTable.Rows.Count)
     End Sub
 
@@ -104,13 +107,7 @@ Public Class PlatinumProSetPointTests
     Public Sub ByWeightMinMaxLevelOfVersionOneShowsItsSixRows()
         Dim objTable As New PlatinumPro.Sys_ByWeightMinMaxLevel
         objTable.InitializeTable(New FoggersPreferences)
-        objTable.ConvertSettingHexStringToByteBuffer("00" & "3C00" & "F000" & "2C01" & "00000000" & "00000000" & "00000000")
-        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
-        Dim objGrid As New DalnoMex.datagridTable
-        objGrid.Initialize(New System.Data.DataTable)
-        objTable.SetRowsAndColsNum()
-        objTable.AddRowsAndColumnsToDatatable(objGrid)
-        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Dim objGrid As DalnoMex.datagridTable = Shown(objTable, "00" & "3C00" & "F000" & "2C01" & "00000000" & "00000000" & "00000000")
         Assert.Equal(6, objGrid.GetDataTable.Rows.Count)
         Assert.Equal({300, 60, 240}, {CInt(objGrid(3, 1)), CInt(objGrid(4, 1)), CInt(objGrid(5, 1))})
     End Sub
@@ -135,13 +132,7 @@ Public Class PlatinumProSetPointTests
         Dim objTable As New PlatinumPro.WaterOnDemand
         objTable.InitializeTable(New WaterOnDemandPreferences With {.Table_Version = intVersion})
         Dim strRead As String = "00" & String.Concat(Enumerable.Repeat(strRecord, 50))
-        objTable.ConvertSettingHexStringToByteBuffer(strRead)
-        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
-        Dim objGrid As New DalnoMex.datagridTable
-        objGrid.Initialize(New System.Data.DataTable)
-        objTable.SetRowsAndColsNum()
-        objTable.AddRowsAndColumnsToDatatable(objGrid)
-        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Dim objGrid As DalnoMex.datagridTable = Shown(objTable, strRead)
 
         Dim blnAbort As Boolean
         objGrid(3, 0) = "x"
@@ -155,9 +146,7 @@ Public Class PlatinumProSetPointTests
         blnAbort = False
         objTable.UpdateStruct(objGrid, New DalnoMex.datagridDisplay, blnAbort)
         Assert.False(blnAbort)
-        objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, strRead.Length))
-        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
-        Assert.Equal(strRead.Remove(2 + 3 * strRecord.Length, strRecord.Length).Insert(2 + 3 * strRecord.Length, strDay7), objTable.ConvertTableBufferToHexString)
+        Assert.Equal(strRead.Remove(2 + 3 * strRecord.Length, strRecord.Length).Insert(2 + 3 * strRecord.Length, strDay7), Sent(objTable, strRead.Length))
     End Sub
 
     <Fact>
@@ -166,17 +155,9 @@ Public Class PlatinumProSetPointTests
         Dim strRead As String = "00" & "0900080007000600" & New String("0"c, 19 * 16) & "2800370002000100"
         Dim objTable As New PlatinumPro.HumidityTreatment
         objTable.InitializeTable(New FoggersPreferences)
-        objTable.ConvertSettingHexStringToByteBuffer(strRead)
-        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
-        Dim objGrid As New DalnoMex.datagridTable
-        objGrid.Initialize(New System.Data.DataTable)
-        objTable.SetRowsAndColsNum()
-        objTable.AddRowsAndColumnsToDatatable(objGrid)
-        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Dim objGrid As DalnoMex.datagridTable = Shown(objTable, strRead)
         objTable.UpdateStruct(objGrid, New DalnoMex.datagridDisplay)
-        objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, strRead.Length))
-        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
-        Assert.Equal(strRead, objTable.ConvertTableBufferToHexString)
+        Assert.Equal(strRead, Sent(objTable, strRead.Length))
     End Sub
 
     Public Class SetupPreferences
