@@ -83,6 +83,7 @@ Public Class PlatinumProAlarmTests
     <InlineData("AlarmSettingTableVer7")>
     <InlineData("AlarmSettingTableVer8Layers")>
     <InlineData("AlarmSettingTableVer9")>
+    <InlineData("AlarmSettingNew")>
     Public Sub AlarmSettingSendsAHiddenRecordBackInItsSlot(ByVal strClass As String)
         ' A hidden reminder (5), then the shown global delay (30).
         Dim strHidden As String = "02000000" & "00000000" & "0000A040" & "0000" & "0000"
@@ -97,6 +98,9 @@ Public Class PlatinumProAlarmTests
     <InlineData("AlarmSettingTableVer7", 267, "02000000", "0000", "0E000000")>
     <InlineData("AlarmSettingTableVer7Layers", 0, "05000000", "0300", "01000000")>
     <InlineData("AlarmSettingTableVer9", 279, "61000000", "0200", "01000000")>
+    <InlineData("AlarmSettingNew", 256, "01000000", "0000", "0B000000")>
+    <InlineData("AlarmSettingNew", 257, "02000000", "0200", "0B000000")>
+    <InlineData("AlarmSettingNew", 256, "12000000", "0200", "0B000000")>
     Public Sub AlarmSettingSavesTheValuesAfterARecordItsControllerLeavesOut(ByVal strClass As String, ByVal intPlatinumType As Integer, ByVal strHiddenType As String, ByVal strHiddenTitle As String, ByVal strShownType As String)
         ' A shown record that the layout of this controller type gives no row, then a shown value
         ' (30).
@@ -116,6 +120,7 @@ Public Class PlatinumProAlarmTests
     <InlineData("AlarmSettingTableVer7", 0)>
     <InlineData("AlarmSettingTableVer7Layers", 0)>
     <InlineData("AlarmSettingTableVer8", 0)>
+    <InlineData("AlarmSettingNew", 0)>
     Public Sub AlarmSettingSavesTheValuesAfterAChoiceOfAnUnlistedType(ByVal strClass As String, ByVal intPlatinumType As Integer)
         ' A shown choice (Title 2) of a type no choice row is listed for (2), then the shown
         ' global delay (30).
@@ -137,6 +142,7 @@ Public Class PlatinumProAlarmTests
     <InlineData("AlarmSettingTableVer8")>
     <InlineData("AlarmSettingTableVer9")>
     <InlineData("AlarmSettingTableVer9Layers")>
+    <InlineData("AlarmSettingNew")>
     Public Sub AlarmSettingRefusesToSendAValueThatIsNoNumber(ByVal strClass As String)
         Dim objTable As Object = Activator.CreateInstance(GetType(PlatinumPro.AlarmSettingTableVer8).Assembly.GetType("PlatinumPro." & strClass))
         Dim blnAbortTransmit As Boolean
