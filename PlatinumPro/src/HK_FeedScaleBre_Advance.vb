@@ -236,7 +236,8 @@ Public Class HK_FeedScaleBre_Advance
 
         ' "\" is whole-number division, so with 24 valves T runs from 0 to 11 and fills hoppers
         ' 1 to 12 in columns 0-1; an odd count puts the extra hopper on the left (5 valves: 1 to 3).
-        For T As Double = 0 To (m_intTotalLineHopperValve + 1) \ 2 - 1
+        Dim intLeftHoppers As Integer = (m_intTotalLineHopperValve + 1) \ 2
+        For T As Double = 0 To intLeftHoppers - 1
             dg_table(6 + T, 0) = Language("PP_LineHopper") & " " & T + 1
             dg_table(6 + T, 1) = WeightToView(m_structHK.LineHoppersWeights(T))
         Next
@@ -244,8 +245,8 @@ Public Class HK_FeedScaleBre_Advance
         ' The right half starts after the left one. With 24 valves that gives labels 13 to 24 and
         ' weight indexes 12 to 23.
         For T As Double = 0 To m_intTotalLineHopperValve \ 2 - 1
-            dg_table(6 + T, 2) = Language("PP_LineHopper") & " " & (m_intTotalLineHopperValve + 1) \ 2 + 1 + T
-            dg_table(6 + T, 3) = WeightToView(m_structHK.LineHoppersWeights((m_intTotalLineHopperValve + 1) \ 2 + T))
+            dg_table(6 + T, 2) = Language("PP_LineHopper") & " " & intLeftHoppers + 1 + T
+            dg_table(6 + T, 3) = WeightToView(m_structHK.LineHoppersWeights(intLeftHoppers + T))
         Next
 
 
