@@ -64,13 +64,7 @@ Public Class BelrirelTablesTests
         objTable.AddRowsAndColumnsToDatatable(objGrid)
 
         ' A failure to fill the grid shows a modal box: close this thread's message box as soon as it shows.
-        Dim objTimer As New System.Windows.Forms.Timer With {.Interval = 200}
-        AddHandler objTimer.Tick, Sub()
-                                      For Each objForm As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
-                                          If Not objForm.InvokeRequired AndAlso objForm.GetType.Name.Contains("MessageBox") Then objForm.Close()
-                                      Next
-                                  End Sub
-        objTimer.Start()
+        Dim objTimer As System.Windows.Forms.Timer = MessageBoxesClosedAsTheyShow()
         objTable.ConvertDataFromStructureToDataTable(objGrid)
         objTimer.Stop()
 
@@ -98,13 +92,7 @@ Public Class BelrirelTablesTests
     <InlineData("ScaleGeneralSetting", 6, 2, 1)>
     Public Sub TablesStopTheSendWhenACellIsLeftEmpty(ByVal strTable As String, ByVal intVersion As Integer, ByVal intRow As Integer, ByVal intColumn As Integer)
         ' The failure shows a modal box: close this thread's message box as soon as it shows.
-        Dim objTimer As New System.Windows.Forms.Timer With {.Interval = 200}
-        AddHandler objTimer.Tick, Sub()
-                                      For Each objForm As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
-                                          If Not objForm.InvokeRequired AndAlso objForm.GetType.Name.Contains("MessageBox") Then objForm.Close()
-                                      Next
-                                  End Sub
-        objTimer.Start()
+        Dim objTimer As System.Windows.Forms.Timer = MessageBoxesClosedAsTheyShow()
         Dim objTable As SolnoLio.cTable = CType(Activator.CreateInstance(GetType(Belrirel.AlarmSetting).Assembly.GetType("Belrirel." & strTable)), SolnoLio.cTable)
         objTable.InitializeTable(New BelrirelTests.TablePreferences With {.Table_Version = intVersion}, New List(Of Object) From {
             New Belrirel.Sys_Alarm_Setting, New Belrirel.ScaleReference, New Belrirel.ScaleTimes, New Belrirel.ScaleGeneralSetting, New Belrirel.Time,
@@ -121,13 +109,7 @@ Public Class BelrirelTablesTests
         objTable.SetRowsAndColsNum()
         objTable.AddRowsAndColumnsToDatatable(objGrid)
         objTable.ConvertDataFromStructureToDataTable(objGrid)
-        Dim objView As New System.Windows.Forms.DataGridView
-        objView.BindingContext = New System.Windows.Forms.BindingContext
-        objView.DataSource = objGrid.GetDataTable
-        Dim objFormat As New DalnoMex.datagridFormat
-        objFormat.Initialize(objGrid.GetDataTable)
-        Dim objDisplay As New DalnoMex.datagridDisplay
-        objDisplay.Initialize(objView, New System.Windows.Forms.Label, objFormat, objView.Font)
+        Dim objDisplay As DalnoMex.datagridDisplay = DisplayOf(objGrid)
         objTable.PrepareGridForDisplay(objDisplay)
         ' The grid as shown converts whole; then one cell is cleared.
         Dim blnAbortTransmit As Boolean

@@ -52,13 +52,7 @@ Public Class BelrirelTests
         Dim objGrid As DalnoMex.datagridTable = Nothing
         Dim objTable As Belrirel.TemperatureCurve = ReadCurve(objGrid)
         ' The range message is a modal box: close this thread's message box as soon as it shows.
-        Dim objTimer As New System.Windows.Forms.Timer With {.Interval = 200}
-        AddHandler objTimer.Tick, Sub()
-                                      For Each objForm As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
-                                          If Not objForm.InvokeRequired AndAlso objForm.GetType.Name.Contains("MessageBox") Then objForm.Close()
-                                      Next
-                                  End Sub
-        objTimer.Start()
+        Dim objTimer As System.Windows.Forms.Timer = MessageBoxesClosedAsTheyShow()
         objGrid(0, 0) = 1000
         objTable.ValueValidation(0, 0, objGrid)
         objTimer.Stop()

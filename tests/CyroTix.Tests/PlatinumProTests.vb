@@ -123,13 +123,7 @@ Public Class PlatinumProTests
         Assert.Equal("By time", CStr(objGrid(2, 1)), ignoreCase:=True)
 
         ' Set from the display: the level control shown is one of its choices and is sent back.
-        Dim objView As New System.Windows.Forms.DataGridView
-        objView.BindingContext = New System.Windows.Forms.BindingContext
-        objView.DataSource = objGrid.GetDataTable
-        Dim objFormat As New DalnoMex.datagridFormat
-        objFormat.Initialize(objGrid.GetDataTable)
-        Dim objDisplay As New DalnoMex.datagridDisplay
-        objDisplay.Initialize(objView, New System.Windows.Forms.Label, objFormat, objView.Font)
+        Dim objDisplay As DalnoMex.datagridDisplay = DisplayOf(objGrid)
         objTable.PrepareGridForDisplay(objDisplay)
         objTable.UpdateStruct(objGrid, objDisplay)
         objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)

@@ -53,13 +53,7 @@ Public Class RalsatorTests
         Dim objGrid As DalnoMex.datagridTable = Nothing
         Dim objTable As Ralsator.FeedCalibration = ReadFeedCalibration("00" & "00" & "00" & "0000C03F" & "00" & "00" & "00001040", objGrid)
         ' The range message is a modal box: close this thread's message box as soon as it shows.
-        Dim objTimer As New System.Windows.Forms.Timer With {.Interval = 200}
-        AddHandler objTimer.Tick, Sub()
-                                      For Each objForm As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
-                                          If Not objForm.InvokeRequired AndAlso objForm.GetType.Name.Contains("MessageBox") Then objForm.Close()
-                                      Next
-                                  End Sub
-        objTimer.Start()
+        Dim objTimer As System.Windows.Forms.Timer = MessageBoxesClosedAsTheyShow()
         objGrid(2, 1) = 1000
         objTable.ValueValidation(2, 1, objGrid)
         objTimer.Stop()
@@ -172,13 +166,7 @@ Public Class RalsatorTests
         objTable.AddRowsAndColumnsToDatatable(objGrid)
         ' A failed fill shows a modal message box: close this thread's message box as soon as it
         ' shows.
-        Dim objTimer As New System.Windows.Forms.Timer With {.Interval = 200}
-        AddHandler objTimer.Tick, Sub()
-                                      For Each objForm As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
-                                          If Not objForm.InvokeRequired AndAlso objForm.GetType.Name.Contains("MessageBox") Then objForm.Close()
-                                      Next
-                                  End Sub
-        objTimer.Start()
+        Dim objTimer As System.Windows.Forms.Timer = MessageBoxesClosedAsTheyShow()
         objTable.ConvertDataFromStructureToDataTable(objGrid)
         objTimer.Stop()
         Assert.Equal(100, objGrid.GetDataTable.Rows.Count)

@@ -22,13 +22,7 @@ Public Class SmartTargetsAndRelayRulesTests
     ''' Validates a typed value, closing the range message box it may show.
     ''' </summary>
     Private Sub Validate(ByVal objTable As Smart.cSmartTable, ByVal objGrid As DalnoMex.datagridTable, ByVal intRow As Integer, ByVal strValue As String)
-        Dim objTimer As New System.Windows.Forms.Timer With {.Interval = 200}
-        AddHandler objTimer.Tick, Sub()
-                                      For Each objForm As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
-                                          If Not objForm.InvokeRequired AndAlso objForm.GetType.Name.Contains("MessageBox") Then objForm.Close()
-                                      Next
-                                  End Sub
-        objTimer.Start()
+        Dim objTimer As System.Windows.Forms.Timer = MessageBoxesClosedAsTheyShow()
         objGrid(intRow, 1) = strValue
         objTable.ValueValidation(intRow, 1, objGrid)
         objTimer.Stop()
