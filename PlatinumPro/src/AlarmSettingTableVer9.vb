@@ -572,7 +572,7 @@ Public Class AlarmSettingTableVer9
 
                     ' row advances once per displayed record that added a grid row above (on
                     ' Platinum and Platinum_Q many types add none). The exception is Platinum and
-                    ' Platinum_Q, where the types listed here leave it unchanged.
+                    ' Platinum_Q, where the types listed here leave it unchanged and remove the row.
                     If dg_table.GetDataTable.Rows.Count = intRowsBefore Then Continue For
                     Select Case m_listStructAlarmSetting(i).Type
 
@@ -584,10 +584,10 @@ Public Class AlarmSettingTableVer9
                       EnumAlarmSettingTableVer9.MAX_TEMP_SENSOR_1, EnumAlarmSettingTableVer9.TRANS_TYPE, EnumAlarmSettingTableVer9.pulse_minimum_ON_Time,
                      EnumAlarmSettingTableVer9.initial_opening
                             Select Case m_enumPlatinumType
-                                Case ControllerType.Platinum
-
-                                Case ControllerType.Platinum_Q
-
+                                Case ControllerType.Platinum, ControllerType.Platinum_Q
+                                    ' Not shown on these: the row added above goes again, so the
+                                    ' next record's cells go to a row of their own.
+                                    dg_table.RemoveRow(row)
                                 Case Else
                                     ' AlarmSetting_Struct is a value type, so the changed row must
                                     ' be assigned back into the list. Setting it on the working

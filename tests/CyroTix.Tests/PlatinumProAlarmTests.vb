@@ -98,6 +98,8 @@ Public Class PlatinumProAlarmTests
     <InlineData("AlarmSettingTableVer7", 267, "02000000", "0000", "0E000000")>
     <InlineData("AlarmSettingTableVer7Layers", 0, "05000000", "0300", "01000000")>
     <InlineData("AlarmSettingTableVer9", 279, "61000000", "0200", "01000000")>
+    <InlineData("AlarmSettingTableVer9", 279, "80000000", "0000", "01000000")>
+    <InlineData("AlarmSettingTableVer9", 280, "88000000", "0400", "01000000")>
     <InlineData("AlarmSettingNew", 256, "01000000", "0000", "0B000000")>
     <InlineData("AlarmSettingNew", 257, "02000000", "0200", "0B000000")>
     <InlineData("AlarmSettingNew", 256, "12000000", "0200", "0B000000")>
