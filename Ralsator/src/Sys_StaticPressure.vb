@@ -615,8 +615,8 @@ Public Class Sys_StaticPressure
                             l_lng_min_value = 6
                         Case 11
                             ' Row 11 exists only in classic mode on version 3 and above, where it
-                            ' is AtticAdvanceOpen.
-                            l_lng_max_value = 300
+                            ' is AtticAdvanceOpen, a single byte of the table.
+                            l_lng_max_value = 255
                             l_lng_min_value = 0
                     End Select
 

@@ -7,6 +7,9 @@ Public Class RalsatorTablesTests
         Public Table_Version As Integer = 1
         Public LangCollection As New DalnoMex.LanguageCollection
         Public HumiditySensorsStatus As DalnoMex.EXIST_STATUS() = {DalnoMex.EXIST_STATUS.EXIST, DalnoMex.EXIST_STATUS.EXIST}
+        Public VentMode As DalnoMex.VentMode = DalnoMex.VentMode.PRECISION
+        Public TemperatureUnit As DalnoMex.TempUnits = DalnoMex.TempUnits.Celsius
+        Public NofAnalogInputCards As Integer = 1
     End Class
 
     Private Function FilledGrid(ByVal objTable As SolnoLio.cTable) As DalnoMex.datagridTable
@@ -80,6 +83,30 @@ Public Class RalsatorTablesTests
         objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
         objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
         Assert.Equal(Ralsator.Relays.RADIANT1HIGH, objTable(1))
+    End Sub
+
+    <Fact>
+    Public Sub StaticPressurePutsBackAnAtticOpeningItsByteCannotHold()
+        ' Classic mode, version 3: row 11 is the attic advance opening, one byte of the table.
+        Dim objTable As New Ralsator.Sys_StaticPressure
+        objTable.InitializeTable(New TablePreferences With {.Table_Version = 3, .VentMode = DalnoMex.VentMode.Classic_Mechanic})
+        objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, 2 * 23))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As DalnoMex.datagridTable = FilledGrid(objTable)
+        ' The range message is a modal box: close this thread's message box as soon as it shows.
+        Dim objTimer As System.Windows.Forms.Timer = MessageBoxesClosedAsTheyShow()
+        objGrid(11, 1) = 280
+        objTable.ValueValidation(11, 1, objGrid)
+        objTimer.Stop()
+        Assert.Equal(0, CInt(objGrid(11, 1)))
+        ' The largest opening a byte holds stays, and is saved.
+        objGrid(11, 1) = 255
+        objTable.ValueValidation(11, 1, objGrid)
+        Dim objDisplay As DalnoMex.datagridDisplay = DisplayOf(objGrid)
+        objTable.PrepareGridForDisplay(objDisplay)
+        objTable.UpdateStruct(objGrid, objDisplay)
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
+        Assert.Equal("FF", objTable.ConvertTableBufferToHexString.Substring(2 * 12, 2))
     End Sub
 
 End Class
