@@ -14,7 +14,8 @@ Public Class TempDefinition
     Dim temp_definition(ARRAY_SIZE - 1) As TempDefinition_Struct
     Protected temp_definition_ver7(ARRAY_SIZE - 1) As TempDefinition_Struct_ver7
     ''' <summary>
-    ''' Nine sensors per analog input card. With two cards this becomes 18 check columns.
+    ''' Nine sensors per analog input card. With two cards this becomes 18 check columns, or 16 in
+    ''' versions 6 and 0x46.
     ''' </summary>
     Protected NOF_SENSORS As Integer = 9
 
@@ -43,6 +44,8 @@ Public Class TempDefinition
         If MyBase._NofAnalogInputCards = 2 Then
             NOF_SENSORS += 9
         End If
+        ' The version 6 and 0x46 mask is one 16-bit word, so it holds sensors 1 to 16 only.
+        If Table_Version <> 7S Then NOF_SENSORS = Math.Min(NOF_SENSORS, 16)
     End Sub
 
 #End Region
@@ -312,8 +315,9 @@ Public Class TempDefinition
             For j = 1 To NOF_SENSORS
                 If dg_table(i, j) <> "False" And dg_table(i, j) <> "0" Then
                     ' Column j sets bit j - 1. Ticking columns 1 and 3 gives 1 + 4 = 5. A cell
-                    ' counts as ticked unless it reads "False" or "0".
-                    var = CShort(2 ^ (j - 1))
+                    ' counts as ticked unless it reads "False" or "0". Column 16 sets the sign
+                    ' bit of the Short, which a shift gives without overflow.
+                    var = 1S << (j - 1)
                     temp_definition(i + 1).Temp_Definition(1) += var
                 End If
             Next

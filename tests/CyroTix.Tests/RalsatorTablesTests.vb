@@ -109,4 +109,22 @@ Public Class RalsatorTablesTests
         Assert.Equal("FF", objTable.ConvertTableBufferToHexString.Substring(2 * 12, 2))
     End Sub
 
+    <Fact>
+    Public Sub TempDefinitionOfTwoCardsSavesSensor16AndShowsNoSensorItsWordCannotHold()
+        ' Version 6: record 0, then record 1 for heater 1 (code 1) following no sensor; each
+        ' record is the device code and the sensor mask, two Shorts.
+        Dim objTable As New Ralsator.TempDefinition
+        objTable.InitializeTable(New TablePreferences With {.Table_Version = 6, .NofAnalogInputCards = 2})
+        objTable.TableSize = 8
+        objTable.ConvertSettingHexStringToByteBuffer("00" & "00000000" & "0100" & "0000")
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As DalnoMex.datagridTable = FilledGrid(objTable)
+        ' The label column, then one check column per sensor the 16-bit mask holds.
+        Assert.Equal(17, objGrid.GetDataTable.Columns.Count)
+        objGrid(0, 16) = True
+        objTable.UpdateStruct(objGrid, Nothing)
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
+        Assert.Equal("00" & "00000000" & "0100" & "0080", objTable.ConvertTableBufferToHexString)
+    End Sub
+
 End Class
