@@ -171,9 +171,9 @@ Public Class TempCalibrationVersion3
                         ' conversion.
                         dg_table.AddData(TempToView(_tempratureData(min_index)(col) / 100), row, 1)  'temp value
                         temp = _factorsData(min_index)(col) / 1000.0
-                        ' Factors are thousandths, and in Fahrenheit the shown factor is doubled.
-                        ' For example, 1500 shows 1.5, or 3.0 in Fahrenheit.
-                        If temp_unit = TempUnits.Farenheit Then temp *= 2
+                        ' Factors are thousandths of a degree Celsius, and in Fahrenheit the shown
+                        ' factor is 1.8 times that. For example, 1500 shows 1.5, or 2.7 in Fahrenheit.
+                        If temp_unit = TempUnits.Farenheit Then temp *= 1.8
                         dg_table.AddData(temp, row, 2) 'temp unit factor
                     End If
 

@@ -127,4 +127,17 @@ Public Class RalsatorTablesTests
         Assert.Equal("00" & "00000000" & "0100" & "0080", objTable.ConvertTableBufferToHexString)
     End Sub
 
+    <Fact>
+    Public Sub TempCalibrationShowsAFactorInFahrenheitAsNineFifthsOfItsCelsiusValue()
+        ' Version 3, one card: nine factors (thousandths), nine unused Shorts, nine readings
+        ' (hundredths). Sensor 1: factor 1.5 (1500) at 23.5 (2350).
+        Dim objTable As New Ralsator.TempCalibrationVersion3
+        objTable.InitializeTable(New TablePreferences With {.Table_Version = 3, .TemperatureUnit = DalnoMex.TempUnits.Farenheit})
+        objTable.ConvertSettingHexStringToByteBuffer("00" & "DC05" & New String("0"c, 68) & "2E09" & New String("0"c, 32))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As DalnoMex.datagridTable = FilledGrid(objTable)
+        ' A difference of 1.5 C is 2.7 F, as the factor's limits of 5 C and 9 F take it.
+        Assert.Equal(2.7, CDbl(objGrid(0, 2)), 3)
+    End Sub
+
 End Class
