@@ -525,8 +525,8 @@ Public Class Sys_StaticPressure
                             End If
 
                             help_array(row_num, col_num) = l_obj_item_value
-                            'check if min value > max value
-                            If (dg_table(row_num + 1, col_num) > dg_table(row_num, col_num)) Then
+                            'check if min value > max value (cells hold text, so compare as numbers)
+                            If (Val(dg_table(row_num + 1, col_num)) > Val(dg_table(row_num, col_num))) Then
                                 dg_table(row_num + 1, col_num) = dg_table(row_num, col_num)
                                 help_array(row_num + 1, col_num) = dg_table(row_num + 1, col_num)
                             End If

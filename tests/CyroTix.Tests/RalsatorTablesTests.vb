@@ -140,4 +140,23 @@ Public Class RalsatorTablesTests
         Assert.Equal(2.7, CDbl(objGrid(0, 2)), 3)
     End Sub
 
+    <Fact>
+    Public Sub StaticPressureKeepsTheFanOpeningBelowAHigherMinimumTunnelLevel()
+        ' Standard mode, version 2: row 6 is the minimum tunnel level, row 7 the transition's fan
+        ' opening, which may not pass it.
+        Dim objTable As New Ralsator.Sys_StaticPressure
+        objTable.InitializeTable(New TablePreferences With {.Table_Version = 2, .VentMode = DalnoMex.VentMode.STANDARD})
+        objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, 2 * 23))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As DalnoMex.datagridTable = FilledGrid(objTable)
+        objGrid(6, 1) = 9
+        objTable.ValueValidation(6, 1, objGrid)
+        objGrid(7, 1) = 9
+        objTable.ValueValidation(7, 1, objGrid)
+        ' Raising the level to 10 leaves the opening of 9 as it is.
+        objGrid(6, 1) = 10
+        objTable.ValueValidation(6, 1, objGrid)
+        Assert.Equal(9, CInt(objGrid(7, 1)))
+    End Sub
+
 End Class
