@@ -61,12 +61,11 @@ Public Class PlugAndPlay
     End Property
 
     ''' <summary>
-    ''' The struct's arrays must already be sized by PlugAndPlay_Struct.New for the same version. A
-    ''' default struct holds Nothing arrays, and the Length reads would throw
-    ''' NullReferenceException.
+    ''' The first conversion sizes the struct's arrays by PlugAndPlay_Struct.New for the table's
+    ''' version; a default struct holds Nothing arrays.
     ''' </summary>
     Public Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)
-
+        If m_objPlugAndPlay_Struct.slot Is Nothing Then m_objPlugAndPlay_Struct = New PlugAndPlay_Struct(Me.Table_Version)
         If Me.Table_Version = 5 Then
             CopyDataVer5(data_direction)
         ElseIf Me.Table_Version = 6 Then

@@ -132,6 +132,18 @@ Public Class BelrirelTablesTests
         Assert.Equal({40.0F, 60.0F}, {objTable(0), objTable(1)})
     End Sub
 
+    <Theory>
+    <InlineData(5, "01" & "0203040506" & "0708" & "090A" & "0B" & "0C")>
+    <InlineData(6, "01" & "09" & "0203040506" & "0708" & "0B" & "0C")>
+    Public Sub PlugAndPlayReadsEachCardFromItsOwnPlace(ByVal intVersion As Integer, ByVal strData As String)
+        ' Alarm 1, slots 2 to 6, analog inputs 7 and 8, digital 9 (and 10 in version 5), analog out 11, scale 12.
+        Dim objTable As New Belrirel.PlugAndPlay
+        objTable.Table_Version = intVersion
+        objTable.ConvertSettingHexStringToByteBuffer("00" & strData)
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Assert.Equal({1, 7, 8, 9, 11, 12}, {objTable.Alarm, objTable(1), objTable(2), objTable.Digital(0), objTable.AnalogOut, objTable.Scales}.Select(Function(b) CInt(b)))
+    End Sub
+
     <Fact>
     Public Sub ScaleReferenceReadsEachWeightFromItsOwnPlace()
         ' Pad byte, then the two reference weights as Singles: 1.5 and 2.5.
