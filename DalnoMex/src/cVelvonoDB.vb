@@ -662,20 +662,20 @@ Public Class cVelvonoDB
         If table_name.LastIndexOf("]") <> table_name.Length - 1 And table_name.LastIndexOf("[") <> 0 Then
             table_name = "[" & table_name & "]"
         End If
-        Dim sql_cmd As String
-        sql_cmd = "INSERT INTO " & table_name & " VALUES ("
+        Dim sql_cmd As String = ""
         Try
+            ' Each row is inserted as its own record, its field values passed as parameters.
             For iIndex As Integer = 0 To params.Length - 1
-                If LastItemInArray(iIndex, params.Length) Then
-                    sql_cmd = sql_cmd & "'" & params(iIndex).ToString & "'"
-                Else
-                    sql_cmd = sql_cmd & "'" & params(iIndex).ToString & "',"
-                End If
+                sql_cmd = "INSERT INTO " & table_name & " VALUES (" & String.Join(",", Enumerable.Repeat("?", params(iIndex).ItemArray.Length)) & ")"
+                Using objRowCmd As New OleDbCommand(sql_cmd, m_objOLEDbConnection)
+                    For Each objValue As Object In params(iIndex).ItemArray
+                        Dim objParameter = objRowCmd.CreateParameter()
+                        objParameter.Value = objValue
+                        objRowCmd.Parameters.Add(objParameter)
+                    Next
+                    objRowCmd.ExecuteNonQuery()
+                End Using
             Next iIndex
-            sql_cmd = sql_cmd & ")"
-            dbCmd.CommandText = sql_cmd
-            dbCmd.Connection = m_objOLEDbConnection
-            dbCmd.ExecuteNonQuery()
         Catch ex As Exception
             Utilities.WriteErrorToFile("cVelvonoDB", "InsertIntoDB {4}", 0, 0, "Query String: " & sql_cmd & vbNewLine & ex.ToString, 0, False, "")
             Throw

@@ -77,6 +77,24 @@ Public Class DatabaseTests
     End Sub
 
     <Fact>
+    Public Sub DataRowsAreInsertedWithTheirValues()
+        Dim dir = Path.Combine(Path.GetTempPath(), "cyrotix_his_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Dim db As New cVelvonoDB(dir, "House1.RDB")
+        db.CreateDBFile()
+        db.OpenConnection()
+        db.CreateTable("tbl_Indexes", "_TableNumber", "_Index")
+        Dim src As New Data.DataTable
+        src.Columns.Add("_TableNumber")
+        src.Columns.Add("_Index")
+        src.Rows.Add("7", "it's 5")
+        src.Rows.Add("8", "6")
+        db.InsertIntoDB("tbl_Indexes", src.Select())
+        db.Read("SELECT * FROM tbl_Indexes ORDER BY [_TableNumber]")
+        Assert.Equal({"7", "it's 5", "8", "6"}, db.DataTable.Rows.Cast(Of Data.DataRow).SelectMany(Function(r) r.ItemArray.Cast(Of String)).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub MissingFieldIsAppendedOnce()
         Dim db = NewDBFolder() & "FarmList.mdb"
         Utilities.Command_on_database("INSERT INTO FarmList (Farm_Name) VALUES ('A')", db)
