@@ -256,7 +256,7 @@ Public Class clsMainScreenParametersManager
 		If m_structListMainScreenParamsDef.Count > 0 Then
 			' Set Default parameters status
 			For Each Param As MainScreenParameterDefinition In ParameterList
-				UpdateItemsDisplayStatusByKey(CType(Param.ParameterKey, MainScreenParametersKeys), Param.ParameterIsDisplay)
+				UpdateItemsDisplayStatusByKey(CType([Enum].Parse(GetType(MainScreenParametersKeys), Param.ParameterKey), MainScreenParametersKeys), Param.ParameterIsDisplay)
 			Next
 		End If
 		' Set ALLWAYS_DISPLAY items status
@@ -740,7 +740,7 @@ Public Class clsMainScreenParametersManager
 	End Function
 
 	Public Function GetItemDisplayStatusByKey(ItemKey As String) As Boolean
-		m_enumItemToSearch = CType(ItemKey, MainScreenParametersKeys)
+		m_enumItemToSearch = CType([Enum].Parse(m_enumItemToSearch.GetType, ItemKey), MainScreenParametersKeys)
 		m_strSearchItemBy = "Key"
 		m_intItemIndex = m_structListMainScreenParamsDef.FindIndex(AddressOf FindItem)
 		If m_intItemIndex < 0 Then

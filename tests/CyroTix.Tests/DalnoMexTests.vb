@@ -140,4 +140,15 @@ Public Class DalnoMexTests
         Assert.Equal(1, objManager.GetItemListIndex("Growth Day"))
         Assert.Equal(-1, objManager.GetItemListIndex("Humidity"))
     End Sub
+
+    <Fact>
+    Public Sub ADisplayStatusIsFoundByTheKeyTheParametersGive()
+        Dim listDef As New List(Of MainScreenParameterExtendDefinition) From {
+            New MainScreenParameterExtendDefinition With {.Key = MainScreenParametersKeys.Alarm, .Name = "Alarm", .ReleventInfo = "[ALL],[xx]"},
+            New MainScreenParameterExtendDefinition With {.Key = MainScreenParametersKeys.Growth_Day, .Name = "Growth Day", .ReleventInfo = "[ALL],[xx]"}}
+        Dim objManager As New clsMainScreenParametersManager(ControllerType.PLATINUM_PLUS, {1, 0, 0}, listDef)
+        objManager.UpdateItemsDisplayStatusByKey(MainScreenParametersKeys.Alarm)
+        objManager.UpdateItemsDisplayStatusByKey(MainScreenParametersKeys.Growth_Day, False)
+        Assert.Equal({True, False}, objManager.MainScreenParameters.Select(Function(p) objManager.GetItemDisplayStatusByKey(p.ParameterKey)).ToArray())
+    End Sub
 End Class
