@@ -301,19 +301,18 @@ Partial Public Class clsWMI
         Try
             Dim nsClass As New System.Management.ManagementClass(New System.Management.ManagementScope(_QueryNamespace), New System.Management.ManagementPath("__namespace"), Nothing)
             Dim strParentNamespace As String = _QueryNamespace
+            Dim Isn As WMI_NameSpace
+            Isn = New WMI_NameSpace
+            ' The entry is for the namespace being enumerated, added once whether or not it has
+            ' children, and it is kept only when at least one class qualifies.
+            Isn.Init(strParentNamespace)
+
+            QueryNamespacesClasses(Isn)
+            If Isn.NamespaceClasses.Count > 0 Then
+                _WMI_NameSpace.Add(Isn)
+            End If
             For Each ManagementObject As ManagementObject In nsClass.GetInstances
                 With ManagementObject
-                    Dim Isn As WMI_NameSpace
-                    Isn = New WMI_NameSpace
-                    ' The entry is named after the namespace being enumerated, not the child
-                    ' instance, and it is kept only when at least one class qualifies.
-                    Isn.Init(strParentNamespace)
-
-                    QueryNamespacesClasses(Isn)
-                    If Isn.NamespaceClasses.Count > 0 Then
-                        _WMI_NameSpace.Add(Isn)
-                    End If
-
                     ' The recursive call takes its path from _QueryNamespace rather than a
                     ' parameter, so the child's path is set here first, each sibling's from the
                     ' path of the namespace being enumerated.
