@@ -174,22 +174,22 @@ Public Class ControlTargetTemp
         ' packed by CopyData.
         Select Case m_enumSmartCurve
             Case Smart_Curve.AllCycle
-                m_structTargetTemp.temp(1) = TempToView(dg_table(0, 1))
+                m_structTargetTemp.temp(1) = TempToTransmit(dg_table(0, 1))
 
             Case Smart_Curve.CoolCycle
-                m_structTargetTemp.temp(1) = TempToView(dg_table(0, 1))
+                m_structTargetTemp.temp(1) = TempToTransmit(dg_table(0, 1))
                 m_structTargetTemp.DDay(1) = dg_table(1, 1)
-                m_structTargetTemp.temp(2) = TempToView(dg_table(2, 1))
+                m_structTargetTemp.temp(2) = TempToTransmit(dg_table(2, 1))
                 m_structTargetTemp.DDay(2) = dg_table(3, 1)
 
             Case Smart_Curve.HeatCycle
-                m_structTargetTemp.temp(1) = TempToView(dg_table(0, 1))
+                m_structTargetTemp.temp(1) = TempToTransmit(dg_table(0, 1))
                 m_structTargetTemp.DDay(1) = dg_table(1, 1)
-                m_structTargetTemp.temp(2) = TempToView(dg_table(2, 1))
+                m_structTargetTemp.temp(2) = TempToTransmit(dg_table(2, 1))
                 m_structTargetTemp.DDay(2) = dg_table(3, 1)
-                m_structTargetTemp.temp(3) = TempToView(dg_table(4, 1))
+                m_structTargetTemp.temp(3) = TempToTransmit(dg_table(4, 1))
                 m_structTargetTemp.DDay(3) = dg_table(5, 1)
-                m_structTargetTemp.temp(4) = TempToView(dg_table(6, 1))
+                m_structTargetTemp.temp(4) = TempToTransmit(dg_table(6, 1))
                 m_structTargetTemp.DDay(4) = dg_table(7, 1)
         End Select
     End Sub

@@ -57,6 +57,19 @@ Public Class SmartTargetsAndRelayRulesTests
     End Sub
 
     <Fact>
+    Public Sub TargetTemperatureKeepsATemperatureTypedInFahrenheit()
+        Dim objTable As New Smart.ControlTargetTemp
+        objTable.InitializeTable(New TablePreferences)
+        objTable.SmartCurve = Smart.enumSmartCurve.Curve_3
+        objTable.TemperatureUnit = DalnoMex.TempUnits.Fahrenheit
+        Dim objGrid = Grid(objTable)
+        ' 68 °F is kept as 20 °C and shown as 68.0 again.
+        objGrid(0, 1) = "68"
+        objTable.UpdateStruct(objGrid, Nothing)
+        Assert.Equal("68.0", CStr(Grid(objTable)(0, 1)))
+    End Sub
+
+    <Fact>
     Public Sub RelayRulesAnswerForAModelOrDeviceTheyDoNotHold()
         Dim objRules As New Smart.RelayOptionManager(Function(g As Byte) CType(g, Smart.DevicesGroups).ToString, "Relay")
         objRules.CreateRelayOptionForSmart(Smart.RelaysNames.Relay_2, DalnoMex.SmartType.HOOD_FLOOR_HOOD_4, {Smart.DevicesGroups.MV_FAN}, {"2"})
