@@ -293,9 +293,9 @@ Partial Public Class cControl_PlatinumPro
                 End If
 
                 ' On failure LoadOutputDevicesMap passes this map by reference to
-                ' DisposeObject; only a map that is still set is cached, loaded into the
-                ' groups manager and signed.
-                If objIoMap IsNot Nothing Then
+                ' DisposeObject; only a map that is still set, and whose input devices map was
+                ' read, is cached, loaded into the groups manager and signed.
+                If objIoMap IsNot Nothing AndAlso m_boolLoadConfigProcessSucceded Then
                     m_objConfigurator.UpdateConfiguration(ConfigurationType.IO_Map, objIoMap)
                     m_objDevicesGroupsManager.LoadIOMap(m_objConfigurator.GetConfiguration(ConfigurationType.IO_Map))
                     InitRelaysTestLayout()

@@ -145,6 +145,22 @@ Public Class PlatinumHouseTests
     End Sub
 
     <Fact>
+    Public Sub BelowMemoryVersion8AnInputDevicesMapThatIsNotReadLeavesTheIOMapUnsigned()
+        Dim objMain As New frmMain
+        MemoryVersion = 7
+        Try
+            ' The commands list lacks the input devices map (command 234), so its read fails.
+            Assert.Equal(1, ScanPlatinumHouse(42, 0, "250 " & COMMANDS.Replace("EA00010202", "EB00010202")))
+            Dim strSignatures As String = Directory.GetFiles(DalnoMex.modConsts.SettingFolder, "*_42_Signatures.txt").Single
+            Assert.DoesNotContain(File.ReadAllLines(strSignatures), Function(l) l.StartsWith(CInt(DalnoMex.SignatureType.IoMap) & "="))
+        Finally
+            MemoryVersion = 11
+            modScan.Disconnect()
+            objMain.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TheHousePasswordIsAskedAndOnlyTheControllersOneOpensIt()
         Dim objMain As New frmMain
         Try
