@@ -707,7 +707,6 @@ Public Class Form1
                     Call SaveOldLocationHistory()
                 Else
                     Call SaveOldLocationSetting()
-                    Call SaveOldLocationDB()
                 End If
             Catch ex As Exception
                 Logger_WriteErrorToLog(ex.ToString(), "SaveExistApplicationData {1}")
@@ -721,18 +720,21 @@ Public Class Form1
 
     ''' <summary>
     ''' Deletes the DB, Setting, History and Logs folders, with all their contents, under
-    ''' m_strVersionExeFileLocation. It runs before any data is saved.
+    ''' m_strVersionExeFileLocation, after SaveOldLocationDB and before any other data is saved.
     ''' </summary>
     Private Sub DeleteDataFileFromOldApplicationFolder()
 
         ' On Vista_And_UP the target becomes the VirtualStore copy of the Velvono folder. The new
-        ' value stays in m_strVersionExeFileLocation and is used again by SaveOldLocationDB.
+        ' value stays in m_strVersionExeFileLocation and is used by SaveOldLocationDB.
         If Me.MACHINE_OS = WindowsOS.Vista_And_UP Then
             'If more than one version (exe file) exist in instllation folder, These new files (db & setting) should not be copied to the app_data folder
             m_strVersionExeFileLocation = Me.VIRTUAL_FOLDER + "Velvono\" + Me.PRODUCT_NAME + "\"
         End If
 
         Logger_WriteToLog("Check (For OLD OLD Versions) if Application Folder Contains Exist Application Data (MDB file & Config files): " + m_strVersionExeFileLocation, "DeleteDataFileFromOldApplicationFolder")
+
+        ' The databases are saved from here, before their DB folder is deleted.
+        Call SaveOldLocationDB()
 
         'Delete DB files folder
         If My.Computer.FileSystem.DirectoryExists(m_strVersionExeFileLocation + "DB") Then

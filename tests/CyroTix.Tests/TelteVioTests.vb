@@ -101,6 +101,23 @@ Public Class TelteVioTests
         AssertOldFiles(m_strData)
     End Sub
 
+    <Fact>
+    Public Sub DatabasesFoundOnlyInTheOldProgramFolderAreRestored()
+        ' An earlier program folder, recorded in HKCU\Software\CyroTix\Folder, whose program was removed
+        ' but whose DB folder still holds the databases; the application data folder holds none.
+        Dim strOldFolder As String = Path.Combine(m_strRoot, "old") & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(strOldFolder & "DB")
+        File.WriteAllText(Path.Combine(strOldFolder, "DB", "FarmList.mdb"), "older farms")
+        Directory.Delete(Path.Combine(m_strData, "DB"), True)
+        Using objKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\CyroTix")
+            objKey.SetValue("Folder", strOldFolder)
+        End Using
+        Using frm As TelteVio.Form1 = RunWizard()
+            Assert.Contains("installation is complete", frm.lblInfo.Text)
+        End Using
+        Assert.Equal("older farms", File.ReadAllText(Path.Combine(m_strData, "DB", "FarmList.mdb")))
+    End Sub
+
     Private Sub AssertOldFiles(ByVal strFolder As String)
         For Each strFile As String In m_arrOldFiles
             Assert.Equal(strFile, File.ReadAllText(Path.Combine(strFolder, strFile)))
