@@ -166,8 +166,8 @@ Public Class HK_FeedScaleBre_Advance
 
         dg_table(1, 3) = WeightToView(m_structHK.InterHopperWeight)
 
-        ' Unlike the line and the silo auger, 0 also shows dashes here.
-        If m_structHK.ActiveLineHopperValveForFilling = 0 Or m_structHK.ActiveLineHopperValveForFilling = 255 Then
+        ' As the line and the silo auger: 255 means none, and valve 0 shows as 1.
+        If m_structHK.ActiveLineHopperValveForFilling = 255 Then
             dg_table(2, 3) = "- - -"
         Else
             dg_table(2, 3) = m_structHK.ActiveLineHopperValveForFilling + 1

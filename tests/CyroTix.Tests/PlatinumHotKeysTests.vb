@@ -142,6 +142,19 @@ Public Class PlatinumHotKeysTests
     End Sub
 
     <Fact>
+    Public Sub TheAdvancedFeedScaleHotKeyShowsTheFirstLineHopperValveFillingAsValve1()
+        ' Line, silo auger and line hopper valve filling all at 0, the first of each: each shows as 1.
+        Dim objTable As New PlatinumPro.HK_FeedScaleBre_Advance
+        objTable.InitializeTable(New PlatinumProTests.PlatinumPreferences With {.DevicesGroupsManager = PlatinumProTests.GroupsManager("LineHopperValve", 2, 0)})
+        Dim objGrid As New DalnoMex.datagridTable
+        objGrid.Initialize(New System.Data.DataTable)
+        objTable.SetRowsAndColsNum()
+        objTable.AddRowsAndColumnsToDatatable(objGrid)
+        objTable.ConvertDataFromStructureToDataTable(objGrid)
+        Assert.Equal({"1", "1", "1"}, {Convert.ToString(objGrid(0, 1)), Convert.ToString(objGrid(0, 3)), Convert.ToString(objGrid(2, 3))})
+    End Sub
+
+    <Fact>
     Public Sub TheBirdScalesAndNaturalHotKeysShowTheirLowerGrids()
         Dim objMain As New frmMain
         Try
