@@ -332,7 +332,7 @@ Inherits PlatinumPro.WaterFeedLightBaseClassVer24
                 Next i
             Next _RowCounter
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
