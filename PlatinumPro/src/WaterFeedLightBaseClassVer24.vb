@@ -377,6 +377,7 @@ Public Class WaterFeedLightBaseClassVer24
                 Else
                     m_structDeviceData.Value = m_structRowLayout.mRowColumnsData(Ind + iDevice).mValue
                 End If
+                m_structDeviceData.DeviceInfo = m_structRowLayout.mRowColumnsData(Ind + iDevice).mDeviceID
 
                 ElementConverterA(conv_buf, m_structDeviceData.DeviceInfo, DataDirection.Conv2Str, m_intIndex)
                 ElementConverterA(conv_buf, m_structDeviceData.Value, DataDirection.Conv2Str, m_intIndex)
