@@ -525,8 +525,8 @@ Public Class Sys_StaticPressure
                             End If
 
                             help_array(row_num, col_num) = l_obj_item_value
-                            'check if min value > max value
-                            If (dg_table(row_num + 1, col_num) > dg_table(row_num, col_num)) Then
+                            'check if min value > max value (cells hold text, so compare as numbers)
+                            If (Val(dg_table(row_num + 1, col_num)) > Val(dg_table(row_num, col_num))) Then
                                 dg_table(row_num + 1, col_num) = dg_table(row_num, col_num)
                                 help_array(row_num + 1, col_num) = dg_table(row_num + 1, col_num)
                             End If
@@ -615,8 +615,8 @@ Public Class Sys_StaticPressure
                             l_lng_min_value = 6
                         Case 11
                             ' Row 11 exists only in classic mode on version 3 and above, where it
-                            ' is AtticAdvanceOpen.
-                            l_lng_max_value = 300
+                            ' is AtticAdvanceOpen, a single byte of the table.
+                            l_lng_max_value = 255
                             l_lng_min_value = 0
                     End Select
 

@@ -7,6 +7,9 @@ Public Class RalsatorTablesTests
         Public Table_Version As Integer = 1
         Public LangCollection As New DalnoMex.LanguageCollection
         Public HumiditySensorsStatus As DalnoMex.EXIST_STATUS() = {DalnoMex.EXIST_STATUS.EXIST, DalnoMex.EXIST_STATUS.EXIST}
+        Public VentMode As DalnoMex.VentMode = DalnoMex.VentMode.PRECISION
+        Public TemperatureUnit As DalnoMex.TempUnits = DalnoMex.TempUnits.Celsius
+        Public NofAnalogInputCards As Integer = 1
     End Class
 
     Private Function FilledGrid(ByVal objTable As SolnoLio.cTable) As DalnoMex.datagridTable
@@ -80,6 +83,80 @@ Public Class RalsatorTablesTests
         objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
         objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
         Assert.Equal(Ralsator.Relays.RADIANT1HIGH, objTable(1))
+    End Sub
+
+    <Fact>
+    Public Sub StaticPressurePutsBackAnAtticOpeningItsByteCannotHold()
+        ' Classic mode, version 3: row 11 is the attic advance opening, one byte of the table.
+        Dim objTable As New Ralsator.Sys_StaticPressure
+        objTable.InitializeTable(New TablePreferences With {.Table_Version = 3, .VentMode = DalnoMex.VentMode.Classic_Mechanic})
+        objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, 2 * 23))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As DalnoMex.datagridTable = FilledGrid(objTable)
+        ' The range message is a modal box: close this thread's message box as soon as it shows.
+        Dim objTimer As System.Windows.Forms.Timer = MessageBoxesClosedAsTheyShow()
+        objGrid(11, 1) = 280
+        objTable.ValueValidation(11, 1, objGrid)
+        objTimer.Stop()
+        Assert.Equal(0, CInt(objGrid(11, 1)))
+        ' The largest opening a byte holds stays, and is saved.
+        objGrid(11, 1) = 255
+        objTable.ValueValidation(11, 1, objGrid)
+        Dim objDisplay As DalnoMex.datagridDisplay = DisplayOf(objGrid)
+        objTable.PrepareGridForDisplay(objDisplay)
+        objTable.UpdateStruct(objGrid, objDisplay)
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
+        Assert.Equal("FF", objTable.ConvertTableBufferToHexString.Substring(2 * 12, 2))
+    End Sub
+
+    <Fact>
+    Public Sub TempDefinitionOfTwoCardsSavesSensor16AndShowsNoSensorItsWordCannotHold()
+        ' Version 6: record 0, then record 1 for heater 1 (code 1) following no sensor; each
+        ' record is the device code and the sensor mask, two Shorts.
+        Dim objTable As New Ralsator.TempDefinition
+        objTable.InitializeTable(New TablePreferences With {.Table_Version = 6, .NofAnalogInputCards = 2})
+        objTable.TableSize = 8
+        objTable.ConvertSettingHexStringToByteBuffer("00" & "00000000" & "0100" & "0000")
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As DalnoMex.datagridTable = FilledGrid(objTable)
+        ' The label column, then one check column per sensor the 16-bit mask holds.
+        Assert.Equal(17, objGrid.GetDataTable.Columns.Count)
+        objGrid(0, 16) = True
+        objTable.UpdateStruct(objGrid, Nothing)
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
+        Assert.Equal("00" & "00000000" & "0100" & "0080", objTable.ConvertTableBufferToHexString)
+    End Sub
+
+    <Fact>
+    Public Sub TempCalibrationShowsAFactorInFahrenheitAsNineFifthsOfItsCelsiusValue()
+        ' Version 3, one card: nine factors (thousandths), nine unused Shorts, nine readings
+        ' (hundredths). Sensor 1: factor 1.5 (1500) at 23.5 (2350).
+        Dim objTable As New Ralsator.TempCalibrationVersion3
+        objTable.InitializeTable(New TablePreferences With {.Table_Version = 3, .TemperatureUnit = DalnoMex.TempUnits.Farenheit})
+        objTable.ConvertSettingHexStringToByteBuffer("00" & "DC05" & New String("0"c, 68) & "2E09" & New String("0"c, 32))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As DalnoMex.datagridTable = FilledGrid(objTable)
+        ' A difference of 1.5 C is 2.7 F, as the factor's limits of 5 C and 9 F take it.
+        Assert.Equal(2.7, CDbl(objGrid(0, 2)), 3)
+    End Sub
+
+    <Fact>
+    Public Sub StaticPressureKeepsTheFanOpeningBelowAHigherMinimumTunnelLevel()
+        ' Standard mode, version 2: row 6 is the minimum tunnel level, row 7 the transition's fan
+        ' opening, which may not pass it.
+        Dim objTable As New Ralsator.Sys_StaticPressure
+        objTable.InitializeTable(New TablePreferences With {.Table_Version = 2, .VentMode = DalnoMex.VentMode.STANDARD})
+        objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, 2 * 23))
+        objTable.CopyData(DalnoMex.DataDirection.DATA_TO_PC)
+        Dim objGrid As DalnoMex.datagridTable = FilledGrid(objTable)
+        objGrid(6, 1) = 9
+        objTable.ValueValidation(6, 1, objGrid)
+        objGrid(7, 1) = 9
+        objTable.ValueValidation(7, 1, objGrid)
+        ' Raising the level to 10 leaves the opening of 9 as it is.
+        objGrid(6, 1) = 10
+        objTable.ValueValidation(6, 1, objGrid)
+        Assert.Equal(9, CInt(objGrid(7, 1)))
     End Sub
 
 End Class
