@@ -129,7 +129,7 @@ Public Class PlatinumHotKeysTests
     End Sub
 
     <Fact>
-    Public Sub TheAdvancedFeedScaleHotKeyShowsEachOfAnOddNumberOfLineHoppersOnce()
+    Public Sub TheAdvancedFeedScaleHotKeyShowsEachOfAnOddNumberOfLineHoppersOnceAndTheFirstValveFillingAs1()
         ' Five line hopper valves: hoppers 1 to 3 in the left pair of columns, 4 and 5 in the right.
         Dim objTable As New PlatinumPro.HK_FeedScaleBre_Advance
         objTable.InitializeTable(New PlatinumProTests.PlatinumPreferences With {.DevicesGroupsManager = PlatinumProTests.GroupsManager("LineHopperValve", 5, 0)})
@@ -139,18 +139,7 @@ Public Class PlatinumHotKeysTests
         objTable.AddRowsAndColumnsToDatatable(objGrid)
         objTable.ConvertDataFromStructureToDataTable(objGrid)
         Assert.Equal({"1|4", "2|5", "3|"}, Enumerable.Range(6, 3).Select(Function(r) Convert.ToString(objGrid(r, 0)).Split(" "c).Last & "|" & Convert.ToString(objGrid(r, 2)).Split(" "c).Last))
-    End Sub
-
-    <Fact>
-    Public Sub TheAdvancedFeedScaleHotKeyShowsTheFirstLineHopperValveFillingAsValve1()
         ' Line, silo auger and line hopper valve filling all at 0, the first of each: each shows as 1.
-        Dim objTable As New PlatinumPro.HK_FeedScaleBre_Advance
-        objTable.InitializeTable(New PlatinumProTests.PlatinumPreferences With {.DevicesGroupsManager = PlatinumProTests.GroupsManager("LineHopperValve", 2, 0)})
-        Dim objGrid As New DalnoMex.datagridTable
-        objGrid.Initialize(New System.Data.DataTable)
-        objTable.SetRowsAndColsNum()
-        objTable.AddRowsAndColumnsToDatatable(objGrid)
-        objTable.ConvertDataFromStructureToDataTable(objGrid)
         Assert.Equal({"1", "1", "1"}, {Convert.ToString(objGrid(0, 1)), Convert.ToString(objGrid(0, 3)), Convert.ToString(objGrid(2, 3))})
     End Sub
 
