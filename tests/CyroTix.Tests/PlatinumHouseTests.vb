@@ -150,8 +150,8 @@ Public Class PlatinumHouseTests
         MemoryVersion = 7
         Try
             ' The commands list lacks the input devices map (command 234), so its read fails.
-            Assert.Equal(1, ScanPlatinumHouse(42, 0, "250 " & COMMANDS.Replace("EA00010202", "EB00010202")))
-            Dim strSignatures As String = Directory.GetFiles(DalnoMex.modConsts.SettingFolder, "*_42_Signatures.txt").Single
+            Assert.Equal(1, ScanPlatinumHouse(50, 0, "250 " & COMMANDS.Replace("EA00010202", "EB00010202")))
+            Dim strSignatures As String = Directory.GetFiles(DalnoMex.modConsts.SettingFolder, "*_50_Signatures.txt").Single
             Assert.DoesNotContain(File.ReadAllLines(strSignatures), Function(l) l.StartsWith(CInt(DalnoMex.SignatureType.IoMap) & "="))
         Finally
             MemoryVersion = 11
