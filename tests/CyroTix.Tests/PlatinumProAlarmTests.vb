@@ -30,10 +30,10 @@ Public Class PlatinumProAlarmTests
 
     ''' <summary>
     ''' Shows an alarm setting table read with the given records (after the command byte), checks
-    ''' that only the global delay (30) is shown, edits it to Value (45) and gives what the table
-    ''' sends, and through AbortTransmit whether it refused to.
+    ''' that only the global delay is shown, as Shown (30), edits it to Value (45) and gives what
+    ''' the table sends, and through AbortTransmit whether it refused to.
     ''' </summary>
-    Private Shared Function SentAfterEditingTheDelay(ByVal objTable As Object, ByVal strRecords As String, Optional ByVal Value As Object = 45, Optional ByRef AbortTransmit As Boolean = False) As String
+    Private Shared Function SentAfterEditingTheDelay(ByVal objTable As Object, ByVal strRecords As String, Optional ByVal Value As Object = 45, Optional ByRef AbortTransmit As Boolean = False, Optional ByVal Shown As String = "30") As String
         objTable.InitializeTable(New AlarmPreferences)
         objTable.TableSize = strRecords.Length \ 2
         objTable.ConvertSettingHexStringToByteBuffer("00" & strRecords)
@@ -44,7 +44,7 @@ Public Class PlatinumProAlarmTests
         objTable.AddRowsAndColumnsToDatatable(objGrid)
         objTable.ConvertDataFromStructureToDataTable(objGrid)
         Assert.Equal(1, objGrid.GetDataTable.Rows.Count)
-        Assert.Equal("30", CStr(objGrid(0, 1)))
+        Assert.Equal(Shown, CStr(objGrid(0, 1)))
         objGrid(0, 1) = Value
         objTable.UpdateStruct(objGrid, New DalnoMex.datagridDisplay, AbortTransmit)
         objTable.ConvertSettingHexStringToByteBuffer(New String("0"c, strRecords.Length + 2))
@@ -62,6 +62,16 @@ Public Class PlatinumProAlarmTests
         ' The delay edited to 45 goes out in the record layout it came in; the hidden reminder goes
         ' back unchanged in its own slot.
         Assert.Equal("00" & "01000000" & "00000000" & "00003442" & "0000" & "0100" & strHidden, SentAfterEditingTheDelay(objTable, strShown & strHidden))
+    End Sub
+
+    <Theory>
+    <InlineData("57000000", "435.114", "652.671")>
+    Public Sub AlarmSettingVer9SendsAValueShownInPoundsOrPsiBackInTheControllersUnit(ByVal strType As String, ByVal strShown As String, ByVal strEdited As String)
+        ' A pressure (Min_Temp, bar shown in psi), 30 and edited to what 45 shows as.
+        Dim objTable As New PlatinumPro.AlarmSettingTableVer9
+        objTable.WeightUnit = DalnoMex.WeightUnits.Pounds
+        objTable.LengthUnit = DalnoMex.LengthUnits.PSI
+        Assert.Equal("00" & strType & "00000000" & "00003442" & "0000" & "0100", SentAfterEditingTheDelay(objTable, strType & "00000000" & "0000F041" & "0000" & "0100", strEdited, Shown:=strShown))
     End Sub
 
     <Fact>
