@@ -705,7 +705,7 @@ Public Class AlarmSettingTableVer9
                         Case eAlarmTitleTypes.AlarmLog
                             Select Case m_listStructAlarmSetting(i).Type
 
-                                Case EnumAlarmSettingTableVer9.AIn_GWA, EnumAlarmSettingTableVer9.AOut_GWA
+                                Case EnumAlarmSettingTableVer9.AIn_GWA, EnumAlarmSettingTableVer9.DIn_GWA, EnumAlarmSettingTableVer9.AOut_GWA
                                     ' Weight rows are converted back with WeightToTransmit, the
                                     ' counterpart of WeightToView used when displaying them.
                                     m_objAlarmSettingParameters.Value = Me.WeightToTransmit(dg_table.Item(m_objAlarmSettingParameters.row, 1, -1))

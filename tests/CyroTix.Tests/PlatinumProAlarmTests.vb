@@ -65,9 +65,11 @@ Public Class PlatinumProAlarmTests
     End Sub
 
     <Theory>
+    <InlineData("4A000000", "66", "99.207")>
     <InlineData("57000000", "435.114", "652.671")>
     Public Sub AlarmSettingVer9SendsAValueShownInPoundsOrPsiBackInTheControllersUnit(ByVal strType As String, ByVal strShown As String, ByVal strEdited As String)
-        ' A pressure (Min_Temp, bar shown in psi), 30 and edited to what 45 shows as.
+        ' A digital input weight (DIn_GWA, kg shown in pounds) and a pressure (Min_Temp, bar shown
+        ' in psi), each 30 and edited to what 45 shows as.
         Dim objTable As New PlatinumPro.AlarmSettingTableVer9
         objTable.WeightUnit = DalnoMex.WeightUnits.Pounds
         objTable.LengthUnit = DalnoMex.LengthUnits.PSI
