@@ -709,7 +709,7 @@ Public Class AlarmSettingTableVer9
                                     ' Weight rows are converted back with WeightToTransmit, the
                                     ' counterpart of WeightToView used when displaying them.
                                     m_objAlarmSettingParameters.Value = Me.WeightToTransmit(dg_table.Item(m_objAlarmSettingParameters.row, 1, -1))
-                                Case EnumAlarmSettingTableVer9.GWA_Choice, EnumAlarmSettingTableVer9.TD1_Minus_TD2, EnumAlarmSettingTableVer9.Min_Temp, EnumAlarmSettingTableVer9.Max_Temp,
+                                Case EnumAlarmSettingTableVer9.TD1_Minus_TD2, EnumAlarmSettingTableVer9.Min_Temp, EnumAlarmSettingTableVer9.Max_Temp,
                                      EnumAlarmSettingTableVer9.Set_temp_diff, EnumAlarmSettingTableVer9.Prv_Set_Point
                                     m_objAlarmSettingParameters.Value = Me.PsiToTransmit(dg_table.Item(m_objAlarmSettingParameters.row, 1, -1))
                                 Case Else

@@ -67,9 +67,10 @@ Public Class PlatinumProAlarmTests
     <Theory>
     <InlineData("4A000000", "66", "99.207")>
     <InlineData("57000000", "435.114", "652.671")>
+    <InlineData("91000000", "30", "45")>
     Public Sub AlarmSettingVer9SendsAValueShownInPoundsOrPsiBackInTheControllersUnit(ByVal strType As String, ByVal strShown As String, ByVal strEdited As String)
-        ' A digital input weight (DIn_GWA, kg shown in pounds) and a pressure (Min_Temp, bar shown
-        ' in psi), each 30 and edited to what 45 shows as.
+        ' A digital input weight (DIn_GWA, kg shown in pounds), a pressure (Min_Temp, bar shown in
+        ' psi) and the GWA choice (shown as it is), each 30 and edited to what 45 shows as.
         Dim objTable As New PlatinumPro.AlarmSettingTableVer9
         objTable.WeightUnit = DalnoMex.WeightUnits.Pounds
         objTable.LengthUnit = DalnoMex.LengthUnits.PSI
