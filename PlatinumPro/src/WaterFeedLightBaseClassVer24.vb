@@ -317,7 +317,7 @@ Public Class WaterFeedLightBaseClassVer24
         m_intIndex = 1
 
 
-        If Me.GetType().Name <> "LightForFeedDaysVer24" And Me.GetType().Name <> "LightForNoFeedDaysVer24" And Me.GetType().Name <> "WaterAndFeedVer24" Then
+        If m_objProgramSetup.FeedByQuantity AndAlso (Me.GetType().Name <> "LightForFeedDaysVer24" And Me.GetType().Name <> "LightForNoFeedDaysVer24" And Me.GetType().Name <> "WaterAndFeedVer24") Then
             Select Case m_enumPlatinumType  ' m_enumControllerFamily <-- Change to m_enumPlatinumType b/c problem with 60012CODE in 3000
                 Case 1107, 1115, 1119
 
