@@ -274,7 +274,7 @@ Public Class RelaysTest
                 img = New DataGridViewImageCell
                 img.Value = image.Images.Item(RelayLight(i))
                 dg_display.TheDataGrid.Item(0 + 3 * j, k).Value = i
-                dg_display.TheDataGrid.Item(1 + 3 * j, k).Value = GetRelayLanguageString(i)
+                dg_display.TheDataGrid.Item(1 + 3 * j, k).Value = RelayName(i)
                 ' The whole cell is replaced because columns added by name are text columns, which
                 ' would not draw an image value.
                 dg_display.TheDataGrid.Rows.Item(k).Cells(2 + 3 * j) = CType(img, DataGridViewCell)
