@@ -351,9 +351,9 @@ Partial Public Class clsWMI
         ' These fields must be set before the thread starts, because QueryNamespaces reads them.
         _QueryNamespace = WMI_Namespace
         _RecursiveSearch = RecursiveSearch
+        QueryStatus = QUERY_STATUS.RUNNING
         _QueryThread = New System.Threading.Thread(New ThreadStart(AddressOf QueryNamespaces))
         _QueryThread.Start()
-        QueryStatus = QUERY_STATUS.RUNNING
     End Sub
 
 #End Region
