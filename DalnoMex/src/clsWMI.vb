@@ -322,9 +322,9 @@ Partial Public Class clsWMI
 
                 End With
             Next
-            ' Every level of the recursion sets the status on exit, so the last call to finish
-            ' decides the final value.
-            QueryStatus = QUERY_STATUS.DONE_OK
+            ' Every level of the recursion sets the status on exit, but keeps a failure a nested
+            ' level set, so the outer levels do not report it as done OK.
+            If QueryStatus <> QUERY_STATUS.DONE_FAILED Then QueryStatus = QUERY_STATUS.DONE_OK
         Catch ex As Exception
             QueryStatus = QUERY_STATUS.DONE_FAILED
         End Try
