@@ -474,9 +474,10 @@ Public Class clsMainScreenParametersManager
 	End Function
 
 	''' <summary>
-	''' "xx" at any level accepts the rest. Major and minor must be at least the listed numbers, and
-	''' revision must be equal. Example: controller 3.5.0 against "3.4.xx" gives 3&gt;=3, 5&gt;=4,
-	''' then "xx", so true. Against "3.4.1" it gives false because 0 &lt;&gt; 1. The controller
+	''' "xx" at any level accepts the rest. The controller version must be at least the listed one: a
+	''' higher major accepts any minor and revision, a higher minor any revision, and with major and
+	''' minor equal the revision must be equal. Example: controller 3.5.0 against "3.4.1" gives true
+	''' because 5&gt;4, and 4.0.0 against "3.5.xx" gives true because 4&gt;3. The controller
 	''' version needs three numbers, and the entry needs three dot-separated parts unless an earlier
 	''' part is "xx".
 	''' </summary>
@@ -489,11 +490,11 @@ Public Class clsMainScreenParametersManager
 		Dim Version() As String = versions(index).Split(".")
 
 		If m_intControllerVersion(MAJOR) >= Val(Version(MAJOR)) Then
-			If Version(MINOR) = "xx" Then
+			If Version(MINOR) = "xx" OrElse m_intControllerVersion(MAJOR) > Val(Version(MAJOR)) Then
 				Return True
 			End If
 			If m_intControllerVersion(MINOR) >= Val(Version(MINOR)) Then
-				If Version(REVISION) = "xx" Then
+				If Version(REVISION) = "xx" OrElse m_intControllerVersion(MINOR) > Val(Version(MINOR)) Then
 					Return True
 				End If
 				If m_intControllerVersion(REVISION) = Val(Version(REVISION)) Then

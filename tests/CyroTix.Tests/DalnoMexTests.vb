@@ -151,4 +151,18 @@ Public Class DalnoMexTests
         objManager.UpdateItemsDisplayStatusByKey(MainScreenParametersKeys.Growth_Day, False)
         Assert.Equal({True, False}, objManager.MainScreenParameters.Select(Function(p) objManager.GetItemDisplayStatusByKey(p.ParameterKey)).ToArray())
     End Sub
+
+    ''' <summary>
+    ''' A parameter listed from a controller version on is relevant to a later version, also when
+    ''' its minor or revision number is lower than the listed one.
+    ''' </summary>
+    <Fact>
+    Public Sub AParameterIsRelevantToALaterControllerVersion()
+        Dim listDef As New List(Of MainScreenParameterExtendDefinition) From {
+            New MainScreenParameterExtendDefinition With {.Key = MainScreenParametersKeys.Alarm, .Name = "Alarm", .ReleventInfo = "[PLATINUM_PLUS],[3.5.xx]"},
+            New MainScreenParameterExtendDefinition With {.Key = MainScreenParametersKeys.Growth_Day, .Name = "Growth Day", .ReleventInfo = "[PLATINUM_PLUS],[4.0.2]"},
+            New MainScreenParameterExtendDefinition With {.Key = MainScreenParametersKeys.Time, .Name = "Time", .ReleventInfo = "[PLATINUM_PLUS],[4.1.0]"}}
+        Dim objManager As New clsMainScreenParametersManager(ControllerType.PLATINUM_PLUS, {4, 1, 0}, listDef)
+        Assert.Equal({"Alarm", "Growth Day", "Time"}, objManager.MainScreenParameters.Select(Function(p) p.ParameterName).ToArray())
+    End Sub
 End Class
