@@ -520,11 +520,8 @@ Public Class cVelvonoDB
         Try
             For colindex = 0 To RowData.Table.Columns.Count - 1
                 If RowData.Table.Columns(colindex).ColumnName <> ExcludedColumnName Then
-                    If LastItemInArray(colindex, RowData.Table.Columns.Count) Then
-                        sql_cmd = sql_cmd & "'" & RowData.Item(colindex).ToString.Replace("'", "''") & "'"
-                    Else
-                        sql_cmd = sql_cmd & "'" & RowData.Item(colindex).ToString.Replace("'", "''") & "',"
-                    End If
+                    If Not sql_cmd.EndsWith("(") Then sql_cmd &= ","
+                    sql_cmd = sql_cmd & "'" & RowData.Item(colindex).ToString.Replace("'", "''") & "'"
                 End If
             Next colindex
             sql_cmd = sql_cmd & ")"

@@ -90,8 +90,12 @@ Public Class DatabaseTests
         src.Rows.Add("7", "it's 5")
         src.Rows.Add("8", "6")
         db.InsertIntoDB("tbl_Indexes", src.Select())
+        ' A single row leaves out the column named, here its last one.
+        src.TableName = "tbl_Indexes"
+        src.Columns.Add("Shown")
+        db.InsertIntoDB(src.Rows.Add("9", "7", "yes"), "Shown")
         db.Read("SELECT * FROM tbl_Indexes ORDER BY [_TableNumber]")
-        Assert.Equal({"7", "it's 5", "8", "6"}, db.DataTable.Rows.Cast(Of Data.DataRow).SelectMany(Function(r) r.ItemArray.Cast(Of String)).ToArray())
+        Assert.Equal({"7", "it's 5", "8", "6", "9", "7"}, db.DataTable.Rows.Cast(Of Data.DataRow).SelectMany(Function(r) r.ItemArray.Cast(Of String)).ToArray())
     End Sub
 
     <Fact>
