@@ -22,17 +22,17 @@ namespace RN_MultiCommPortAdapter
         private const int DATA_HOLD_TIME = 30; //The time data held at the device before sent.
         private const int DEVICE_BAUD_RATE = 9600;
         private const int WAIT_FOR_PARSI = 1500;
-        private static string m_strGd;
+        private string m_strGd;
         /// <summary>
-        /// Static, so the ready flag and current file name are shared by every instance; two
-        /// requests in flight at once would overwrite each other's state.
+        /// Per instance, so requests of two instances in flight at once keep their own ready flag
+        /// and file name; requests on one instance must not overlap.
         /// </summary>
-        private static bool m_boolIsReadyResponse = false;
+        private bool m_boolIsReadyResponse = false;
         /// <summary>
         /// Base name of the current request; the response, complete and error files are all looked
         /// up by this prefix.
         /// </summary>
-        private static string m_strFileName = "";
+        private string m_strFileName = "";
         private int m_intWaitTimeForResponse;
         private int m_intTableDelay;
         private int m_intMsgSize;
@@ -322,7 +322,7 @@ namespace RN_MultiCommPortAdapter
             ulong mCommData = (mCommand << 24) | (mVersion << 16);
 
             m_intMsgSize = msgSize;
-            // Resets the shared ready flag; without this the wait loop would skip at once after a
+            // Resets the ready flag; without this the wait loop would skip at once after a
             // previous reply.
             m_boolIsReadyResponse = false;
             m_strGd = Guid.NewGuid().ToString() + "{cmd:" + mCommand.ToString() + "}" + "{ver:" + mVersion.ToString() + "}";

@@ -54,9 +54,17 @@ Public Class RNMultiCommPortAdapterTests
 
     <Fact>
     Public Sub ErrorFileFailsTheReadWithItsCode()
+        ' A second adapter's read is waiting for its reply while this read fails; the error file
+        ' fails this read only.
+        Dim objOther As New RN_MultiCommPortAdapter.CyroTixAPI(0, Folder("req"), Folder("resp"), Folder("complete"), Folder("dump"), 9600, 1, m_strRoot & "/")
+        Dim arrOther As Byte() = Nothing
+        Dim objOtherRead = Threading.Tasks.Task.Run(Function() objOther.ReadMessage(arrOther, 34, 5, 6, 0, 1))
+        Threading.Thread.Sleep(300)
         Dim arrData As Byte() = Nothing
         Assert.False(m_objAPI.ReadDBMessage(arrData, 34, 9, 6, 0, 1))
         Assert.Equal(CInt(Communication.ProtocolError.NackRange).ToString, m_objAPI.result.result.sErrDescription)
+        Assert.True(objOtherRead.Result)
+        Assert.Equal({CByte(1), CByte(2), CByte(3), CByte(4), CByte(5), CByte(6)}, arrOther)
     End Sub
 
     <Fact>
