@@ -302,19 +302,19 @@ Public Class Internet
     Private Function DisconnectTCPClient() As Boolean
         Try
             If (Not m_objTcpClient Is Nothing) Then
-                ' Teardown runs only while Connected; otherwise the client and stream are left as
-                ' they are and True is still returned.
+                ' The client and stream are closed whether or not the client is still Connected;
+                ' only the shutdown needs a live connection.
+                Log("[Internet],[DisconnectTCPClient]", False)
                 If m_objTcpClient.Connected Then
-                    Log("[Internet],[DisconnectTCPClient]", False)
                     ' Shutting down both directions before closing ends the exchange with the peer
                     ' before the socket is released.
                     m_objTcpClient.Client.Shutdown(SocketShutdown.Both)
-                    m_objTcpClient.Client.Close()
-                    m_objStreem.Close()
-                    m_objTcpClient.Close()
-                    m_objStreem = Nothing
-                    m_objTcpClient = Nothing
                 End If
+                m_objTcpClient.Client.Close()
+                If (Not m_objStreem Is Nothing) Then m_objStreem.Close()
+                m_objTcpClient.Close()
+                m_objStreem = Nothing
+                m_objTcpClient = Nothing
             End If
 
             Return True

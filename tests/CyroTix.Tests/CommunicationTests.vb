@@ -77,6 +77,10 @@ Public Class CommunicationTests
                                                                  _ServerURL:="127.0.0.1", _ServerAccessPortNumber:=intPort)
         Assert.Equal(Communication.CommunicationErrorCodes.CE_InternetSocketClose, enumError)
         Assert.Null(objManager.MessageAssembly)
+        ' Closing the port releases the client the refused connection left, though it never connected.
+        objManager.CloseCommunicationPort()
+        Dim objTransporter As Object = GetType(Communication.CommunicationManager).GetProperty("m_objTransporter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(objManager)
+        Assert.Null(GetType(Communication.Internet).GetField("m_objTcpClient", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(objTransporter))
     End Sub
 
     <Fact>
