@@ -547,7 +547,7 @@ Public Class cDevicesGroupsManager
     Public Function ToDeviceID(DeviceGroupID As Int16, DeviceNumber As Int16, DeviceIOType As DeviceIOType) As Long
         m_objDeviceIDParser.DeviceNumber = DeviceNumber - 1
         m_objDeviceIDParser.GroupID = DeviceGroupID
-        m_objDeviceIDParser.IOType = GetTypeOfIOFromDeviceIOType(DeviceIOType)
+        m_objDeviceIDParser.IOType = DeviceIOType
         Return m_objDeviceIDParser.DeviceID
 
     End Function

@@ -34,4 +34,10 @@ Public Class PlatinumDeviceGroupTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ADeviceIDFromTheGroupIDCarriesTheDeviceIOTypeAsFromTheGroupName()
+        Dim objManager = PlatinumProTests.GroupsManager("Light", 2, 0)
+        Assert.Equal(objManager.ToDeviceID("Light", 2S, DalnoMex.DeviceIOType.Output), objManager.ToDeviceID(40S, 2S, DalnoMex.DeviceIOType.Output))
+    End Sub
+
 End Class
