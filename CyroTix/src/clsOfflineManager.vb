@@ -294,13 +294,13 @@ Public Class clsOfflineManager
         Dim E As Integer
         Dim strCurrentTemplate As String
         Dim controller As XElement
+        m_listObjExistTemplates.Clear()
+        ' Entry 0 is a default definition, so GetExistsTemplates always returns Nothing as its
+        ' first item.
+        m_listObjExistTemplates.Add(Nothing)
         For Each strCurrentTemplate In FilesAtFolder
 
             LoadTemplateFromFile(strCurrentTemplate)
-            m_listObjExistTemplates.Clear()
-            ' Entry 0 is a default definition, so GetExistsTemplates always returns Nothing as its
-            ' first item.
-            m_listObjExistTemplates.Add(Nothing)
             If m_objTemplateElement IsNot Nothing Then
                 ' Templates without controller elements are not listed.
                 If m_objTemplateElement.Elements().Count > 0 Then

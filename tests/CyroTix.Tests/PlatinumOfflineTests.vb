@@ -91,4 +91,24 @@ Public Class PlatinumOfflineTests
         Assert.Equal(4, objDevice.ProtocolVersion)
     End Sub
 
+    <Fact>
+    Public Sub EveryTemplateThatKeepsAHouseIsListed()
+        DalnoMex.modConsts.OfflineFolder = Path.Combine(Path.GetTempPath(), "PlatinumOffline" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(DalnoMex.modConsts.OfflineFolder)
+        ' A Platinum house and a scale house, each kept in its type's template.
+        Dim objSaving As New clsOfflineManager
+        For Each strType As String In {DalnoMex.ControllerType.PLATINUM_PLUS.ToString, DalnoMex.ControllerType.RFS6.ToString}
+            Dim objHouse As New DalnoMex.ControllerInfoForDemo
+            objHouse.ControllerData.ControllerID = 7
+            objHouse.ControllerData.ControllerType = strType
+            objHouse.ControllerData.ControllerVersionMajor = 5
+            objHouse.VentMode = ""
+            objHouse.ProtocolVersion = 5
+            objSaving.AddController(objHouse)
+        Next
+        Dim listTemplates As List(Of String) = New clsOfflineManager().GetExistsTemplates()
+        Assert.Contains(DalnoMex.ControllerType.PLATINUM_PLUS.ToString, listTemplates)
+        Assert.Contains(DalnoMex.ControllerType.RFS6.ToString, listTemplates)
+    End Sub
+
 End Class
