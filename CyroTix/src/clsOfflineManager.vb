@@ -393,6 +393,9 @@ Public Class clsOfflineManager
             m_objTemplateElement = XmlDoc.Root
         Catch ex As Exception
             WriteErrorToFile("clsOfflineManager", "SetWorkingTemplate", 0, 0, ex.ToString)
+            ' A file missing or unreadable starts as an empty template of its own, not the one
+            ' loaded before.
+            CreateTemplateFile()
         End Try
     End Sub
     Public Function GetExistsTemplates() As List(Of String)

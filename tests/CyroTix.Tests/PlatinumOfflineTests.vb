@@ -95,8 +95,10 @@ Public Class PlatinumOfflineTests
     Public Sub EveryTemplateThatKeepsAHouseIsListed()
         DalnoMex.modConsts.OfflineFolder = Path.Combine(Path.GetTempPath(), "PlatinumOffline" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
         Directory.CreateDirectory(DalnoMex.modConsts.OfflineFolder)
-        ' A Platinum house and a scale house, each kept in its type's template.
+        ' A Platinum house and a scale house, each kept in its type's template; the scale's cannot be read.
         Dim objSaving As New clsOfflineManager
+        Dim strScaleTemplate As String = DalnoMex.modConsts.OfflineFolder & DalnoMex.ControllerType.RFS6.ToString & "_Template.xml"
+        File.WriteAllText(strScaleTemplate, "")
         For Each strType As String In {DalnoMex.ControllerType.PLATINUM_PLUS.ToString, DalnoMex.ControllerType.RFS6.ToString}
             Dim objHouse As New DalnoMex.ControllerInfoForDemo
             objHouse.ControllerData.ControllerID = 7
@@ -106,6 +108,8 @@ Public Class PlatinumOfflineTests
             objHouse.ProtocolVersion = 5
             objSaving.AddController(objHouse)
         Next
+        ' It is written anew, with no Platinum house in it.
+        Assert.DoesNotContain("Type=""" & DalnoMex.ControllerType.PLATINUM_PLUS.ToString & """", File.ReadAllText(strScaleTemplate))
         Dim listTemplates As List(Of String) = New clsOfflineManager().GetExistsTemplates()
         Assert.Contains(DalnoMex.ControllerType.PLATINUM_PLUS.ToString, listTemplates)
         Assert.Contains(DalnoMex.ControllerType.RFS6.ToString, listTemplates)
