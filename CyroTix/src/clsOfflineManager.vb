@@ -434,7 +434,9 @@ Public Class clsOfflineManager
         ' ReDim gives TableSize + 1 bytes (TableSize 10 gives 11), but the buffer is then
         ' replaced, so its final length comes from the stored hex data.
         ReDim buffer(TableSize)
-        FindControllerInActiveTemplate(Primary)
+        ' Primary is the house's number: its controller is the first kept under that number (none:
+        ' past the end, so the one OfflinePing found stays).
+        FindControllerInActiveTemplate(m_objCurrentTemplate.mMainElement.Elements().TakeWhile(Function(el) CInt(el.Attribute("HouseNumber")) <> Primary).Count())
         m_objTableInfo = New OfflineTableInfo("", TableCommand, TableVersion, "", "", ScaleMode)
         FindTableInTemplate()
         m_objTableDataElementNode = m_objTableElementNode.Element("Data")

@@ -73,22 +73,29 @@ Public Class PlatinumOfflineTests
     Public Sub AHouseKeptBesideAnotherVersionOfItsTypeIsFoundOffline()
         DalnoMex.modConsts.OfflineFolder = Path.Combine(Path.GetTempPath(), "PlatinumOffline" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
         Directory.CreateDirectory(DalnoMex.modConsts.OfflineFolder)
-        ' House 7 kept with protocol version 4, then house 8 of its type with version 5: one template holds both.
+        ' House 2 kept with protocol version 4, then house 1 of its type with version 5: one template holds both,
+        ' each with its own curve.
         Dim objSaving As New clsOfflineManager
         For intVersion As Integer = 4 To 5
             Dim objHouse As New DalnoMex.ControllerInfoForDemo
-            objHouse.ControllerData.ControllerID = intVersion + 3
+            objHouse.ControllerData.ControllerID = 6 - intVersion
             objHouse.ControllerData.ControllerType = DalnoMex.ControllerType.PLATINUM_PLUS.ToString
             objHouse.ControllerData.ControllerVersionMajor = intVersion
             objHouse.VentMode = ""
             objHouse.ProtocolVersion = intVersion
             objSaving.AddController(objHouse)
+            objSaving.AddTable("Temperature Curve", 29, DalnoMex.TableVersion.Ver_1, {0, CByte(intVersion)}, "0")
         Next
         Dim objOffline As New clsOfflineManager
         Dim objDevice As New DalnoMex.DeviceProtocolPreferences
         objOffline.OfflinePing(1, objDevice)
-        Assert.Equal(7, objOffline.HouseNumber)
+        Assert.Equal(2, objOffline.HouseNumber)
         Assert.Equal(4, objDevice.ProtocolVersion)
+        ' Opened under its number, house 2 reads its own curve, not that of the house kept second.
+        objOffline.SetWorkingTemplate()
+        Dim byteArrayCurve() As Byte = Nothing
+        Assert.True(objOffline.ReadData(byteArrayCurve, 2, 29, 1, DalnoMex.TableVersion.Ver_1, "0"))
+        Assert.Equal(4, CInt(byteArrayCurve(1)))
     End Sub
 
     <Fact>
