@@ -453,6 +453,8 @@ Public Class clsOfflineManager
     ''' </summary>
     Public Sub AddTable(TableName As String, TableCommand As Byte, TableVersion As TableVersion, Buffer As Byte(), ScaleMode As String)
         m_objTableInfo = New OfflineTableInfo(TableName, TableCommand, TableVersion, BytesToHex(Buffer), "", ScaleMode)
+        ' The template is read again: another house's manager may have saved its controller in it since.
+        SetWorkingTemplate()
         AddTableToTemplate()
     End Sub
 

@@ -74,9 +74,10 @@ Public Class PlatinumOfflineTests
         DalnoMex.modConsts.OfflineFolder = Path.Combine(Path.GetTempPath(), "PlatinumOffline" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
         Directory.CreateDirectory(DalnoMex.modConsts.OfflineFolder)
         ' House 2 kept with protocol version 4, then house 1 of its type with version 5: one template holds both,
-        ' each with its own curve.
-        Dim objSaving As New clsOfflineManager
+        ' each with its own curve, each by its own manager (as each house keeps its tables).
+        Dim listSaving As New List(Of clsOfflineManager)
         For intVersion As Integer = 4 To 5
+            Dim objSaving As New clsOfflineManager
             Dim objHouse As New DalnoMex.ControllerInfoForDemo
             objHouse.ControllerData.ControllerID = 6 - intVersion
             objHouse.ControllerData.ControllerType = DalnoMex.ControllerType.PLATINUM_PLUS.ToString
@@ -85,6 +86,7 @@ Public Class PlatinumOfflineTests
             objHouse.ProtocolVersion = intVersion
             objSaving.AddController(objHouse)
             objSaving.AddTable("Temperature Curve", 29, DalnoMex.TableVersion.Ver_1, {0, CByte(intVersion)}, "0")
+            listSaving.Add(objSaving)
         Next
         Dim objOffline As New clsOfflineManager
         Dim objDevice As New DalnoMex.DeviceProtocolPreferences
@@ -96,6 +98,9 @@ Public Class PlatinumOfflineTests
         Dim byteArrayCurve() As Byte = Nothing
         Assert.True(objOffline.ReadData(byteArrayCurve, 2, 29, 1, DalnoMex.TableVersion.Ver_1, "0"))
         Assert.Equal(4, CInt(byteArrayCurve(1)))
+        ' A table house 2 keeps later leaves house 1 in the template.
+        listSaving(0).AddTable("Main Screen", 121, DalnoMex.TableVersion.Ver_1, {0, 21}, "0")
+        Assert.Contains("HouseNumber=""1""", File.ReadAllText(DalnoMex.modConsts.OfflineFolder & DalnoMex.ControllerType.PLATINUM_PLUS.ToString & "_Template.xml"))
     End Sub
 
     <Fact>
