@@ -294,13 +294,13 @@ Public Class clsOfflineManager
         Dim E As Integer
         Dim strCurrentTemplate As String
         Dim controller As XElement
+        m_listObjExistTemplates.Clear()
+        ' Entry 0 is a default definition, so GetExistsTemplates always returns Nothing as its
+        ' first item.
+        m_listObjExistTemplates.Add(Nothing)
         For Each strCurrentTemplate In FilesAtFolder
 
             LoadTemplateFromFile(strCurrentTemplate)
-            m_listObjExistTemplates.Clear()
-            ' Entry 0 is a default definition, so GetExistsTemplates always returns Nothing as its
-            ' first item.
-            m_listObjExistTemplates.Add(Nothing)
             If m_objTemplateElement IsNot Nothing Then
                 ' Templates without controller elements are not listed.
                 If m_objTemplateElement.Elements().Count > 0 Then
@@ -393,6 +393,9 @@ Public Class clsOfflineManager
             m_objTemplateElement = XmlDoc.Root
         Catch ex As Exception
             WriteErrorToFile("clsOfflineManager", "SetWorkingTemplate", 0, 0, ex.ToString)
+            ' A file missing or unreadable starts as an empty template of its own, not the one
+            ' loaded before.
+            CreateTemplateFile()
         End Try
     End Sub
     Public Function GetExistsTemplates() As List(Of String)
@@ -431,7 +434,9 @@ Public Class clsOfflineManager
         ' ReDim gives TableSize + 1 bytes (TableSize 10 gives 11), but the buffer is then
         ' replaced, so its final length comes from the stored hex data.
         ReDim buffer(TableSize)
-        FindControllerInActiveTemplate(Primary)
+        ' Primary is the house's number: its controller is the first kept under that number (none:
+        ' past the end, so the one OfflinePing found stays).
+        FindControllerInActiveTemplate(m_objCurrentTemplate.mMainElement.Elements().TakeWhile(Function(el) CInt(el.Attribute("HouseNumber")) <> Primary).Count())
         m_objTableInfo = New OfflineTableInfo("", TableCommand, TableVersion, "", "", ScaleMode)
         FindTableInTemplate()
         m_objTableDataElementNode = m_objTableElementNode.Element("Data")
@@ -448,6 +453,8 @@ Public Class clsOfflineManager
     ''' </summary>
     Public Sub AddTable(TableName As String, TableCommand As Byte, TableVersion As TableVersion, Buffer As Byte(), ScaleMode As String)
         m_objTableInfo = New OfflineTableInfo(TableName, TableCommand, TableVersion, BytesToHex(Buffer), "", ScaleMode)
+        ' The template is read again: another house's manager may have saved its controller in it since.
+        SetWorkingTemplate()
         AddTableToTemplate()
     End Sub
 

@@ -73,22 +73,58 @@ Public Class PlatinumOfflineTests
     Public Sub AHouseKeptBesideAnotherVersionOfItsTypeIsFoundOffline()
         DalnoMex.modConsts.OfflineFolder = Path.Combine(Path.GetTempPath(), "PlatinumOffline" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
         Directory.CreateDirectory(DalnoMex.modConsts.OfflineFolder)
-        ' House 7 kept with protocol version 4, then house 8 of its type with version 5: one template holds both.
-        Dim objSaving As New clsOfflineManager
+        ' House 2 kept with protocol version 4, then house 1 of its type with version 5: one template holds both,
+        ' each with its own curve, each by its own manager (as each house keeps its tables).
+        Dim listSaving As New List(Of clsOfflineManager)
         For intVersion As Integer = 4 To 5
+            Dim objSaving As New clsOfflineManager
             Dim objHouse As New DalnoMex.ControllerInfoForDemo
-            objHouse.ControllerData.ControllerID = intVersion + 3
+            objHouse.ControllerData.ControllerID = 6 - intVersion
             objHouse.ControllerData.ControllerType = DalnoMex.ControllerType.PLATINUM_PLUS.ToString
             objHouse.ControllerData.ControllerVersionMajor = intVersion
             objHouse.VentMode = ""
             objHouse.ProtocolVersion = intVersion
             objSaving.AddController(objHouse)
+            objSaving.AddTable("Temperature Curve", 29, DalnoMex.TableVersion.Ver_1, {0, CByte(intVersion)}, "0")
+            listSaving.Add(objSaving)
         Next
         Dim objOffline As New clsOfflineManager
         Dim objDevice As New DalnoMex.DeviceProtocolPreferences
         objOffline.OfflinePing(1, objDevice)
-        Assert.Equal(7, objOffline.HouseNumber)
+        Assert.Equal(2, objOffline.HouseNumber)
         Assert.Equal(4, objDevice.ProtocolVersion)
+        ' Opened under its number, house 2 reads its own curve, not that of the house kept second.
+        objOffline.SetWorkingTemplate()
+        Dim byteArrayCurve() As Byte = Nothing
+        Assert.True(objOffline.ReadData(byteArrayCurve, 2, 29, 1, DalnoMex.TableVersion.Ver_1, "0"))
+        Assert.Equal(4, CInt(byteArrayCurve(1)))
+        ' A table house 2 keeps later leaves house 1 in the template.
+        listSaving(0).AddTable("Main Screen", 121, DalnoMex.TableVersion.Ver_1, {0, 21}, "0")
+        Assert.Contains("HouseNumber=""1""", File.ReadAllText(DalnoMex.modConsts.OfflineFolder & DalnoMex.ControllerType.PLATINUM_PLUS.ToString & "_Template.xml"))
+    End Sub
+
+    <Fact>
+    Public Sub EveryTemplateThatKeepsAHouseIsListed()
+        DalnoMex.modConsts.OfflineFolder = Path.Combine(Path.GetTempPath(), "PlatinumOffline" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(DalnoMex.modConsts.OfflineFolder)
+        ' A Platinum house and a scale house, each kept in its type's template; the scale's cannot be read.
+        Dim objSaving As New clsOfflineManager
+        Dim strScaleTemplate As String = DalnoMex.modConsts.OfflineFolder & DalnoMex.ControllerType.RFS6.ToString & "_Template.xml"
+        File.WriteAllText(strScaleTemplate, "")
+        For Each strType As String In {DalnoMex.ControllerType.PLATINUM_PLUS.ToString, DalnoMex.ControllerType.RFS6.ToString}
+            Dim objHouse As New DalnoMex.ControllerInfoForDemo
+            objHouse.ControllerData.ControllerID = 7
+            objHouse.ControllerData.ControllerType = strType
+            objHouse.ControllerData.ControllerVersionMajor = 5
+            objHouse.VentMode = ""
+            objHouse.ProtocolVersion = 5
+            objSaving.AddController(objHouse)
+        Next
+        ' It is written anew, with no Platinum house in it.
+        Assert.DoesNotContain("Type=""" & DalnoMex.ControllerType.PLATINUM_PLUS.ToString & """", File.ReadAllText(strScaleTemplate))
+        Dim listTemplates As List(Of String) = New clsOfflineManager().GetExistsTemplates()
+        Assert.Contains(DalnoMex.ControllerType.PLATINUM_PLUS.ToString, listTemplates)
+        Assert.Contains(DalnoMex.ControllerType.RFS6.ToString, listTemplates)
     End Sub
 
 End Class
